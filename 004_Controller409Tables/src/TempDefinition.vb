@@ -1,0 +1,124 @@
+Imports Controller_408_Tables
+Imports Controller_407_Tables
+Imports SolnoLio
+Imports DalnoMex
+''' <summary>
+''' Keeps the base table's data and overrides only how rows are labelled and how a device is
+''' grouped.
+''' </summary>
+Public Class TempDefinition
+    Inherits Controller_408_Tables.TempDefinition
+
+
+    Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
+        Dim i, j As Integer
+        Dim mp As Short
+        Dim y As String = ""
+
+        j = 1
+        For i = 0 To m_intTableTotalRows - 1
+            ' Row i reads list entry i + 1. The first entry with device 0 or less ends the table,
+            ' and the rows after it are not filled.
+            If (m_listStructTemperatureDefinition(i + 1).device > 0) Then
+                j = 1
+                For x = 1 To m_intTableTotalColumns
+                    mp = CShort((m_listStructTemperatureDefinition(i + 1).sensors And j) / mul2(j))
+
+                    dg_table.AddData(mp, i, x)
+                Next
+                ' Devices 134 and 135 are labelled by group name alone. All others append the
+                ' number taken from the device name.
+                If (m_listStructTemperatureDefinition(i + 1).device = 134) Or (m_listStructTemperatureDefinition(i + 1).device = 135) Then
+                    dg_table(i, 0) = Language.Item("Temp_Def_" & GetSensorGroup(m_listStructTemperatureDefinition(i + 1).device, y))
+                Else
+                    dg_table(i, 0) = Language.Item("Temp_Def_" & GetSensorGroup(m_listStructTemperatureDefinition(i + 1).device, y)) & " " & y
+
+                End If
+            Else
+                Exit For
+            End If
+
+        Next
+    End Sub
+    ''' <summary>
+    ''' sensor_num is left as passed in when the value is outside 1 to EXT_REL_MAX or its name holds
+    ''' no digit. Otherwise it is the name from its first digit on, lower-cased, with "low" and
+    ''' "_op" removed. For a value in range named CL_PAD1_LOW_BIT, it would be "1__bit".
+    ''' </summary>
+    Protected Overrides Function GetSensorGroup(sensor As Short, Optional ByRef sensor_num As String = "") As String
+        Dim nums As Char() = {"1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c, "0"c}
+        Dim result As String
+        result = ""
+        Dim ind As Integer
+
+        Dim temp As Relays = sensor
+        If temp > 0 And temp <= Relays.EXT_REL_MAX Then
+            ind = temp.ToString.IndexOfAny(nums)
+            If ind > -1 Then sensor_num = temp.ToString.Substring(ind)
+        End If
+        sensor_num = sensor_num.ToLower.Replace("low", "")
+        sensor_num = sensor_num.ToLower.Replace("_op", "")
+
+        ' Select Case takes the first matching range, so where ranges overlap the earlier group
+        ' wins.
+        Select Case temp
+            Case Relays.__FIRST_HEATER To Relays.__LAST_HEATER
+                result = Temp_Sensors_Groups.Heaters.ToString
+            Case Relays.__FIRST_RAD_HEATER To Relays.__LAST_RAD_HEATER
+                result = Temp_Sensors_Groups.Rad_Heaters.ToString
+            Case Relays.__FIRST_TUNNEL To Relays.__LAST_TUNNEL
+                result = Temp_Sensors_Groups.Tunnels.ToString
+            Case Relays.__FIRST_EXHAUST_FAN To Relays.__LAST_EXHAUST_FAN
+                result = Temp_Sensors_Groups.Exh_Fan.ToString
+            Case Relays.__FIRST_STIR_FAN To Relays.__LAST_STIR_FAN
+                result = Temp_Sensors_Groups.Stir_Fan.ToString
+            Case Relays.FIRST_CL_PAD To Relays.LAST_CL_PAD
+                result = Temp_Sensors_Groups.Cool.ToString
+            Case Relays.CL_PAD1_LOW_BIT To Relays.CL_PAD4_LOW_BIT
+                result = Temp_Sensors_Groups.Cool_Pad.ToString
+            Case Relays.__FIRST_FOGGER To Relays.__LAST_FOGGER
+                result = Temp_Sensors_Groups.Foggers.ToString
+            Case Relays._FIRST_CURTAIN To Relays._LAST_CURTAIN
+                result = Temp_Sensors_Groups.Curtains.ToString
+            Case Relays.EXT_SYSTEM_1 To Relays.EXT_SYSTEM_4
+                result = Temp_Sensors_Groups.Ext_Sys.ToString
+            Case Relays.TUNNEL_OP, Relays.TUNNEL_CL
+                result = Temp_Sensors_Groups.Tunnel_Curtain.ToString
+            Case Relays.EGG_ROOM
+                result = Temp_Sensors_Groups.EGG_ROOM.ToString
+            Case Else
+                ' Other values are read directly as Temp_Sensors_Groups, so 270 would give ATTIC.
+                ' A number with no member, such as 300, stays "300" and forms the key
+                ' "Temp_Def_300".
+                result = CType(sensor, Temp_Sensors_Groups).ToString
+        End Select
+        Return result
+    End Function
+    ''' <summary>
+    ''' Names are used as language-key suffixes, so renaming one changes its key. After EGG_ROOM =
+    ''' 269 the values run on by one, up to TUNNEL_SETTING = 276.
+    ''' </summary>
+    Protected Enum Temp_Sensors_Groups
+        None
+        Heaters
+        Rad_Heaters
+        Tunnels
+        Exh_Fan
+        Stir_Fan
+        Cool
+        Cool_Pad
+        Foggers
+        Curtains
+        Ext_Sys
+        Tunnel_Curtain
+        EGG_ROOM = 269
+        ATTIC
+        OUTSIDE
+        Third_BROOD
+        Second_BROOD
+        First_BROOD
+        FULL_HOUSE
+        NATURAL
+        TUNNEL_SETTING
+    End Enum
+End Class

@@ -1,0 +1,196 @@
+Imports System.Net
+Imports System.Net.Mail
+Imports System.Collections.Generic
+Imports System.Linq
+Public Class clsMail
+    Inherits clsBaseUploader
+#Region "Mail Class Brocker "
+    Private m_objMailMessage As MailMessage
+    Private m_objSMTPClient As SmtpClient
+    Private m_objAttachment As Attachment
+#End Region
+
+    ''' <summary>
+    ''' Fixes the server, port and credentials once per instance; the UploadFile overloads
+    ''' change only message fields and never rebuild the SMTP client.
+    ''' </summary>
+    Sub New()
+
+        m_objUploadDefinitionSet = New UploadDefinitionSet()
+        m_objUploadDefinitionSet.Domain = "smtp.mailgun.org"
+        m_objUploadDefinitionSet.CredentialUserName = "noreply@mailer.example"
+        m_objUploadDefinitionSet.CredentialPassword = "YOUR_SMTP_PASSWORD"
+        m_objUploadDefinitionSet.DomainPortNumber = "587"
+        m_objCredential = New NetworkCredential(m_objUploadDefinitionSet.CredentialUserName, m_objUploadDefinitionSet.CredentialPassword)
+        m_objMailMessage = New MailMessage()
+        ' The port is kept as a string and converted to Integer here, so a non-numeric value
+        ' throws at construction.
+        m_objSMTPClient = New SmtpClient(m_objUploadDefinitionSet.Domain, m_objUploadDefinitionSet.DomainPortNumber)
+        m_objSMTPClient.UseDefaultCredentials = False
+        m_objSMTPClient.Credentials = m_objCredential
+        ' With SSL enabled on port 587, SmtpClient upgrades the connection with STARTTLS
+        ' before it authenticates.
+        m_objSMTPClient.EnableSsl = True
+        ' Start both lists empty so the send loops run zero times instead of failing on
+        ' Nothing.
+        m_objUploadDefinitionSet.MailTargetAddress = New List(Of String)
+        m_objUploadDefinitionSet.UploadedFilePath = New List(Of String)
+        m_strErrorDescription = String.Empty
+    End Sub
+
+    Public Overrides Function UploadFile() As Boolean
+        Try
+
+            m_objMailMessage.Body = MailBody
+            ' For example, subject "Daily report" and farm "North" give "Daily report - Farm:
+            ' North".
+            m_objMailMessage.Subject = (MailSubject + " - Farm: " + m_objUploadDefinitionSet.FarmName)
+
+            For i As Integer = 0 To MailTargetAddress.Count - 1
+                m_objMailMessage.To.Add(New MailAddress(MailTargetAddress(i)))
+            Next
+            For i As Integer = 0 To UploadedFilePath.Count - 1
+                ' A missing file is retried as .xlsx, and the rewritten path is stored back
+                ' into UploadedFilePath. If that file is also missing, the Attachment
+                ' constructor throws and the method returns False.
+                If Not System.IO.File.Exists(UploadedFilePath(i)) Then
+                    UploadedFilePath(i) = UploadedFilePath(i).Replace(".xls", ".xlsx")
+                End If
+                m_objAttachment = New System.Net.Mail.Attachment(UploadedFilePath(i))
+                m_objMailMessage.Attachments.Add(m_objAttachment)
+            Next
+            ' The sender is always this fixed address, whatever MailSenderName held before.
+            MailSenderName = "noreply@mailer.example"
+            m_objMailMessage.From = New System.Net.Mail.MailAddress(MailSenderName)
+            m_objSMTPClient.Send(m_objMailMessage)
+            m_objMailMessage.Attachments.RemoveAt(0)
+            m_objAttachment.Dispose()
+            m_objAttachment = Nothing
+            Return True
+        Catch ex As Exception
+            ' {0}{4} joins host and port with no separator, for example "smtp.host587", and
+            ' recipients are listed comma-separated.
+            m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, MailTargetAddress.[Aggregate](Function(x, y) x + "," + y), vbCrLf,
+                                                  ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
+            ' The message is disposed only when it carries attachments.
+            If m_objMailMessage.Attachments.Count > 0 Then
+                m_objMailMessage.Attachments.Dispose()
+                m_objMailMessage.Dispose()
+                m_objMailMessage = Nothing
+            End If
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Copies only the file, farm and message fields; the server and credentials set in the
+    ''' constructor stay in use.
+    ''' </summary>
+    Public Overrides Function UploadFile(UploadDefinitionSet As UploadDefinitionSet) As Boolean
+        Try
+
+            m_objUploadDefinitionSet.UploadedFilePath = UploadDefinitionSet.UploadedFilePath
+            m_objUploadDefinitionSet.FarmName = UploadDefinitionSet.FarmName
+            m_objUploadDefinitionSet.MailTargetAddress = UploadDefinitionSet.MailTargetAddress
+            m_objUploadDefinitionSet.MailSenderName = UploadDefinitionSet.MailSenderName
+            m_objUploadDefinitionSet.MailBody = UploadDefinitionSet.MailBody
+            m_objUploadDefinitionSet.MailSubject = UploadDefinitionSet.MailSubject
+            Return UploadFile()
+
+        Catch ex As Exception
+            ' Keeps a description already recorded by the inner call rather than overwriting
+            ' it.
+            If (m_strErrorDescription = String.Empty) Then
+                m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]",
+                                                 m_objUploadDefinitionSet.Domain,
+                                                 MailTargetAddress.[Aggregate](Function(x, y) x + "," + y),
+                                                 vbCrLf, ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
+            End If
+            Return False
+
+        End Try
+    End Function
+
+    Public Overrides Function UploadFile(Domain As String, DomainPortNumber As String, TargetDomainDirectory As String, FarmName As String, CredentialUserName As String, CredentialPassword As String, FileFilePath As String, TargetMailAddress As String, Optional MailSenderName As String = "", Optional MailSubject As String = "", Optional MailBody As String = "") As Boolean
+        Try
+
+            m_objUploadDefinitionSet = New UploadDefinitionSet()
+            ' No parameter is named UploadedFilePath or MailTargetAddress, so these read the
+            ' instance properties. FarmName, MailSenderName, MailBody and MailSubject are the
+            ' parameters.
+            m_objUploadDefinitionSet.UploadedFilePath = UploadedFilePath
+            m_objUploadDefinitionSet.FarmName = FarmName
+            m_objUploadDefinitionSet.MailTargetAddress = MailTargetAddress
+            m_objUploadDefinitionSet.MailSenderName = MailSenderName
+            m_objUploadDefinitionSet.MailBody = MailBody
+            m_objUploadDefinitionSet.MailSubject = MailSubject
+            Return UploadFile()
+
+        Catch ex As Exception
+            If (m_strErrorDescription = String.Empty) Then
+                m_strErrorDescription = ex.ToString
+            End If
+            Return False
+
+        End Try
+    End Function
+    Public Overrides Function SendMail(FarmName As String, _AttachmentFilesPath As List(Of String), _TargetMailAddresses As List(Of String), _MailSenderName As String, _MailSubject As String, _MailBody As String) As Boolean
+        Dim lstAttachements As New List(Of Attachment)
+
+        Try
+
+
+            ' An empty argument keeps the stored body or subject. Only a non-empty argument
+            ' subject gets the farm tag, and the tag uses the stored FarmName.
+            m_objMailMessage.Body = MailBody
+            If _MailBody <> "" Then
+                m_objMailMessage.Body = _MailBody
+            End If
+            m_objMailMessage.Subject = MailSubject
+            If _MailSubject <> "" Then
+                m_objMailMessage.Subject = (_MailSubject + " - Farm: " + m_objUploadDefinitionSet.FarmName)
+            End If
+
+            If _TargetMailAddresses IsNot Nothing Then
+                MailTargetAddress = _TargetMailAddresses
+            End If
+
+            For i As Integer = 0 To MailTargetAddress.Count - 1
+                m_objMailMessage.To.Add(New MailAddress(MailTargetAddress(i)))
+            Next
+            ' Unlike UploadFile, this has no .xlsx fallback, so a missing path throws.
+            If _AttachmentFilesPath IsNot Nothing Then
+                For i As Integer = 0 To _AttachmentFilesPath.Count - 1
+                    m_objAttachment = New System.Net.Mail.Attachment(_AttachmentFilesPath(i))
+                    lstAttachements.Add(m_objAttachment)
+                    m_objMailMessage.Attachments.Add(m_objAttachment)
+                Next
+            End If
+            ' From takes the MailSenderName value on entry. The fixed address assigned next
+            ' does not affect this message.
+            _MailSenderName = MailSenderName
+            MailSenderName = "noreply@mailer.example"
+            m_objMailMessage.From = New System.Net.Mail.MailAddress(_MailSenderName)
+            m_objSMTPClient.Send(m_objMailMessage)
+            ' Each attachment is removed from the front and then disposed, so after n passes
+            ' the collection is empty.
+            For i As Integer = 0 To lstAttachements.Count - 1
+                m_objMailMessage.Attachments.RemoveAt(0)
+                lstAttachements(i).Dispose()
+                lstAttachements(i) = Nothing
+            Next
+            Return True
+        Catch ex As Exception
+            m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, MailTargetAddress.Aggregate(Function(x, y) x + "," + y), vbCrLf,
+                                                  ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
+            ' Clears the attachments so a later send on the same message does not include
+            ' them.
+            If (m_objMailMessage.Attachments.Count > 0) Then
+                m_objMailMessage.Attachments.Clear()
+            End If
+
+            Return False
+        End Try
+    End Function
+
+End Class

@@ -1,0 +1,37 @@
+Option Strict Off
+Option Explicit On
+''' <summary>
+''' Holds the static pressure settings. The byte before PressEmergencyDelay is Dummy; in Ver3 that
+''' position holds AtticAdvanceOpen.
+''' </summary>
+Public Class Sys_StaticPressure_Struct
+	' System parameters, Degradation Parameters and IO Test start this code
+    ' ---------------------------------------------------------------------------------
+    ' Purpose: Holds Static Pressure configuration
+    ' Input:
+    ' Output:
+    ' Called by: DataEntry
+    ' Calls:
+    ' Last Update: Above
+    ' ----------------------------------------------------------------------------------
+	Public SideVent As Byte
+	Public Motor As Byte
+	Public TR_Start_Fan As Byte
+	Public STD_MinTunLevel As Byte
+	' Staic Pressure Parameters
+	Public Wind_Gust As Byte
+    Public Tunnel_press As Byte
+    Public TransitionTunnel As Byte
+    Public EmergecyOpen As Byte
+	Public Min_Level_Low_Press As Byte  ' Minimum Fan Level allowed in case of Low Pressure
+	Public Tunnel_Low_Press As Byte ' Low Pressure Level Temp
+	Public Press_Produce_Time As Byte
+	''' <summary>
+	''' Spare byte keeping PressEmergencyDelay after the one-byte fields.
+	''' </summary>
+	Public Dummy As Byte
+	Public PressEmergencyDelay As Short
+	Public Pressure_Low_Temp As Single
+	Public Pressure_Hi_Temp As Single
+
+End Class

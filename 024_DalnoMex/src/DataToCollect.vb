@@ -1,0 +1,7 @@
+''' <summary>
+''' MainScreen is 0, so an unset field of this type holds it.
+''' </summary>
+Public Enum DataToCollect
+    MainScreen
+    SiloEvents
+End Enum

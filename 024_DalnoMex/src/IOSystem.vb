@@ -1,0 +1,31 @@
+''' <summary>
+''' Addr covers all four bytes, so equal Addr means equal IDs. On little-endian hardware, GroupID 2,
+''' DeviceNumber 5 and Relay give 2 + 5*256 + 1*16777216 = 16778498.
+''' </summary>
+<System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Explicit)>
+Public Structure DeviceID
+    <System.Runtime.InteropServices.FieldOffset(0)> Public GroupID As Byte
+    <System.Runtime.InteropServices.FieldOffset(1)> Public DeviceNumber As Short
+    <System.Runtime.InteropServices.FieldOffset(3)> Public IOType As DeviceIOType
+    <System.Runtime.InteropServices.FieldOffset(0)> Public Addr As Integer
+End Structure
+
+Public Enum DeviceIOType As Byte
+    None = 0
+    Relay = 1
+    DigitalInput = 2
+    AnalogOutput = 3
+    AnalogInput = 4
+    ScaleInput = 5
+    COMM
+End Enum
+
+Public Structure DeviceGroupDefinition
+    ''' <summary>
+    ''' GroupID here is a Short, but DeviceID holds a Byte, so only 0 to 255 fit an address.
+    ''' </summary>
+    Public GroupID As Short
+    Public MaxDevicesForGroup As Short
+    Public DeviceTypeForOutputIs As OutputDeviceTypeIs
+    Public DeviceTypeForInputIs As InputDeviceTypeIs
+End Structure

@@ -1,0 +1,35 @@
+''' <summary>
+''' Each value equals the number in its name, 1 to 30. A zeroed Memory_Version matches no member.
+''' </summary>
+Public Enum Memory_Version As Integer
+    VER1 = 1
+    VER2
+    VER3
+    VER4
+    VER5
+    VER6
+    VER7
+    VER8
+    VER9
+    VER10
+    VER11
+    VER12
+    VER13
+    VER14
+    VER15
+    VER16
+    VER17
+    VER18
+    VER19
+    VER20
+    VER21
+    VER22
+    VER23
+    VER24
+    VER25
+    VER26
+    VER27
+    VER28
+    VER29
+    VER30
+End Enum

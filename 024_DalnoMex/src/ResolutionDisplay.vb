@@ -1,0 +1,7 @@
+''' <summary>
+''' Low is 0 and the default. High is 1.
+''' </summary>
+Public Enum ResolutionDisplay As Integer
+    Low = 0
+    High
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' Both values are explicit, 0 and 1.
+''' </summary>
+Public Enum SKINS As Byte
+    VELVONO_SKIN = 0
+    JALBERA_SKIN = 1
+End Enum

@@ -1,0 +1,107 @@
+Public Enum YES_NO As Byte
+    No = 0
+    Yes = 1
+End Enum
+
+''' <summary>
+''' Here success is 0, the reverse of Status_Result, where 0 is FAILED.
+''' </summary>
+Public Enum TrasportDataStatus As Integer
+    TrasportData_OK
+    TrasportData_FAILED
+End Enum
+
+Public Enum Status_Result As Integer
+    FAILED
+    SECCESS
+End Enum
+
+''' <summary>
+''' Ver_0 to Ver_71 equal their number; 72 to 79 and 81 to 191 have no name.
+''' </summary>
+Public Enum TableVersion As Integer
+    Ver_0
+    Ver_1
+    Ver_2
+    Ver_3
+    Ver_4
+    Ver_5
+    Ver_6
+    Ver_7
+    Ver_8
+    Ver_9
+    Ver_10
+    Ver_11
+    Ver_12
+    Ver_13
+    Ver_14
+    Ver_15
+    Ver_16
+    Ver_17
+    Ver_18
+    Ver_19
+    Ver_20
+    Ver_21
+    Ver_22
+    Ver_23
+    Ver_24
+    Ver_25
+    Ver_26
+    Ver_27
+    Ver_28
+    Ver_29
+    Ver_30
+    Ver_31
+    Ver_32
+    Ver_33
+    Ver_34
+    Ver_35
+    Ver_36
+    Ver_37
+    Ver_38
+    Ver_39
+    Ver_40
+    Ver_41
+    Ver_42
+    Ver_43
+    Ver_44
+    Ver_45
+    Ver_46
+    Ver_47
+    Ver_48
+    Ver_49
+    Ver_50
+    Ver_51
+    Ver_52
+    Ver_53
+    Ver_54
+    Ver_55
+    Ver_56
+    Ver_57
+    Ver_58
+    Ver_59
+    Ver_60
+    Ver_61
+    Ver_62
+    Ver_63
+    Ver_64
+    Ver_65
+    Ver_66
+    Ver_67
+    Ver_68
+    Ver_69
+    Ver_70
+    Ver_71
+    Ver_80 = 80
+    Ver_192 = 192
+End Enum
+
+Public Enum TableInterfaceVersion As Integer
+    ''' <summary>
+    ''' All are multiples of 64, so they differ only in the top two bits of a byte; Rev_4 equals
+    ''' Ver_192.
+    ''' </summary>
+    Rev_2 = 64
+    Rev_3 = 128
+    Rev_4 = 192
+End Enum
