@@ -112,16 +112,16 @@ End Structure
 <Serializable()>
 Public Structure Fonts
     <VBFixedArray(5)> Dim Main_Screen_FontSize() As Single
-    <VBFixedArray(5)> Dim Main_Screen_FontStyle() As Drawing.FontStyle
+    <VBFixedArray(5)> Dim Main_Screen_FontStyle() As System.Drawing.FontStyle
     <VBFixedArray(5)> Dim Main_Screen_FontName() As String
     <VBFixedArray(5)> Dim Tables_FontSize() As Single
-    <VBFixedArray(5)> Dim Tables_FontStyle() As Drawing.FontStyle
+    <VBFixedArray(5)> Dim Tables_FontStyle() As System.Drawing.FontStyle
     <VBFixedArray(5)> Dim Tables_FontName() As String
     <VBFixedArray(5)> Dim Menus_FontSize() As Single
-    <VBFixedArray(5)> Dim Menus_FontStyle() As Drawing.FontStyle
+    <VBFixedArray(5)> Dim Menus_FontStyle() As System.Drawing.FontStyle
     <VBFixedArray(5)> Dim Menus_FontName() As String
     <VBFixedArray(5)> Dim TableCaption_FontSize() As Single
-    <VBFixedArray(5)> Dim TableCaption_FontStyle() As Drawing.FontStyle
+    <VBFixedArray(5)> Dim TableCaption_FontStyle() As System.Drawing.FontStyle
     <VBFixedArray(5)> Dim TableCaption_FontName() As String
     ''' <summary>
     ''' With MenusPortionOnly True, only menu and caption fonts are reset. An older saved set can
@@ -178,21 +178,21 @@ Public Structure Fonts
         ' six entries overrun the arrays created here.
         For i As Integer = 0 To exist_set.Main_Screen_FontName.Length - 1
             If exist_set.Main_Screen_FontSize(i).has_valid_value(0, 11) Then Main_Screen_FontSize(i) = exist_set.Main_Screen_FontSize(i)
-            If exist_set.Main_Screen_FontStyle(i).has_valid_value(Nothing, Drawing.FontStyle.Bold) Then Main_Screen_FontStyle(i) = exist_set.Main_Screen_FontStyle(i)
+            If exist_set.Main_Screen_FontStyle(i).has_valid_value(Nothing, System.Drawing.FontStyle.Bold) Then Main_Screen_FontStyle(i) = exist_set.Main_Screen_FontStyle(i)
             If exist_set.Main_Screen_FontName(i).has_valid_value("", "Arial Unicode MS") Then Main_Screen_FontName(i) = exist_set.Main_Screen_FontName(i)
 
 
             If exist_set.Tables_FontSize(i).has_valid_value(0, 11) Then Tables_FontSize(i) = exist_set.Tables_FontSize(i)
-            If exist_set.Tables_FontStyle(i).has_valid_value(Nothing, Drawing.FontStyle.Regular) Then Tables_FontStyle(i) = exist_set.Tables_FontStyle(i)
+            If exist_set.Tables_FontStyle(i).has_valid_value(Nothing, System.Drawing.FontStyle.Regular) Then Tables_FontStyle(i) = exist_set.Tables_FontStyle(i)
             If exist_set.Tables_FontName(i).has_valid_value("", "Arial Unicode MS") Then Tables_FontName(i) = exist_set.Tables_FontName(i)
             If Menus_exist Then
                 If exist_set.Menus_FontSize(i).has_valid_value(0, 11) Then Menus_FontSize(i) = exist_set.Menus_FontSize(i)
-                If exist_set.Menus_FontStyle(i).has_valid_value(Nothing, Drawing.FontStyle.Bold) Then Menus_FontStyle(i) = exist_set.Menus_FontStyle(i)
+                If exist_set.Menus_FontStyle(i).has_valid_value(Nothing, System.Drawing.FontStyle.Bold) Then Menus_FontStyle(i) = exist_set.Menus_FontStyle(i)
                 If exist_set.Menus_FontName(i).has_valid_value("", "Arial Unicode MS") Then Menus_FontName(i) = exist_set.Menus_FontName(i)
 
 
                 If exist_set.TableCaption_FontSize(i).has_valid_value(0, 11) Then TableCaption_FontSize(i) = exist_set.TableCaption_FontSize(i)
-                If exist_set.TableCaption_FontStyle(i).has_valid_value(Nothing, Drawing.FontStyle.Regular) Then TableCaption_FontStyle(i) = exist_set.TableCaption_FontStyle(i)
+                If exist_set.TableCaption_FontStyle(i).has_valid_value(Nothing, System.Drawing.FontStyle.Regular) Then TableCaption_FontStyle(i) = exist_set.TableCaption_FontStyle(i)
                 If exist_set.TableCaption_FontName(i).has_valid_value("", "Arial Unicode MS") Then TableCaption_FontName(i) = exist_set.TableCaption_FontName(i)
 
             End If

@@ -8,6 +8,13 @@ Public Structure DeviceID
     <System.Runtime.InteropServices.FieldOffset(1)> Public DeviceNumber As Short
     <System.Runtime.InteropServices.FieldOffset(3)> Public IOType As DeviceIOType
     <System.Runtime.InteropServices.FieldOffset(0)> Public Addr As Integer
+
+    ''' <summary>
+    ''' The whole ID as the one number that the controller's tables hold.
+    ''' </summary>
+    Public Function GetRealNumberID() As Integer
+        Return Addr
+    End Function
 End Structure
 
 Public Enum DeviceIOType As Byte

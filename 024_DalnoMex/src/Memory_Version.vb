@@ -1,7 +1,8 @@
 ''' <summary>
-''' Each value equals the number in its name, 1 to 30. A zeroed Memory_Version matches no member.
+''' Each value equals the number in its name, 1 to 30; NONE is a zeroed Memory_Version.
 ''' </summary>
 Public Enum Memory_Version As Integer
+    NONE = 0
     VER1 = 1
     VER2
     VER3

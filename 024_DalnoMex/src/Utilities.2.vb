@@ -322,7 +322,7 @@ Partial Public Class Utilities
             ' "Version_2.05.03" becomes 20503. Names must use the same two-digit fields as the
             ' firmware number built below. A non-digit character makes CInt throw into the Catch.
             Dim VersionsCol = (From el In doc.Elements(ControlType.ToString()).Elements() Select CInt(el.Name.ToString.Replace("Version_", "").Replace(".", "")))
-            Dim VersionsNamesCol = (From el In doc.Elements(ControlType.ToString()).Elements() Select el.Name.ToString)
+            Dim VersionsNamesCol = (From el In doc.Elements(ControlType.ToString()).Elements() Select VersionName = el.Name.ToString)
 
             cmdsVers = VersionsCol.ToList()
             Versions = VersionsNamesCol.ToList()

@@ -631,3 +631,23 @@ Partial Public Class Utilities
     End Function
 
 End Class
+
+Public Module UtilitiesExtensions
+    ''' <summary>
+    ''' Utilities.has_valid_value called on the value itself; the default it takes is written back.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function has_valid_value(Of T)(ByRef value As T, Optional invalid_val As Object = Nothing, Optional defualt_value As Object = Nothing) As Boolean
+        Dim boxed As Object = value
+        has_valid_value = Utilities.has_valid_value(boxed, invalid_val, defualt_value)
+        value = CType(boxed, T)
+    End Function
+
+    ''' <summary>
+    ''' Lets a LinkedList take a collection initializer: each item goes to the end.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Sub Add(Of T)(list As LinkedList(Of T), item As T)
+        list.AddLast(item)
+    End Sub
+End Module

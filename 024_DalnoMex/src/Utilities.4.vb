@@ -185,8 +185,8 @@ Partial Public Class Utilities
     End Sub
 
     'used to define a combo to grid to set values to the combo before assiging it
-    Public Shared Sub define_grid_cell_combo(ByVal row_in_grid As Integer, ByVal num_of_combo_items As Integer, ByVal combo_name As String, ByRef combo_rows, _
-                                             Optional ByVal combo_type As Type = Nothing, Optional ByVal kuku = Nothing)
+    Public Shared Sub define_grid_cell_combo(ByVal row_in_grid As Integer, ByVal num_of_combo_items As Integer, ByVal combo_name As String, ByRef combo_rows As Object, _
+                                             Optional ByVal combo_type As Type = Nothing, Optional ByVal kuku As Object = Nothing)
         Dim combo As New combo_def
         Dim i As Integer = 0
 
@@ -207,7 +207,7 @@ Partial Public Class Utilities
 
     'used to get the value of a cell in a grid based on the name written inthe cell and not based on the placement of the cell
     'assuming name of the cell is a the cell on the left (cell 3)
-    Public Shared Function GetValueFromGridByName(dg_table As datagridTable, ByVal param_name As String, Optional ByVal param_index As Integer = 0, Optional ByRef param_row_number As Integer = 0, Optional ByVal DefaultValue = Nothing) As Object
+    Public Shared Function GetValueFromGridByName(dg_table As datagridTable, ByVal param_name As String, Optional ByVal param_index As Integer = 0, Optional ByRef param_row_number As Integer = 0, Optional ByVal DefaultValue As Object = Nothing) As Object
         ' Rows are found by the name in Column3. When the name appears more than once, param_index
         ' picks among them and must be less than the match count.
         Dim rows() As DataRow = dg_table.GetDataTable.Select("Column3='" & param_name & "'")
@@ -226,7 +226,7 @@ Partial Public Class Utilities
     End Function
     'used to get the value of a cell in a grid based on the name written inthe cell and not based on the placement of the cell
     'assuming name of the cell is a the cell on the left (cell 3)
-    Public Shared Function GetRowNumFromGridByName(dg_table As datagridTable, ByVal param_name As String, Optional ByVal param_index As Integer = 0, Optional ByVal DefaultValue = Nothing) As Object
+    Public Shared Function GetRowNumFromGridByName(dg_table As datagridTable, ByVal param_name As String, Optional ByVal param_index As Integer = 0, Optional ByVal DefaultValue As Object = Nothing) As Object
         Dim rows() As DataRow = dg_table.GetDataTable.Select("Column3='" & param_name & "'")
         Dim return_value As Object = Nothing
 

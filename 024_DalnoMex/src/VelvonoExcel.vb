@@ -273,7 +273,7 @@ Public Class VelvonoExcel
 
         ' If the worksheet contains a row with rowIndex, use it, else create the missing row
         ' after the nearest preceding row.
-        Dim foundRows = sheetData.Elements(Of Row).Where(Function(item) item.RowIndex = rowIndex).Select(Function(item) item)
+        Dim foundRows = sheetData.Elements(Of Row).Where(Function(item) item.RowIndex.Value = rowIndex).Select(Function(item) item)
         If foundRows.Count <> 0 Then
             refRow = foundRows.First
         Else
@@ -281,7 +281,7 @@ Public Class VelvonoExcel
             ' The query captures refIndex, so each FirstOrDefault in the loop below runs again
             ' with the current refIndex. This walks back from rowIndex - 1 to the nearest existing
             ' row.
-            Dim prevRows = sheetData.Elements(Of Row).Where(Function(item) item.RowIndex = refIndex).Select(Function(item) item)
+            Dim prevRows = sheetData.Elements(Of Row).Where(Function(item) item.RowIndex.Value = refIndex).Select(Function(item) item)
             For refIndex = CInt(rowIndex - 1) To 1 Step -1
                 prevRow = prevRows.FirstOrDefault
                 If prevRow IsNot Nothing Then
@@ -321,11 +321,11 @@ Public Class VelvonoExcel
             ' worksheet.
             refColumn = worksheet.InsertAt(New Columns(), 0)
         End If
-        Dim foundColumns = refColumn.Elements(Of Column).Where(Function(item) item.Min = columnIndex).Select(Function(item) item)
+        Dim foundColumns = refColumn.Elements(Of Column).Where(Function(item) item.Min.Value = columnIndex).Select(Function(item) item)
         If foundColumns.Count = 0 Then
             ' This query captures refIndex like the row and cell lookups, so it finds the nearest
             ' earlier Column entry.
-            Dim prevColumns = refColumn.Elements(Of Column).Where(Function(item) item.Min = refIndex).Select(Function(item) item)
+            Dim prevColumns = refColumn.Elements(Of Column).Where(Function(item) item.Min.Value = refIndex).Select(Function(item) item)
             For refIndex = CInt(columnIndex - 1) To 1 Step -1
                 prevColumn = prevColumns.FirstOrDefault
                 If prevColumn IsNot Nothing Then
@@ -415,7 +415,7 @@ Public Class VelvonoExcel
 
                         For irRow As UInt32 = 2 To rwEnd.RowIndex
                             Dim rwNew As DataRow = dtExcelContent.NewRow
-                            Dim theRow = worksheetPart.Worksheet.Descendants(Of Row).Where(Function(r) irRow = r.RowIndex).FirstOrDefault
+                            Dim theRow = worksheetPart.Worksheet.Descendants(Of Row).Where(Function(r) irRow = r.RowIndex.Value).FirstOrDefault
                             ' Row numbers with no Row element add no DataRow.
                             If theRow Is Nothing Then
                                 Continue For
@@ -477,7 +477,7 @@ Public Class VelvonoExcel
         Dim CellValue As String = ""
         ' If the sheet has no row 1, theRow is Nothing. GetCellValue then throws, and the loop
         ' ends with no columns.
-        theRow = worksheetPart.Worksheet.Descendants(Of Row).Where(Function(r) 1 = r.RowIndex).FirstOrDefault
+        theRow = worksheetPart.Worksheet.Descendants(Of Row).Where(Function(r) 1 = r.RowIndex.Value).FirstOrDefault
         While ExitWhile
             ' Keeps the Windows Forms message loop running while headers are read.
             Application.DoEvents()

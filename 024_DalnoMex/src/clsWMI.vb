@@ -374,7 +374,7 @@ Public Class clsWMI
     ''' as a list of property names.
     ''' </summary>
     Public Function RunQuery(ByVal namespace_to_query As String, ByVal class_to_query As String, _
-                          Optional ByVal query As String = Nothing, Optional ByVal properties = Nothing) As String
+                          Optional ByVal query As String = Nothing, Optional ByVal properties As Object = Nothing) As String
 
         Dim stra2 As String = ""
         Dim mo2 As ManagementObject
