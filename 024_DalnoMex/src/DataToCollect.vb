@@ -4,4 +4,5 @@
 Public Enum DataToCollect
     MainScreen
     SiloEvents
+    None
 End Enum

@@ -18,6 +18,24 @@ Public Enum COLLECT_RESULOTION As Byte
     Ten_Hours = 10
     Twelve_Hours = 11
     OnceADay = 12
+    COLLECT_10SECONDS
+    COLLECT_12MINUTES
+    COLLECT_15SECONDS
+    COLLECT_24MINUTES
+    COLLECT_2MINUTES
+    COLLECT_30SECONDS
+    COLLECT_4MINUTES
+    COLLECT_5SECONDS
+    COLLECT_8MINUTES
+    COLLECT_1MINUTE = One_Minute
+    ONE_EVENT_PER_MINUTE = One_Minute
+    E5Minutes = Five_Minutes
+    COLLECT_10MINUTES = Ten_Minutes
+    HOUR_1_OM = One_Hour
+    OnceHour = One_Hour
+    RESULOTION_1_HOUR = One_Hour
+    EHours = One_Hour
+    E1Day = OnceADay
 End Enum
 
 Public Enum COLLECT_RESULOTION_TIME_FORMAT
@@ -25,6 +43,11 @@ Public Enum COLLECT_RESULOTION_TIME_FORMAT
     InSecoconds
     InHour
     InTime
+    AS_HOURS_NUMBER = InHour
+    HOURS = InHour
+    AS_DATE = InTime
+    TIME = InTime
+    DATE_ONLY = InTime
 End Enum
 
 Public Enum CONTROLLER_HISTORY_RESULOTION As Byte
@@ -198,6 +221,10 @@ End Enum
 Public Enum CurvePoint As Byte
     CURVEPOINT_2 = 2
     CURVEPOINT_3 = 3
+    Cycle_4
+    NumOf3 = CURVEPOINT_3
+    kp3Speed = CURVEPOINT_3
+    Two = CURVEPOINT_2
 End Enum
 
 
@@ -212,6 +239,11 @@ Public Enum CurveSelectorBre As Byte
     EditFemaleViewOnlyMale
     EditFemaleEditMale
     Auto
+    Female
+    Female_Male_ADGain
+    FemaleAuto
+    Male
+    MaleAuto
 End Enum
 
 
@@ -273,6 +305,20 @@ End Enum
 Public Enum CapcityUnits As Byte
     M3H
     CFM
+    Gpl
+    L
+    lb
+    Liter
+    Piglets
+    Pigs
+    Q
+    CUBICMT = M3H
+    M3 = M3H
+    CapacityCBM = M3H
+    Metric = M3H
+    CUBICFT = CFM
+    Cf = CFM
+    English = CFM
 End Enum
 Public Enum Date_Part
     Time_Only
@@ -286,6 +332,14 @@ Public Enum Date_Part
     Month
     Day
     All
+    DATE_AND_TIME = Day_Time
+    DateAndTime = Day_Time
+    DateOnly = Date_only
+    DatePartDate = Date_only
+    DatePrt = Date_only
+    DatePartTime = Time_Only
+    Time = Time_Only
+    TimeOnly = Time_Only
 End Enum
 Public Enum BelowMinOrOverMax
     ''' <summary>
@@ -380,6 +434,28 @@ Public Enum EnumAlarmSetting
     WOD_ALARM_LIMIT
     WOD_ALARM_SHUTDOWN
     ENDLIST
+    Adapt__feeding_Group_Activated
+    Air_Cooling_Humidity_Diff_Group_Alarm
+    Air_Cooling_Temperature_Diff_Group_Alarm
+    Alarm_Feeding_System_20_Time
+    Alarm_Feeding_System_20_Time_2
+    Alarm_Feeding_System_52_Alarm
+    Alarm_Feeding_System_52_Header
+    Alarm_Feeding_System_59_Header
+    Alarm_Feeding_System_59_Time
+    Alarm_Feeding_System_59_Time_2
+    Alarm_Feeding_System_Sensor_change_replace_duration_Percent
+    Alarm_Feeding_System_Silo_Number_Cell
+    Breed_Day_Alarm
+    Breed_Day_Counting_Mode
+    Feed_Distributer_3_Motor_Speed_Manual_Percent
+    Feeding_System_Number
+    Mixing_Fan_Pressure
+    Pig_Scale_Usage_Setting_Header
+    Stage_2_Feeding_System_Activated
+    Tower_Pressure_Alarm
+    Tower_Temperature_Diff_Alarm
+    Work_Overtime_in_Minutes_Alarm
 End Enum
 
 Public Enum EnumAlarmSettingTableVer3
@@ -466,6 +542,32 @@ Public Enum EnumAlarmSettingTableVer3
     WOD_ALARM_LIMIT
     WOD_ALARM_SHUTDOWN
     ENDLIST
+    Dosing_Type
+    Feed_Meter_Alarm
+    Feed_Run_Time_Limit
+    Feeder_Duration_Verificatio_Min
+    Hopper1_Level_Empty
+    Hopper1_Min_Temp
+    Hopper2_Level_Empty
+    Hopper2_Min_Temp
+    Hopper_Change_Limit
+    Low_Pressure
+    Max_Pressure
+    Max_Pressure_Diff
+    Min_Temp_For_Heat
+    More_Water_Regardless_Feeding
+    NOF_Of_Alarms_Per_Parameter
+    Num_Of_Minutes_To_Overrun_Alarm
+    Rejection_Valve
+    Right_Ventilation
+    Rotatic_Hob_Days
+    Second_Phase_Rotation_Fail_Alarm
+    Sick_Bay_Temparature_Max
+    Sprinkler_Setting
+    Stop_Feeding_On_Blackout
+    Third_Phase_Rotation_Fail_Alarm
+    Time_Limit_for_reach_Max_Temp_Alarm
+    Water_Stop_After_Feed
 End Enum
 Public Enum EnumAlarmSettingTableVer4
     NONE '- Not in use and May not use for Alarm settings
@@ -556,6 +658,33 @@ Public Enum EnumAlarmSettingTableVer4
     WOD_ALARM_LIMIT
     WOD_ALARM_SHUTDOWN
     ENDLIST
+    BoilerDifferences
+    BypassEndTime
+    BypassGreaterThanXHours
+    BypassStartTime
+    BypassTimer
+    DeviceCalibrationTemp
+    DeviceCalibrationTime
+    FeederOverFeeding
+    FeederOverWeighing
+    FlixibleTunnelDuration
+    FrostTemp
+    HeatingSetPoint
+    HighTemperature
+    HumiditySetPoint
+    OutsidePressureHighAlarm
+    OutsidePressureLowAlarm
+    OverloadAdjustmentAndTransferWeightAlarm
+    OverTime_3
+    Overtime_4
+    RoomModulateUnitDifferences
+    SlickExtension_2
+    SourceUnitDifferences
+    StartingDayOfExtension
+    TempChangeRate
+    TempCoolingSetPoint
+    WeightDifferentBetweenScales
+    WeightsAlarm
 End Enum
 Public Enum EnumAlarmSettingTableVer5
     ''' <summary>
@@ -658,6 +787,43 @@ Public Enum EnumAlarmSettingTableVer5
     ''' member.
     ''' </summary>
     ENDLIST
+    AlarmSetParameters_BootBatteryCheckHour
+    AlarmSetParameters_BootBatteryLow
+    AlarmSetParameters_BootEndDay
+    AlarmSetParameters_BootIsRelated
+    AlarmSetParameters_BootStarterTime
+    AlarmSetParameters_BoxTemp
+    AlarmSetParameters_BTUGroup
+    AlarmSetParameters_CoolantHI
+    AlarmSetParameters_CPUTempHI
+    AlarmSetParameters_EvacTime
+    AlarmSetParameters_ExhTempHI
+    AlarmSetParameters_ExhTempLo
+    AlarmSetParameters_FreqDelayTime
+    AlarmSetParameters_FreqIsUse
+    AlarmSetParameters_FreqLearnTimer
+    AlarmSetParameters_FreqMinHI
+    AlarmSetParameters_FreqMinOrPress
+    AlarmSetParameters_Groups
+    AlarmSetParameters_HourMeters
+    AlarmSetParameters_Humidity
+    AlarmSetParameters_MAXPress
+    AlarmSetParameters_MaxSpeed
+    AlarmSetParameters_MINPress
+    AlarmSetParameters_OilTempHI
+    AlarmSetParameters_PressDropTime
+    AlarmSetParameters_RPM_Ignition
+    AlarmSetParameters_RTC_SRV_CopySpare
+    AlarmSetParameters_RunBatteryCheckHour
+    AlarmSetParameters_RunBatteryLow
+    AlarmSetParameters_RunIsRelated
+    AlarmSetParameters_RunStarterTime
+    AlarmSetParameters_SkipHar
+    AlarmSetParameters_SkipOil
+    AlarmSetParameters_SkipSensorPass
+    AlarmSetParameters_SpecificFuelConsumption
+    AlarmSetParameters_TurbAxialSpeed
+    AlarmSetParameters_WaterTempHI
 End Enum
 
 Public Enum EnumAlarmSettingTableVer5_Layers 'Special For Layers (Egg Counter Alarms)
@@ -762,6 +928,27 @@ Public Enum EnumAlarmSettingTableVer5_Layers 'Special For Layers (Egg Counter Al
     AMMONIA_SENSOR_HIGH
 
     ENDLIST
+    AlarmLayerAlarmTemperatureParameter
+    AlarmLayerCOInputParameter
+    AlarmLayerCoolingParameter
+    AlarmLayerCOsensorParameter
+    AlarmLayerCOsensorZeroForZeroDPParameter
+    AlarmLayerDisableOrEnableLinkPtoSpParameter
+    AlarmLayerHeatingParameter
+    AlarmLayerHotWaterParemeter
+    AlarmLayerMemorizeInputAirVaccumParameter
+    AlarmLayerMemorizeOutputAirVaccumParameter
+    AlarmLayerOutputVaccumParameter
+    AlarmLayerOutputVaccumZeroForZeroDPParameter
+    AlarmLayerPDifferentialParameter
+    AlarmLayerPpOrErlStillOpenParameter
+    AlarmLayerSpeedLimitationParameter
+    AlarmLayerSpeedParameter
+    AlarmLayerSuctionValveExParameter
+    AlarmLayerTimeInPpOrErlParameter
+    AlarmLayerTimeInPpOrErlTypeParemeter
+    AlarmLayerWeekDayParemeter
+    AlarmLayerWorkOrStopInLowpressureParemeter
 End Enum
 
 Public Enum AC2000Type As Byte
@@ -780,6 +967,13 @@ Public Enum AC2000Type As Byte
     ''' </summary>
     ''' <remarks></remarks>
     PIGS
+    AC2000_PITCH
+    AC2000PLUS
+    AC2500
+    AC2_COMMON
+    BR2000
+    PIG = PIGS
+    AC2_Breeder = BREEDER
 End Enum
 
 Public Enum CheckValidErrorCodes As Integer
@@ -859,10 +1053,102 @@ Public Enum CARD_KIND As Byte
     ''' END_OF_CARDS is 11, one above RLED_CARD, so real kinds run from 0 to 10 below it.
     ''' </summary>
     END_OF_CARDS
+    ABS_FEED_CARD
+    ABS_SILO_CARD
+    AC_1_PANEL
+    AIO
+    ALL
+    AugerCard
+    CARD_CNTR
+    CARD_KIND_INVERTER
+    CONVERTER
+    CORN_RELAY_6
+    CORN_RELAY_CO2
+    CURTAIN_MODULE
+    DigitalFourteen
+    DigitalFourteenWithAddress
+    DO_VELVONO
+    DoubleEight_V2
+    DX
+    EIC
+    EMERGENCY
+    FENMEVIO_DRIVERS
+    ID
+    JALBERA
+    JalberaDrive
+    K262_CARD
+    LIGHT_INTENSITY
+    MatafLP
+    MULTI_RELAY
+    MUNTERES_DRIVE
+    OUTDOOR_RELAY_12
+    PLATINUM_PRO_VELVONO_OUT_HF
+    PWM
+    RELAY_DRIVE
+    RELAY_KIND_COOLING
+    RELAY_KIND_INVERTER
+    RO12
+    RO16_8A_8B
+    RTD_INPUT_CARD
+    RULMAN_XIO
+    SiloCard
+    Simple_Card
+    SUB_CARD
+    THREE_D_TUNNEL_FAN
+    UNVERSAL_POWER_RELAY_IO
+    VALVES_CARD
+    VFC
+    WATER_ON_DEMAND
+    Win_FCU
+    NONE = NONE_CARD
+    NO_CARD = NONE_CARD
+    ABS_NO_CARD = NONE_CARD
+    UNDEFINED_CARD = NONE_CARD
+    AI = ANALOG_IN_CARD
+    Analog_Input = ANALOG_IN_CARD
+    CARD_AI = ANALOG_IN_CARD
+    ANALOG_SENSOR_CARD = ANALOG_IN_CARD
+    AnalogSensor = ANALOG_IN_CARD
+    DC03_AnalogInput_Card_ID = ANALOG_IN_CARD
+    CARD_DI = DIGITAL_IN_CARD
+    DIGITAL_INPUT = DIGITAL_IN_CARD
+    DIGITAL_SENSOR_CARD = DIGITAL_IN_CARD
+    DIGITAL_INPUT_CONTROL_BOARD = DIGITAL_IN_CARD
+    ANALOG_OUT = ANALOG_OUT_CARD
+    ANALOG_OUTPUT_CARD = ANALOG_OUT_CARD
+    ANALOG_OUTPUT_CONTROL_BOARD = ANALOG_OUT_CARD
+    AnalogOutputModule = ANALOG_OUT_CARD
+    AO08 = ANALOG_OUT_CARD
+    SCALE = SCALE_CARD
+    SCALES = SCALE_CARD
+    SCL = SCALE_CARD
+    PressureCard = PRESSURE_CARD
+    RELAY = RELAY_CARD
+    CARD_RELAY = RELAY_CARD
+    DIGITAL_OUTPUT = RELAY_CARD
+    DigitalOut = RELAY_CARD
+    DIGITAL_OUTPUT_CONTROL_BOARD = RELAY_CARD
+    DO8 = RELAY_CARD
+    DC07_Relays_Card_ID = RELAY_CARD
+    RLED = RLED_CARD
 End Enum
 Public Enum Column_Special_Presentation
     DateColumn
     TextColumn
+    _Decimal
+    BAD_VALUE_MISSING
+    column_normal
+    DATA_TO_ZERO
+    HeaderText
+    HidePlusMember
+    MaxValue
+    NONE
+    NotEditable
+    Numeric
+    OnOffSecondsCell
+    [ReadOnly]
+    SetMin
+    Temperature
 End Enum
 Public Enum EXIST_STATUS As Byte
     NOT_EXIST = 0
@@ -874,6 +1160,32 @@ Public Enum DataGridViewEvents
     CellClick
     CellEnter
     CellEndEdit
+    BeginGridEdit
+    CausesValidation
+    CELL_CONTENT_DOUBLE_CLICK
+    CELL_VALUE_CHANGED
+    CellDblClicked
+    CellDoubleClick
+    CellLeave
+    CellPainting
+    CellValidating
+    CellValueChanged
+    CurrentCellDirtyStateChanged
+    DataCellChanged
+    DataError
+    DataGridEnter
+    DataGridLeave
+    Down_CellEndEdit
+    EndGridEdit
+    OnPaint
+    OnSelectionChanged
+    SelectionChanged
+    ValueValidated
+    CELL_END_EDIT = CellEndEdit
+    Click = CellClick
+    OnMouseClick = CellClick
+    CellMouseClick = CellClick
+    CELL_PRESSED = CellClick
 End Enum
 Public Enum CountdownEventsID
     NONE
@@ -897,10 +1209,227 @@ Public Enum CountdownEventsID
     UpdateMainScreenUIControls
     CollectSiloEvents
     CloseAlarmBotton
+    AutoCollectInterval
+    COLLECT_ALARMS_AT_THE_SAME_LUCKBOX_WITH_POWER_PROBLEM
+    DoFunctionFinished
+    DoProtectedFunction
+    LoadForm
+    NETWORK_ALARM
+    RECONNECT_TO_CONTROLLER2
+    SycClock
+    UPDATE_MESSAGE_BOARD
+    UpdateAfterReceiveConfig
+    AUTO_COLLECT = AutoCollectStart
+    START_COLLECT = AutoCollectStart
+    ApplicationClose = ApplicationShutdown
+    SHOW_ALARM = ShowAlarms
+    VelvonoShowAlarm = ShowAlarms
+    START_REMINDER = ShowReminder
+    VelvonoShowReminder = ShowReminder
+    LOAD_MANIN_SCREEN = LoadMainScreen
+    UPDATE_MAIN_SCREEN_GRID = UpdateMainScreenGrid
+    Show_MainScreen_UserMessage = ShowUserMessage
+    Hide_MainScreen_UserMessage = HideUserMessage
+    UPDATE_STATUS_BAR = UpdateStatusBar
+    ShowCommStatus = UpdateCOMStatus
+    LostSiteConnection = EnterLostConnectionToSiteMode
+    VelvonoErrorLostConnectionToSite = EnterLostConnectionToSiteMode
+    OpenCommunicationForm = OpenConnectionForm
+    MainUIFieldControls = UpdateMainScreenUIControls
+    ALARM_OFF = CloseAlarmBotton
 End Enum
 Public Enum DataDirection
     DATA_TO_CONTROLLER
     DATA_TO_PC
+    Transfer
+    REAL_BYTERON_VALUE
+    BUFFER_TO_VARIABLE = DATA_TO_PC
+    BufferToStruct = DATA_TO_PC
+    BufferToStructure = DATA_TO_PC
+    ByteArrayToDataType = DATA_TO_PC
+    ByteArrayToVariable = DATA_TO_PC
+    C_TO_VB = DATA_TO_PC
+    CHAR_TO_OBJECT = DATA_TO_PC
+    CONTROLLER_TO_OBJ = DATA_TO_PC
+    CONTROLLER_TO_PC = DATA_TO_PC
+    ControllerFromPlatinumPro = DATA_TO_PC
+    ControllerToVariables = DATA_TO_PC
+    Convertion = DATA_TO_PC
+    ConvertToStruct = DATA_TO_PC
+    data_direction = DATA_TO_PC
+    DataFromFileToTable = DATA_TO_PC
+    DataFromStructToWindow = DATA_TO_PC
+    DataIn = DATA_TO_PC
+    DataToDataTable = DATA_TO_PC
+    down = DATA_TO_PC
+    For_Get_Tables = DATA_TO_PC
+    From_Bord_Data = DATA_TO_PC
+    FROM_PC_TO_VARIABLE = DATA_TO_PC
+    FROM_RAW_DATA_TO_TABLE = DATA_TO_PC
+    FromArrayToMem = DATA_TO_PC
+    fromBufferToData = DATA_TO_PC
+    FromBufferToStruct = DATA_TO_PC
+    FromBufferToTable = DATA_TO_PC
+    FromBufferToVariable = DATA_TO_PC
+    FromBufToData = DATA_TO_PC
+    FromByteArray = DATA_TO_PC
+    FromByteArrayToElement = DATA_TO_PC
+    FromByteArrayToRecord = DATA_TO_PC
+    FromByteArrayToStruct = DATA_TO_PC
+    FromByteArrayToStructure = DATA_TO_PC
+    FromBytesToElement = DATA_TO_PC
+    FromByteToElement = DATA_TO_PC
+    FromByteToProperty = DATA_TO_PC
+    FromCardToMatrix = DATA_TO_PC
+    FromCardToPC = DATA_TO_PC
+    FromController = DATA_TO_PC
+    FromControllerToGrid = DATA_TO_PC
+    FromControllerToObject = DATA_TO_PC
+    FromControllerToPC = DATA_TO_PC
+    FromControllerToScreen = DATA_TO_PC
+    FromConvBufferToInternalVar = DATA_TO_PC
+    FromConvertBuffer_To_Struct = DATA_TO_PC
+    FromConverterToElement = DATA_TO_PC
+    FromDDBToObject = DATA_TO_PC
+    FromDevice = DATA_TO_PC
+    FromDeviceToTable = DATA_TO_PC
+    FromIncomingBuffer = DATA_TO_PC
+    FromMaster = DATA_TO_PC
+    FromPCtoCard = DATA_TO_PC
+    FromPlatinumToPrg = DATA_TO_PC
+    FromSetClassToControl = DATA_TO_PC
+    FromStructToTable = DATA_TO_PC
+    FromStructureToTable = DATA_TO_PC
+    FromTableToForm = DATA_TO_PC
+    FromVelvonoToWin = DATA_TO_PC
+    GetData = DATA_TO_PC
+    GUI_To_DB = DATA_TO_PC
+    Host_In = DATA_TO_PC
+    HostWrite = DATA_TO_PC
+    [In] = DATA_TO_PC
+    Incoming = DATA_TO_PC
+    Inp = DATA_TO_PC
+    INPUT = DATA_TO_PC
+    Input_Value = DATA_TO_PC
+    IntoStruct = DATA_TO_PC
+    Read = DATA_TO_PC
+    READ_DATA = DATA_TO_PC
+    READ_DATA_TO_OBJECT = DATA_TO_PC
+    read_from_array = DATA_TO_PC
+    ReadFromController = DATA_TO_PC
+    Receive = DATA_TO_PC
+    ReceiveCopy = DATA_TO_PC
+    ReceiveDataFromController = DATA_TO_PC
+    ReceiveDirection = DATA_TO_PC
+    Request = DATA_TO_PC
+    SendToOperator = DATA_TO_PC
+    StringToTable = DATA_TO_PC
+    STRUCT_READ = DATA_TO_PC
+    STRUCT_TO_DATAGRID = DATA_TO_PC
+    StructTable = DATA_TO_PC
+    TableToClass = DATA_TO_PC
+    To_Struct = DATA_TO_PC
+    ToDataGrid = DATA_TO_PC
+    ToGrid = DATA_TO_PC
+    ToMemory = DATA_TO_PC
+    ToObject = DATA_TO_PC
+    ToServer = DATA_TO_PC
+    ToStruct = DATA_TO_PC
+    ToTable = DATA_TO_PC
+    ToView = DATA_TO_PC
+    TransferFromRotem = DATA_TO_PC
+    VIEW = DATA_TO_PC
+    BuildStruct = DATA_TO_CONTROLLER
+    dat_transmit = DATA_TO_CONTROLLER
+    DataSending = DATA_TO_CONTROLLER
+    DataToDevise = DATA_TO_CONTROLLER
+    DataTypeToByteArray = DATA_TO_CONTROLLER
+    DirectionToBuffer = DATA_TO_CONTROLLER
+    ENCODE = DATA_TO_CONTROLLER
+    Farenheit_to_struct = DATA_TO_CONTROLLER
+    FormToStruct = DATA_TO_CONTROLLER
+    FROM_ELEMENT_TO_BUFFER = DATA_TO_CONTROLLER
+    FROM_VARIABLE_TO_PC = DATA_TO_CONTROLLER
+    FromClassToByteArray = DATA_TO_CONTROLLER
+    FromDataGrid = DATA_TO_CONTROLLER
+    FromDataGridtoStruct = DATA_TO_CONTROLLER
+    FromDataSourceToController = DATA_TO_CONTROLLER
+    FromDataToBuf = DATA_TO_CONTROLLER
+    FromDgToStruct = DATA_TO_CONTROLLER
+    FromElementToByte = DATA_TO_CONTROLLER
+    FromElementToByteArray = DATA_TO_CONTROLLER
+    FromElementToConverter = DATA_TO_CONTROLLER
+    FromFormToTable = DATA_TO_CONTROLLER
+    FromGridToController = DATA_TO_CONTROLLER
+    FromInternalVarToConvBuffer = DATA_TO_CONTROLLER
+    FromMatrixToCard = DATA_TO_CONTROLLER
+    FromObjectToController = DATA_TO_CONTROLLER
+    FromObjectToDDB = DATA_TO_CONTROLLER
+    FromPCToController = DATA_TO_CONTROLLER
+    FromStruct = DATA_TO_CONTROLLER
+    FromStruct2Buff = DATA_TO_CONTROLLER
+    FromStruct_To_ConvertBuffer = DATA_TO_CONTROLLER
+    FromStructureToBuffer = DATA_TO_CONTROLLER
+    FromStructureToByteArray = DATA_TO_CONTROLLER
+    FromTableToStructure = DATA_TO_CONTROLLER
+    FromVariableToBuffer = DATA_TO_CONTROLLER
+    FromWinToVelvono = DATA_TO_CONTROLLER
+    GridToStruct = DATA_TO_CONTROLLER
+    Out = DATA_TO_CONTROLLER
+    OUTPUT = DATA_TO_CONTROLLER
+    PC_TO_CONTROLLER = DATA_TO_CONTROLLER
+    PCToController = DATA_TO_CONTROLLER
+    Send = DATA_TO_CONTROLLER
+    SEND_TO_CONTROLLER = DATA_TO_CONTROLLER
+    SEND_TO_Information = DATA_TO_CONTROLLER
+    SendDataFromPcToSPU3000 = DATA_TO_CONTROLLER
+    SendDataToController = DATA_TO_CONTROLLER
+    STRUCT_WRITE = DATA_TO_CONTROLLER
+    StructToArr = DATA_TO_CONTROLLER
+    StructToArray = DATA_TO_CONTROLLER
+    StructToBuffer = DATA_TO_CONTROLLER
+    structtobyte = DATA_TO_CONTROLLER
+    StructToByteAry = DATA_TO_CONTROLLER
+    StructureToBuffer = DATA_TO_CONTROLLER
+    StructureToByteArray = DATA_TO_CONTROLLER
+    StructureToDB = DATA_TO_CONTROLLER
+    Table_2_Buffer = DATA_TO_CONTROLLER
+    TableToString = DATA_TO_CONTROLLER
+    To_Bord_Data = DATA_TO_CONTROLLER
+    TO_BYTES = DATA_TO_CONTROLLER
+    TO_CONVERT_BUFFER = DATA_TO_CONTROLLER
+    ToArray = DATA_TO_CONTROLLER
+    ToByteArray = DATA_TO_CONTROLLER
+    ToConveyer = DATA_TO_CONTROLLER
+    ToDevice = DATA_TO_CONTROLLER
+    ToLocalData = DATA_TO_CONTROLLER
+    ToPeripheralArray = DATA_TO_CONTROLLER
+    ToTransmit = DATA_TO_CONTROLLER
+    TransferToRotem = DATA_TO_CONTROLLER
+    TRANSMIT = DATA_TO_CONTROLLER
+    TransmitDirection = DATA_TO_CONTROLLER
+    ts = DATA_TO_CONTROLLER
+    up = DATA_TO_CONTROLLER
+    UserToTable = DATA_TO_CONTROLLER
+    VariablesToController = DATA_TO_CONTROLLER
+    VariableToByteArray = DATA_TO_CONTROLLER
+    VelvonoStructToByteArray = DATA_TO_CONTROLLER
+    ViewToData = DATA_TO_CONTROLLER
+    WindowsToController = DATA_TO_CONTROLLER
+    WindowsToDevice = DATA_TO_CONTROLLER
+    WindowsToTable = DATA_TO_CONTROLLER
+    WindowToStruct = DATA_TO_CONTROLLER
+    Write = DATA_TO_CONTROLLER
+    WRITE_DATA = DATA_TO_CONTROLLER
+    write_to_byte_array = DATA_TO_CONTROLLER
+    WriteToBuf = DATA_TO_CONTROLLER
+    WriteToStructure = DATA_TO_CONTROLLER
+    ConvertData = Transfer
+    ConvertFromStruct = Transfer
+    ConverToView = Transfer
+    SendData = Transfer
+    To_Dundas = Transfer
+    ToDisplay = Transfer
 End Enum
 
 Public Enum ConnectionStatus
@@ -911,6 +1440,13 @@ Public Enum ConnectionStatus
     CONNECTED
     DISCONNECTED
     NONE
+    INACTIVE
+    UnOperational
+    USB_Connected
+    USB_Ready
+    Connect = CONNECTED
+    ACTIVE = CONNECTED
+    Fail = DISCONNECTED
 End Enum
 
 Public Enum ActiveFeedBin As Byte
@@ -922,4 +1458,8 @@ Public Enum ActiveFeedBin As Byte
     F_BIN2
     F_BIN3
     F_BIN4
+    NONE
+    Both = ALL
+    Feed_Silo1 = F_BIN1
+    Feed_Silo2 = F_BIN2
 End Enum

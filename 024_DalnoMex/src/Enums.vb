@@ -14,6 +14,14 @@ Public Enum ConfigurationType
     Hardware
     Program
     IOMap
+    Global_configuration
+    HardwareSetup = Hardware
+    System = Hardware
+    SystemConfigurationType = Hardware
+    Program_Config = Program
+    ProgramConfig = Program
+    Setup = Program
+    IOMapType = IOMap
 End Enum
 
 ''' <summary>
@@ -38,6 +46,7 @@ Public Enum ControllerInfoCheckLevel
 
     'Checks for Controls Process Type (Breed)
     CheckProcessTypeDiffOnly
+    Nodes
 End Enum
 Public Enum ControllerLoadingState
     IDLE

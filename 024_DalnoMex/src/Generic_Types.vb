@@ -115,6 +115,41 @@ Public Enum EnumAlarmSettingTableVer6
     ''' only 62 members lie below it.
     ''' </summary>
     ENDLIST = 67
+    AlarmSetCombo
+    AlarmSetDifferential
+    AlarmSetParameters
+    AlarmSetParametersHeader
+    AlarmSetTemperature
+    AlarmSetTimer
+    BSPDueUnit
+    ConstToWeekSchedule
+    Discharge_Cut_In_PSI
+    Discharge_Cut_In_TEMP
+    Fan0_Arrests_Count
+    Fan0_INT
+    FanExist_F4_1_CSC2
+    FanExist_F5_3_CSC2
+    FreezeProtection_Temp_F4_1_CSC2
+    FreezeProtection_Temp_F4_2_CSC2
+    FreezeProtection_Temp_F5_3_CSC2
+    FreezeProtection_Temp_F5_4_CSC2
+    HeatNotConnectedOverride_Enable
+    HighPressureDrop
+    Liquid_TEMP
+    Low_Pressure_Drop1_IN
+    Low_Pressure_Drop2_IN
+    Low_Pressure_Drop3_IN
+    Low_Pressure_Ratio1_IN
+    Low_Pressure_Ratio2_IN
+    Low_Uniformity_Delta_TEMP
+    P115_dP_Gen18
+    Pump0_INT
+    PumpRST_INT
+    RelayOut4_StartTime_SD
+    RelayOut5_StartTime_SD
+    SectionX_INT
+    Suction_Cut_Out_PSI
+    Suction_Cut_Out_TEMP
 End Enum
 
 ''' <summary>
@@ -193,6 +228,28 @@ Public Enum EnumAlarmSettingTableVer6_Layers
     ''' Here ENDLIST, at 67, does equal the number of members before it, 0 to 66.
     ''' </summary>
     ENDLIST = 67
+    AlarmInvertProtectionTimeResetShowHasImportant
+    AlarmPresControlPIDTime
+    AlarmTempControlPIDTime
+    ComprErrorDelaySD
+    ComprErrorWaitSD
+    DefroDependOnFanSpeed
+    DefroEnableAlarm
+    DefroEndPerMinOrHour
+    EnviorStopDelaySeconds
+    EnviorStopSCHelp
+    EnviorStopWaitingSeconds
+    HeadErrorActuatorControl
+    HeadErrorLegC
+    LLP
+    LowPressure
+    LowPressureScrollValve
+    MAXPressure
+    MaxQlitTemp
+    MinQlitTemp
+    SensorsWorkConditions
+    SuctErrOpenDoor
+    SuctErrTempLinkage
 End Enum
 
 
@@ -348,6 +405,28 @@ Public Enum EnumAlarmSettingTableVer7_Layers
     HEADER_SECONDARY_ALARMS = 66
     ENABLE_SECONDARY_ALARM = 67
     ENDLIST = 68
+    AlarmCriticalProximity
+    AlarmWarningProximity
+    ASC_Group_Number
+    ASC_RPM_Proximity
+    DayStartTime
+    FeedConsumptionDeviation
+    GroupDisplayTitle
+    GroupRelated_1
+    GroupRelated_2
+    Kw_Hours_TimeInterval
+    L1HighHigh
+    MaxCasesPerDay
+    OnlyCritical
+    PowerConsumptionDeviation
+    Remote_Digital_Input_1
+    Remote_Digital_Input_2
+    SafetyValvePressureLimit
+    SafetyValvePressureOfset
+    SMS_Num_to_Text
+    StillNotOperatedTime
+    TemperatureInAscSilenceTime
+    WaterConsumptionDeviation
 End Enum
 
 
@@ -430,6 +509,37 @@ Public Enum EnumAlarmSettingTableVer8
     POTENTIOMETER_ALARM_ALLOW_FROM_TIME = 69
     POTENTIOMETER_ALARM_ALLOW_TO_TIME = 70
     ENDLIST = 71
+    AlarmCountCondensingTempValueLessThan
+    AlarmCountEvaporatingTempValueLessThan
+    AlarmCountEvaporatingTempValueMoreThan
+    AlarmCountPressureStabilityValueLessThan
+    AlarmCountPressureStabilityValueMoreThan
+    AlarmCountPressureValueLessThan
+    AlarmCountPressureValueMoreThan
+    AlarmReturnWaterTempUpDownAsRelatedToSetPointOCH
+    AlarmSupplyWaterTempUpDownAsRelatedToSetPointOCH
+    CommandDefrostHot
+    CommandDefrostWaterCooled
+    CondenserFloodingActivated
+    CondenserFloodingActivateWaitTime
+    CondenserFloodingReActivateWaitTime
+    DischargeTempMin
+    EvaporatorFloodingActivated
+    EvaporatorFloodingActivateWaitTime
+    EvaporatorFloodingReActivateWaitTime
+    HotWaterSuperHeat
+    HotWaterSystemAlarmPerMinOrPerHour
+    JumpWakeHot
+    Num1ChangeCount
+    Num2AccumulationTime
+    RefrigerantLeakDetectionPresSampleTime
+    RefrigerantLeakDetectionPresWaitTime
+    SopClosePressureCommand
+    SopPid
+    SopTuningTime
+    TeaxChillCnt
+    TurbineAfterLoadPid
+    TurbineNoLoadPid
 End Enum
 
 ''' <summary>
@@ -509,6 +619,28 @@ Public Enum EnumAlarmSettingTableVer8_Layers
     POTENTIOMETER_ALARM_ALLOW_FROM_TIME = 69
     POTENTIOMETER_ALARM_ALLOW_TO_TIME = 70
     ENDLIST = 71
+    ANTI_FREEZE_RETURN_MAX_TEMPERATURE
+    ANTI_FREEZE_RETURN_MIN_PB
+    BACKUP_COMPRESSOR_SETTING
+    BACKUP_FAN_SETTING
+    COMPRESSOR_OIL_DIFF_TEMP_ALARM
+    CONDENSER_OPENING_TIME
+    Defrost_kW_Hours_Per_Min
+    Defrost_Termination_Switch_Type
+    Defrost_Termination_Tempreture_Type
+    FAN_HIGH_TEMP_TIME
+    FAN_HIGH_TEMP_TIME_AFTER_STAGE
+    FREEZE_DEFROST_DAY_OFF_TIME
+    INVERTER_PID_SETTING
+    OIL_LOW_LEVEL_TIMER
+    OIL_SEPARATOR_HIGH_TEMPERATURE
+    OIL_SEPARATOR_KP_TIME
+    OIL_TEMP_LOWER_THAN_TIMER
+    SH_MASTER_PID_I_TIME
+    SUCTION_SENSOR_DIFFERENTIAL_PRESSURE
+    SUCTION_TEMPERATURE_DIFFERENCE
+    SWING_COMPRESSOR_HIGH_PRESSURE
+    UNIT_INVALIDATION
 End Enum
 
 ''' <summary>
@@ -671,6 +803,29 @@ Public Enum EnumAlarmSettingTableVer9_Layers
     POTENTIOMETER_ALARM_ALLOW_FROM_TIME = 70
     POTENTIOMETER_ALARM_ALLOW_TO_TIME = 71
     ENDLIST = 72
+    ALARM_DELAY_ACTIVATED_10
+    AMAL
+    AMAL_DATA_AUTO_ENABLE
+    COMP_GROUP
+    COMP_MIN_PRESSURE_RATIO
+    COMP_RELATED_14
+    COMP_TEMP_ACTIVE_27
+    DEFROST_WEEK_ALERT
+    DEFROST_WORK_TIME
+    FANS_RELATED_17
+    LL_MODE_DELAY_PERIOD_UNIT_TIME
+    LOG_PP_POWER_ARCHIVE
+    MANUAL_DEFROST_15min_STATISTIC
+    NUM_OF_ACT_COMP
+    NUM_OF_CONTR_COMP
+    OIL_LEVEL_DELAY_PERIOD
+    OIL_RISE_LL_CLOSED
+    PRESSURE_RATIO
+    PRESSURE_RATIO_LADDER_72
+    PRESSURE_SWITCH_MIN_VALUE_101
+    PUMP_DOWN_MODE_PERIOD
+    REFRIGERANT_LEAK
+    SEC_WHEN_PUMP_DOWN_END
 End Enum
 
 
@@ -720,6 +875,14 @@ Public Enum GridCellType
     TextBox
     ComboBox
     CheckBox
+    Label
+    NumericTextBox
+    CellCombo = ComboBox
+    COMBO_CELL = ComboBox
+    DataGridCombo = ComboBox
+    [Default] = TextBox
+    NormalCell = TextBox
+    STRING_CELL = TextBox
 End Enum
 ''' <summary>
 ''' Only Idle has an explicit value; the rest follow declaration order, so PreEmptyingInterHopper is
@@ -746,6 +909,13 @@ Public Enum FEED_DELIVERY_STATE As Byte
     'that is about to be delivered.
     'This delay can be between 1 - 5 minutes.
     Done                      'Feed deliver was completed
+    FLUSHING
+    FREE_PASS_STAGE
+    OPEN_SILO_AUGER_STATE
+    PRE_INSERTING_FEED_GAP_T_STATE
+    WAIT_FOR_INTER_HOPPER_EMPTYING_STATE
+    WAIT_FOR_LOADERS_TO_STABIL_WEIGHT
+    INSERTING_FEED_GAP_STATE = InsertingFeedGap
 End Enum
 
 ''' <summary>
@@ -754,6 +924,9 @@ End Enum
 Public Enum FeedScale As Byte
     NO
     YES
+    Exist = YES
+    FULL_RESOLUTION = YES
+    NotExist = NO
 End Enum
 ''' <summary>
 ''' Values count from 0 in declaration order, so eLAST_FAN_PRILE equals the number of profiles

@@ -25,6 +25,18 @@ Public Enum DeviceIOType As Byte
     AnalogInput = 4
     ScaleInput = 5
     COMM
+    CONVERTER
+    DIGITAL_WITH_FEEDBACK
+    MODBUS_INPUT_REGISTER
+    POWER_RELAY_COMBINED
+    RelayFeedback
+    WindSensor
+    AIN = AnalogInput
+    AnalogOut = AnalogOutput
+    L_DIMMER_AO = AnalogOutput
+    light_dimmers = AnalogOutput
+    DIN = DigitalInput
+    DigitalButton = DigitalInput
 End Enum
 
 Public Structure DeviceGroupDefinition

@@ -15,4 +15,13 @@ Public Enum Lang
     KOREAN = 9
     ROMANIAN = 10
     END_OF_LANGUAGE
+    ALL
+    Arabic
+    Czech
+    French
+    German
+    Italian
+    eng = ENGLISH
+    L_en_En = ENGLISH
+    HEB = HEBREW
 End Enum

@@ -31,4 +31,49 @@ Public Enum MDT_DeviceType As Byte
     DT_AnalogDevice_LightDimmer
     DT_Graph
     DT_DigitalDevice_FeederOut
+    Co2Level
+    CoLevel
+    Cycletime
+    EmergencyMinPosition
+    HighLoad
+    InSideRLHum
+    InSideTemp
+    LastCycleOffTime
+    LastCycleOnTime
+    MaximumPosition
+    MinimumPosition
+    OffTime
+    OnTime
+    OutSideTemp
+    RadiantLevel
+    SetPoint
+    Silo
+    Speed
+    Temperature
+    AtticOpen = DT_AnalogDevice_Attic
+    Auger = DT_DigitalDevice_Auger
+    Cool = DT_DigitalDevice_Cooling
+    CoolPad = DT_DigitalDevice_Cooling_Pad
+    CurtainOpen = DT_AnalogDevice_Curtain_Position
+    ExhaustFan = DT_DigitalDevice_Exh_Fans
+    ExtraSystem = DT_DigitalDevice_Extra_System
+    Feed = DT_DigitalDevice_Feeding
+    FeederOut = DT_DigitalDevice_FeederOut
+    Fogger = DT_DigitalDevice_Foggers
+    Heat = DT_DigitalDevice_Heaters
+    InletOpen = DT_AnalogDevice_Air_Vent_Position
+    Light = DT_DigitalDevice_Light
+    LightControl = DT_DigitalDevice_Light
+    LightDimmer = DT_AnalogDevice_LightDimmer
+    RadiantHigh = DT_DigitalDevice_Radiant_High
+    RadiantLow = DT_DigitalDevice_Radiant_Low
+    StirFan = DT_DigitalDevice_Stir_Fans
+    TunnelFan = DT_DigitalDevice_Tunnel_Fans
+    TunnelOpen = DT_AnalogDevice_Tunnel_Curtain_Position
+    Water = DT_DigitalDevice_Water
+    WaterByPass = DT_DigitalDevice_Water_Bypass
+    WaterLine = DT_DigitalDevice_Water_Line
+    WaterMain = DT_DigitalDevice_Water_Main
+    WaterOnDemand = DT_DigitalDevice_Water_On_Demand
+    ZoneInletOpen = DT_AnalogDevice_ZoneInlet
 End Enum

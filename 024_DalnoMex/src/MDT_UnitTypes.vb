@@ -14,4 +14,11 @@ Public Enum MDT_UnitTypes As Byte
     UT_DateTime
     UT_Percent
     UT_OnOff
+    DeadBand
+    None
+    OutputValue
+    ACTemp = UT_Temperature
+    Percentages = UT_Percent
+    Hum = UT_Percent
+    Time = UT_Time
 End Enum

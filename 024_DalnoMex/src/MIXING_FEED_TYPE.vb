@@ -7,4 +7,8 @@ Public Enum MIXING_FEED_TYPE As Byte
     FeedType_Male
     FeedType_Both
     FeedType_Erase
+    CurrentIn
+    Serial
+    Weight
+    None = FeedType_None
 End Enum

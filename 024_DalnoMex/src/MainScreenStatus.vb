@@ -17,4 +17,5 @@ Public Enum MainScreenStatus As Integer
     SEARCH_CONTROLLERS
     REQUEST_TO_DISCONNECT
     REQUEST_TO_DISCONNECT_BY_USER
+    One_House
 End Enum

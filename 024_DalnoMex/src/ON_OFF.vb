@@ -4,4 +4,6 @@
 Public Enum ON_OFF As Byte
     _Off = 0
     _On
+    OFF = _Off
+    [ON] = _On
 End Enum

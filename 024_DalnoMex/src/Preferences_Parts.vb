@@ -16,4 +16,11 @@ Public Enum Preferences_Parts As Integer
     GENERAL_COMMUNICATOR
     GENERAL_SEARCH
     GENERAL_DEBUG
+    clear_all = All
+    Communication_Settings = COMM_ALL
+    common_communication_params = COMM_COMMON
+    modem_communication_params = COMM_MODEM
+    internet_communication_params = COMM_INTERNET
+    General_Settings = GENERAL_ALL
+    MainScreenParameters = GENERAL_MAINSCREEN
 End Enum

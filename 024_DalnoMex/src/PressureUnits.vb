@@ -8,4 +8,50 @@ Public Enum PressureUnits As Byte
     CMWC
     MMWC
     [NONE]
+    _1mmH2O
+    _50PA
+    ATM
+    Atmp
+    Cmh2o_High
+    IDEX_400
+    MmHG
+    PERCENT
+    PRESSURE
+    PressureBar
+    PressureInHg
+    PressureKgCm2
+    PressurepKa
+    PressurePSI
+    Velvono_400
+    mbar = MILIBAR
+    MilliBar = MILIBAR
+    mBar_HPa = MILIBAR
+    hPa = MILIBAR
+    _HPA = MILIBAR
+    InchH2O = INWC
+    InchOfWater = INWC
+    inchWC = INWC
+    InchWg = INWC
+    INH2O = INWC
+    INWATER = INWC
+    InWCol = INWC
+    IWC = INWC
+    in_WG = INWC
+    Pa = PASCAL
+    Cmh2o = CMWC
+    Cmwg = CMWC
+    MMH2O = MMWC
+    _mmH2O = MMWC
+    MMWATER = MMWC
+    MmWg = MMWC
+    NA = NONE
+    No_Pressure = NONE
+    NotSupported = NONE
+    notAnActivePort = NONE
+    PSI = PressurePSI
+    Kpa = PressurepKa
+    BAR = PressureBar
+    kg_cm2 = PressureKgCm2
+    kg_sqCm = PressureKgCm2
+    inchHG = PressureInHg
 End Enum

@@ -6,4 +6,6 @@ Public Enum REFERENCE_TIME As Integer
     Midnight
     Noon
     Customize
+    DATABASE_MARKUP
+    JAN1_2000
 End Enum

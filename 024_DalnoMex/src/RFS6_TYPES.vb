@@ -4,4 +4,6 @@
 Public Enum RFS6_TYPES As Byte
     RFS6_SINGLE_LINE = 1
     RFS6_MULTI_LINE
+    RFS6_LG
+    RFS6 = RFS6_SINGLE_LINE
 End Enum

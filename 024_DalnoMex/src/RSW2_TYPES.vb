@@ -6,4 +6,15 @@ Public Enum RSW2_TYPES As Byte
     BROILER
     PIG
     BREEDER
+    _3EXLL
+    LAYER
+    Model_RSW_Micro
+    Poultry_with_scales
+    RSW2_PID
+    Tunnel
+    TYPE_RSW2_EGG
+    TYPE_RSW2_TRAF
+    Bre = BREEDER
+    BREEDER_RSW2A = BREEDER
+    TYPE_RSW2_BREEDER = BREEDER
 End Enum

@@ -4,4 +4,5 @@
 Public Enum RainUnits As Byte
     MM = 0
     INCH
+    RainInch = INCH
 End Enum

@@ -20,4 +20,45 @@ Public Enum RelayCardType As Byte
     ''' </summary>
     RSU = 104
     CARD2_SCALE = 105
+    BIPOLAR_TYPE1
+    BIPOLAR_TYPE2
+    CardBoxMROH
+    CH_16
+    Cooling
+    DAMPER_CARD
+    data_only_card
+    data_only_relay_NC_card
+    data_only_relay_NO_card
+    data_relay_16_NC_card
+    data_relay_16_NO_card
+    Heating
+    Humidity
+    LATCHED
+    MULTI_RELAY
+    NoAlarmDesignedCard
+    OLIFTING
+    PressureTransducerValve2
+    PressureTransducerValve3
+    RELAY_CARD_I
+    RELAY_CARD_II
+    RELAY_CARD_III
+    RTD_CARD
+    Scale
+    SLIDER
+    Stage_Relay
+    SWITCH_TYPE_R8
+    VALVE_CARD
+    VentCurtainCard
+    WinchDriver
+    No_Card = NOT_AVIALBLE
+    None = NOT_AVIALBLE
+    Unknown = NOT_AVIALBLE
+    NO_SwitchCard = NORMALY_OPEN
+    NC_SwitchCard = NORMALY_CLOSE
+    WinchRelay = WINTCH
+    NC_EmergencyCard = EMERGENCY
+    Config_Emergency = EMERGENCY
+    CURRENT_SENSOR = CURRENT_SENSE
+    WINTCH_CURRENT = CARD_W_CURRENT
+    Scale2 = CARD2_SCALE
 End Enum

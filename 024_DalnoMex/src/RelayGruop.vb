@@ -16,4 +16,38 @@ Public Enum RelayGruop As Integer
     FeedLine
     Nest
     Scale
+    ByWaight_minmax_Setup
+    C1_Stir_Fan
+    CoolingFans
+    Fan
+    FAN_DIRECTIONAL
+    Fans
+    Feed_Scale
+    Feeder
+    FeedingSystemFanSpeed
+    GENERIC
+    Jalbera
+    LevelsOfVentilation
+    Light_Feed
+    NetWork1
+    Pulse
+    Recirculation
+    Stage
+    Var_Speed_High
+    Var_Speed_Low
+    Vent
+    Vent_Speed
+    VentFans
+    VentFansInverter
+    Water_On_Demand_Vdimmer
+    WaterFeed_Pump
+    FeederAndDrinker = Feeders_And_Drinkers
+    FeederDrinkers = Feeders_And_Drinkers
+    FeedersAndDrinkers = Feeders_And_Drinkers
+    StirFan = Stir_Fans
+    StirFans = Stir_Fans
+    VariableFan = VariableSpeedFans
+    VariableSpeedFan = VariableSpeedFans
+    WaterOnDemand = WaterOnDemand_Relay_And_AnalogOut
+    RG_WatAndFeed = WaterAndFeed
 End Enum

@@ -8,4 +8,26 @@ Public Enum RelayTestStaus As Integer
     READ_FAILED
     READ_TABLE
     READ_ERROR
+    Cancel
+    InProcces
+    Is_Off
+    Lable_Updated
+    LoadedAndNotTransmitted
+    NoData
+    Off
+    Read
+    Retry
+    Show
+    timerRelayTestTick_in_process
+    WaitForReply
+    Wiat_To_Do_Get_Table
+    Idel = IDLE
+    relay_test_idle = IDLE
+    No_Relay_Test = IDLE
+    timerRelayTestTick_finished = FINISH
+    Success = READ_OK
+    ReadingRelaysTestDataFailed = READ_FAILED
+    ErrorReadingRelaysTestDataFailed = READ_FAILED
+    Failure = READ_FAILED
+    CommunicationFailure = READ_ERROR
 End Enum

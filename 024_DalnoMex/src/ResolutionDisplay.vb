@@ -4,4 +4,6 @@
 Public Enum ResolutionDisplay As Integer
     Low = 0
     High
+    _1280_768
+    LowRes = Low
 End Enum

@@ -4,4 +4,6 @@
 Public Enum SKINS As Byte
     VELVONO_SKIN = 0
     JALBERA_SKIN = 1
+    FarmNet
+    tablesUpgrade
 End Enum

@@ -8,4 +8,5 @@ Public Enum ScaleModeBro As Byte
     Cobb700
     Ross308
     Ross708
+    Curve0
 End Enum

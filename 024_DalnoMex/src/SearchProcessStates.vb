@@ -16,4 +16,19 @@ Public Enum SearchProcessStates As Integer
     LOAD_CONTROLLER_SUCCEDD
     LOAD_CONTROLLER_FAILED
     DONE
+    CheckController
+    AskForPassword = ASK_PASSWORD_FROM_USER
+    DONE_SEARCH_PROCESS = DONE
+    DoneLoadAllControllers = DONE
+    FinishWithControllerFailure = LOAD_CONTROLLER_FAILED
+    LOAD_FAILED = LOAD_CONTROLLER_FAILED
+    FinishWithControllerSucceded = LOAD_CONTROLLER_SUCCEDD
+    LOAD_SUCCEDED = LOAD_CONTROLLER_SUCCEDD
+    GetControllerSignature = READ_SIGNATURE
+    GetControllerVersion = GET_VERSION
+    GetNextController = SET_NEXT_CONTROLER_TO_LOAD
+    InitController = INITIALIZE_CONTROLLER
+    LOAD_CONTROLLERS_CONFIGURATION = LOAD_CONTROLLER_CONFIGURATION
+    LoadControllerData = LOAD_CONTROLLER_CONFIGURATION
+    PingProcess = PING_CONTROLLERS_PROCESS
 End Enum

@@ -7,4 +7,15 @@ Public Enum SendToAllOptions As Integer
     CheckRelays = 2
     CheckProcesor = 3
     SendToAll = 4
+    PressureRange
+    TransferTable
+    TRANSMIT_ALL_BUT_RELAYS
+    TRANSMIT_ALL_BUT_SETUP
+    ALL = SendToAll
+    SendToAllUnit = SendToAll
+    NONE = DenySendToAll
+    Relays = CheckRelays
+    TABLE_RELAYS = CheckRelays
+    Setups = CheckSetup
+    TABLE_SETUP = CheckSetup
 End Enum

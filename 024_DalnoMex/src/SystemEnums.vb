@@ -1,6 +1,11 @@
 Public Enum YES_NO As Byte
     No = 0
     Yes = 1
+    _NO = No
+    NO_ = No
+    NO_Curt = No
+    YES_ = Yes
+    YES_ENABLE = Yes
 End Enum
 
 ''' <summary>
@@ -94,6 +99,41 @@ Public Enum TableVersion As Integer
     Ver_71
     Ver_80 = 80
     Ver_192 = 192
+    CURRENT
+    Platinum
+    SVL_103
+    TABLE_VER0 = Ver_0
+    v1 = Ver_1
+    Ver1 = Ver_1
+    Version1 = Ver_1
+    Version_1 = Ver_1
+    Type1 = Ver_1
+    _1_To_4 = Ver_1
+    v2 = Ver_2
+    Ver2 = Ver_2
+    Version2 = Ver_2
+    Version_2 = Ver_2
+    V3 = Ver_3
+    Ver3 = Ver_3
+    Version_3 = Ver_3
+    TABLE_VERSION_5 = Ver_5
+    V6 = Ver_6
+    Ver6 = Ver_6
+    TABLE_VERSION_6 = Ver_6
+    _6_OR_8 = Ver_6
+    VER7 = Ver_7
+    _7 = Ver_7
+    _67 = Ver_9
+    Ver10 = Ver_10
+    VER11 = Ver_11
+    _11_To_14 = Ver_11
+    V13 = Ver_13
+    _15_To_17 = Ver_15
+    _18_to_19 = Ver_18
+    _20_to_21 = Ver_20
+    _22_to_23 = Ver_22
+    _24_and_up = Ver_24
+    Ver300 = 300
 End Enum
 
 Public Enum TableInterfaceVersion As Integer

@@ -29,6 +29,83 @@ Public Enum SmartType As Byte
     Controller_Smart_10D = 8
     Controller_Smart_10DV = 9
     NONE = 255
+    _300 = 10
+    _3TriacNewFW
+    _4Before30NoOilLevelFW
+    Basic
+    ClassicSmart
+    Default_Ori_CO2
+    Default_Ori_NoPID
+    Default_Ori_NoPID_Without_CO2
+    Default_Ori_Standart_
+    Eco_0_10_VOLT_HRV
+    ECONOMIZER
+    Elleren_Quavovel_Generator
+    EVAPORATIVE_COOLING
+    eVERTICAL_APOLLO7_SINGLE_TRIAC
+    eVERTICAL_IMPULSE_3ANALOG
+    eVERTICAL_SUPRA
+    Hexadron2
+    Hexadron2_Industry
+    Humidity
+    IPM_NATURAL
+    Irrigation
+    Irrigation_2_Green_houses
+    Irrigation_C1
+    Irrigation_Truss
+    MIXED_VENT
+    P_1S_MV
+    P_311
+    P_321
+    Semi_Traditional_
+    Semi_Traditional_New
+    Semi_Traditional_NewWithoutTriac
+    Semi_Traditional_Old
+    Semi_Traditional_OldWithoutTriac
+    Smart128
+    Smart128TriFan
+    Smart256
+    Smart256TriX
+    Smart288Bat
+    Smart4
+    Smart4G5
+    Smart4G5S4
+    Smart4PLC
+    Smart4S4
+    Smart5
+    Smart64
+    Smart64Bat
+    Smart64Plus
+    Smart64Torino
+    Smart64TriX
+    Smart64TriXv
+    Smart64Tunnel
+    Smart64x
+    Smart_4
+    Smart_8
+    SmartEdul
+    SmartEvo
+    traditional
+    TRIPLE_VENT
+    tunnel
+    tunnel_1_5
+    tunnel_with_Drill
+    VENTILATION
+    VISTA_CWH
+    VISTA_DGV
+    VISTA_EWH
+    VISTA_EWH_FS
+    VISTA_FRV
+    VISTA_HRV
+    VISTA_TRIO
+    SmartCool = Controller_Smart_4C
+    SmartCool_V = Controller_Smart_4CV
+    SmartDX = Controller_Smart_6C
+    SmartDX_V = Controller_Smart_6CV
+    SmartViewA = Controller_Smart_8C
+    SmartViewA_V = Controller_Smart_8CV
+    VSDV = Controller_Smart_10D
+    VSDV_V = Controller_Smart_10DV
 End Enum
 
 Public Enum VersionPart As Integer
@@ -51,6 +128,16 @@ Public Enum SignatureType As Integer
     TableDB = 1
     DeviceMap = 2
     NONE = 3
+    All
+    HardwareMapSignature
+    IOMAP
+    IOMapSignature
+    MASER
+    PlatinumPro
+    Type1Signature
+    Type2Signature
+    VersionNumber
+    TABLE = Program
 End Enum
 
 Public Enum Time_Part As Integer
@@ -70,6 +157,42 @@ Public Enum TypeOfIO As Byte
     Input
     Output
     NONE
+    AirOutput
+    ALL_TYPES_OF_IO
+    AllIO
+    Analog
+    AnalogInput
+    BIN_VALUE
+    DeviceOutput
+    Digital
+    Digital_Output
+    Digital_Outputs
+    DigitalOutput
+    DOutType
+    GetInputs
+    IN_OUT
+    LEVEL_DEVICE
+    NC
+    Read
+    Regular
+    RelativeControl
+    Relay
+    Relay_card
+    Relays
+    Relays_Power
+    SENSOR
+    T_AI
+    T_AO
+    T_DI
+    T_DO
+    Virtual
+    [IN] = Input
+    InputOnly = Input
+    OUT = Output
+    OUTPUT_TYPE = Output
+    Outputs = Output
+    OutputDevices = Output
+    NotAssigned = NONE
 End Enum
 
 ''' <summary>
@@ -90,21 +213,81 @@ End Enum
 Public Enum VAR_FAN_BY As Byte
     Cycle
     Speed
+    BY_VENT_BAND
+    Intake_By_Two_Points
+    Var_Speed = Speed
 End Enum
 
 Public Enum VentMode As Byte
     PRECISION
     STANDARD
+    Attic
+    Auto
+    Brood_Non_Brood
+    CURTAIN
+    CurtainMode
+    eBiLevel
+    eNaturalVent
+    FanCycleVent
+    FirstAndSecondVent
+    Hybrid
+    Linear
+    Manual
+    Minimum
+    MINIMUM_VENTILATION
+    MultiVent
+    Natural_Vent
+    Negative
+    NEW_VENT
+    No_Vent
+    Normal
+    On_Off_Only
+    PCI
+    Position
+    Positive
+    PRESSURE
+    PRESSURE_MODE
+    PUSH_PULL
+    Relay
+    Sealed
+    Side_Vent
+    SingleVent
+    Summer
+    Table_56
+    Temperature_Compensated_Time
+    TrueEnv
+    TUNNELMODE
+    TunnelVentMode
+    vent_heater_cooler
+    VENT_MODE_4_FANS
+    Vent_Natural
+    vent_only
+    VentMode_tunnel
+    PRECISION_VENT = PRECISION
+    PrecisionMode = PRECISION
+    PrecisionVentilation = PRECISION
+    Standard_Mode = STANDARD
+    Standard_Vent = STANDARD
+    StandardMode = STANDARD
+    STD_VENT = STANDARD
 End Enum
 
 Public Enum ZoneInletOperationMode As Byte
     PRESSURE
     POSITION
+    Parallel
+    UseZoneOperationMode
 End Enum
 
 Public Enum VarHeatMode As Byte
     PROPORTIONAL
     LINEAR
+    FixOutputTemp
+    Normal
+    Output
+    Speed
+    Temperature_Diif
+    Variable = PROPORTIONAL
 End Enum
 
 ''' <summary>
@@ -218,4 +401,72 @@ Public Enum VISION_ITEMS As Integer
     Light5
     Light6
     Flush
+    Active_Fan
+    AnalogInputReading1
+    AnalogInputReading2
+    AnalogInputReading3
+    AnalogInputReading4
+    average_temp
+    battery_1
+    battery_2
+    battery_3
+    battery_4
+    breeder_max_heat
+    breeder_max_heat_15sec
+    CO2_set_point
+    CO2_value
+    CO2Heat
+    cooling_1
+    DEFROST_STATUS_1_2
+    DEFROST_STATUS_3_4
+    Dehumidifier_run
+    ErrorExists
+    Fan1
+    Fan21
+    fan_1
+    fan_1_run_time
+    fan_1_speed
+    heaters
+    HouseReferenceTemperature
+    HouseStatus
+    humidity
+    humidity_set_point
+    HUMIDITY_STATUS_5_6
+    Inlet
+    Light1OnOffFlag
+    light_1_status
+    lights_relay_1
+    max_air_temperature
+    mini_air_temperature
+    Natural1
+    OtherAnalogReading1
+    OtherAnalogReading2
+    OtherAnalogReading3
+    OtherAnalogReading5
+    OtherAnalogReading6
+    OtherPressureReference
+    OtherWindDirection
+    OtherWindSpeed
+    out_side_humidity_sensor_1
+    out_side_temp_sensor_1
+    Outlet
+    outside_avg
+    outside_humidity
+    OutsideTemperature
+    PadCooling
+    SensorsCurtainPressure1
+    SensorsHumidity1
+    SensorsHumidity2
+    set_point_temp
+    snow
+    StirFanProgram
+    Tunnel
+    Tunnel1
+    ventilation_active_opening_percent
+    ventilation_differential_temperature
+    ventilation_requested_opening_percent
+    ventilation_timer_off
+    ventilation_timer_on
+    VentilationStatus
+    window_control
 End Enum

@@ -9,6 +9,21 @@ Partial Public Class Utilities
         Internet
         Demo
         OffLine
+        DebugOnline
+        FromFile
+        GPRS_CELLULAR
+        MODEM_INTERNET_
+        Platinum_Connection
+        RemoteSerial
+        Zigbee3x
+        SERIAL_PORT_ = Serial
+        SerialPort = Serial
+        LocalSerial = Serial
+        Comm = Serial
+        MODEM_ = Modem
+        TCP_IP = Internet
+        Ethernet = Internet
+        DEMO_ = Demo
     End Enum
 
     Public Enum CONTROLLER_SWITCH_MODE As Byte

@@ -106,6 +106,46 @@ Public Class clsEventsManager
         REQUEST_HANDLING_START                          ' Start of Request Handling
         ErrExcutingRequest
         REQUEST_HANDLING_END                           ' End of Request Handling
+        ActiveFeedBinChanged
+        CloseCollectBox
+        CloseFarmManualy
+        Collect_ProgressBarStartCollectToExcel
+        CollectTableUpdated
+        CollectUpdateTable
+        CommunicationError
+        CONTROLLER_DB_PROPERTY_READ_DONE
+        CONTROLLER_DB_PROPERTY_READ_START
+        HISTORY_TABLE_READ_PROCESS_END
+        PauseRefreshing
+        PingControllerProcessCompleted
+        PingControllersStateFound
+        PingControllersStateNotFound
+        READ_PROGRESS_CHANGE
+        READ_SET_FAILED
+        SaveLoad_ProcessForAllDevicesDone
+        SaveLoad_SaveProcessStart
+        SaveLoad_StartProcessForController
+        SaveLoad_StartTableProcess
+        SaveLoad_StartTableUploadProcess
+        SaveLoad_StartUploadProcessForController
+        SaveLoad_TableDownloadProcessDoneForController
+        SaveLoad_TableUploadProcessDoneForController
+        SaveLoad_UploadDataToControllerDone
+        SHOW_SPLITBLOCK_FRAME
+        UpdateNumberOfCollectedRows
+        COLLECT_UPLOAD_FTP_DONE = CollectUploadToFTPDone
+        COLLECT_UPLOAD_FTP_START = CollectUploadToFTPStart
+        CollectStartTable = TableCollectStart
+        CountdownTimeFinish = CountdownTimerExpire
+        DetectAlarm = ShowAlarm
+        EnterApplicationShutDownMode = ApplicationEndRequest
+        HISTORY_TABLE_READ_DONE = DoneReadingHistoryTable
+        UPDATE_PROGRESS_BAR_VALUE = UpdateProgressBar
+        Collect_ProgressBarUpdate = UpdateProgressBar
+        UPDATE_PROGRESS_BAR_MAX_VALUE = SetProgressBarMaxValue
+        CommunicationDisconnect = Disconnect
+        PROTOCOL_COMM_ERROR = ProtocolError
+        CollectDone = HouseCollectDone
     End Enum
     ' Communications
     Event AbortControllerTableReading()
