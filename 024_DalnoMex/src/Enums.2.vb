@@ -214,6 +214,420 @@ Public Enum ControllerType As Integer
     ''' above.
     ''' </summary>
     ALL
+    CHK32 = 500
+    LC31
+    GILA_BEND
+    WILCOX
+    PlatinumProFirst
+    PlatinumProLast
+    RLB_A
+    RLB_E
+    _1000Jr
+    _1000SR
+    _1500Jr
+    _1500Sr
+    _2000Jr
+    _2000PC
+    _2000Sr
+    _2000SrCT
+    _2000SrCT1
+    _2000SrPT
+    AC2000_ETH
+    AC2000_Layer_LT
+    AC30
+    AC3000
+    AC_Breeder_6000
+    AC_Breeder_TH
+    AC_Pigs_2
+    AC_Pro_2
+    AC_Pro_2_Plus
+    AC_Pro_4_Plus_HP
+    AccuFarm
+    ACPROPLUSHP
+    AIR_LOC_PRO
+    AllDevicePackageForPro
+    Alpha
+    ANTONELLI
+    APOLLO
+    APOLLO_V1
+    Aquatemp_LT
+    BlueLineTunnel
+    Boiler_Plus
+    Breeder
+    BREEDER_140_BROILER_PRO
+    Breeder_AC2000_3G
+    Breeder_AC2000_New
+    Breeder_With_Limit
+    Breeder_without_Rain
+    Broiler3_2_5_Working
+    Broiler_CV
+    Broiler_CV_Tunnel
+    BroilerBreeder_L_550_New_Plat
+    BroilerBreeder_Layers_new
+    BroilerBreeder_Layers_new200
+    BroilerBreeder_R_Controller_new
+    BroilerControllerPro
+    BroilerGeneralInstallation
+    BROODER
+    BUMBLEBEE
+    C1106_PP
+    c223
+    c283
+    CATERPILLAR
+    Classic
+    Classic_Platinum_23
+    Control32
+    Control32R2
+    Control32R2Wifi
+    Control32Wifi
+    ControlID
+    ControlID_2_23
+    CONTROLLER_AC2000_VG_Pig
+    CONTROLLER_VALVE
+    ControlRH5M
+    ControlRHFSE
+    CROPUS_32
+    CROPUS_6
+    CropX
+    CRV1117_PP
+    DairyControllerv2_150
+    DairyControllerv2_3G
+    DAPHNE_PIG1
+    DialFN
+    DigitalShaklaiController
+    DR_TABBY
+    EDGE_EGG_BROILER_BREEDER
+    EDGE_FARM_EASY_AP
+    EDGE_FARM_EASY_BP
+    EDGE_MIX_BROILER
+    EDGE_VENT_CHICKENS
+    em_PlatinumPlus_HK_TS
+    em_PlatinumPro_BD_HK_TS
+    em_PlatinumPro_BD_TS
+    em_PlatinumPro_HK_BD_TS
+    em_PlatinumPro_HK_RGF_TS
+    em_PlatinumPro_HK_TS
+    em_PlatinumPro_HK_TS_Bakery
+    em_PlatinumPro_HK_TS_BD_Bakery
+    em_PlatinumPro_HK_TS_RGF_Bakery
+    em_PlatinumPro_TS_HK
+    Empty_Controller
+    ENVICHECK_PRO
+    eRSW2_Open
+    eRSW2_Tunnel
+    EVS2_24
+    EVS2_32
+    EVS2_8
+    EXPRESSHP4
+    EXPRESSHP5
+    FarmNet_Pro
+    FarmNet_Pro2
+    FarmNet_Pro3
+    FarmNet_ProE
+    FL2000
+    FREESENSE_FCX_1106
+    FREESENSE_FCX_1117
+    G3
+    G3E
+    G3H
+    G4_TABLET
+    G5COMMBOX
+    Gen2
+    HighLayerPlatinum
+    HighLayerPlatinum4_03
+    HTS2fans
+    IcePro
+    ID_2002
+    ID_3002
+    IM_3100
+    IrrigationX
+    LANCO_Generic_32
+    LayerController
+    Leopard
+    LM_2000
+    LT_2000
+    LUNA_10S
+    M
+    MARS_HC
+    MARS_HC_GL
+    Mercury_D610_PLUS_Single
+    Mercury_D610_STD_Single
+    MINI_PRO
+    N4
+    Nano_PRO
+    NET_16
+    NET_32
+    NET_32_TUNNEL
+    NovaS
+    OptiCool
+    OptiOrganic
+    OviTouch_Broiler
+    OviTouch_Layer
+    Panther
+    Pasha
+    PG_PLUS_17
+    PG_PLUS_5
+    PH
+    PIG_WITH_SENSOR
+    PIG_WITH_SENSOR_500
+    PIGLET
+    PIGLET_AS_DAPNE
+    Piglets_Platinum
+    Pigs200
+    Pigs500PP
+    PIGS_PRO_ENVIROLOGGER
+    PIGS_PRO_FULL
+    Platinum
+    Platinum3_082_AC2000CO2
+    Platinum3_23_AC2000Pigs
+    Platinum960
+    Platinum9602
+    Platinum9606
+    Platinum9606_DAN
+    Platinum9606_STD
+    Platinum9607
+    Platinum9608
+    Platinum9608_DAN
+    Platinum9610
+    Platinum_10_8_INCH_VERS_1_0_0
+    Platinum_10_VERS_3_0
+    Platinum_10_VERS_5_0_0
+    Platinum_10_VERS_5_0_1
+    Platinum_10_VERS_5_0_2
+    Platinum_10_VERS_6_0_0
+    Platinum_120ai_24ao_8aux1_sil
+    PLATINUM_301Classic
+    PLATINUM_301MB
+    Platinum_40ai_24ao_8aux1_sil
+    Platinum_55_PLUS
+    Platinum_80ai_24ao_8aux1_sil
+    Platinum_80ai_40ao_8aux1_sil
+    Platinum_8_VERS_1_1_1
+    Platinum_8_VERS_3_0
+    PLATINUM_ALONE_2
+    PLATINUM_ALONE_ETHERNET_TAP10
+    Platinum_Breeder
+    Platinum_Breeders
+    Platinum_Breeders_HD
+    Platinum_Breeders_HD_R5
+    Platinum_Breeders_R5
+    PLATINUM_DAIRY_MASTER
+    Platinum_Fridge
+    Platinum_Fridge_1600
+    Platinum_Fridge_64
+    Platinum_Layers
+    Platinum_Layers_HD
+    Platinum_Lite
+    Platinum_Lite_5
+    Platinum_Pig
+    Platinum_Pigs_HD_Double
+    PLATINUM_PIGS_PRO_ADVANCED
+    PLATINUM_PIGS_PRO_ADVANCED_SCALE
+    PLATINUM_PLUS_2_23
+    PLATINUM_PLUS_BROOD
+    Platinum_Plus_Pro
+    Platinum_Plus_Pro_LT
+    Platinum_Plus_Pro_ST
+    Platinum_Pro_Gen
+    Platinum_Pro_Lite
+    Platinum_Pro_One
+    Platinum_Pro_Prime
+    Platinum_Pro_Single
+    Platinum_Pro_Three
+    PLATINUM_R32
+    Platinum_RFS
+    Platinum_T1
+    Platinum_TEM
+    Platinum_Ver_25
+    Platinum_Ver_25_R5
+    Platinum_working
+    PlatinumAqua
+    PlatinumAtlas
+    PlatinumBreeder
+    PlatinumElite224
+    PlatinumElite422
+    PlatinumFor
+    PlatinumHSE_VERS_1_0_0
+    PlatinumIndvDecision16P
+    PlatinumIndvDecision8P
+    PlatinumIndvDecisionDig
+    PlatinumIndvDecisionDig100
+    PlatinumJunior
+    PlatinumNobo
+    PlatinumPigServer
+    PlatinumPigsHV
+    PlatinumPrefill
+    PlatinumPro_Breeder
+    PlatinumPro_Breeder_Plus
+    PlatinumPro_Layers
+    PlatinumPro_MV
+    PlatinumPro_NX
+    PlatinumServer
+    PlatinumSolar
+    PlatinumTouch
+    PlatinumTouch_Breeder
+    PlatinumUltimate82
+    PlatinumUltimate820
+    PlatinumWind
+    PlatRiv
+    Polltry
+    POULTRY_ONYX2
+    PP2_83
+    PP4_4
+    PP4_4I
+    PP4_4S
+    PP5_4
+    PP5_4I
+    PP5_4S
+    PP5_5
+    PP5_5_Quest
+    PP5_5I
+    PP5_5I_Quest
+    PP5_5S
+    PP5_5S_Quest
+    PP_3
+    PP_3AC
+    PP_3AC_18
+    PP_3ACC
+    PP_3G
+    PP_3V_FLAT
+    PP_6
+    PP_C
+    PP_MID_EAST_400A
+    PP_MID_EAST_400B
+    PP_Online
+    PP_PigsLarge
+    PP_PigsWeaner
+    PP_UK_4000
+    PP_UK_4000B
+    PP_UK_4000C
+    PP_UK_4000D
+    PP_USA_400
+    PP_USA_4000B_4_2
+    PP_USA_400A
+    PP_USA_400B
+    Preformance
+    Pro
+    Pro5
+    PRO_CBC
+    PRO_CBF
+    PRO_CBF1A
+    PRO_CBFCF
+    PRO_CBFLT
+    Pro_Farm
+    PRO_Farm_320
+    PRO_G5
+    PRO_G6
+    Pro_Shaklai_1
+    Pro_Xpress
+    Pro_Xpress_AC2000
+    PROClassic
+    ProE
+    ProEL
+    ProL
+    ProM
+    ProMS
+    ProMSE
+    ProS
+    ProSL
+    PuppyRoom
+    PX3
+    PX3_Lite
+    PX3_Plus
+    Rawabi_Classic_Breeder
+    Reliable
+    RFS2
+    RFS6LGController
+    RIGHT_VERSION
+    Rotem2200E_Breeder
+    Rotem2200E_Breeder_32_Heaters
+    Rotem2200E_Layer
+    Rotem2200E_Layer_262_144_Color_LCD
+    Rotem2200E_Layer_6_Fans
+    Rotem2216E_Layer
+    Rotem2216E_Layer_262_144_Color_LCD
+    Rotem2216E_Layer_6_Fans
+    ROTEMGEM
+    ROTEMGEMP
+    S20
+    SATURN_HC10
+    Sera_PRO
+    SetPoint
+    SFControl
+    SmartFamily
+    [Step]
+    Super_PRO
+    Suprima
+    SYTANIX_ICOMFORT
+    T300
+    T500
+    TC2000
+    TC2000FL_MultiFan
+    TC2000HG2H
+    TC2000HG4
+    TC2000HGAH
+    TC2000InlineHG
+    TC3000
+    Tiger1
+    ValidController22
+    ValidController222
+    ValidController23
+    ValidController32
+    ValidControllerRFS6
+    ValidControllerRSW2
+    VENUS_HC_VM
+    W
+    WaterX
+    PlatinumPIG_1 = 1101
+    PlatinumPIG_2 = 1102
+    PlatinumPIG_3 = 1103
+    PlatinumPIG_4 = 1104
+    PlatinumPIG_6 = 1106
+    PlatinumPIG_7 = 1107
+    PlatinumPIG_8 = 1108
+    PlatinumPIG_9 = 1109
+    PlatinumPIG_10 = 1110
+    PlatinumPIG_11 = 1111
+    PlatinumPIG_12 = 1112
+    PlatinumPIG_13 = 1113
+    PlatinumPIG_14 = 1114
+    PlatinumPIG_15 = 1115
+    PlatinumPIG_16 = 1116
+    PlatinumPIG_17 = 1117
+    PlatinumPIG_18 = 1118
+    PlatinumPIG_19 = 1119
+    PlatinumPIG_20 = 1120
+    Platinum_1101 = 1101
+    Platinum_1102 = 1102
+    Platinum_1103 = 1103
+    Platinum_1104 = 1104
+    Platinum_1110 = 1110
+    Platinum_1116 = 1116
+    _1115 = 1115
+    _1119 = 1119
+    AC2000Broiler = AC2000_BROILER
+    CONTROLLER_AC2000_Broiler = AC2000_BROILER
+    AC2000 = AC2000_BROILER
+    AC2000Breeder = AC2000_BREEDER
+    CONTROLLER_AC2000_Breeder = AC2000_BREEDER
+    AC_Breeder = AC2000_BREEDER
+    AC_Pigs = AC2000_PIG
+    CONTROLLER_AC2000_Pigs = AC2000_PIG
+    AC2000PG = AC2000_PIG
+    AC2000HP = AC2000_HP_BROILER
+    CONTROLLER_AC2000_SE_Broiler = AC2000_PLUS_BROILER
+    CONTROLLER_AC2000_SE_Breeder = AC2000_PLUS_BREEDER
+    CONTROLLER_AC2000_SE_Pigs = AC2000_PLUS_PIG
+    PlatinumPro = PLATINUM_PRO
+    PlatinumPlus = PLATINUM_PLUS
+    PlatinumPigs = PLATINUM_PIGS
+    Pigs_Platinum = PLATINUM_PIGS
+    RFS6Controller = RFS6
+    CONTOLLER_SMART = SMART
+    NoController = NONE
+    NONE_SELECT = NONE
+    PLATINUM_ALONE_2_1100 = VIRTUAL_PLATINUM_CONTROLS_START
+    PLATINUM_ALONE_2_1121 = VIRTUAL_PLATINUM_CONTROLS_END
 End Enum
 ''' <summary>
 ''' No member is 0, so the default value of this type names no point.
@@ -1209,14 +1623,9 @@ Public Enum CountdownEventsID
     UpdateMainScreenUIControls
     CollectSiloEvents
     CloseAlarmBotton
-    AutoCollectInterval
-    COLLECT_ALARMS_AT_THE_SAME_LUCKBOX_WITH_POWER_PROBLEM
     DoFunctionFinished
     DoProtectedFunction
-    LoadForm
-    NETWORK_ALARM
     RECONNECT_TO_CONTROLLER2
-    SycClock
     UPDATE_MESSAGE_BOARD
     UpdateAfterReceiveConfig
     AUTO_COLLECT = AutoCollectStart
@@ -1237,6 +1646,11 @@ Public Enum CountdownEventsID
     OpenCommunicationForm = OpenConnectionForm
     MainUIFieldControls = UpdateMainScreenUIControls
     ALARM_OFF = CloseAlarmBotton
+    NETWORK_ALARM = UpdateMainScreenAlarm
+    LoadForm = OpenConnectionForm
+    SycClock = UpdateStatusBar
+    AutoCollectInterval = AutoCollectStart
+    COLLECT_ALARMS_AT_THE_SAME_LUCKBOX_WITH_POWER_PROBLEM = CollectSiloEvents
 End Enum
 Public Enum DataDirection
     DATA_TO_CONTROLLER

@@ -14,6 +14,7 @@ Public Enum PressureUnits As Byte
     Atmp
     Cmh2o_High
     IDEX_400
+    IWC
     MmHG
     PERCENT
     PRESSURE
@@ -35,7 +36,6 @@ Public Enum PressureUnits As Byte
     INH2O = INWC
     INWATER = INWC
     InWCol = INWC
-    IWC = INWC
     in_WG = INWC
     Pa = PASCAL
     Cmh2o = CMWC

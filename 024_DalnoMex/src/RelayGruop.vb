@@ -35,6 +35,7 @@ Public Enum RelayGruop As Integer
     Stage
     Var_Speed_High
     Var_Speed_Low
+    VariableFan
     Vent
     Vent_Speed
     VentFans
@@ -46,7 +47,6 @@ Public Enum RelayGruop As Integer
     FeedersAndDrinkers = Feeders_And_Drinkers
     StirFan = Stir_Fans
     StirFans = Stir_Fans
-    VariableFan = VariableSpeedFans
     VariableSpeedFan = VariableSpeedFans
     WaterOnDemand = WaterOnDemand_Relay_And_AnalogOut
     RG_WatAndFeed = WaterAndFeed

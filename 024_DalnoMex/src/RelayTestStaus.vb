@@ -9,25 +9,25 @@ Public Enum RelayTestStaus As Integer
     READ_TABLE
     READ_ERROR
     Cancel
-    InProcces
-    Is_Off
-    Lable_Updated
     LoadedAndNotTransmitted
-    NoData
-    Off
     Read
     Retry
     Show
-    timerRelayTestTick_in_process
-    WaitForReply
-    Wiat_To_Do_Get_Table
     Idel = IDLE
-    relay_test_idle = IDLE
-    No_Relay_Test = IDLE
+    InProcces = IDLE
+    WaitForReply = IDLE
+    timerRelayTestTick_in_process = IDLE
+    Wiat_To_Do_Get_Table = IDLE
     timerRelayTestTick_finished = FINISH
+    Is_Off = FINISH
+    Off = FINISH
+    No_Relay_Test = FINISH
+    relay_test_idle = FINISH
     Success = READ_OK
+    Lable_Updated = READ_OK
     ReadingRelaysTestDataFailed = READ_FAILED
-    ErrorReadingRelaysTestDataFailed = READ_FAILED
+    NoData = READ_FAILED
     Failure = READ_FAILED
+    ErrorReadingRelaysTestDataFailed = READ_ERROR
     CommunicationFailure = READ_ERROR
 End Enum

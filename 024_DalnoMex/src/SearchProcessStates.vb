@@ -17,9 +17,9 @@ Public Enum SearchProcessStates As Integer
     LOAD_CONTROLLER_FAILED
     DONE
     CheckController
+    DoneLoadAllControllers
     AskForPassword = ASK_PASSWORD_FROM_USER
     DONE_SEARCH_PROCESS = DONE
-    DoneLoadAllControllers = DONE
     FinishWithControllerFailure = LOAD_CONTROLLER_FAILED
     LOAD_FAILED = LOAD_CONTROLLER_FAILED
     FinishWithControllerSucceded = LOAD_CONTROLLER_SUCCEDD
