@@ -12,19 +12,19 @@ Public Enum ActionToPerformInUpperLevel
     Frost
     GetDataAndNotifyParent
     ReBuildDownGrid
-    RedrawGridAfterEvent
     Save
     SetEndEditEventFlagFalse
     Update_Text_Box
-    UpdateCellsAndNotifyController
     UpdateData
     UpdateLowerGrid
     UpdateMonitorUserActivityLock
-    UpdateSpecificGridCells
     DoNothing = None
     NO_ACTION = None
     NoAction = None
     [Nothing] = None
     ShowCalendar = ShowCalender
     UpdateGridWithData = UpdateGrid
+    UpdateSpecificGridCells = UpdateGrid
+    RedrawGridAfterEvent = UpdateGrid
+    UpdateCellsAndNotifyController = UpdateGrid
 End Enum

@@ -1577,6 +1577,7 @@ Public Enum DataGridViewEvents
     BeginGridEdit
     CausesValidation
     CELL_CONTENT_DOUBLE_CLICK
+    CELL_PRESSED
     CELL_VALUE_CHANGED
     CellDblClicked
     CellDoubleClick
@@ -1589,17 +1590,16 @@ Public Enum DataGridViewEvents
     DataError
     DataGridEnter
     DataGridLeave
-    Down_CellEndEdit
     EndGridEdit
     OnPaint
     OnSelectionChanged
     SelectionChanged
     ValueValidated
     CELL_END_EDIT = CellEndEdit
+    Down_CellEndEdit = CellEndEdit
     Click = CellClick
     OnMouseClick = CellClick
     CellMouseClick = CellClick
-    CELL_PRESSED = CellClick
 End Enum
 Public Enum CountdownEventsID
     NONE
