@@ -218,8 +218,6 @@ Public Enum ControllerType As Integer
     LC31
     GILA_BEND
     WILCOX
-    PlatinumProFirst
-    PlatinumProLast
     RLB_A
     RLB_E
     _1000Jr
@@ -627,7 +625,9 @@ Public Enum ControllerType As Integer
     NoController = NONE
     NONE_SELECT = NONE
     PLATINUM_ALONE_2_1100 = VIRTUAL_PLATINUM_CONTROLS_START
+    PlatinumProFirst = VIRTUAL_PLATINUM_CONTROLS_START
     PLATINUM_ALONE_2_1121 = VIRTUAL_PLATINUM_CONTROLS_END
+    PlatinumProLast = VIRTUAL_PLATINUM_CONTROLS_END
 End Enum
 ''' <summary>
 ''' No member is 0, so the default value of this type names no point.
