@@ -33,11 +33,14 @@ Partial Public MustInherit Class BaseTransport
     Public Enum Port_Status
         PORT_OPEN
         PORT_CLOSE
+        Is_Close = PORT_CLOSE
     End Enum
 
     Public Enum Connection_Status
         CONNECTED
         DISCONNECTED
+        Connect = CONNECTED
+        Disconnect = DISCONNECTED
     End Enum
 
     ''' <summary>
@@ -75,6 +78,8 @@ Partial Public MustInherit Class BaseTransport
         DisonnectionProcessComplete
         RequestToDisconnectCommunication
         CennectionShutDown
+        CONNECTED = ConnectionProcessComplete
+        DISCONNECTED = DisonnectionProcessComplete
     End Enum
 
     Protected m_objManualResetEvent As ManualResetEvent
@@ -115,11 +120,11 @@ Partial Public MustInherit Class BaseTransport
     ''' </summary>
     Public Overridable ReadOnly Property ConnectionStatus As Integer Implements ITransport.ConnectionStatus
         Get
-            Return PortStatus()
+            Return PortStatus("")
         End Get
     End Property
 
-    Public Overridable ReadOnly Property PortStatus(Optional ByVal PortName As String = "") As Integer
+    Default Public Overridable ReadOnly Property PortStatus(ByVal PortName As String) As Integer Implements ITransport.PortStatus
         Get
             Dim Status As Port_Status
             Status = Port_Status.PORT_OPEN

@@ -21,12 +21,20 @@ Public Enum ProtocolError
     NackBusy = &H7F
     NackIllegalReq = &H73
     NackChecksum = &H80
+    NONE = NackNoError
+    NO_ERROR = NackNoError
+    PROTOCOL_OK = NackNoError
+    ProtocolErr_NONE = NackNoError
+    SUCCESS = NackNoError
+    SUCCESSFUL = NackNoError
 End Enum
 
 Public Enum Protocols
     NONE
     VelvonoNetProtocol
     RotenNetMultiPortAdapter
+    TelvirioNetMultiPortAdapter = RotenNetMultiPortAdapter
+    GW_Protocol = RotenNetMultiPortAdapter
 End Enum
 
 ''' <summary>
@@ -80,4 +88,6 @@ Public Enum CommunicationErrorCodes
     CE_InternetAccountAccessError
     CE_InternetGeneralError
     CE_InternetErrorParsingIChipData
+
+    NOERROR = CE_None
 End Enum

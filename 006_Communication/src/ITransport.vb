@@ -15,6 +15,7 @@ Public Interface ITransport
     ''' Returned as Integer rather than an enum. Callers convert it themselves.
     ''' </summary>
     ReadOnly Property ConnectionStatus As Integer
+    Default ReadOnly Property PortStatus(ByVal PortName As String) As Integer
     Sub GetPropertiesOfPortInUse(ByRef PortName As String, ByRef PortBaudRate As Integer)
     Function DoneReceiveMessage(ByVal MessageSize As Integer) As Boolean
     ''' <summary>

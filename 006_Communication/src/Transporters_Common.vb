@@ -11,6 +11,7 @@ Public Enum TransportersType
     Internet
     Demo
     OffLine
+    Com = Serial
 End Enum
 
 ''' <summary>
