@@ -106,6 +106,13 @@ Public Class clsEventsManager
         REQUEST_HANDLING_START                          ' Start of Request Handling
         ErrExcutingRequest
         REQUEST_HANDLING_END                           ' End of Request Handling
+        ' Names 006_Communication raises these events under.
+        CommunicationDisconnect = DisconnectRequestByUser
+        CommunicationError = ConnectionFailor
+        PROTOCOL_COMM_ERROR = ProtocolError
+        UPDATE_PROGRESS_BAR_VALUE = UpdateProgressBar
+        UPDATE_PROGRESS_BAR_MAX_VALUE = SetProgressBarMaxValue
+        SHOW_SPLITBLOCK_FRAME = DisplayBlocksBar
     End Enum
     ' Communications
     Event AbortControllerTableReading()
