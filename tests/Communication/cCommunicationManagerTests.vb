@@ -112,6 +112,20 @@ Public Class cCommunicationManagerTests
     End Sub
 
     <Fact>
+    Public Sub ConnectToAClosedPortReportsTheTransportersErrorAsCommunicationError()
+        StartStandIn()
+        Dim ClosedPort As Integer = m_objStandIn.Port
+        m_objStandIn.Stop()
+        CreateCommunicationLayer(Protocols.VelvonoNetProtocol)
+
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", ClosedPort)
+
+        Assert.Equal(New Object() {False}, m_listConnectResults.ToArray)
+        Assert.Equal(CommunicationErrorCodes.CE_InternetSocketClose, m_objCommunication.CommunicationError.ErrorCode)
+        Assert.True(m_objCommunication.ConnectionStatus = BaseTransport.Connection_Status.Disconnect)
+    End Sub
+
+    <Fact>
     Public Sub RefusedReadComesBackAsTheControllersProtocolError()
         ConnectOverInternet()
         Dim Reported As New List(Of Object)
