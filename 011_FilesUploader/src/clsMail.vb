@@ -11,26 +11,13 @@ Public Class clsMail
 #End Region
 
     ''' <summary>
-    ''' Fixes the server, port and credentials once per instance; the UploadFile overloads
-    ''' change only message fields and never rebuild the SMTP client.
+    ''' The server, port and credentials come with the upload definition (the program's
+    ''' settings); SetSMTPClient builds the SMTP client from them before each send.
     ''' </summary>
     Sub New()
 
         m_objUploadDefinitionSet = New UploadDefinitionSet()
-        m_objUploadDefinitionSet.Domain = "smtp.mailgun.org"
-        m_objUploadDefinitionSet.CredentialUserName = "noreply@mailer.example"
-        m_objUploadDefinitionSet.CredentialPassword = "YOUR_SMTP_PASSWORD"
-        m_objUploadDefinitionSet.DomainPortNumber = "587"
-        m_objCredential = New NetworkCredential(m_objUploadDefinitionSet.CredentialUserName, m_objUploadDefinitionSet.CredentialPassword)
         m_objMailMessage = New MailMessage()
-        ' The port is kept as a string and converted to Integer here, so a non-numeric value
-        ' throws at construction.
-        m_objSMTPClient = New SmtpClient(m_objUploadDefinitionSet.Domain, m_objUploadDefinitionSet.DomainPortNumber)
-        m_objSMTPClient.UseDefaultCredentials = False
-        m_objSMTPClient.Credentials = m_objCredential
-        ' With SSL enabled on port 587, SmtpClient upgrades the connection with STARTTLS
-        ' before it authenticates.
-        m_objSMTPClient.EnableSsl = True
         ' Start both lists empty so the send loops run zero times instead of failing on
         ' Nothing.
         m_objUploadDefinitionSet.MailTargetAddress = New List(Of String)
@@ -38,8 +25,21 @@ Public Class clsMail
         m_strErrorDescription = String.Empty
     End Sub
 
+    Private Sub SetSMTPClient()
+        m_objCredential = New NetworkCredential(m_objUploadDefinitionSet.CredentialUserName, m_objUploadDefinitionSet.CredentialPassword)
+        ' The port is kept as a string and converted to Integer here, so a non-numeric value
+        ' throws and the send returns False.
+        m_objSMTPClient = New SmtpClient(m_objUploadDefinitionSet.Domain, m_objUploadDefinitionSet.DomainPortNumber)
+        m_objSMTPClient.UseDefaultCredentials = False
+        m_objSMTPClient.Credentials = m_objCredential
+        ' With SSL enabled, SmtpClient upgrades the connection with STARTTLS
+        ' before it authenticates.
+        m_objSMTPClient.EnableSsl = True
+    End Sub
+
     Public Overrides Function UploadFile() As Boolean
         Try
+            SetSMTPClient()
 
             m_objMailMessage.Body = MailBody
             ' For example, subject "Daily report" and farm "North" give "Daily report - Farm:
@@ -68,6 +68,7 @@ Public Class clsMail
             m_objAttachment = Nothing
             Return True
         Catch ex As Exception
+            SetErrorCode(ex, UploaderErrorsCodes.GeneralMailFailore)
             ' {0}{4} joins host and port with no separator, for example "smtp.host587", and
             ' recipients are listed comma-separated.
             m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, MailTargetAddress.[Aggregate](Function(x, y) x + "," + y), vbCrLf,
@@ -83,12 +84,15 @@ Public Class clsMail
     End Function
 
     ''' <summary>
-    ''' Copies only the file, farm and message fields; the server and credentials set in the
-    ''' constructor stay in use.
+    ''' Copies the server, file, farm and message fields.
     ''' </summary>
     Public Overrides Function UploadFile(UploadDefinitionSet As UploadDefinitionSet) As Boolean
         Try
 
+            m_objUploadDefinitionSet.Domain = UploadDefinitionSet.Domain
+            m_objUploadDefinitionSet.DomainPortNumber = UploadDefinitionSet.DomainPortNumber
+            m_objUploadDefinitionSet.CredentialUserName = UploadDefinitionSet.CredentialUserName
+            m_objUploadDefinitionSet.CredentialPassword = UploadDefinitionSet.CredentialPassword
             m_objUploadDefinitionSet.UploadedFilePath = UploadDefinitionSet.UploadedFilePath
             m_objUploadDefinitionSet.FarmName = UploadDefinitionSet.FarmName
             m_objUploadDefinitionSet.MailTargetAddress = UploadDefinitionSet.MailTargetAddress
@@ -138,6 +142,7 @@ Public Class clsMail
         Dim lstAttachements As New List(Of Attachment)
 
         Try
+            SetSMTPClient()
 
 
             ' An empty argument keeps the stored body or subject. Only a non-empty argument
@@ -181,6 +186,7 @@ Public Class clsMail
             Next
             Return True
         Catch ex As Exception
+            SetErrorCode(ex, UploaderErrorsCodes.GeneralMailFailore)
             m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, MailTargetAddress.Aggregate(Function(x, y) x + "," + y), vbCrLf,
                                                   ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
             ' Clears the attachments so a later send on the same message does not include
