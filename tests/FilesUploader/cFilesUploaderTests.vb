@@ -1,0 +1,117 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports FilesUploader
+Imports MailFtpServer
+Imports Xunit
+
+Public Class cFilesUploaderTests
+
+    Private Const USER As String = "farm"
+    Private Const PWD As String = "secret"
+
+    Private Shared ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "filesuploader_" & Guid.NewGuid().ToString("N"))
+    Private Shared ReadOnly m_objCertificate As System.Security.Cryptography.X509Certificates.X509Certificate2 = Program.LoadOrCreateCertificate(m_strFolder)
+
+    Shared Sub New()
+        ' The mail stand-in's self-signed certificate is trusted here as the program's machine
+        ' would trust it (see README).
+        ServicePointManager.ServerCertificateValidationCallback = Function(sender, cert, chain, errors) errors = System.Net.Security.SslPolicyErrors.None OrElse cert.GetCertHashString() = m_objCertificate.Thumbprint
+    End Sub
+
+    ''' <summary>A collected Excel file, saved as .xlsx though its collect name says .xls.</summary>
+    Private Shared Function CollectedFiles(ByRef Content As Byte()) As List(Of String)
+        Dim strFolder As String = Path.Combine(m_strFolder, "collect_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strFolder)
+        Content = Text.Encoding.ASCII.GetBytes("house 1 collect " & Guid.NewGuid().ToString())
+        File.WriteAllBytes(Path.Combine(strFolder, "House1.xlsx"), Content)
+        Return New List(Of String) From {Path.Combine(strFolder, "House1.xls")}
+    End Function
+
+    Private Shared Function ClosedPort() As String
+        Dim objListener As New TcpListener(IPAddress.Loopback, 0)
+        objListener.Start()
+        Dim intPort As Integer = CType(objListener.LocalEndpoint, IPEndPoint).Port
+        objListener.Stop()
+        Return intPort.ToString()
+    End Function
+
+    <Fact>
+    Public Sub MailUploadReachesTheMailServerWithTheAttachment()
+        Dim strMailFolder As String = Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N"))
+        Dim objServer As New SmtpStandIn(strMailFolder, USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim objUploader As New clsFilesUploader("Email")
+
+        Dim boolSent As Boolean = objUploader.UploadFile("127.0.0.1", objServer.Port.ToString(), "", "North", USER, PWD, CollectedFiles(bytContent),
+                                                         New List(Of String) From {"farmer@example.com"}, "Excel Of Collect Result", "")
+        objServer.Stop()
+
+        Assert.True(boolSent, objUploader.ErrorDescription)
+        Dim strMail As String = File.ReadAllText(Directory.GetFiles(strMailFolder, "*.eml").Single())
+        Assert.Contains("farmer@example.com", strMail)
+        Assert.Contains("Excel Of Collect Result - Farm: North", strMail)
+        Assert.Contains("House1.xlsx", strMail)
+        Assert.Contains(Convert.ToBase64String(bytContent), strMail.Replace(vbCrLf, ""))
+    End Sub
+
+    <Fact>
+    Public Sub FtpUploadStoresTheFileInTheTargetFolder()
+        Dim strRoot As String = Path.Combine(m_strFolder, "ftp_" & Guid.NewGuid().ToString("N"))
+        Dim objServer As New FtpStandIn(strRoot, USER, PWD)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim objUploader As New clsFilesUploader("FTP")
+
+        Dim boolSent As Boolean = objUploader.UploadFile("127.0.0.1", objServer.Port.ToString(), "Farms/North", "North", USER, PWD, CollectedFiles(bytContent),
+                                                         New List(Of String), "", "")
+        objServer.Stop()
+
+        Assert.True(boolSent, objUploader.ErrorDescription)
+        Assert.Equal(bytContent, File.ReadAllBytes(Path.Combine(strRoot, "Farms", "North", "House1.xlsx")))
+    End Sub
+
+    <Fact>
+    Public Sub FtpFailuresComeBackAsTheirErrorCodes()
+        Dim objServer As New FtpStandIn(Path.Combine(m_strFolder, "ftp_" & Guid.NewGuid().ToString("N")), USER, PWD)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim strPort As String = objServer.Port.ToString()
+
+        Dim objUploader As New clsFilesUploader("FTP")
+        Assert.False(objUploader.UploadFile("127.0.0.1", strPort, "", "North", USER, "wrong", CollectedFiles(bytContent), New List(Of String), "", ""))
+        Assert.Equal(UploaderErrorsCodes.InvalidCredential, objUploader.ErrorCode)
+
+        objUploader = New clsFilesUploader("FTP")
+        Assert.False(objUploader.UploadFile("127.0.0.1", strPort, "", "North", USER, PWD, New List(Of String) From {Path.Combine(m_strFolder, "none.xls")}, New List(Of String), "", ""))
+        Assert.Equal(UploaderErrorsCodes.UploadedFileNotFound, objUploader.ErrorCode)
+        objServer.Stop()
+
+        objUploader = New clsFilesUploader("FTP")
+        Assert.False(objUploader.UploadFile("127.0.0.1", ClosedPort(), "", "North", USER, PWD, CollectedFiles(bytContent), New List(Of String), "", ""))
+        Assert.Equal(UploaderErrorsCodes.GeneralFTPFailore, objUploader.ErrorCode)
+    End Sub
+
+    <Fact>
+    Public Sub MailFailuresComeBackAsTheirErrorCodes()
+        Dim objServer As New SmtpStandIn(Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N")), USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim strPort As String = objServer.Port.ToString()
+
+        Dim objUploader As New clsFilesUploader("Email")
+        Assert.False(objUploader.UploadFile("127.0.0.1", strPort, "", "North", USER, PWD, CollectedFiles(bytContent), New List(Of String) From {"not an address"}, "Collect", ""))
+        Assert.Equal(UploaderErrorsCodes.GeneralMailFailore, objUploader.ErrorCode)
+
+        objUploader = New clsFilesUploader("Email")
+        Assert.False(objUploader.UploadFile("127.0.0.1", strPort, "", "North", USER, "wrong", CollectedFiles(bytContent), New List(Of String) From {"farmer@example.com"}, "Collect", ""))
+        Assert.Equal(UploaderErrorsCodes.InvalidCredential, objUploader.ErrorCode)
+        objServer.Stop()
+
+        objUploader = New clsFilesUploader("Email")
+        Assert.False(objUploader.UploadFile("127.0.0.1", ClosedPort(), "", "North", USER, PWD, CollectedFiles(bytContent), New List(Of String) From {"farmer@example.com"}, "Collect", ""))
+        Assert.Equal(UploaderErrorsCodes.GeneralMailFailore, objUploader.ErrorCode)
+    End Sub
+
+End Class
