@@ -19,14 +19,14 @@ Public Class clsDevice
     ''' A new device starts Disconnected with IONumber -1 until a channel is assigned.
     ''' </summary>
     Friend Sub New(ByVal DeviceID As Integer)
-        Me.m_strcutDeviceID.DeviceID = DeviceID
+        Me.m_strcutDeviceID.Addr = DeviceID
         Me.m_enumStatus = DeviceStatus.Disconnected
         Me.m_intIONumber = -1
     End Sub
 
     Friend ReadOnly Property ID As Integer Implements IDevice.ID
         Get
-            Return Me.m_strcutDeviceID.DeviceID
+            Return Me.m_strcutDeviceID.Addr
         End Get
     End Property
 

@@ -16,6 +16,7 @@ End Enum
 ''' </summary>
 Public Enum IO_STATE
     IO_Off = 0
+    Deactive = IO_Off
     IO_On = 1
     IO_NotConnect = 2
 End Enum
@@ -33,6 +34,8 @@ End Enum
 ''' </summary>
 Public Enum enumIOType As Byte
     Relay = 0
+    [DO] = Relay
+    DIGITAL_OUTPUT = Relay
     AnalogOutput = 1
     ALL = 2
 End Enum
@@ -89,6 +92,7 @@ Partial Public Class clsDeviceManager
     Private m_objAnalogOutManager As New clsAnalogDeviceManager
     Private m_listIntDevicesID As New List(Of Integer)
     Private m_objDeviceInfo As structDeviceAttibute
+    Private m_objDevice As IDevice
     Private m_intTotalRelaysIO As New List(Of Integer)
     Private m_intTotalAnalogsOutIO As Integer
     Private m_listStrOnOff As New List(Of String)

@@ -15,7 +15,7 @@ Public Module mdlDefinition
     ''' </summary>
     Function DeviceIDParser(ByVal DeviceID As Integer) As DeviceID
         Dim TmpID As New DeviceID
-        TmpID.DeviceID = DeviceID
+        TmpID.Addr = DeviceID
         Return TmpID
     End Function
     Function DeviceIDBuilder(ByVal DeviceGroupID As Byte, ByVal DeviceNumber As Short, ByVal DeviceIOType As enumIOType) As DeviceID
