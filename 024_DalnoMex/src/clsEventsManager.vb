@@ -143,7 +143,7 @@ Public Class clsEventsManager
         UPDATE_PROGRESS_BAR_VALUE = UpdateProgressBar
         Collect_ProgressBarUpdate = UpdateProgressBar
         UPDATE_PROGRESS_BAR_MAX_VALUE = SetProgressBarMaxValue
-        CommunicationDisconnect = Disconnect
+        CommunicationDisconnect = DisconnectRequestByUser
         PROTOCOL_COMM_ERROR = ProtocolError
         CollectDone = HouseCollectDone
     End Enum
