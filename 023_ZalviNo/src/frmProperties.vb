@@ -18,6 +18,12 @@ Friend Class frmProperties
         End Get
     End Property
 
+    Public ReadOnly Property TableProperty() As Table_Properties
+        Get
+            Return table_property
+        End Get
+    End Property
+
     Public Property MsgString() As String
         Get
             Return msg_string
