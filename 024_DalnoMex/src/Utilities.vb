@@ -138,6 +138,13 @@ Partial Public Class Utilities
 
 #Region "write error to file"
 
+    ''' <summary>
+    ''' Kind of a logged comment, given to WriteErrorToFile in the place of the house number.
+    ''' </summary>
+    Public Enum CommentType As Byte
+        _Error = 0
+    End Enum
+
     Public Shared Sub WriteErrorToFile(Optional ByVal module_nm As String = "",
                                        Optional ByVal func_nm As String = "",
                                        Optional ByVal control_num As Byte = 0,

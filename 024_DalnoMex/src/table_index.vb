@@ -54,4 +54,8 @@ Public Enum table_index As Integer
     SiloInventory1
     SiloInventory2
     None
+    ms_setup_table
+    RS4000_Setup_Source
+    RS5000_Setup_Source
+    RS5000_Setup_destination
 End Enum
