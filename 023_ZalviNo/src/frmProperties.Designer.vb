@@ -134,6 +134,7 @@ Partial Class frmProperties
         'ComboBoxLegend
         '
         Me.ComboBoxLegend.FormattingEnabled = True
+        Me.ComboBoxLegend.Items.AddRange(New Object() {"Top", "Right", "Bottom", "Left"})
         Me.ComboBoxLegend.Location = New System.Drawing.Point(127, 158)
         Me.ComboBoxLegend.Name = "ComboBoxLegend"
         Me.ComboBoxLegend.Size = New System.Drawing.Size(110, 21)
