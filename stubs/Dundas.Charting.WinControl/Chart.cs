@@ -95,8 +95,8 @@ namespace Dundas.Charting.WinControl
             pane.YAxis.Type = yTime ? ZedGraph.AxisType.Date : ZedGraph.AxisType.Linear;
             pane.Y2Axis.IsVisible = secondary;
 
-            SetScale(pane.XAxis.Scale, area.AxisX, text);
-            SetScale(pane.YAxis.Scale, area.AxisY, false);
+            SetScale(pane.XAxis.Scale, area.AxisX, text, xTime && !text);
+            SetScale(pane.YAxis.Scale, area.AxisY, false, yTime);
             pane.XAxis.Scale.IsVisible = area.AxisX.LabelStyle.Enabled;
             pane.YAxis.Scale.IsVisible = area.AxisY.LabelStyle.Enabled;
             pane.XAxis.MajorGrid.IsVisible = area.AxisX.MajorGrid.Enabled;
@@ -145,8 +145,11 @@ namespace Dundas.Charting.WinControl
             }
         }
 
-        /// <summary>A set View wins over a set Minimum/Maximum; on a text axis a View of Size alone starts at the first point.</summary>
-        private static void SetScale(Scale scale, Axis axis, bool text)
+        /// <summary>
+        /// A set View wins over a set Minimum/Maximum; on a text axis a View of Size alone starts at the
+        /// first point. Text and time axes choose their own steps.
+        /// </summary>
+        private static void SetScale(Scale scale, Axis axis, bool text, bool time)
         {
             double min = axis.Minimum, max = axis.Maximum;
             if (!double.IsNaN(axis.View.Size) && (!double.IsNaN(axis.View.Position) || text))
@@ -158,7 +161,7 @@ namespace Dundas.Charting.WinControl
             scale.MaxAuto = double.IsNaN(max);
             if (!scale.MinAuto) scale.Min = min;
             if (!scale.MaxAuto) scale.Max = max;
-            scale.MajorStepAuto = !(axis.Interval > 0) || text;
+            scale.MajorStepAuto = !(axis.Interval > 0) || text || time;
             if (!scale.MajorStepAuto) scale.MajorStep = axis.Interval;
         }
 
