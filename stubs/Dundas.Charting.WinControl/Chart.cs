@@ -25,8 +25,9 @@ namespace Dundas.Charting.WinControl
             ChartAreas.Add("Default");
             Legends.Add("Default");
             surface = new Surface(this) { Dock = DockStyle.Fill };
-            surface.MouseUp += (sender, e) => OnMouseUp(e);
-            surface.MouseDown += (sender, e) => OnMouseDown(e);
+            // ZedGraphControl hides the Control mouse events with its own, which it never raises.
+            ((Control)surface).MouseUp += (sender, e) => OnMouseUp(e);
+            ((Control)surface).MouseDown += (sender, e) => OnMouseDown(e);
             Controls.Add(surface);
         }
 
