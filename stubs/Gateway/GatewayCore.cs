@@ -1,4 +1,4 @@
-// STAND-IN for the maker's gateway library RotemCore (Tools, clsResult, resultType,
+// STAND-IN for the maker's gateway core library (the namespace that 020 imports) (Tools, clsResult, resultType,
 // RFileSystemWatcher, WatcherSetting), which can't be had. Only the members that
 // 020_RNMultiCommPortAdapter calls are here; it is compiled into RN_MultiCommPortAdapter.csproj.
 using System;
