@@ -9,25 +9,25 @@ Public Enum RelayTestStaus As Integer
     READ_TABLE
     READ_ERROR
     Cancel
-    LoadedAndNotTransmitted
-    Read
-    Retry
-    Show
     Idel = IDLE
     InProcces = IDLE
     WaitForReply = IDLE
     timerRelayTestTick_in_process = IDLE
-    Wiat_To_Do_Get_Table = IDLE
-    timerRelayTestTick_finished = FINISH
+    relay_test_idle = IDLE
     Is_Off = FINISH
     Off = FINISH
     No_Relay_Test = FINISH
-    relay_test_idle = FINISH
     Success = READ_OK
     Lable_Updated = READ_OK
+    Show = READ_OK
+    LoadedAndNotTransmitted = READ_OK
+    timerRelayTestTick_finished = READ_OK
     ReadingRelaysTestDataFailed = READ_FAILED
     NoData = READ_FAILED
     Failure = READ_FAILED
     ErrorReadingRelaysTestDataFailed = READ_ERROR
     CommunicationFailure = READ_ERROR
+    Retry = READ_TABLE
+    Read = READ_TABLE
+    Wiat_To_Do_Get_Table = READ_TABLE
 End Enum
