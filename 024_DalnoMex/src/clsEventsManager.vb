@@ -110,20 +110,11 @@ Public Class clsEventsManager
         CloseCollectBox
         CloseFarmManualy
         Collect_ProgressBarStartCollectToExcel
-        CollectTableUpdated
-        CollectUpdateTable
-        CommunicationError
         CONTROLLER_DB_PROPERTY_READ_DONE
         CONTROLLER_DB_PROPERTY_READ_START
         HISTORY_TABLE_READ_PROCESS_END
         PauseRefreshing
-        PingControllerProcessCompleted
-        PingControllersStateFound
-        PingControllersStateNotFound
-        READ_PROGRESS_CHANGE
         READ_SET_FAILED
-        SaveLoad_ProcessForAllDevicesDone
-        SaveLoad_SaveProcessStart
         SaveLoad_StartProcessForController
         SaveLoad_StartTableProcess
         SaveLoad_StartTableUploadProcess
@@ -131,17 +122,26 @@ Public Class clsEventsManager
         SaveLoad_TableDownloadProcessDoneForController
         SaveLoad_TableUploadProcessDoneForController
         SaveLoad_UploadDataToControllerDone
-        SHOW_SPLITBLOCK_FRAME
         UpdateNumberOfCollectedRows
         COLLECT_UPLOAD_FTP_DONE = CollectUploadToFTPDone
         COLLECT_UPLOAD_FTP_START = CollectUploadToFTPStart
         CollectStartTable = TableCollectStart
+        CollectUpdateTable = TableCollectStart
+        CommunicationError = ConnectionFailor
+        SHOW_SPLITBLOCK_FRAME = DisplayBlocksBar
+        SaveLoad_SaveProcessStart = SL_ProcessStart
+        SaveLoad_ProcessForAllDevicesDone = SL_ProcessFinish
+        PingControllerProcessCompleted = PingToAllControllersFinished
+        PingControllersStateFound = PingOK
+        PingControllersStateNotFound = PingFailed
+        CollectTableUpdated = TableCollectDone
         CountdownTimeFinish = CountdownTimerExpire
         DetectAlarm = ShowAlarm
         EnterApplicationShutDownMode = ApplicationEndRequest
         HISTORY_TABLE_READ_DONE = DoneReadingHistoryTable
         UPDATE_PROGRESS_BAR_VALUE = UpdateProgressBar
         Collect_ProgressBarUpdate = UpdateProgressBar
+        READ_PROGRESS_CHANGE = UpdateProgressBar
         UPDATE_PROGRESS_BAR_MAX_VALUE = SetProgressBarMaxValue
         CommunicationDisconnect = DisconnectRequestByUser
         PROTOCOL_COMM_ERROR = ProtocolError
