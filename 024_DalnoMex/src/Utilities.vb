@@ -697,10 +697,10 @@ Partial Public Class Utilities
         For Each line In LangauesLine
             Dim ControllerLanguages As New List(Of String)
             Dim lang_languages() As String = line.Split(vbTab)
-            ' The upper bound is the Lang member count itself, inclusive. With 5 members, each
+            ' The upper bound is the count of distinct Lang values (aliases counted once), inclusive. With 5 members, each
             ' line needs columns 0 to 5, giving 4 strings from column 2 or 6 from column 0. A
             ' shorter line throws, and nothing here catches it.
-            For j = lang_index To [Enum].GetValues(GetType(Lang)).Length
+            For j = lang_index To [Enum].GetValues(GetType(Lang)).Cast(Of Lang).Distinct.Count
                 ControllerLanguages.Add(lang_languages(j))
             Next
             Result.Add(ControllerLanguages)

@@ -409,7 +409,7 @@ Public Class clsMainScreenParametersManager
 
         Dim Delimiter As Char
         tmpEnc = System.Text.Encoding.Default
-        Dim languages As Lang() = CType([Enum].GetValues(DisplayLanguage.GetType()), Lang())
+        Dim languages As Lang() = CType([Enum].GetValues(DisplayLanguage.GetType()), Lang()).Distinct.ToArray
         m_structListMainScreenParamsDef.Clear()
         Dim fs As New System.IO.FileStream(_FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
         If fs.CanSeek Then
