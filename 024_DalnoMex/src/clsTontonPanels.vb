@@ -297,7 +297,7 @@ Public Class datagridTable
         End Try
     End Sub
 
-    Public Sub AddData(ByVal data As Object, ByVal row As Integer, ByVal column As Integer)
+    Public Sub AddData(ByVal data As Object, ByVal row As Integer, Optional ByVal column As Integer = 0)
         Try
             dt.Rows(row)(column) = data
         Catch ex As Exception
@@ -324,7 +324,7 @@ Public Class datagridTable
         End Set
     End Property
 
-    Default Public Property Item(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+    Default Public Property Item(ByVal rownum As Integer, Optional ByVal colnum As Integer = 0, Optional ByVal InsertPos As Integer = -1) As Object
         Get
             Return dt.Rows(rownum)(colnum)
         End Get
@@ -345,6 +345,167 @@ Public Class datagridTable
             End Try
         End Set
     End Property
+
+    ' Other names the tables use for Item.
+    Public Property Cell(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property Cells(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property SetCell(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property [Set](ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property Value(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property Data(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property D(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property rc(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property CellValue(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property CellValueVariantAsIs(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property ItemFromTable(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As Object
+        Get
+            Return Item(rownum, colnum, InsertPos)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property TheCellString(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As String
+        Get
+            Return Item(rownum, colnum, InsertPos).ToString
+        End Get
+        Set(ByVal value As String)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property CellTextValue(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As String
+        Get
+            Return Item(rownum, colnum, InsertPos).ToString
+        End Get
+        Set(ByVal value As String)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    Public Property FromString(ByVal rownum As Integer, ByVal colnum As Integer, Optional ByVal InsertPos As Integer = -1) As String
+        Get
+            Return Item(rownum, colnum, InsertPos).ToString
+        End Get
+        Set(ByVal value As String)
+            Item(rownum, colnum, InsertPos) = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The lookup name of the value in (rownum, colnum), kept in the next column, where
+    ''' GetValueFromGridByName searches (Column3).
+    ''' </summary>
+    Public Property CellRelatedProperty(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum + 1)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum + 1) = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The row number of the value in (rownum, colnum), kept two columns on, where
+    ''' GetValueFromGridByName reads it.
+    ''' </summary>
+    Public Property CellRelatedPropertyRowNum(ByVal rownum As Integer, ByVal colnum As Integer) As Object
+        Get
+            Return Item(rownum, colnum + 2)
+        End Get
+        Set(ByVal value As Object)
+            Item(rownum, colnum + 2) = value
+        End Set
+    End Property
+
+    Public Function GetValueFromGridByName(ByVal param_name As String, Optional ByVal param_index As Integer = 0, Optional ByRef param_row_number As Integer = 0, Optional ByVal DefaultValue As Object = Nothing) As Object
+        Return Utilities.GetValueFromGridByName(Me, param_name, param_index, param_row_number, DefaultValue)
+    End Function
+
+    Public Function GetRowNumFromGridByName(ByVal param_name As String, Optional ByVal param_index As Integer = 0, Optional ByVal DefaultValue As Object = Nothing) As Object
+        Return Utilities.GetRowNumFromGridByName(Me, param_name, param_index, DefaultValue)
+    End Function
 End Class
 
 Public Class clsDeviceTablesUIHelper
