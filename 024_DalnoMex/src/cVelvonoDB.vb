@@ -103,9 +103,7 @@ Public Class cVelvonoDB
 
     Private Sub InitTableObj(ByVal TableName As String)
         'init the DataTable object to new one with the table name
-        With m_dtWorkingTable
-            Utilities.DisposeObject(m_dtWorkingTable)
-        End With
+        ' The previous working table stays in the DataSet with its rows, so it is not cleared.
         m_dtWorkingTable = New DataTable(TableName)
     End Sub
 

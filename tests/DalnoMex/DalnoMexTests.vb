@@ -1,0 +1,103 @@
+Imports System.IO
+Imports DalnoMex
+Imports Xunit
+
+Public Class DalnoMexTests
+    Private Shared Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "dalnomex_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub FontSettingsSerialiseAndReadBack()
+        Dim saved As New Fonts
+        saved.Initialize()
+        saved.TableCaption_FontName(2) = "Tahoma"
+        saved.TableCaption_FontSize(2) = 14
+        saved.TableCaption_FontStyle(2) = Drawing.FontStyle.Bold
+        Dim file As String = Path.Combine(NewFolder(), "Fonts")
+
+        Utilities.SerializeObjectToXMLFile(GetType(Fonts), saved, file)
+        Dim loaded As Object = New Fonts
+        Assert.True(Utilities.DeserializeXMLFileToObject(GetType(Fonts), loaded, file))
+
+        Dim current As New Fonts
+        current.Initialize()
+        current.copy_exist_set(CType(loaded, Fonts))
+        Assert.Equal("Tahoma", current.TableCaption_FontName(2))
+        Assert.Equal(14.0F, current.TableCaption_FontSize(2))
+        Assert.Equal(Drawing.FontStyle.Bold, current.TableCaption_FontStyle(2))
+    End Sub
+
+    <Fact>
+    Public Sub XmlStoreCreatesQueriesAndUpdatesATable()
+        Dim folder As String = NewFolder()
+        Dim db As New cVelvonoDB(folder, "House.RDB")
+        Assert.True(db.CreateTable("Flocks", New List(Of String) From {"Id", "Name"}))
+        Assert.True(db.InsertData("Flocks", "1", "Spring"))
+        Assert.True(db.InsertData("Flocks", "2", "Autumn"))
+        Assert.True(db.UpdateTable("Flocks", New List(Of String) From {"Name"}, New List(Of String) From {"Winter"}, "Id = '2'"))
+        ' A further table leaves the rows of the first one in place.
+        Assert.True(db.CreateTable("Houses", New List(Of String) From {"Number"}))
+        Assert.True(db.InsertData("Houses", "7"))
+
+        ' A new instance reads what the first one wrote.
+        Dim reopened As New cVelvonoDB(folder, "House.RDB")
+        Assert.True(reopened.IsValidDB())
+        Dim result As DataTable = Nothing
+        Assert.True(reopened.QueryTable("Flocks", New List(Of String) From {"Name"}, "Id = '2'", result))
+        Assert.Equal(1, result.Rows.Count)
+        Assert.Equal("Winter", result.Rows(0)("Name"))
+        Assert.Equal("Spring", reopened.GetTable("Flocks").Rows(0)("Name"))
+        Assert.Equal("7", reopened.GetTable("Houses").Rows(0)("Number"))
+    End Sub
+
+    <Fact>
+    Public Sub ExcelWorkbookIsWrittenAndReadBack()
+        ' The export takes its headers and sheet names from the house database beside the file.
+        Dim folder As String = NewFolder()
+        Dim db As New cVelvonoDB(folder, "House.RDB")
+        db.CreateTable("TabelsColumnsLanguages", New List(Of String) From {"Table", "Columns"})
+        db.InsertData("TabelsColumnsLanguages", "Feed", "Day,Feed")
+        Dim infoColumns As New List(Of String)
+        For i As Integer = 0 To 12
+            infoColumns.Add("Info" & i)
+        Next
+        db.CreateTable("HouseGeneralInfo", infoColumns)
+        db.InsertData("HouseGeneralInfo", "", "", "", "", "", "", "", "", "", "", "", "", "Daily Feed")
+
+        Dim data As New DataSet
+        Dim feed As DataTable = data.Tables.Add("Feed")
+        feed.Columns.Add("RecordIndex")
+        feed.Columns.Add("GrowthDay")
+        feed.Columns.Add("Feed")
+        feed.Rows.Add("0", "1", "120")
+        feed.Rows.Add("1", "2", "135")
+        Dim file As String = Path.Combine(folder, "Export.xlsx")
+
+        Assert.True(VelvonoExcel.CreateWorkbookFromDataSet(file, data))
+        Dim content As DataSet = Nothing
+        Assert.True(VelvonoExcel.GetExcelAsDataSet(file, content))
+
+        Dim sheet As DataTable = content.Tables("Daily Feed")
+        Assert.Equal({"Day", "Feed"}, sheet.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
+        Assert.Equal(2, sheet.Rows.Count)
+        Assert.Equal("2", sheet.Rows(1)("Day"))
+        Assert.Equal("135", sheet.Rows(1)("Feed"))
+    End Sub
+
+    <Fact>
+    Public Sub MainScreenParametersLoadFromTheShippedCsv()
+        Dim csv As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LanguageFiles", "LanguageMainScreen.CSV")
+        Dim manager As New clsMainScreenParametersManager(csv, Lang.ENGLISH)
+
+        Assert.Equal("Growth Day", manager.GetItemNameByKey(MainScreenParametersKeys.Growth_Day))
+        Assert.Equal("Outside Temperature", manager.GetItemNameByKey(MainScreenParametersKeys.Outside_Temperature))
+        manager.SetMainScreenRowsDivision()
+        ' The section markers go; each section keeps the keys between its markers.
+        Assert.Equal(MainScreenParametersKeys.SENSORS_START - MainScreenParametersKeys.STATUS_START - 1, manager.NOFStatusLinesInMainScreenGrid)
+        Assert.Equal(MainScreenParametersKeys.RELAYS_START - MainScreenParametersKeys.SENSORS_START - 1, manager.NOFSensorsLinesInMainScreenGrid)
+        Assert.Equal(35, manager.GetItemIndexInGrid(MainScreenParametersKeys.Tunnel_Temperature))
+    End Sub
+End Class
