@@ -24,6 +24,39 @@ Public Class clsControllerConfiguratorManager
 
 #End Region
 
+#Region "Constructor"
+
+  ''' <summary>
+  ''' Loads the three configurations saved under the controller's signatures (hardware, program,
+  ''' IO map, in that order) from the farm's folder under ConfigFolder. A configuration that was not
+  ''' saved under its signature reads as changed until UpdateConfiguration saves it.
+  ''' </summary>
+  Public Sub New(ByVal ConfigFolder As String, ByVal FarmName As String, ByVal HouseInfo As DalnoMex.ControllerInfo, ByVal SignaturesList As Generic.List(Of String))
+    m_objConfigFolder = New IO.DirectoryInfo(ConfigFolder)
+    m_objControllerInfo = HouseInfo
+    m_objHouseInfo = HouseInfo
+    m_listStringSignature = New List(Of Object)(SignaturesList)
+
+    m_objCardsConfiguration = New clsCardsHardwareConfiguration(ConfigFolder, FarmName, HouseInfo, SignaturesList(0))
+    m_objProgramConfiguration = New clsProgramConfiguration(ConfigFolder, FarmName, HouseInfo, SignaturesList(1))
+    m_objIOMap = New clsIOMap(ConfigFolder, FarmName, HouseInfo, SignaturesList(2))
+
+    m_listObjConfiguration = New List(Of clsConfiguration) From {m_objCardsConfiguration, m_objProgramConfiguration, m_objIOMap}
+    m_listBoolSignatureChange = New List(Of Boolean)
+    m_listObjSignatureUpdateFunc = New List(Of Action(Of String))
+    m_listObjConfigurationUpdateFunc = New List(Of Action(Of Object))
+    m_listObjConfigurationData = New List(Of Object)
+    For Each objConfiguration As clsConfiguration In m_listObjConfiguration
+      Dim objConfig As clsConfiguration = objConfiguration
+      m_listBoolSignatureChange.Add(objConfig.SignatureChanged)
+      m_listObjSignatureUpdateFunc.Add(Sub(NewSignature As String) objConfig.Signature = NewSignature)
+      m_listObjConfigurationUpdateFunc.Add(AddressOf objConfig.UpdateConfiguration)
+      m_listObjConfigurationData.Add(objConfig.m_objConfig)
+    Next
+  End Sub
+
+#End Region
+
 #Region "Properties"
 
   ''' <summary>
@@ -391,6 +424,7 @@ Public Class clsControllerConfiguratorManager
 
   Public Enum DeviceSpecailData
     RelayNCValue
+    RelayNC = RelayNCValue
     AnalogOutMin
     AnalogOutMax
   End Enum

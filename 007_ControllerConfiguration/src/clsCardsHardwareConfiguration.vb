@@ -53,7 +53,7 @@ Friend Class clsCardsHardwareConfiguration
     ''' <summary>
     ''' As the default property, this can be read with indexer syntax directly on the object.
     ''' </summary>
-    Default Friend ReadOnly Property GetCardAttributeByChannel(CardType As CARD_KIND, AbsChannelNumber As Integer) As CardAttribute
+    Default Friend ReadOnly Property GetCardAttributeByAbsChannel(CardType As CARD_KIND, AbsChannelNumber As Integer) As CardAttribute
         Get
             If m_listIntNofCardsForType.ContainsKey(CardType) = False Then
                 Return Nothing
@@ -468,7 +468,7 @@ Friend Class clsCardsHardwareConfiguration
     Friend ReadOnly Property EmergencyCardsSlots() As List(Of Short)
         Get
             Dim EmergencyCardsAttributes = (From x In m_ObjCardsMap.CardsMap
-                                            Where x.CardKind = CARD_KIND.RELAY_CARD And x.CardSubType = RelayCardType.Emergency).ToList
+                                            Where x.CardKind = CARD_KIND.RELAY_CARD And x.CardSubType = DalnoMex.RelayCardType.Emergency).ToList
 
             ' Stored slots start at zero. Adding 1 returns them in the 1-based form that
             ' RelayCardType expects.
@@ -480,7 +480,7 @@ Friend Class clsCardsHardwareConfiguration
     Friend ReadOnly Property InstalledRSUCard() As List(Of Short)
         Get
             Dim RSUCardsAttributes = (From x In m_ObjCardsMap.CardsMap
-                                Where x.CardKind = CARD_KIND.SUB_CARD And x.CardSubType = RelayCardType.RSU).ToList
+                                Where x.CardKind = CARD_KIND.SUB_CARD And x.CardSubType = DalnoMex.RelayCardType.RSU).ToList
 
             ' Converts stored zero-based slots to 1-based, the same way EmergencyCardsSlots
             ' does.
@@ -497,7 +497,7 @@ Friend Class clsCardsHardwareConfiguration
             Dim TempRelayNumber As Short
             ' This is the number of emergency cards, used below as the number of relays per
             ' card.
-            Dim TotalNumOfEmergencyRelaysForOneCard As Short = TotalRelayCards(RelayCardType.Emergency)
+            Dim TotalNumOfEmergencyRelaysForOneCard As Short = TotalRelayCards(DalnoMex.RelayCardType.Emergency)
             Dim ReturnValue As New Dictionary(Of Short, List(Of Short))
 
             For Each slot In EmergencySlots
