@@ -129,15 +129,19 @@ Public Enum SignatureType As Integer
     DeviceMap = 2
     NONE = 3
     All
-    HardwareMapSignature
-    IOMAP
-    IOMapSignature
     MASER
-    PlatinumPro
-    Type1Signature
-    Type2Signature
-    VersionNumber
     TABLE = Program
+    ''' <summary>
+    ''' The controller's signature table holds three signatures in this order (cSignature): the
+    ''' hardware (System), the program and the IO map (DeviceMap). The names below are those three.
+    ''' </summary>
+    HardwareMapSignature = System
+    Type1Signature = System
+    PlatinumPro = Program
+    Type2Signature = Program
+    IOMAP = DeviceMap
+    IOMapSignature = DeviceMap
+    VersionNumber = DeviceMap
 End Enum
 
 Public Enum Time_Part As Integer
