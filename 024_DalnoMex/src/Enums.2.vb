@@ -633,6 +633,7 @@ End Enum
 ''' No member is 0, so the default value of this type names no point.
 ''' </summary>
 Public Enum CurvePoint As Byte
+    NONE = 0
     CURVEPOINT_2 = 2
     CURVEPOINT_3 = 3
     Cycle_4
@@ -1491,11 +1492,11 @@ Public Enum CARD_KIND As Byte
     JALBERA
     JalberaDrive
     K262_CARD
-    LIGHT_INTENSITY
-    MatafLP
+    LIGHT_INTENSITY = RLED_CARD
+    MatafLP = 37
     MULTI_RELAY
-    MUNTERES_DRIVE
-    OUTDOOR_RELAY_12
+    MUNTERES_DRIVE = JalberaDrive
+    OUTDOOR_RELAY_12 = 40
     PLATINUM_PRO_VELVONO_OUT_HF
     PWM
     RELAY_DRIVE
