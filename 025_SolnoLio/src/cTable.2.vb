@@ -1,0 +1,88 @@
+Imports DalnoMex
+
+''' <summary>
+''' The controller side of cTable: reads and writes the table's bytes through the message assembly
+''' handed in the preferences set (TablesPreferencesInitiator.CommunicationMessageAssembly). The
+''' buffers keep the layout the tables use: index 0 is unused and the data starts at index 1.
+''' </summary>
+Partial Public MustInherit Class cTable
+
+	''' <summary>
+	''' Reads TableSize bytes of the given command from Offset into buffer. A buffer too small for
+	''' the data is made one byte longer than TableSize.
+	''' </summary>
+	Public Overridable Function ReadData(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Byte, ByVal TableSize As UShort, ByVal Offset As UShort, ByVal TableVersion As TableVersion) As Boolean
+		Return ReadTableBytes(buffer, Primary, TableCommand, TableSize, Offset, TableVersion)
+	End Function
+
+	''' <summary>
+	''' Reads the whole table (TableSize bytes) into conv_buf.
+	''' </summary>
+	Public Overridable Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
+		m_intControllerID = Primary
+		ReDim conv_buf(m_intTotalTableDataSize)
+		Return ReadTableBytes(conv_buf, Primary, m_intTableCommandID, m_intTotalTableDataSize, offset, m_enumTableVersion)
+	End Function
+
+	''' <summary>
+	''' Reads bytes_to_read bytes of the table from offset into conv_buf.
+	''' </summary>
+	Public Overridable Function ReadData(ByVal Primary As Byte, ByVal bytes_to_read As UShort, ByVal offset As UShort) As Boolean
+		m_intControllerID = Primary
+		ReDim conv_buf(bytes_to_read)
+		Return ReadTableBytes(conv_buf, Primary, m_intTableCommandID, bytes_to_read, offset, m_enumTableVersion)
+	End Function
+
+	Public Function ReadData(ByVal Primary As Byte) As Boolean
+		Return ReadData(Primary, 0US)
+	End Function
+
+	''' <summary>
+	''' Sends TableSize bytes of buffer (from index 1) to the given command at Offset.
+	''' </summary>
+	Public Overridable Function TransmitData(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Short, ByVal TableVersion As TableVersion, ByVal TableSize As Integer, ByVal Offset As UShort, ByVal DataType As Byte) As Boolean
+		Try
+			Return m_objTableInitSet.CommunicationMessageAssembly.WriteMessage(buffer, Primary, TableCommand, CUShort(TableSize), Offset, CByte(TableVersion))
+		Catch ex As Exception
+			WriteErrorToFile("cTable", "TransmitData", Primary, TableCommand, ex.ToString)
+			Return False
+		End Try
+	End Function
+
+	''' <summary>
+	''' Sends conv_buf, which CopyData filled from the structure, to the controller.
+	''' </summary>
+	Public Overridable Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
+		m_intControllerID = Primery
+		Return TransmitData(conv_buf, Primery, m_intTableCommandID, m_enumTableVersion, m_intTotalTableDataSize, offset, 2)
+	End Function
+
+	Public Function TransmitData(ByVal Primery As Byte) As Boolean
+		Return TransmitData(Primery, 0US)
+	End Function
+
+	''' <summary>
+	''' Asks the controller for the size of the table whose command is TableCmd; the answer lands in
+	''' conv_buf from index 1.
+	''' </summary>
+	Protected Function GetCommandSize() As Boolean
+		ReDim conv_buf(m_intTotalTableDataSize)
+		Try
+			Return m_objTableInitSet.CommunicationMessageAssembly.GetCommandSize(conv_buf, CByte(m_intControllerID), m_intTableCommandID, CUShort(m_intTotalTableDataSize), CByte(m_enumTableVersion))
+		Catch ex As Exception
+			WriteErrorToFile("cTable", "GetCommandSize", m_intControllerID, m_intTableCommandID, ex.ToString)
+			Return False
+		End Try
+	End Function
+
+	Private Function ReadTableBytes(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Short, ByVal TableSize As UShort, ByVal Offset As UShort, ByVal TableVersion As TableVersion) As Boolean
+		If buffer Is Nothing OrElse buffer.Length < TableSize + 1 Then ReDim Preserve buffer(TableSize)
+		Try
+			Return m_objTableInitSet.CommunicationMessageAssembly.ReadMessage(buffer, Primary, TableCommand, TableSize, Offset, CByte(TableVersion))
+		Catch ex As Exception
+			WriteErrorToFile("cTable", "ReadData", Primary, TableCommand, ex.ToString)
+			Return False
+		End Try
+	End Function
+
+End Class
