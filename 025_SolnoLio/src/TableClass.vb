@@ -565,4 +565,7 @@ Public Enum ScalesTypes As Integer
     ''' Equals the number of scales (5) only while it stays last.
     ''' </summary>
     TotalScales
+    FemaleScale2 = Female2
+    MaleScale2 = Male2
+    CommonScale = Common
 End Enum

@@ -3,10 +3,11 @@ Imports DalnoMex
 ''' <summary>
 ''' Base of the AC2000 (broiler and breeder) tables. The AC2000 preference set fills the
 ''' controller's type, version, levels and modes by name (see cTable.SetPreferencesValues), and the
-''' tables read them to pick their layout and unit conversions.
+''' tables read them to pick their layout and unit conversions. The grid and copy members default
+''' to cEmptyTable's empty ones, for the status tables that show or send nothing.
 ''' </summary>
 Public MustInherit Class cAC2000Table
-    Inherits cTable
+    Inherits cEmptyTable
 
     Protected m_intControllerType As Short
     Protected m_intControllerVersionMajor As Integer
