@@ -45,7 +45,14 @@ Public Class SolnoLioTests
     Private Shared Function Preferences(controller As ControllerTableBytes) As TablesPreferencesInitiator
         Dim prefs As New TablesPreferencesInitiator(controller)
         prefs.EventManager = New clsEventsManager()
-        prefs.LangCollection = New LanguageCollection(Lang.ENGLISH)
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        For Each pair As String() In {New String() {"COMMON_Alarm_Reset", "Alarm reset"}, New String() {"COMMON_no_yes0", "No"},
+                                      New String() {"COMMON_Siren_Only", "Siren only"}, New String() {"COMMON_no_yes1", "Yes"}}
+            Dim word As New ControllerLanguage(Lang.ENGLISH)
+            word.KeyLanguagesStr.AddRange({pair(0), pair(1), ""})
+            words.Add(word, pair(0))
+        Next
+        prefs.LangCollection = words
         Return prefs
     End Function
 
@@ -65,14 +72,13 @@ Public Class SolnoLioTests
 
         Dim grid As New DataGridView()
         grid.DataSource = dg_table.GetDataTable
-        Dim form As New Form()
-        form.Controls.Add(grid)
-        form.CreateControl()
+        grid.BindingContext = New BindingContext()
         Dim dg_display As New datagridDisplay()
         dg_display.Initialize(grid)
         Assert.True(table.PrepareGridForDisplay(dg_display))
         Assert.Equal(2, grid.ColumnCount)
-        Assert.Equal(1, grid.RowCount - If(grid.AllowUserToAddRows, 1, 0))
+        Assert.Equal("Alarm reset", grid.Rows(0).Cells(0).Value)
+        Assert.Equal(0, dg_display(0, 1))
 
         dg_display(0, 1) = 2
         table.UpdateStruct(dg_table, dg_display)
