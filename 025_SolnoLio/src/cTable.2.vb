@@ -40,13 +40,8 @@ Partial Public MustInherit Class cTable
 	''' <summary>
 	''' Sends TableSize bytes of buffer (from index 1) to the given command at Offset.
 	''' </summary>
-	Public Overridable Function TransmitData(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Short, ByVal TableVersion As TableVersion, ByVal TableSize As Integer, ByVal Offset As UShort, ByVal DataType As Byte) As Boolean
-		Try
-			Return m_objTableInitSet.CommunicationMessageAssembly.WriteMessage(buffer, Primary, TableCommand, CUShort(TableSize), Offset, CByte(TableVersion))
-		Catch ex As Exception
-			WriteErrorToFile("cTable", "TransmitData", Primary, TableCommand, ex.ToString)
-			Return False
-		End Try
+	Public Overridable Function TransmitData(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Byte, ByVal TableVersion As TableVersion, ByVal TableSize As UShort, ByVal Offset As UShort, ByVal DataType As Byte) As Boolean
+		Return WriteTableBytes(buffer, Primary, TableCommand, TableVersion, TableSize, Offset)
 	End Function
 
 	''' <summary>
@@ -54,7 +49,7 @@ Partial Public MustInherit Class cTable
 	''' </summary>
 	Public Overridable Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
 		m_intControllerID = Primery
-		Return TransmitData(conv_buf, Primery, m_intTableCommandID, m_enumTableVersion, m_intTotalTableDataSize, offset, 2)
+		Return WriteTableBytes(conv_buf, Primery, m_intTableCommandID, m_enumTableVersion, m_intTotalTableDataSize, offset)
 	End Function
 
 	Public Function TransmitData(ByVal Primery As Byte) As Boolean
@@ -81,6 +76,15 @@ Partial Public MustInherit Class cTable
 			Return m_objTableInitSet.CommunicationMessageAssembly.ReadMessage(buffer, Primary, TableCommand, TableSize, Offset, CByte(TableVersion))
 		Catch ex As Exception
 			WriteErrorToFile("cTable", "ReadData", Primary, TableCommand, ex.ToString)
+			Return False
+		End Try
+	End Function
+
+	Private Function WriteTableBytes(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Short, ByVal TableVersion As TableVersion, ByVal TableSize As Integer, ByVal Offset As UShort) As Boolean
+		Try
+			Return m_objTableInitSet.CommunicationMessageAssembly.WriteMessage(buffer, Primary, TableCommand, CUShort(TableSize), Offset, CByte(TableVersion))
+		Catch ex As Exception
+			WriteErrorToFile("cTable", "TransmitData", Primary, TableCommand, ex.ToString)
 			Return False
 		End Try
 	End Function
