@@ -195,7 +195,7 @@ Public Class NewLast100Weights
 	''' <summary>
 	''' Loading relevant chart
 	''' </summary>
-	Public Overrides Function LoadChart(ByRef dg_table As SolnoLio.datagridTable,
+	Public Overrides Function LoadChart(ByRef dg_table As datagridTable,
 																			ByVal file_path As String,
 																			ByVal form_title As String) As Boolean
 		Dim dtDataTable As New DataTable

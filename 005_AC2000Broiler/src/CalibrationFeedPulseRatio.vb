@@ -13,6 +13,7 @@ Public Class CalibrationFeedPulseRatio
     End Structure
 
     Private m_structFeed_factor As Calib_FeedPulse_Struct
+    Private Const COL1 As Integer = 1
     Private m_objConfiguration As Configuration
 
     ''' <summary>

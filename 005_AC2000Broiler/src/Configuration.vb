@@ -238,7 +238,7 @@ Public Class Configuration
             'row 6 - CMM mode
             dg_display.CellPresentation(6, 1) = New DataGridViewComboBoxCell
             ' Curve mode offers three curve options, otherwise two.
-            If MinMaxMode = LimitMode.Curve Then
+            If MinMaxMode = MinMaxDefinition.BY_DAY Then
                 'CMM curve
                 For i = 0 To 2
                     dg_display.ComboCellList(6, 1) = Language("Curve" & i)
@@ -302,7 +302,7 @@ Public Class Configuration
         Dim i As Integer
 
         dg_display.CellPresentation(7, 1) = New DataGridViewComboBoxCell
-        If MinMaxMode = LimitMode.Curve Then
+        If MinMaxMode = MinMaxDefinition.BY_DAY Then
             'CMM curve
             For i = 0 To 2
                 dg_display.ComboCellList(7, 1) = Language("Curve" & i)

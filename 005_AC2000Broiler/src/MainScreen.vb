@@ -5,6 +5,7 @@ Public Class MainScreen
     Inherits cAC2000Table
 
     Private main_screen As MainScreen_Struct
+    Private m_strControllerTime As String
 
     ''' <summary>
     ''' main_screen starts as the base layout and is replaced per table version in InitializeTable.

@@ -149,7 +149,7 @@ Public Class NewManagementMortality
 
         For i As Integer = 0 To CType(_RelatedObjects, List(Of Object)).Count - 1
             Select Case CType(_RelatedObjects, List(Of Object))(i).GetType.Name
-                Case "MortalityUpdate"
+                Case "NewMortalityUpdate"
                     m_objMortalityUpdate = CType(CType(_RelatedObjects, List(Of Object))(i), NewMortalityUpdate)
             End Select
         Next
@@ -318,7 +318,7 @@ Public Class NewManagementMortalityVer13
 
         For i As Integer = 0 To CType(_RelatedObjects, List(Of Object)).Count - 1
             Select Case CType(_RelatedObjects, List(Of Object))(i).GetType.Name
-                Case "MortalityUpdate"
+                Case "NewMortalityUpdate"
                     m_objMortalityUpdate = CType(CType(_RelatedObjects, List(Of Object))(i), NewMortalityUpdate)
             End Select
         Next

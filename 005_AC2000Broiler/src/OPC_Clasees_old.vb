@@ -565,8 +565,9 @@ Public Class NewMortalityUpdate
     Public Overrides Sub CopyData(data_direction As DalnoMex.DataDirection)
 
         ' No version check here: mortality is always copied first, then culled.
-        ElementConverter(conv_buf, m_intDailyMortality, data_direction, 1, IsBigEndian)
-        ElementConverter(conv_buf, m_intDailyCulled, data_direction, 1, IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, m_intDailyMortality, data_direction, index, IsBigEndian)
+        ElementConverter(conv_buf, m_intDailyCulled, data_direction, index, IsBigEndian)
 
     End Sub
 

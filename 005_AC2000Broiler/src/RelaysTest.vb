@@ -22,13 +22,13 @@ Public Class RelaysTest
 	''' </summary>
 	Default Public ReadOnly Property SwitchCardType(ByVal index As Integer) As RelayCardType
 		Get
-			Return CType(Me.Item(index - 1).Mode, RelayCardType)
+			Return CType(Me.Relay(index - 1).Mode, RelayCardType)
 		End Get
 	End Property
 	Public ReadOnly Property RelayMode(ByVal index As Integer) As Byte
 		Get
 			' Mode 1 gives 0, and any other mode gives 2.
-			Return IIf(Me.Item(index - 1).Mode = 1, 0, 2)
+			Return IIf(Me.Relay(index - 1).Mode = 1, 0, 2)
 		End Get
 	End Property
 	Public ReadOnly Property RelayName(ByVal index As Integer) As String
@@ -66,7 +66,7 @@ Public Class RelaysTest
 	End Property
 	Public ReadOnly Property IsNormallyClosed(ByVal index As Integer) As Byte
 		Get
-			Return Me.Item(index - 1).Mode
+			Return Me.Relay(index - 1).Mode
 		End Get
 	End Property
 	Public ReadOnly Property ShowRelayLabels(ByVal relay_num As Integer, ByVal card_num As Integer) As Boolean
