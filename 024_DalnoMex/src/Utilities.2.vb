@@ -134,7 +134,7 @@ Partial Public Class Utilities
     ''' reads and writes at fixed offsets. Failures, including a short buffer, are swallowed, and a
     ''' failed read leaves Data_Type as it was.
     ''' </summary>
-    Public Shared Sub ElementConverter(ByRef Buff As Byte(), ByRef Data_Type As Object, ConvertDirection As DataDirection, Index As Integer)
+    Public Shared Sub ElementConverter(ByRef Buff As Byte(), ByRef Data_Type As Object, ConvertDirection As DataDirection, Optional Index As Integer = 1)
         Dim i, ConvertedSize As Integer
         Dim ConvertBuffer() As Byte
 
