@@ -10,6 +10,17 @@ Public Class DayCycle
 
     Inherits cAC2000Table
 
+    Protected m_intDayOfCycle As Byte
+
+    Public Property Day_Of_Cycle As Byte
+        Get
+            Return m_intDayOfCycle
+        End Get
+        Set(value As Byte)
+            m_intDayOfCycle = value
+        End Set
+    End Property
+
     Public Sub New()
 
         m_intTableCommandID = &H4C
