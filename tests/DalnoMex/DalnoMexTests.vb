@@ -2,6 +2,9 @@ Imports System.IO
 Imports DalnoMex
 Imports Xunit
 
+' Windows Forms under Mono runs on one thread at a time: the grid test and the Excel reader
+' (which pumps messages) share this collection, so xunit runs them one after the other.
+<Collection("WinForms")>
 Public Class DalnoMexTests
     Private Shared Function NewFolder() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "dalnomex_" & Guid.NewGuid().ToString("N"))

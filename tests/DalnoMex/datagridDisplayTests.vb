@@ -2,6 +2,9 @@ Imports System.Windows.Forms
 Imports DalnoMex
 Imports Xunit
 
+' Windows Forms under Mono runs on one thread at a time: the grid test and the Excel reader
+' (which pumps messages) share this collection, so xunit runs them one after the other.
+<Collection("WinForms")>
 Public Class datagridDisplayTests
     ''' <summary>
     ''' As the program does it: the datagridTable's DataTable is the grid's DataSource, the
