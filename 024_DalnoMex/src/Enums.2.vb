@@ -18,6 +18,24 @@ Public Enum COLLECT_RESULOTION As Byte
     Ten_Hours = 10
     Twelve_Hours = 11
     OnceADay = 12
+    COLLECT_10SECONDS
+    COLLECT_12MINUTES
+    COLLECT_15SECONDS
+    COLLECT_24MINUTES
+    COLLECT_2MINUTES
+    COLLECT_30SECONDS
+    COLLECT_4MINUTES
+    COLLECT_5SECONDS
+    COLLECT_8MINUTES
+    COLLECT_1MINUTE = One_Minute
+    ONE_EVENT_PER_MINUTE = One_Minute
+    E5Minutes = Five_Minutes
+    COLLECT_10MINUTES = Ten_Minutes
+    HOUR_1_OM = One_Hour
+    OnceHour = One_Hour
+    RESULOTION_1_HOUR = One_Hour
+    EHours = One_Hour
+    E1Day = OnceADay
 End Enum
 
 Public Enum COLLECT_RESULOTION_TIME_FORMAT
@@ -25,6 +43,11 @@ Public Enum COLLECT_RESULOTION_TIME_FORMAT
     InSecoconds
     InHour
     InTime
+    AS_HOURS_NUMBER = InHour
+    HOURS = InHour
+    AS_DATE = InTime
+    TIME = InTime
+    DATE_ONLY = InTime
 End Enum
 
 Public Enum CONTROLLER_HISTORY_RESULOTION As Byte
@@ -191,13 +214,432 @@ Public Enum ControllerType As Integer
     ''' above.
     ''' </summary>
     ALL
+    CHK32 = 500
+    LC31
+    GILA_BEND
+    WILCOX
+    RLB_A
+    RLB_E
+    _1000Jr
+    _1000SR
+    _1500Jr
+    _1500Sr
+    _2000Jr
+    _2000PC
+    _2000Sr
+    _2000SrCT
+    _2000SrCT1
+    _2000SrPT
+    AC2000_ETH
+    AC2000_Layer_LT
+    AC30
+    AC3000
+    AC_Breeder_6000
+    AC_Breeder_TH
+    AC_Pigs_2
+    AC_Pro_2
+    AC_Pro_2_Plus
+    AC_Pro_4_Plus_HP
+    AccuFarm
+    ACPROPLUSHP
+    AIR_LOC_PRO
+    AllDevicePackageForPro
+    Alpha
+    ANTONELLI
+    APOLLO
+    APOLLO_V1
+    Aquatemp_LT
+    BlueLineTunnel
+    Boiler_Plus
+    Breeder
+    BREEDER_140_BROILER_PRO
+    Breeder_AC2000_3G
+    Breeder_AC2000_New
+    Breeder_With_Limit
+    Breeder_without_Rain
+    Broiler3_2_5_Working
+    Broiler_CV
+    Broiler_CV_Tunnel
+    BroilerBreeder_L_550_New_Plat
+    BroilerBreeder_Layers_new
+    BroilerBreeder_Layers_new200
+    BroilerBreeder_R_Controller_new
+    BroilerControllerPro
+    BroilerGeneralInstallation
+    BROODER
+    BUMBLEBEE
+    C1106_PP
+    c223
+    c283
+    CATERPILLAR
+    Classic
+    Classic_Platinum_23
+    Control32
+    Control32R2
+    Control32R2Wifi
+    Control32Wifi
+    ControlID
+    ControlID_2_23
+    CONTROLLER_AC2000_VG_Pig
+    CONTROLLER_VALVE
+    ControlRH5M
+    ControlRHFSE
+    CROPUS_32
+    CROPUS_6
+    CropX
+    CRV1117_PP
+    DairyControllerv2_150
+    DairyControllerv2_3G
+    DAPHNE_PIG1
+    DialFN
+    DigitalShaklaiController
+    DR_TABBY
+    EDGE_EGG_BROILER_BREEDER
+    EDGE_FARM_EASY_AP
+    EDGE_FARM_EASY_BP
+    EDGE_MIX_BROILER
+    EDGE_VENT_CHICKENS
+    em_PlatinumPlus_HK_TS
+    em_PlatinumPro_BD_HK_TS
+    em_PlatinumPro_BD_TS
+    em_PlatinumPro_HK_BD_TS
+    em_PlatinumPro_HK_RGF_TS
+    em_PlatinumPro_HK_TS
+    em_PlatinumPro_HK_TS_Bakery
+    em_PlatinumPro_HK_TS_BD_Bakery
+    em_PlatinumPro_HK_TS_RGF_Bakery
+    em_PlatinumPro_TS_HK
+    Empty_Controller
+    ENVICHECK_PRO
+    eRSW2_Open
+    eRSW2_Tunnel
+    EVS2_24
+    EVS2_32
+    EVS2_8
+    EXPRESSHP4
+    EXPRESSHP5
+    FarmNet_Pro
+    FarmNet_Pro2
+    FarmNet_Pro3
+    FarmNet_ProE
+    FL2000
+    FREESENSE_FCX_1106
+    FREESENSE_FCX_1117
+    G3
+    G3E
+    G3H
+    G4_TABLET
+    G5COMMBOX
+    Gen2
+    HighLayerPlatinum
+    HighLayerPlatinum4_03
+    HTS2fans
+    IcePro
+    ID_2002
+    ID_3002
+    IM_3100
+    IrrigationX
+    LANCO_Generic_32
+    LayerController
+    Leopard
+    LM_2000
+    LT_2000
+    LUNA_10S
+    M
+    MARS_HC
+    MARS_HC_GL
+    Mercury_D610_PLUS_Single
+    Mercury_D610_STD_Single
+    MINI_PRO
+    N4
+    Nano_PRO
+    NET_16
+    NET_32
+    NET_32_TUNNEL
+    NovaS
+    OptiCool
+    OptiOrganic
+    OviTouch_Broiler
+    OviTouch_Layer
+    Panther
+    Pasha
+    PG_PLUS_17
+    PG_PLUS_5
+    PH
+    PIG_WITH_SENSOR
+    PIG_WITH_SENSOR_500
+    PIGLET
+    PIGLET_AS_DAPNE
+    Piglets_Platinum
+    Pigs200
+    Pigs500PP
+    PIGS_PRO_ENVIROLOGGER
+    PIGS_PRO_FULL
+    Platinum
+    Platinum3_082_AC2000CO2
+    Platinum3_23_AC2000Pigs
+    Platinum960
+    Platinum9602
+    Platinum9606
+    Platinum9606_DAN
+    Platinum9606_STD
+    Platinum9607
+    Platinum9608
+    Platinum9608_DAN
+    Platinum9610
+    Platinum_10_8_INCH_VERS_1_0_0
+    Platinum_10_VERS_3_0
+    Platinum_10_VERS_5_0_0
+    Platinum_10_VERS_5_0_1
+    Platinum_10_VERS_5_0_2
+    Platinum_10_VERS_6_0_0
+    Platinum_120ai_24ao_8aux1_sil
+    PLATINUM_301Classic
+    PLATINUM_301MB
+    Platinum_40ai_24ao_8aux1_sil
+    Platinum_55_PLUS
+    Platinum_80ai_24ao_8aux1_sil
+    Platinum_80ai_40ao_8aux1_sil
+    Platinum_8_VERS_1_1_1
+    Platinum_8_VERS_3_0
+    PLATINUM_ALONE_2
+    PLATINUM_ALONE_ETHERNET_TAP10
+    Platinum_Breeder
+    Platinum_Breeders
+    Platinum_Breeders_HD
+    Platinum_Breeders_HD_R5
+    Platinum_Breeders_R5
+    PLATINUM_DAIRY_MASTER
+    Platinum_Fridge
+    Platinum_Fridge_1600
+    Platinum_Fridge_64
+    Platinum_Layers
+    Platinum_Layers_HD
+    Platinum_Lite
+    Platinum_Lite_5
+    Platinum_Pig
+    Platinum_Pigs_HD_Double
+    PLATINUM_PIGS_PRO_ADVANCED
+    PLATINUM_PIGS_PRO_ADVANCED_SCALE
+    PLATINUM_PLUS_2_23
+    PLATINUM_PLUS_BROOD
+    Platinum_Plus_Pro
+    Platinum_Plus_Pro_LT
+    Platinum_Plus_Pro_ST
+    Platinum_Pro_Gen
+    Platinum_Pro_Lite
+    Platinum_Pro_One
+    Platinum_Pro_Prime
+    Platinum_Pro_Single
+    Platinum_Pro_Three
+    PLATINUM_R32
+    Platinum_RFS
+    Platinum_T1
+    Platinum_TEM
+    Platinum_Ver_25
+    Platinum_Ver_25_R5
+    Platinum_working
+    PlatinumAqua
+    PlatinumAtlas
+    PlatinumBreeder
+    PlatinumElite224
+    PlatinumElite422
+    PlatinumFor
+    PlatinumHSE_VERS_1_0_0
+    PlatinumIndvDecision16P
+    PlatinumIndvDecision8P
+    PlatinumIndvDecisionDig
+    PlatinumIndvDecisionDig100
+    PlatinumJunior
+    PlatinumNobo
+    PlatinumPigServer
+    PlatinumPigsHV
+    PlatinumPrefill
+    PlatinumPro_Breeder
+    PlatinumPro_Breeder_Plus
+    PlatinumPro_Layers
+    PlatinumPro_MV
+    PlatinumPro_NX
+    PlatinumServer
+    PlatinumSolar
+    PlatinumTouch
+    PlatinumTouch_Breeder
+    PlatinumUltimate82
+    PlatinumUltimate820
+    PlatinumWind
+    PlatRiv
+    Polltry
+    POULTRY_ONYX2
+    PP2_83
+    PP4_4
+    PP4_4I
+    PP4_4S
+    PP5_4
+    PP5_4I
+    PP5_4S
+    PP5_5
+    PP5_5_Quest
+    PP5_5I
+    PP5_5I_Quest
+    PP5_5S
+    PP5_5S_Quest
+    PP_3
+    PP_3AC
+    PP_3AC_18
+    PP_3ACC
+    PP_3G
+    PP_3V_FLAT
+    PP_6
+    PP_C
+    PP_MID_EAST_400A
+    PP_MID_EAST_400B
+    PP_Online
+    PP_PigsLarge
+    PP_PigsWeaner
+    PP_UK_4000
+    PP_UK_4000B
+    PP_UK_4000C
+    PP_UK_4000D
+    PP_USA_400
+    PP_USA_4000B_4_2
+    PP_USA_400A
+    PP_USA_400B
+    Preformance
+    Pro
+    Pro5
+    PRO_CBC
+    PRO_CBF
+    PRO_CBF1A
+    PRO_CBFCF
+    PRO_CBFLT
+    Pro_Farm
+    PRO_Farm_320
+    PRO_G5
+    PRO_G6
+    Pro_Shaklai_1
+    Pro_Xpress
+    Pro_Xpress_AC2000
+    PROClassic
+    ProE
+    ProEL
+    ProL
+    ProM
+    ProMS
+    ProMSE
+    ProS
+    ProSL
+    PuppyRoom
+    PX3
+    PX3_Lite
+    PX3_Plus
+    Rawabi_Classic_Breeder
+    Reliable
+    RFS2
+    RFS6LGController
+    RIGHT_VERSION
+    Rotem2200E_Breeder
+    Rotem2200E_Breeder_32_Heaters
+    Rotem2200E_Layer
+    Rotem2200E_Layer_262_144_Color_LCD
+    Rotem2200E_Layer_6_Fans
+    Rotem2216E_Layer
+    Rotem2216E_Layer_262_144_Color_LCD
+    Rotem2216E_Layer_6_Fans
+    ROTEMGEM
+    ROTEMGEMP
+    S20
+    SATURN_HC10
+    Sera_PRO
+    SetPoint
+    SFControl
+    SmartFamily
+    [Step]
+    Super_PRO
+    Suprima
+    SYTANIX_ICOMFORT
+    T300
+    T500
+    TC2000
+    TC2000FL_MultiFan
+    TC2000HG2H
+    TC2000HG4
+    TC2000HGAH
+    TC2000InlineHG
+    TC3000
+    Tiger1
+    ValidController22
+    ValidController222
+    ValidController23
+    ValidController32
+    ValidControllerRFS6
+    ValidControllerRSW2
+    VENUS_HC_VM
+    W
+    WaterX
+    PlatinumPIG_1 = 1101
+    PlatinumPIG_2 = 1102
+    PlatinumPIG_3 = 1103
+    PlatinumPIG_4 = 1104
+    PlatinumPIG_6 = 1106
+    PlatinumPIG_7 = 1107
+    PlatinumPIG_8 = 1108
+    PlatinumPIG_9 = 1109
+    PlatinumPIG_10 = 1110
+    PlatinumPIG_11 = 1111
+    PlatinumPIG_12 = 1112
+    PlatinumPIG_13 = 1113
+    PlatinumPIG_14 = 1114
+    PlatinumPIG_15 = 1115
+    PlatinumPIG_16 = 1116
+    PlatinumPIG_17 = 1117
+    PlatinumPIG_18 = 1118
+    PlatinumPIG_19 = 1119
+    PlatinumPIG_20 = 1120
+    Platinum_1101 = 1101
+    Platinum_1102 = 1102
+    Platinum_1103 = 1103
+    Platinum_1104 = 1104
+    Platinum_1110 = 1110
+    Platinum_1116 = 1116
+    _1115 = 1115
+    _1119 = 1119
+    AC2000Broiler = AC2000_BROILER
+    CONTROLLER_AC2000_Broiler = AC2000_BROILER
+    AC2000 = AC2000_BROILER
+    AC2000Breeder = AC2000_BREEDER
+    CONTROLLER_AC2000_Breeder = AC2000_BREEDER
+    AC_Breeder = AC2000_BREEDER
+    AC_Pigs = AC2000_PIG
+    CONTROLLER_AC2000_Pigs = AC2000_PIG
+    AC2000PG = AC2000_PIG
+    AC2000HP = AC2000_HP_BROILER
+    CONTROLLER_AC2000_SE_Broiler = AC2000_PLUS_BROILER
+    CONTROLLER_AC2000_SE_Breeder = AC2000_PLUS_BREEDER
+    CONTROLLER_AC2000_SE_Pigs = AC2000_PLUS_PIG
+    PlatinumPro = PLATINUM_PRO
+    PlatinumPlus = PLATINUM_PLUS
+    PlatinumPigs = PLATINUM_PIGS
+    Pigs_Platinum = PLATINUM_PIGS
+    RFS6Controller = RFS6
+    CONTOLLER_SMART = SMART
+    NoController = NONE
+    NONE_SELECT = NONE
+    PLATINUM_ALONE_2_1100 = VIRTUAL_PLATINUM_CONTROLS_START
+    PlatinumProFirst = VIRTUAL_PLATINUM_CONTROLS_START
+    PLATINUM_ALONE_2_1121 = VIRTUAL_PLATINUM_CONTROLS_END
+    PlatinumProLast = VIRTUAL_PLATINUM_CONTROLS_END
 End Enum
 ''' <summary>
 ''' No member is 0, so the default value of this type names no point.
 ''' </summary>
 Public Enum CurvePoint As Byte
+    NONE = 0
     CURVEPOINT_2 = 2
     CURVEPOINT_3 = 3
+    Cycle_4
+    NumOf3 = CURVEPOINT_3
+    kp3Speed = CURVEPOINT_3
+    Two = CURVEPOINT_2
 End Enum
 
 
@@ -212,6 +654,11 @@ Public Enum CurveSelectorBre As Byte
     EditFemaleViewOnlyMale
     EditFemaleEditMale
     Auto
+    Female
+    Female_Male_ADGain
+    FemaleAuto
+    Male
+    MaleAuto
 End Enum
 
 
@@ -273,6 +720,20 @@ End Enum
 Public Enum CapcityUnits As Byte
     M3H
     CFM
+    Gpl
+    L
+    lb
+    Liter
+    Piglets
+    Pigs
+    Q
+    CUBICMT = M3H
+    M3 = M3H
+    CapacityCBM = M3H
+    Metric = M3H
+    CUBICFT = CFM
+    Cf = CFM
+    English = CFM
 End Enum
 Public Enum Date_Part
     Time_Only
@@ -286,6 +747,14 @@ Public Enum Date_Part
     Month
     Day
     All
+    DATE_AND_TIME = Day_Time
+    DateAndTime = Day_Time
+    DateOnly = Date_only
+    DatePartDate = Date_only
+    DatePrt = Date_only
+    DatePartTime = Time_Only
+    Time = Time_Only
+    TimeOnly = Time_Only
 End Enum
 Public Enum BelowMinOrOverMax
     ''' <summary>
@@ -380,6 +849,28 @@ Public Enum EnumAlarmSetting
     WOD_ALARM_LIMIT
     WOD_ALARM_SHUTDOWN
     ENDLIST
+    Adapt__feeding_Group_Activated
+    Air_Cooling_Humidity_Diff_Group_Alarm
+    Air_Cooling_Temperature_Diff_Group_Alarm
+    Alarm_Feeding_System_20_Time
+    Alarm_Feeding_System_20_Time_2
+    Alarm_Feeding_System_52_Alarm
+    Alarm_Feeding_System_52_Header
+    Alarm_Feeding_System_59_Header
+    Alarm_Feeding_System_59_Time
+    Alarm_Feeding_System_59_Time_2
+    Alarm_Feeding_System_Sensor_change_replace_duration_Percent
+    Alarm_Feeding_System_Silo_Number_Cell
+    Breed_Day_Alarm
+    Breed_Day_Counting_Mode
+    Feed_Distributer_3_Motor_Speed_Manual_Percent
+    Feeding_System_Number
+    Mixing_Fan_Pressure
+    Pig_Scale_Usage_Setting_Header
+    Stage_2_Feeding_System_Activated
+    Tower_Pressure_Alarm
+    Tower_Temperature_Diff_Alarm
+    Work_Overtime_in_Minutes_Alarm
 End Enum
 
 Public Enum EnumAlarmSettingTableVer3
@@ -466,6 +957,32 @@ Public Enum EnumAlarmSettingTableVer3
     WOD_ALARM_LIMIT
     WOD_ALARM_SHUTDOWN
     ENDLIST
+    Dosing_Type
+    Feed_Meter_Alarm
+    Feed_Run_Time_Limit
+    Feeder_Duration_Verificatio_Min
+    Hopper1_Level_Empty
+    Hopper1_Min_Temp
+    Hopper2_Level_Empty
+    Hopper2_Min_Temp
+    Hopper_Change_Limit
+    Low_Pressure
+    Max_Pressure
+    Max_Pressure_Diff
+    Min_Temp_For_Heat
+    More_Water_Regardless_Feeding
+    NOF_Of_Alarms_Per_Parameter
+    Num_Of_Minutes_To_Overrun_Alarm
+    Rejection_Valve
+    Right_Ventilation
+    Rotatic_Hob_Days
+    Second_Phase_Rotation_Fail_Alarm
+    Sick_Bay_Temparature_Max
+    Sprinkler_Setting
+    Stop_Feeding_On_Blackout
+    Third_Phase_Rotation_Fail_Alarm
+    Time_Limit_for_reach_Max_Temp_Alarm
+    Water_Stop_After_Feed
 End Enum
 Public Enum EnumAlarmSettingTableVer4
     NONE '- Not in use and May not use for Alarm settings
@@ -556,6 +1073,33 @@ Public Enum EnumAlarmSettingTableVer4
     WOD_ALARM_LIMIT
     WOD_ALARM_SHUTDOWN
     ENDLIST
+    BoilerDifferences
+    BypassEndTime
+    BypassGreaterThanXHours
+    BypassStartTime
+    BypassTimer
+    DeviceCalibrationTemp
+    DeviceCalibrationTime
+    FeederOverFeeding
+    FeederOverWeighing
+    FlixibleTunnelDuration
+    FrostTemp
+    HeatingSetPoint
+    HighTemperature
+    HumiditySetPoint
+    OutsidePressureHighAlarm
+    OutsidePressureLowAlarm
+    OverloadAdjustmentAndTransferWeightAlarm
+    OverTime_3
+    Overtime_4
+    RoomModulateUnitDifferences
+    SlickExtension_2
+    SourceUnitDifferences
+    StartingDayOfExtension
+    TempChangeRate
+    TempCoolingSetPoint
+    WeightDifferentBetweenScales
+    WeightsAlarm
 End Enum
 Public Enum EnumAlarmSettingTableVer5
     ''' <summary>
@@ -658,6 +1202,43 @@ Public Enum EnumAlarmSettingTableVer5
     ''' member.
     ''' </summary>
     ENDLIST
+    AlarmSetParameters_BootBatteryCheckHour
+    AlarmSetParameters_BootBatteryLow
+    AlarmSetParameters_BootEndDay
+    AlarmSetParameters_BootIsRelated
+    AlarmSetParameters_BootStarterTime
+    AlarmSetParameters_BoxTemp
+    AlarmSetParameters_BTUGroup
+    AlarmSetParameters_CoolantHI
+    AlarmSetParameters_CPUTempHI
+    AlarmSetParameters_EvacTime
+    AlarmSetParameters_ExhTempHI
+    AlarmSetParameters_ExhTempLo
+    AlarmSetParameters_FreqDelayTime
+    AlarmSetParameters_FreqIsUse
+    AlarmSetParameters_FreqLearnTimer
+    AlarmSetParameters_FreqMinHI
+    AlarmSetParameters_FreqMinOrPress
+    AlarmSetParameters_Groups
+    AlarmSetParameters_HourMeters
+    AlarmSetParameters_Humidity
+    AlarmSetParameters_MAXPress
+    AlarmSetParameters_MaxSpeed
+    AlarmSetParameters_MINPress
+    AlarmSetParameters_OilTempHI
+    AlarmSetParameters_PressDropTime
+    AlarmSetParameters_RPM_Ignition
+    AlarmSetParameters_RTC_SRV_CopySpare
+    AlarmSetParameters_RunBatteryCheckHour
+    AlarmSetParameters_RunBatteryLow
+    AlarmSetParameters_RunIsRelated
+    AlarmSetParameters_RunStarterTime
+    AlarmSetParameters_SkipHar
+    AlarmSetParameters_SkipOil
+    AlarmSetParameters_SkipSensorPass
+    AlarmSetParameters_SpecificFuelConsumption
+    AlarmSetParameters_TurbAxialSpeed
+    AlarmSetParameters_WaterTempHI
 End Enum
 
 Public Enum EnumAlarmSettingTableVer5_Layers 'Special For Layers (Egg Counter Alarms)
@@ -762,6 +1343,27 @@ Public Enum EnumAlarmSettingTableVer5_Layers 'Special For Layers (Egg Counter Al
     AMMONIA_SENSOR_HIGH
 
     ENDLIST
+    AlarmLayerAlarmTemperatureParameter
+    AlarmLayerCOInputParameter
+    AlarmLayerCoolingParameter
+    AlarmLayerCOsensorParameter
+    AlarmLayerCOsensorZeroForZeroDPParameter
+    AlarmLayerDisableOrEnableLinkPtoSpParameter
+    AlarmLayerHeatingParameter
+    AlarmLayerHotWaterParemeter
+    AlarmLayerMemorizeInputAirVaccumParameter
+    AlarmLayerMemorizeOutputAirVaccumParameter
+    AlarmLayerOutputVaccumParameter
+    AlarmLayerOutputVaccumZeroForZeroDPParameter
+    AlarmLayerPDifferentialParameter
+    AlarmLayerPpOrErlStillOpenParameter
+    AlarmLayerSpeedLimitationParameter
+    AlarmLayerSpeedParameter
+    AlarmLayerSuctionValveExParameter
+    AlarmLayerTimeInPpOrErlParameter
+    AlarmLayerTimeInPpOrErlTypeParemeter
+    AlarmLayerWeekDayParemeter
+    AlarmLayerWorkOrStopInLowpressureParemeter
 End Enum
 
 Public Enum AC2000Type As Byte
@@ -780,6 +1382,13 @@ Public Enum AC2000Type As Byte
     ''' </summary>
     ''' <remarks></remarks>
     PIGS
+    AC2000_PITCH
+    AC2000PLUS
+    AC2500
+    AC2_COMMON
+    BR2000
+    PIG = PIGS
+    AC2_Breeder = BREEDER
 End Enum
 
 Public Enum CheckValidErrorCodes As Integer
@@ -859,10 +1468,102 @@ Public Enum CARD_KIND As Byte
     ''' END_OF_CARDS is 11, one above RLED_CARD, so real kinds run from 0 to 10 below it.
     ''' </summary>
     END_OF_CARDS
+    ABS_FEED_CARD
+    ABS_SILO_CARD
+    AC_1_PANEL
+    AIO
+    ALL
+    AugerCard
+    CARD_CNTR
+    CARD_KIND_INVERTER
+    CONVERTER
+    CORN_RELAY_6
+    CORN_RELAY_CO2
+    CURTAIN_MODULE
+    DigitalFourteen
+    DigitalFourteenWithAddress
+    DO_VELVONO
+    DoubleEight_V2
+    DX
+    EIC
+    EMERGENCY
+    FENMEVIO_DRIVERS
+    ID
+    JALBERA
+    JalberaDrive
+    K262_CARD
+    LIGHT_INTENSITY = RLED_CARD
+    MatafLP = 37
+    MULTI_RELAY
+    MUNTERES_DRIVE = JalberaDrive
+    OUTDOOR_RELAY_12 = 40
+    PLATINUM_PRO_VELVONO_OUT_HF
+    PWM
+    RELAY_DRIVE
+    RELAY_KIND_COOLING
+    RELAY_KIND_INVERTER
+    RO12
+    RO16_8A_8B
+    RTD_INPUT_CARD
+    RULMAN_XIO
+    SiloCard
+    Simple_Card
+    SUB_CARD
+    THREE_D_TUNNEL_FAN
+    UNVERSAL_POWER_RELAY_IO
+    VALVES_CARD
+    VFC
+    WATER_ON_DEMAND
+    Win_FCU
+    NONE = NONE_CARD
+    NO_CARD = NONE_CARD
+    ABS_NO_CARD = NONE_CARD
+    UNDEFINED_CARD = NONE_CARD
+    AI = ANALOG_IN_CARD
+    Analog_Input = ANALOG_IN_CARD
+    CARD_AI = ANALOG_IN_CARD
+    ANALOG_SENSOR_CARD = ANALOG_IN_CARD
+    AnalogSensor = ANALOG_IN_CARD
+    DC03_AnalogInput_Card_ID = ANALOG_IN_CARD
+    CARD_DI = DIGITAL_IN_CARD
+    DIGITAL_INPUT = DIGITAL_IN_CARD
+    DIGITAL_SENSOR_CARD = DIGITAL_IN_CARD
+    DIGITAL_INPUT_CONTROL_BOARD = DIGITAL_IN_CARD
+    ANALOG_OUT = ANALOG_OUT_CARD
+    ANALOG_OUTPUT_CARD = ANALOG_OUT_CARD
+    ANALOG_OUTPUT_CONTROL_BOARD = ANALOG_OUT_CARD
+    AnalogOutputModule = ANALOG_OUT_CARD
+    AO08 = ANALOG_OUT_CARD
+    SCALE = SCALE_CARD
+    SCALES = SCALE_CARD
+    SCL = SCALE_CARD
+    PressureCard = PRESSURE_CARD
+    RELAY = RELAY_CARD
+    CARD_RELAY = RELAY_CARD
+    DIGITAL_OUTPUT = RELAY_CARD
+    DigitalOut = RELAY_CARD
+    DIGITAL_OUTPUT_CONTROL_BOARD = RELAY_CARD
+    DO8 = RELAY_CARD
+    DC07_Relays_Card_ID = RELAY_CARD
+    RLED = RLED_CARD
 End Enum
 Public Enum Column_Special_Presentation
     DateColumn
     TextColumn
+    _Decimal
+    BAD_VALUE_MISSING
+    column_normal
+    DATA_TO_ZERO
+    HeaderText
+    HidePlusMember
+    MaxValue
+    NONE
+    NotEditable
+    Numeric
+    OnOffSecondsCell
+    [ReadOnly]
+    SetMin
+    Temperature
 End Enum
 Public Enum EXIST_STATUS As Byte
     NOT_EXIST = 0
@@ -874,6 +1575,32 @@ Public Enum DataGridViewEvents
     CellClick
     CellEnter
     CellEndEdit
+    BeginGridEdit
+    CausesValidation
+    CELL_CONTENT_DOUBLE_CLICK
+    CELL_PRESSED
+    CELL_VALUE_CHANGED
+    CellDblClicked
+    CellDoubleClick
+    CellLeave
+    CellPainting
+    CellValidating
+    CellValueChanged
+    CurrentCellDirtyStateChanged
+    DataCellChanged
+    DataError
+    DataGridEnter
+    DataGridLeave
+    EndGridEdit
+    OnPaint
+    OnSelectionChanged
+    SelectionChanged
+    ValueValidated
+    CELL_END_EDIT = CellEndEdit
+    Down_CellEndEdit = CellEndEdit
+    Click = CellClick
+    OnMouseClick = CellClick
+    CellMouseClick = CellClick
 End Enum
 Public Enum CountdownEventsID
     NONE
@@ -897,10 +1624,227 @@ Public Enum CountdownEventsID
     UpdateMainScreenUIControls
     CollectSiloEvents
     CloseAlarmBotton
+    DoFunctionFinished
+    DoProtectedFunction
+    RECONNECT_TO_CONTROLLER2
+    UPDATE_MESSAGE_BOARD
+    UpdateAfterReceiveConfig
+    AUTO_COLLECT = AutoCollectStart
+    START_COLLECT = AutoCollectStart
+    ApplicationClose = ApplicationShutdown
+    SHOW_ALARM = ShowAlarms
+    VelvonoShowAlarm = ShowAlarms
+    START_REMINDER = ShowReminder
+    VelvonoShowReminder = ShowReminder
+    LOAD_MANIN_SCREEN = LoadMainScreen
+    UPDATE_MAIN_SCREEN_GRID = UpdateMainScreenGrid
+    Show_MainScreen_UserMessage = ShowUserMessage
+    Hide_MainScreen_UserMessage = HideUserMessage
+    UPDATE_STATUS_BAR = UpdateStatusBar
+    ShowCommStatus = UpdateCOMStatus
+    LostSiteConnection = EnterLostConnectionToSiteMode
+    VelvonoErrorLostConnectionToSite = EnterLostConnectionToSiteMode
+    OpenCommunicationForm = OpenConnectionForm
+    MainUIFieldControls = UpdateMainScreenUIControls
+    ALARM_OFF = CloseAlarmBotton
+    NETWORK_ALARM = UpdateMainScreenAlarm
+    LoadForm = OpenConnectionForm
+    SycClock = UpdateStatusBar
+    AutoCollectInterval = AutoCollectStart
+    COLLECT_ALARMS_AT_THE_SAME_LUCKBOX_WITH_POWER_PROBLEM = CollectSiloEvents
 End Enum
 Public Enum DataDirection
     DATA_TO_CONTROLLER
     DATA_TO_PC
+    Transfer
+    REAL_BYTERON_VALUE
+    BUFFER_TO_VARIABLE = DATA_TO_PC
+    BufferToStruct = DATA_TO_PC
+    BufferToStructure = DATA_TO_PC
+    ByteArrayToDataType = DATA_TO_PC
+    ByteArrayToVariable = DATA_TO_PC
+    C_TO_VB = DATA_TO_PC
+    CHAR_TO_OBJECT = DATA_TO_PC
+    CONTROLLER_TO_OBJ = DATA_TO_PC
+    CONTROLLER_TO_PC = DATA_TO_PC
+    ControllerFromPlatinumPro = DATA_TO_PC
+    ControllerToVariables = DATA_TO_PC
+    Convertion = DATA_TO_PC
+    ConvertToStruct = DATA_TO_PC
+    data_direction = DATA_TO_PC
+    DataFromFileToTable = DATA_TO_PC
+    DataFromStructToWindow = DATA_TO_PC
+    DataIn = DATA_TO_PC
+    DataToDataTable = DATA_TO_PC
+    down = DATA_TO_PC
+    For_Get_Tables = DATA_TO_PC
+    From_Bord_Data = DATA_TO_PC
+    FROM_PC_TO_VARIABLE = DATA_TO_PC
+    FROM_RAW_DATA_TO_TABLE = DATA_TO_PC
+    FromArrayToMem = DATA_TO_PC
+    fromBufferToData = DATA_TO_PC
+    FromBufferToStruct = DATA_TO_PC
+    FromBufferToTable = DATA_TO_PC
+    FromBufferToVariable = DATA_TO_PC
+    FromBufToData = DATA_TO_PC
+    FromByteArray = DATA_TO_PC
+    FromByteArrayToElement = DATA_TO_PC
+    FromByteArrayToRecord = DATA_TO_PC
+    FromByteArrayToStruct = DATA_TO_PC
+    FromByteArrayToStructure = DATA_TO_PC
+    FromBytesToElement = DATA_TO_PC
+    FromByteToElement = DATA_TO_PC
+    FromByteToProperty = DATA_TO_PC
+    FromCardToMatrix = DATA_TO_PC
+    FromCardToPC = DATA_TO_PC
+    FromController = DATA_TO_PC
+    FromControllerToGrid = DATA_TO_PC
+    FromControllerToObject = DATA_TO_PC
+    FromControllerToPC = DATA_TO_PC
+    FromControllerToScreen = DATA_TO_PC
+    FromConvBufferToInternalVar = DATA_TO_PC
+    FromConvertBuffer_To_Struct = DATA_TO_PC
+    FromConverterToElement = DATA_TO_PC
+    FromDDBToObject = DATA_TO_PC
+    FromDevice = DATA_TO_PC
+    FromDeviceToTable = DATA_TO_PC
+    FromIncomingBuffer = DATA_TO_PC
+    FromMaster = DATA_TO_PC
+    FromPCtoCard = DATA_TO_PC
+    FromPlatinumToPrg = DATA_TO_PC
+    FromSetClassToControl = DATA_TO_PC
+    FromStructToTable = DATA_TO_PC
+    FromStructureToTable = DATA_TO_PC
+    FromTableToForm = DATA_TO_PC
+    FromVelvonoToWin = DATA_TO_PC
+    GetData = DATA_TO_PC
+    GUI_To_DB = DATA_TO_PC
+    Host_In = DATA_TO_PC
+    HostWrite = DATA_TO_PC
+    [In] = DATA_TO_PC
+    Incoming = DATA_TO_PC
+    Inp = DATA_TO_PC
+    INPUT = DATA_TO_PC
+    Input_Value = DATA_TO_PC
+    IntoStruct = DATA_TO_PC
+    Read = DATA_TO_PC
+    READ_DATA = DATA_TO_PC
+    READ_DATA_TO_OBJECT = DATA_TO_PC
+    read_from_array = DATA_TO_PC
+    ReadFromController = DATA_TO_PC
+    Receive = DATA_TO_PC
+    ReceiveCopy = DATA_TO_PC
+    ReceiveDataFromController = DATA_TO_PC
+    ReceiveDirection = DATA_TO_PC
+    Request = DATA_TO_PC
+    SendToOperator = DATA_TO_PC
+    StringToTable = DATA_TO_PC
+    STRUCT_READ = DATA_TO_PC
+    STRUCT_TO_DATAGRID = DATA_TO_PC
+    StructTable = DATA_TO_PC
+    TableToClass = DATA_TO_PC
+    To_Struct = DATA_TO_PC
+    ToDataGrid = DATA_TO_PC
+    ToGrid = DATA_TO_PC
+    ToMemory = DATA_TO_PC
+    ToObject = DATA_TO_PC
+    ToServer = DATA_TO_PC
+    ToStruct = DATA_TO_PC
+    ToTable = DATA_TO_PC
+    ToView = DATA_TO_PC
+    TransferFromRotem = DATA_TO_PC
+    VIEW = DATA_TO_PC
+    BuildStruct = DATA_TO_CONTROLLER
+    dat_transmit = DATA_TO_CONTROLLER
+    DataSending = DATA_TO_CONTROLLER
+    DataToDevise = DATA_TO_CONTROLLER
+    DataTypeToByteArray = DATA_TO_CONTROLLER
+    DirectionToBuffer = DATA_TO_CONTROLLER
+    ENCODE = DATA_TO_CONTROLLER
+    Farenheit_to_struct = DATA_TO_CONTROLLER
+    FormToStruct = DATA_TO_CONTROLLER
+    FROM_ELEMENT_TO_BUFFER = DATA_TO_CONTROLLER
+    FROM_VARIABLE_TO_PC = DATA_TO_CONTROLLER
+    FromClassToByteArray = DATA_TO_CONTROLLER
+    FromDataGrid = DATA_TO_CONTROLLER
+    FromDataGridtoStruct = DATA_TO_CONTROLLER
+    FromDataSourceToController = DATA_TO_CONTROLLER
+    FromDataToBuf = DATA_TO_CONTROLLER
+    FromDgToStruct = DATA_TO_CONTROLLER
+    FromElementToByte = DATA_TO_CONTROLLER
+    FromElementToByteArray = DATA_TO_CONTROLLER
+    FromElementToConverter = DATA_TO_CONTROLLER
+    FromFormToTable = DATA_TO_CONTROLLER
+    FromGridToController = DATA_TO_CONTROLLER
+    FromInternalVarToConvBuffer = DATA_TO_CONTROLLER
+    FromMatrixToCard = DATA_TO_CONTROLLER
+    FromObjectToController = DATA_TO_CONTROLLER
+    FromObjectToDDB = DATA_TO_CONTROLLER
+    FromPCToController = DATA_TO_CONTROLLER
+    FromStruct = DATA_TO_CONTROLLER
+    FromStruct2Buff = DATA_TO_CONTROLLER
+    FromStruct_To_ConvertBuffer = DATA_TO_CONTROLLER
+    FromStructureToBuffer = DATA_TO_CONTROLLER
+    FromStructureToByteArray = DATA_TO_CONTROLLER
+    FromTableToStructure = DATA_TO_CONTROLLER
+    FromVariableToBuffer = DATA_TO_CONTROLLER
+    FromWinToVelvono = DATA_TO_CONTROLLER
+    GridToStruct = DATA_TO_CONTROLLER
+    Out = DATA_TO_CONTROLLER
+    OUTPUT = DATA_TO_CONTROLLER
+    PC_TO_CONTROLLER = DATA_TO_CONTROLLER
+    PCToController = DATA_TO_CONTROLLER
+    Send = DATA_TO_CONTROLLER
+    SEND_TO_CONTROLLER = DATA_TO_CONTROLLER
+    SEND_TO_Information = DATA_TO_CONTROLLER
+    SendDataFromPcToSPU3000 = DATA_TO_CONTROLLER
+    SendDataToController = DATA_TO_CONTROLLER
+    STRUCT_WRITE = DATA_TO_CONTROLLER
+    StructToArr = DATA_TO_CONTROLLER
+    StructToArray = DATA_TO_CONTROLLER
+    StructToBuffer = DATA_TO_CONTROLLER
+    structtobyte = DATA_TO_CONTROLLER
+    StructToByteAry = DATA_TO_CONTROLLER
+    StructureToBuffer = DATA_TO_CONTROLLER
+    StructureToByteArray = DATA_TO_CONTROLLER
+    StructureToDB = DATA_TO_CONTROLLER
+    Table_2_Buffer = DATA_TO_CONTROLLER
+    TableToString = DATA_TO_CONTROLLER
+    To_Bord_Data = DATA_TO_CONTROLLER
+    TO_BYTES = DATA_TO_CONTROLLER
+    TO_CONVERT_BUFFER = DATA_TO_CONTROLLER
+    ToArray = DATA_TO_CONTROLLER
+    ToByteArray = DATA_TO_CONTROLLER
+    ToConveyer = DATA_TO_CONTROLLER
+    ToDevice = DATA_TO_CONTROLLER
+    ToLocalData = DATA_TO_CONTROLLER
+    ToPeripheralArray = DATA_TO_CONTROLLER
+    ToTransmit = DATA_TO_CONTROLLER
+    TransferToRotem = DATA_TO_CONTROLLER
+    TRANSMIT = DATA_TO_CONTROLLER
+    TransmitDirection = DATA_TO_CONTROLLER
+    ts = DATA_TO_CONTROLLER
+    up = DATA_TO_CONTROLLER
+    UserToTable = DATA_TO_CONTROLLER
+    VariablesToController = DATA_TO_CONTROLLER
+    VariableToByteArray = DATA_TO_CONTROLLER
+    VelvonoStructToByteArray = DATA_TO_CONTROLLER
+    ViewToData = DATA_TO_CONTROLLER
+    WindowsToController = DATA_TO_CONTROLLER
+    WindowsToDevice = DATA_TO_CONTROLLER
+    WindowsToTable = DATA_TO_CONTROLLER
+    WindowToStruct = DATA_TO_CONTROLLER
+    Write = DATA_TO_CONTROLLER
+    WRITE_DATA = DATA_TO_CONTROLLER
+    write_to_byte_array = DATA_TO_CONTROLLER
+    WriteToBuf = DATA_TO_CONTROLLER
+    WriteToStructure = DATA_TO_CONTROLLER
+    ConvertData = Transfer
+    ConvertFromStruct = Transfer
+    ConverToView = Transfer
+    SendData = Transfer
+    To_Dundas = Transfer
+    ToDisplay = Transfer
 End Enum
 
 Public Enum ConnectionStatus
@@ -911,6 +1855,13 @@ Public Enum ConnectionStatus
     CONNECTED
     DISCONNECTED
     NONE
+    INACTIVE
+    UnOperational
+    USB_Connected
+    USB_Ready
+    Connect = CONNECTED
+    ACTIVE = CONNECTED
+    Fail = DISCONNECTED
 End Enum
 
 Public Enum ActiveFeedBin As Byte
@@ -922,4 +1873,8 @@ Public Enum ActiveFeedBin As Byte
     F_BIN2
     F_BIN3
     F_BIN4
+    NONE
+    Both = ALL
+    Feed_Silo1 = F_BIN1
+    Feed_Silo2 = F_BIN2
 End Enum

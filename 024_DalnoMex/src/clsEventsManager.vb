@@ -106,6 +106,46 @@ Public Class clsEventsManager
         REQUEST_HANDLING_START                          ' Start of Request Handling
         ErrExcutingRequest
         REQUEST_HANDLING_END                           ' End of Request Handling
+        ActiveFeedBinChanged
+        CloseCollectBox
+        CloseFarmManualy
+        Collect_ProgressBarStartCollectToExcel
+        CONTROLLER_DB_PROPERTY_READ_DONE
+        CONTROLLER_DB_PROPERTY_READ_START
+        HISTORY_TABLE_READ_PROCESS_END
+        PauseRefreshing
+        READ_SET_FAILED
+        SaveLoad_StartProcessForController
+        SaveLoad_StartTableProcess
+        SaveLoad_StartTableUploadProcess
+        SaveLoad_StartUploadProcessForController
+        SaveLoad_TableDownloadProcessDoneForController
+        SaveLoad_TableUploadProcessDoneForController
+        SaveLoad_UploadDataToControllerDone
+        UpdateNumberOfCollectedRows
+        COLLECT_UPLOAD_FTP_DONE = CollectUploadToFTPDone
+        COLLECT_UPLOAD_FTP_START = CollectUploadToFTPStart
+        CollectStartTable = TableCollectStart
+        CollectUpdateTable = TableCollectStart
+        CommunicationError = ConnectionFailor
+        SHOW_SPLITBLOCK_FRAME = DisplayBlocksBar
+        SaveLoad_SaveProcessStart = SL_ProcessStart
+        SaveLoad_ProcessForAllDevicesDone = SL_ProcessFinish
+        PingControllerProcessCompleted = PingToAllControllersFinished
+        PingControllersStateFound = PingOK
+        PingControllersStateNotFound = PingFailed
+        CollectTableUpdated = TableCollectDone
+        CountdownTimeFinish = CountdownTimerExpire
+        DetectAlarm = ShowAlarm
+        EnterApplicationShutDownMode = ApplicationEndRequest
+        HISTORY_TABLE_READ_DONE = DoneReadingHistoryTable
+        UPDATE_PROGRESS_BAR_VALUE = UpdateProgressBar
+        Collect_ProgressBarUpdate = UpdateProgressBar
+        READ_PROGRESS_CHANGE = UpdateProgressBar
+        UPDATE_PROGRESS_BAR_MAX_VALUE = SetProgressBarMaxValue
+        CommunicationDisconnect = DisconnectRequestByUser
+        PROTOCOL_COMM_ERROR = ProtocolError
+        CollectDone = HouseCollectDone
     End Enum
     ' Communications
     Event AbortControllerTableReading()
