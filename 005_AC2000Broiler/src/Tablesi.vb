@@ -58,7 +58,6 @@ Public Enum Tablesi As Short
     History_Scale = 58
     WaterPulse = 59
     TestPulse = 60
-    History_Last24Index = 61
     History_Alarm = 62
     History_Last24 = 63
     TestAnalogInput = 64
