@@ -192,4 +192,39 @@ Public Class AC2000Tests
         Assert.Equal(New Byte() {2}, controller.Written)
     End Sub
 
+    <Fact>
+    Public Sub HeaterHistoryJoinsTheNextHeaterOfTheSameDay()
+        ' Heater 1 and heater 2 keep a Short of minutes a day each, on their own commands.
+        Dim controller As New ControllerTableBytes()
+        controller.BlockSizeInBytes = 4
+        controller.Data = New Byte(299 * 2 - 1) {}
+        For day As Integer = 0 To 2
+            BitConverter.GetBytes(CShort(10 * (day + 1))).CopyTo(controller.Data, day * 2)
+        Next
+        Dim heater2Controller As New ControllerTableBytes()
+        heater2Controller.Data = New Byte(299 * 2 - 1) {}
+        For day As Integer = 0 To 2
+            BitConverter.GetBytes(CShort(day + 1)).CopyTo(heater2Controller.Data, day * 2)
+        Next
+        Dim heater2 As New AC2000_Broiler.HistoryHeater2()
+        heater2.InitializeTable(Preferences(heater2Controller, 1, 0))
+        Dim table As New AC2000_Broiler.NewHistoryHeaters()
+        table.PCTableIndex = 1
+        table.CurrentControllerTableIndex = 3
+        table.StartReadProcess()
+        table.InitializeTable(Preferences(controller, 1, 0), New List(Of Object) From {heater2})
+
+        Assert.True(table.ReadRelatedTables())
+        Do
+            Assert.True(table.ReadData(7, 0US))
+            table.ProcessReceivedBlockOfData()
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        Assert.Equal({Tuple.Create(0, 6)}, heater2Controller.Reads.ToArray())
+        Dim rows = table.TableDB.AsEnumerable()
+        Assert.Equal({"10", "20", "30"}, rows.Select(Function(r) CStr(r("Heater1"))).ToArray())
+        Assert.Equal({"1", "2", "3"}, rows.Select(Function(r) CStr(r("Heater2"))).ToArray())
+    End Sub
+
 End Class
