@@ -286,14 +286,14 @@ Public Class MainScreen
 	Public ReadOnly Property Light As String
 		Get
 			' Light shows the placeholder when no light device group exists.
-			If Not m_objDeviceManager.DeviceGroupExist(DEVICE_GROPUS.Light) Then Return "- - -"
+			If Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.LIGHT) Then Return "- - -"
 			Return Language("SM_OFF_ON" & m_structMainScreen.Light_Status)
 		End Get
 	End Property
 
 	Public ReadOnly Property Curtain_Pos1 As String
 		Get
-			If Not m_objDeviceManager.DeviceGroupExist(DEVICE_GROPUS.Curtain) And Not m_objDeviceManager.DeviceGroupExist(DEVICE_GROPUS.CurtainCooling) Then Return ""
+			If Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN) And Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_CLOSE) Then Return ""
 
 			Return (m_structMainScreen.CurtainPosition(0))
 		End Get
@@ -301,7 +301,7 @@ Public Class MainScreen
 
 	Public ReadOnly Property Curtain_Pos2 As String
 		Get
-			If Not m_objDeviceManager.DeviceGroupExist(DEVICE_GROPUS.Curtain, 1) And Not m_objDeviceManager.DeviceGroupExist(DEVICE_GROPUS.CurtainCooling, 1) Then Return ""
+			If Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN, 1) And Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_CLOSE, 1) Then Return ""
 
 			Return (m_structMainScreen.CurtainPosition(1))
 		End Get
@@ -370,7 +370,7 @@ Public Class MainScreen
 				If nNewDevice = mdlDefinition.NOT_EXIST_IO Then
 					m_objDeviceManager.DisconnectIOFromDevice(.Relays(i).IONumber)
 				End If
-				.Relays(i).DeviceID.DeviceID = nNewDevice
+				.Relays(i).DeviceID.Addr = nNewDevice
 
 
 				ElementConverterA(conv_buf, usOldState, data_direction, index)
@@ -381,7 +381,7 @@ Public Class MainScreen
 
 				' The connect comes after the state read because it passes the new IOState.
 				If nNewDevice <> mdlDefinition.NOT_EXIST_IO Then
-					m_objDeviceManager.ConnectDeviceToIO(.Relays(i).DeviceID.DeviceID, .Relays(i).IONumber, .Relays(i).IOState)
+					m_objDeviceManager.ConnectDeviceToIO(.Relays(i).DeviceID.Addr, .Relays(i).IONumber, .Relays(i).IOState)
 				End If
 			Next
 		End With

@@ -295,14 +295,14 @@ Public Class RelayOptionManager
 
                 ' A fan speed output pairs with the lamp of the same number instead of the next
                 ' number.
-                If m_structDeviceID.GroupID = DevicesGroups.FAN_SPEED Then
+                If m_structDeviceID.GroupID = DevicesGroups.VAR_SPEED_FAN Then
                     tmpStructDeviceID.DeviceNumber = ParseDeviceNumber(DevicesNumber(i), RelayGroupsOptions(i))
-                    tmpStructDeviceID.GroupID = DevicesGroups.FAN_LAMP
+                    tmpStructDeviceID.GroupID = DevicesGroups.LIGHT
                 End If
 
                 ' The first pairing registered for a displayed device is kept; later ones are
                 ' ignored.
-                If Not m_listIntNoneDisplayedDevices.ContainsKey(m_structDeviceID.DeviceID) Then m_listIntNoneDisplayedDevices.Add(m_structDeviceID.DeviceID, tmpStructDeviceID.DeviceID)
+                If Not m_listIntNoneDisplayedDevices.ContainsKey(m_structDeviceID.Addr) Then m_listIntNoneDisplayedDevices.Add(m_structDeviceID.Addr, tmpStructDeviceID.Addr)
             End If
         Next
 
@@ -373,7 +373,7 @@ Public Class RelayOptionManager
         ' Index 0 is always the "none" option.
         structDevID = lstpbjRelaysOptions(Index)
 
-        Return structDevID.DeviceID
+        Return structDevID.Addr
     End Function
 
     Public Function GetDeviceIDString(Relay As RelaysNames, ID As DeviceID, SmartType As SmartType) As String

@@ -14,7 +14,7 @@ Partial Public Class Settings
     ''' </summary>
     Private Sub AddCurtainsSettingVer3(ByRef dg_table As datagridTable, ByVal CurtainNumber As Curtains)
 
-        If m_objDeviceManager.DeviceGroupExist(DalnoMex.enumDevicesGroups.Curtains, CurtainNumber) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN, CurtainNumber) Then
 
             dg_table.AddRow()
             ' Records the title row's index in header_rows_list before the title is written, so
@@ -100,7 +100,7 @@ Partial Public Class Settings
 
             End Select
 
-            If m_objDeviceManager.DeviceGroupExist(DalnoMex.enumDevicesGroups.MV_FAN, MV_FAN.Fan1) Then
+            If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, MV_FAN.Fan1) Then
                 dg_table.AddRow()
                 ' Removing "Fan" from the enum name leaves only its number, so Fan1 shows as "1".
                 dg_table(m_intRowIndex, 0) = Language("SM_Minimum") & " " & Language("SM_Vent") & " " & Language("SM_Fan") & " " & MV_FAN.Fan1.ToString.Replace("Fan", "")
@@ -109,7 +109,7 @@ Partial Public Class Settings
                 dg_table(m_intRowIndex, 3) = increase(m_intRowIndex)
             End If
 
-            If m_objDeviceManager.DeviceGroupExist(DalnoMex.enumDevicesGroups.MV_FAN, MV_FAN.Fan2) Then
+            If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, MV_FAN.Fan2) Then
                 dg_table.AddRow()
                 dg_table(m_intRowIndex, 0) = Language("SM_Minimum") & " " & Language("SM_Vent") & " " & Language("SM_Fan") & " " & MV_FAN.Fan2.ToString.Replace("Fan", "")
                 dg_table(m_intRowIndex, 1) = m_structSettings.CurtainSetting(CurtainNumber).Min_Vent_Pos7
@@ -154,7 +154,7 @@ Partial Public Class Settings
     ''' </summary>
     Private Sub AddCurtainsOnOffFanSetting(ByRef dg_table As datagridTable, ByVal CurtainNumber As Curtains, ByVal OnOffFan As ON_OFF_FAN)
 
-        If m_objDeviceManager.DeviceGroupExist(DalnoMex.enumDevicesGroups.ON_OFF_FAN, OnOffFan) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.ON_OFF_FAN, OnOffFan) Then
             dg_table.AddRow()
             dg_table(m_intRowIndex, 0) = Language("SM_Fan") & " " & OnOffFan.ToString.Replace("Fan", "")
             dg_table(m_intRowIndex, 1) = m_structSettings.CurtainSetting(CurtainNumber).Min_Vent_Pos_ForFan(OnOffFan)

@@ -83,7 +83,7 @@ Partial Public Class Settings
     ''' otherwise it adds nothing.
     ''' </summary>
     Private Sub AddNaturalSetting(ByRef dg_table As datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(eDeviceType.Natural) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN) Then
             If m_enumAllowNatural = YES_NO.YES Then
                 dg_table.AddRow()
                 ' The header index is recorded before the row index advances, so it names the

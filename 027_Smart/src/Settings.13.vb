@@ -93,7 +93,7 @@ Partial Public Class Settings
 
         ' Here the row suffix is the enum value itself, with no plus one, so the grid rows for
         ' these fans must be named to match.
-        For index As ON_OFF_FAN = ON_OFF_FAN.Fan3 To Settings.ON_OFF_FAN.Cooling2
+        For index As ON_OFF_FAN = ON_OFF_FAN.Fan3 To ON_OFF_FAN.Fan9
             m_structSettings.OnOffFanSetting(index).Temp_On = DiffToTransmit(GetValueFromGridByName(dg_table, "OnOffFanSetting.Temp_On#" & index, , , m_structSettings.OnOffFanSetting(index).Temp_On))
             m_structSettings.OnOffFanSetting(index).Temp_Off = DiffToTransmit(GetValueFromGridByName(dg_table, "OnOffFanSetting.Temp_Off#" & index, , , m_structSettings.OnOffFanSetting(index).Temp_Off))
 

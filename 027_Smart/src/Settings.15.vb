@@ -72,11 +72,11 @@ Partial Public Class Settings
 
                 ' Pos6 and Pos7 are read only when ventilation vent group 0 or 1 exists.
                 ' Otherwise they keep what the record already held.
-                If m_objDeviceManager.DeviceGroupExist(DeviceType.VENTILATION_VENT, 0) = True Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 0) = True Then
                     .Min_Vent_Pos6 = GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan1#" & i + 1, , , m_structSettings.CurtainSetting(i).Min_Vent_Pos6)
                 End If
 
-                If m_objDeviceManager.DeviceGroupExist(DeviceType.VENTILATION_VENT, 1) = True Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 1) = True Then
                     .Min_Vent_Pos7 = GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan2#" & i + 1, , , m_structSettings.CurtainSetting(i).Min_Vent_Pos7)
                 End If
 

@@ -101,9 +101,9 @@ Partial Public Class Settings
                         ' index, for example "SM_Speed_2_Point1". Any other curve value leaves
                         ' this row's name cell unset.
                         Select Case m_enumSmartCurve
-                            Case SmartCurve.enumSmartCurve.Curve_1 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Minimum") & " " & Language("SM_Speed") & " " & "(%)"
-                            Case SmartCurve.enumSmartCurve.Curve_2 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_2_Point" & i) & " " & Language("SM_Minimum") & " " & Language("SM_Speed") & " " & "(%)"
-                            Case SmartCurve.enumSmartCurve.Curve_3 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_4_Point" & i) & " " & Language("SM_Minimum") & " " & Language("SM_Speed") & " " & "(%)"
+                            Case enumSmartCurve.Curve_1 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Minimum") & " " & Language("SM_Speed") & " " & "(%)"
+                            Case enumSmartCurve.Curve_2 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_2_Point" & i) & " " & Language("SM_Minimum") & " " & Language("SM_Speed") & " " & "(%)"
+                            Case enumSmartCurve.Curve_3 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_4_Point" & i) & " " & Language("SM_Minimum") & " " & Language("SM_Speed") & " " & "(%)"
                         End Select
 
                 End Select
@@ -120,9 +120,9 @@ Partial Public Class Settings
                     Case VAR_FAN_BY.Speed : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Maximum") & " " & Language("SM_Speed") & " " & "(%)"
                     Case Else
                         Select Case m_enumSmartCurve
-                            Case SmartCurve.enumSmartCurve.Curve_1 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Maximum") & " " & Language("SM_Speed") & " " & "(%)"
-                            Case SmartCurve.enumSmartCurve.Curve_2 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_2_Point" & i) & " " & Language("SM_Maximum") & " " & Language("SM_Speed") & " " & "(%)"
-                            Case SmartCurve.enumSmartCurve.Curve_3 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_4_Point" & i) & " " & Language("SM_Maximum") & " " & Language("SM_Speed") & " " & "(%)"
+                            Case enumSmartCurve.Curve_1 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Maximum") & " " & Language("SM_Speed") & " " & "(%)"
+                            Case enumSmartCurve.Curve_2 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_2_Point" & i) & " " & Language("SM_Maximum") & " " & Language("SM_Speed") & " " & "(%)"
+                            Case enumSmartCurve.Curve_3 : dg_table(m_intRowIndex, CATEGORY_COLUMNS.Name) = Language("SM_Speed_4_Point" & i) & " " & Language("SM_Maximum") & " " & Language("SM_Speed") & " " & "(%)"
                         End Select
 
                 End Select

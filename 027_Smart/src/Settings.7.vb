@@ -111,7 +111,7 @@ Partial Public Class Settings
 
     Private Sub AddFloorHeatSetting(ByRef dg_table As datagridTable)
         'does device EXIST?
-        If Not m_objDeviceManager.DeviceGroupExist(DeviceGroup.Floor_Heat, -1) Then Exit Sub
+        If Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.FLOOR_HEAT, -1) Then Exit Sub
 
         dg_table.AddRow()
         header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
@@ -148,7 +148,7 @@ Partial Public Class Settings
 
     Private Sub AddRoomHeatSetting(ByRef dg_table As datagridTable)
         'does device EXIST?
-        If Not m_objDeviceManager.DeviceGroupExist(DeviceGroup.Room_Heat, -1) Then Exit Sub
+        If Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.ROOM_HEAT, -1) Then Exit Sub
 
         dg_table.AddRow()
         header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
@@ -171,7 +171,7 @@ Partial Public Class Settings
 
     Private Sub AddMVFansSetting(ByRef dg_table As datagridTable, FanNumber As MV_FAN)
         'does device EXIST?
-        If Not m_objDeviceManager.DeviceGroupExist(DeviceGroup.MV_Fans, FanNumber) Then Exit Sub
+        If Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, FanNumber) Then Exit Sub
 
         dg_table.AddRow()
         header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
@@ -212,7 +212,7 @@ Partial Public Class Settings
 
     Private Sub AddTimersSetting(ByRef dg_table As datagridTable, TimerNumber As Integer)
         'does device EXIST?
-        If Not m_objDeviceManager.DeviceGroupExist(DeviceGroup.Timers, TimerNumber) Then Exit Sub
+        If Not m_objDeviceManager.DeviceGroupExist(DevicesGroups.TIMER, TimerNumber) Then Exit Sub
 
         dg_table.AddRow()
         header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)

@@ -20,7 +20,7 @@ Partial Public Class Settings
     Private Sub AddCoolingSetting(ByRef dg_table As DalnoMex.datagridTable)
         ' Without the cooling group, no rows are added and no counter or list changes, so later
         ' sections start at the same row index.
-        If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.enumDG_Cool) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.COOL) Then
             dg_table.AddRow()
             ' The header list takes m_intRowIndex before the next line's increase call advances
             ' it, so this Insert must stay ahead of the header's Description write.
@@ -74,7 +74,7 @@ Partial Public Class Settings
     ''' (first to fifth). No row here is a decimal row.
     ''' </summary>
     Private Sub AddLightSetting(ByRef dg_table As DalnoMex.datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.enumDG_Light) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.LIGHT) Then
             dg_table.AddRow()
             header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
             dg_table.Item(increase(m_intRowIndex), SettingsHeaders.Description) = Language.Item("SM_Light").ToString.ToUpper
@@ -83,62 +83,62 @@ Partial Public Class Settings
             ' same period. Period 3, for example, uses "LightSetting.FromTime#3" and
             ' "LightSetting.ToTime#3".
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#1 " & Language.Item("SM_From") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.first).FromTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light1).FromTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.FromTime#1"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#1 " & Language.Item("SM_To") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.first).ToTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light1).ToTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.ToTime#1"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#2 " & Language.Item("SM_From") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.second).FromTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light2).FromTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.FromTime#2"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#2 " & Language.Item("SM_To") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.second).ToTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light2).ToTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.ToTime#2"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#3 " & Language.Item("SM_From") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.third).FromTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light3).FromTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.FromTime#3"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#3 " & Language.Item("SM_To") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.third).ToTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light3).ToTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.ToTime#3"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#4 " & Language.Item("SM_From") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.fourth).FromTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light4).FromTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.FromTime#4"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#4 " & Language.Item("SM_To") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.fourth).ToTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light4).ToTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.ToTime#4"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#5 " & Language.Item("SM_From") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.fifth).FromTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light5).FromTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.FromTime#5"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
             dg_table.AddRow()
             dg_table.Item(m_intRowIndex, SettingsHeaders.Description) = "#5 " & Language.Item("SM_To") & " " & Language.Item("SM_Time")
-            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(hoursSuns.fifth).ToTime)
+            dg_table.Item(m_intRowIndex, SettingsHeaders.Value) = FromNumToTime(m_structSettings.LightSetting(Lights.Light5).ToTime)
             dg_table.Item(m_intRowIndex, SettingsHeaders.Parameter) = "LightSetting.ToTime#5"
             dg_table.Item(m_intRowIndex, SettingsHeaders.Change) = increase(m_intRowIndex)
 
@@ -150,7 +150,7 @@ Partial Public Class Settings
     ''' Temp_Off, both recorded as decimal rows.
     ''' </summary>
     Private Sub AddOnOffFansSetting(ByRef dg_table As DalnoMex.datagridTable, FanNumber As ON_OFF_FAN)
-        If (m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.enumDG_Fans, FanNumber)) Then
+        If (m_objDeviceManager.DeviceGroupExist(DevicesGroups.ON_OFF_FAN, FanNumber)) Then
             dg_table.AddRow()
             header_rows_list.Insert(increase(m_intHeaderRowIndex), m_intRowIndex)
             ' The header shows the enum member name with "Fan" removed. The Parameter keys below

@@ -10,7 +10,7 @@ Partial Public Class Settings
     ''' installed.
     ''' </summary>
     Private Sub AddCurtainsSetting(ByRef dg_table As datagridTable, ByVal CurtainNumber As Curtains)
-        Dim b_found As Boolean = m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.CURTAIN_BITS, CurtainNumber)
+        Dim b_found As Boolean = m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN, CurtainNumber)
         If b_found Then
             dg_table.AddRow()
             ' Records the curtain title row's index in header_rows_list, in the next header slot,
@@ -31,7 +31,7 @@ Partial Public Class Settings
             ' cells above it all use the index from before that call.
             dg_table(m_intRowIndex, 3) = increase(m_intRowIndex)
 
-            If m_listEnumAnalogOutputsFunctions.Contains(CLASS_OUTPUTS.Analog_Outputs.TRIAC) Then
+            If m_listEnumAnalogOutputsFunctions.Contains(Analog_Outputs.TRIAC) Then
                 dg_table.AddRow()
                 dg_table(m_intRowIndex, 0) = Language.Item("SM_Variable") & " " & Language.Item("SM_Speed") & " " & 1 & " " & Language.Item("SM_From")
                 dg_table(m_intRowIndex, 1) = m_structSettings.CurtainSetting(CurtainNumber).Min_Vent_Pos2
@@ -45,7 +45,7 @@ Partial Public Class Settings
                 dg_table(m_intRowIndex, 3) = increase(m_intRowIndex)
             End If
 
-            If m_listEnumAnalogOutputsFunctions.Contains(CLASS_OUTPUTS.Analog_Outputs.VAR_FAN) Then
+            If m_listEnumAnalogOutputsFunctions.Contains(Analog_Outputs.VAR_FAN) Then
                 dg_table.AddRow()
                 dg_table(m_intRowIndex, 0) = Language.Item("SM_Variable") & " " & Language.Item("SM_Speed") & " " & 2 & " " & Language.Item("SM_From")
                 dg_table(m_intRowIndex, 1) = m_structSettings.CurtainSetting(CurtainNumber).Min_Vent_Pos4
@@ -61,7 +61,7 @@ Partial Public Class Settings
 
             ' Minimum ventilation fans are checked by fan group 0 and 1, not by curtain, so every
             ' installed curtain gets the same fan rows.
-            If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.MV_FAN_BITS, 0) Then
+            If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 0) Then
                 dg_table.AddRow()
                 ' Strips "Fan" from the enum name, so Fan1 is labelled 1.
                 dg_table(m_intRowIndex, 0) = Language.Item("SM_Minimum") & " " & Language.Item("SM_Vent") & " " & Language.Item("SM_Fan") & " " & MV_FAN.Fan1.ToString.Replace("Fan", "")
@@ -70,7 +70,7 @@ Partial Public Class Settings
                 dg_table(m_intRowIndex, 3) = increase(m_intRowIndex)
             End If
 
-            If m_objDeviceManager.DeviceGroupExist(DEVICE_GROUP.MV_FAN_BITS, 1) Then
+            If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 1) Then
                 dg_table.AddRow()
                 dg_table(m_intRowIndex, 0) = Language.Item("SM_Minimum") & " " & Language.Item("SM_Vent") & " " & Language.Item("SM_Fan") & " " & MV_FAN.Fan2.ToString.Replace("Fan", "")
                 dg_table(m_intRowIndex, 1) = m_structSettings.CurtainSetting(CurtainNumber).Min_Vent_Pos7

@@ -86,28 +86,28 @@ Partial Public Class SystemParameters
             RelayText = dg_display.Item(rowIndex, 0)
 
             If OutputNum > -1 Then
-                DeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(relayEnumValue, m_enumSmartType, OutputNum)
+                DeviceID.Addr = m_objRelayHelper.GetDeviceIDByIndex(relayEnumValue, m_enumSmartType, OutputNum)
                 RelayGroupID = DeviceID.GroupID
 
-                m_structSystemParameters.Relays(RelayNum).DeviceID.DeviceID = DeviceID.DeviceID
+                m_structSystemParameters.Relays(RelayNum).DeviceID.Addr = DeviceID.Addr
                 ' A relay marked with "&" drives a second relay, whose device ID comes from
                 ' GetHidenRelayDeviceID and goes in the next slot. When the first ID is 0, the
                 ' second slot is also set to 0.
                 If RelayText.Contains("&") Then
                     RelayNum += 1
 
-                    If DeviceID.DeviceID <> 0 Then
-                        DeviceID.DeviceID = m_objRelayHelper.GetHidenRelayDeviceID(DeviceID.DeviceID)
-                        m_structSystemParameters.Relays(RelayNum).DeviceID.DeviceID = DeviceID.DeviceID
+                    If DeviceID.Addr <> 0 Then
+                        DeviceID.Addr = m_objRelayHelper.GetHidenRelayDeviceID(DeviceID.Addr)
+                        m_structSystemParameters.Relays(RelayNum).DeviceID.Addr = DeviceID.Addr
                     Else
-                        m_structSystemParameters.Relays(RelayNum).DeviceID.DeviceID = 0
+                        m_structSystemParameters.Relays(RelayNum).DeviceID.Addr = 0
                     End If
 
                 End If
                 ' By this point DeviceID may hold the hidden relay's ID, so for an "&" row the
                 ' hidden device is the one connected. The IO index is the enum value minus one, so
                 ' enum value 1 maps to IO 0.
-                m_objDeviceManager.ConnectDeviceToIO(DeviceID.DeviceID, relayEnumValue - 1, DeviceManager.IO_STATE.Deactive)
+                m_objDeviceManager.ConnectDeviceToIO(DeviceID.Addr, relayEnumValue - 1, Global.DeviceManager.IO_STATE.Deactive)
             End If
 
             ' RelayNum advances once per row and once more for a row whose text has "&", so such a
@@ -191,22 +191,22 @@ Partial Public Class SystemParameters
             RelayText = dg_display.Item(rowIndex, 0)
 
             If OutputNum > -1 Then
-                DeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(relayEnumValue, m_enumSmartType, OutputNum)
+                DeviceID.Addr = m_objRelayHelper.GetDeviceIDByIndex(relayEnumValue, m_enumSmartType, OutputNum)
                 RelayGroupID = DeviceID.GroupID
 
-                m_structSystemParameters.Relays(RelayNum).DeviceID.DeviceID = DeviceID.DeviceID
+                m_structSystemParameters.Relays(RelayNum).DeviceID.Addr = DeviceID.Addr
                 If RelayText.Contains("&") Then
                     RelayNum += 1
 
-                    If DeviceID.DeviceID <> 0 Then
-                        DeviceID.DeviceID = m_objRelayHelper.GetHidenRelayDeviceID(DeviceID.DeviceID)
-                        m_structSystemParameters.Relays(RelayNum).DeviceID.DeviceID = DeviceID.DeviceID
+                    If DeviceID.Addr <> 0 Then
+                        DeviceID.Addr = m_objRelayHelper.GetHidenRelayDeviceID(DeviceID.Addr)
+                        m_structSystemParameters.Relays(RelayNum).DeviceID.Addr = DeviceID.Addr
                     Else
-                        m_structSystemParameters.Relays(RelayNum).DeviceID.DeviceID = 0
+                        m_structSystemParameters.Relays(RelayNum).DeviceID.Addr = 0
                     End If
 
                 End If
-                m_objDeviceManager.ConnectDeviceToIO(DeviceID.DeviceID, relayEnumValue - 1, DeviceManager.IO_STATE.Deactive)
+                m_objDeviceManager.ConnectDeviceToIO(DeviceID.Addr, relayEnumValue - 1, Global.DeviceManager.IO_STATE.Deactive)
             End If
 
 

@@ -34,7 +34,7 @@ Partial Public Class SystemParameters
         ' to the relay's IO.
         For i As Int16 = 0 To m_structSystemParameters.Relays.Length - 1
             If data_direction = DataDirection.FromStructureToTable Then
-                int_curr_dev_id = m_structSystemParameters.Relays(i).DeviceID.DeviceID
+                int_curr_dev_id = m_structSystemParameters.Relays(i).DeviceID.Addr
             End If
             If data_direction = DataDirection.FromTableToStructure Then
                 m_structSystemParameters.Relays(i).IONumber = i + 1
@@ -46,11 +46,11 @@ Partial Public Class SystemParameters
             If int_curr_dev_id = NOT_EXIST_IO Then m_objDeviceManager.DisconnectIOFromDevice(m_structSystemParameters.Relays(i).IONumber)
             If data_direction = DataDirection.FromTableToStructure Then
                 ' are updating the structure.
-                m_structSystemParameters.Relays(i).DeviceID.DeviceID = int_curr_dev_id
+                m_structSystemParameters.Relays(i).DeviceID.Addr = int_curr_dev_id
             End If
             If int_curr_dev_id <> NOT_EXIST_IO Then
                 ' Connect DEvice to IO
-                m_objDeviceManager.ConnectDeviceToIO(m_structSystemParameters.Relays(i).DeviceID.DeviceID, m_structSystemParameters.Relays(i).IONumber, m_structSystemParameters.Relays(i).IOState)
+                m_objDeviceManager.ConnectDeviceToIO(m_structSystemParameters.Relays(i).DeviceID.Addr, m_structSystemParameters.Relays(i).IONumber, m_structSystemParameters.Relays(i).IOState)
             End If
         Next
 
@@ -91,7 +91,7 @@ Partial Public Class SystemParameters
         ' and Temp_Unit at the end. Any table version other than 1 uses this layout.
         For i As Int16 = 0 To m_structSystemParameters.Relays.Length - 1
             If data_direction = DataDirection.FromStructureToTable Then
-                int_curr_dev_id = m_structSystemParameters.Relays(i).DeviceID.DeviceID
+                int_curr_dev_id = m_structSystemParameters.Relays(i).DeviceID.Addr
             End If
             If data_direction = DataDirection.FromTableToStructure Then
                 ' Relays get 1-based IO numbers: array index 0 becomes IO 1. When writing to the
@@ -105,13 +105,13 @@ Partial Public Class SystemParameters
             If int_curr_dev_id = NOT_EXIST_IO Then m_objDeviceManager.DisconnectIOFromDevice(m_structSystemParameters.Relays(i).IONumber)
             If data_direction = DataDirection.FromTableToStructure Then
                 ' are updating the structure.
-                m_structSystemParameters.Relays(i).DeviceID.DeviceID = int_curr_dev_id
+                m_structSystemParameters.Relays(i).DeviceID.Addr = int_curr_dev_id
             End If
             ' Connect reads DeviceID back from the structure, so it has to come after the update
             ' above. Otherwise a read would connect the relay's previous device.
             If int_curr_dev_id <> NOT_EXIST_IO Then
                 ' Connect DEvice to IO
-                m_objDeviceManager.ConnectDeviceToIO(m_structSystemParameters.Relays(i).DeviceID.DeviceID, m_structSystemParameters.Relays(i).IONumber, m_structSystemParameters.Relays(i).IOState)
+                m_objDeviceManager.ConnectDeviceToIO(m_structSystemParameters.Relays(i).DeviceID.Addr, m_structSystemParameters.Relays(i).IONumber, m_structSystemParameters.Relays(i).IOState)
             End If
         Next
 

@@ -41,25 +41,25 @@ Partial Public Class SystemParameters
             shFunction = dg_display(intRow, 1)
             strText = dg_display(intRow, 0)
             If shFunction > -1 Then
-                objDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
+                objDeviceID.Addr = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
                 enumDevice = objDeviceID.GroupID
-                m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                 If strText.Contains("&") Then
                     intRelayIndex += 1
-                    If objDeviceID.DeviceID <> 0 Then
+                    If objDeviceID.Addr <> 0 Then
                         ' The second slot of an "&" row gets the hidden relay device derived from
                         ' the first slot's device. When the first slot is 0, the second slot is
                         ' set to 0 as well.
-                        objDeviceID.DeviceID = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.DeviceID)
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                        objDeviceID.Addr = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.Addr)
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                     Else
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = 0
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = 0
                     End If
                 End If
                 ' After an "&" row, objDeviceID holds the hidden relay's device, so that device is
                 ' the one connected to the IO. The IO index is the RelaysNames value minus one, so
                 ' relay value 3 connects to IO 2.
-                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.DeviceID, enumRelay - 1, 0)
+                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.Addr, enumRelay - 1, 0)
             End If
             intRelayIndex += 1
         Next
@@ -117,19 +117,19 @@ Partial Public Class SystemParameters
             shFunction = dg_display(intRow, 1)
             strText = dg_display(intRow, 0)
             If shFunction > -1 Then
-                objDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
+                objDeviceID.Addr = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
                 enumDevice = objDeviceID.GroupID
-                m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                 If strText.Contains("&") Then
                     intRelayIndex += 1
-                    If objDeviceID.DeviceID <> 0 Then
-                        objDeviceID.DeviceID = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.DeviceID)
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                    If objDeviceID.Addr <> 0 Then
+                        objDeviceID.Addr = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.Addr)
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                     Else
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = 0
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = 0
                     End If
                 End If
-                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.DeviceID, enumRelay - 1, 0)
+                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.Addr, enumRelay - 1, 0)
             End If
             intRelayIndex += 1
         Next
@@ -183,19 +183,19 @@ Partial Public Class SystemParameters
             shFunction = dg_display(intRow, 1)
             strText = dg_display(intRow, 0)
             If shFunction > -1 Then
-                objDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
+                objDeviceID.Addr = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
                 enumDevice = objDeviceID.GroupID
-                m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                 If strText.Contains("&") Then
                     intRelayIndex += 1
-                    If objDeviceID.DeviceID <> 0 Then
-                        objDeviceID.DeviceID = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.DeviceID)
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                    If objDeviceID.Addr <> 0 Then
+                        objDeviceID.Addr = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.Addr)
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                     Else
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = 0
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = 0
                     End If
                 End If
-                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.DeviceID, enumRelay - 1, 0)
+                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.Addr, enumRelay - 1, 0)
             End If
             intRelayIndex += 1
         Next
@@ -265,19 +265,19 @@ Partial Public Class SystemParameters
             shFunction = dg_display(intRow, 1)
             strText = dg_display(intRow, 0)
             If shFunction > -1 Then
-                objDeviceID.DeviceID = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
+                objDeviceID.Addr = m_objRelayHelper.GetDeviceIDByIndex(enumRelay, m_enumSmartType, shFunction)
                 enumDevice = objDeviceID.GroupID
-                m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                 If strText.Contains("&") Then
                     intRelayIndex += 1
-                    If objDeviceID.DeviceID <> 0 Then
-                        objDeviceID.DeviceID = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.DeviceID)
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = objDeviceID.DeviceID
+                    If objDeviceID.Addr <> 0 Then
+                        objDeviceID.Addr = m_objRelayHelper.GetHidenRelayDeviceID(objDeviceID.Addr)
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = objDeviceID.Addr
                     Else
-                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.DeviceID = 0
+                        m_structSystemParameters.Relays(intRelayIndex).DeviceID.Addr = 0
                     End If
                 End If
-                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.DeviceID, enumRelay - 1, 0)
+                m_objDeviceManager.ConnectDeviceToIO(objDeviceID.Addr, enumRelay - 1, 0)
             End If
             intRelayIndex += 1
         Next
