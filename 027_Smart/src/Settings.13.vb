@@ -70,8 +70,8 @@ Partial Public Class Settings
         For idx_id As Timers = Timers.Timer1 To Timers.Timer3
             ' Only the start and end times go through FromTimeToNum. TimeOn and TimeOff are
             ' stored as entered.
-            m_structSettings.TimerSetting(idx_id).FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.FromTime#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).FromTime))
-            m_structSettings.TimerSetting(idx_id).ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.ToTime#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).ToTime))
+            m_structSettings.TimerSetting(idx_id).FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.FromTime#" & idx_id + 1, , , FromNumToTime(m_structSettings.TimerSetting(idx_id).FromTime)))
+            m_structSettings.TimerSetting(idx_id).ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.ToTime#" & idx_id + 1, , , FromNumToTime(m_structSettings.TimerSetting(idx_id).ToTime)))
             m_structSettings.TimerSetting(idx_id).TimeOn = GetValueFromGridByName(dg_table, "TimerSetting.TimeOn#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).TimeOn)
             m_structSettings.TimerSetting(idx_id).TimeOff = GetValueFromGridByName(dg_table, "TimerSetting.TimeOff#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).TimeOff)
         Next

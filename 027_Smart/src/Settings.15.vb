@@ -148,8 +148,8 @@ Partial Public Class Settings
             .ToDay = GetValueFromGridByName(dg_table, "Natural.ToDay", , , m_structSettings.NaturalSeeting.ToDay)
             ' Times are stored in the numeric form FromTimeToNum returns; days are stored as
             ' read.
-            .FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.FromTime", , , m_structSettings.NaturalSeeting.FromTime))
-            .ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.ToTime", , , m_structSettings.NaturalSeeting.ToTime))
+            .FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.FromTime", , , FromNumToTime(m_structSettings.NaturalSeeting.FromTime)))
+            .ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.ToTime", , , FromNumToTime(m_structSettings.NaturalSeeting.ToTime)))
 
             ' All five temperature values go through DiffToTransmit. The two wind speeds are
             ' stored unconverted.

@@ -24,7 +24,7 @@ Partial Public Class Settings
                 m_intMaxValue = DiffToView(20.0)
 
                 If CheckMinMaxValue(m_intValue, m_intMinValue, m_intMaxValue) = True Then
-                    If Val(m_intValue) < (Utilities.GetValueFromGridByName(dg_table, structName & ".Temp_On") + 0.2) Then
+                    If Val(m_intValue) < (Utilities.GetValueFromGridByName(dg_table, structName & ".Temp_Off") + 0.2) Then
                         ' When the on value is within 0.2 of the minimum, both values are clamped.
                         ' With a minimum of 0, an on value of 0.1 becomes 0.2 and off becomes 0.
                         If dg_table(RowIndex, columnIndex) <= (m_intMinValue + 0.2) Then

@@ -1,0 +1,229 @@
+Imports DalnoMex
+Imports DeviceManager
+Imports SolnoLio
+Imports Smart
+Imports Xunit
+
+''' <summary>
+''' The Smart preferences that cControl_Smart hands to each table (its
+''' SmartTablesPreferencesInitiatorObj), for the tables under test.
+''' </summary>
+Public Class SmartTestPreferences
+    Inherits TablesPreferencesInitiator
+    Public SmartType, SmartTypeOriginal As DalnoMex.SmartType
+    Public SmartCurve As enumSmartCurve
+    Public NOFRelayForType As SortedList(Of DalnoMex.SmartType, Short)
+    Public IsTriac As Boolean
+    Public AllowNatural As YES_NO
+    Public Sub New(controller As Object)
+        MyBase.New(controller)
+        EventManager = New clsEventsManager()
+        LangCollection = New LanguageCollection(Lang.ENGLISH)
+    End Sub
+End Class
+
+Public Class SmartTests
+
+    ''' <summary>
+    ''' A device manager as cControl_Smart builds it from ReceiveOnce: every DevicesGroups value, with
+    ''' the given number of relay devices (0 leaves the group out).
+    ''' </summary>
+    Private Shared Function Devices(ParamArray counts As Integer()) As clsDeviceManager
+        Dim manager As New clsDeviceManager(4, "OFF", "ON")
+        Dim groups As New List(Of Byte)(System.Enum.GetValues(GetType(DevicesGroups)))
+        Dim totals As New List(Of Integer)
+        Dim types As New List(Of enumIOType)
+        For i As Integer = 0 To groups.Count - 1
+            totals.Add(If(i < counts.Length, counts(i), 0))
+            types.Add(enumIOType.Relay)
+        Next
+        manager.CreateDevicesDB(groups, totals, types)
+        Return manager
+    End Function
+
+    Private Shared Function RelayDevice(group As DevicesGroups, number As Short) As Integer
+        Return New DeviceID With {.GroupID = group, .DeviceNumber = number, .IOType = CType(enumIOType.Relay, DeviceIOType)}.Addr
+    End Function
+
+    ''' <summary>
+    ''' The main screen block: alarms, ten relays (device, state, status), then the readings.
+    ''' </summary>
+    Private Shared Function MainScreenBytes(relays As Integer(), states As Short()) As Byte()
+        Dim bytes As New List(Of Byte)(New Byte(11) {})
+        For i As Integer = 0 To 9
+            bytes.AddRange(BitConverter.GetBytes(relays(i)))
+            bytes.AddRange(BitConverter.GetBytes(states(i)))
+            bytes.AddRange(BitConverter.GetBytes(0S))
+        Next
+        bytes.AddRange(New Byte(60) {})
+        Return bytes.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub MainScreenReadCountsTheActiveRelaysOfEachGroup()
+        ' MV fans 2, on/off fans 8, lights 5; no cooling.
+        Dim manager As DeviceManager.clsDeviceManager = Devices(0, 1, 1, 2, 8, 2, 2, 5, 1, 0, 3, 0)
+        Dim none As Integer = mdlDefinition.NOT_EXIST_IO
+        Dim relays As Integer() = {RelayDevice(DevicesGroups.MV_FAN, 0), RelayDevice(DevicesGroups.MV_FAN, 1),
+                                   RelayDevice(DevicesGroups.ON_OFF_FAN, 2), RelayDevice(DevicesGroups.ON_OFF_FAN, 3),
+                                   RelayDevice(DevicesGroups.LIGHT, 0), none, none, none, none, none}
+        Dim controller As New ControllerTableBytes()
+        controller.Data = MainScreenBytes(relays, {1S, 0S, 1S, 1S, 0S, 0S, 0S, 0S, 0S, 0S})
+        Dim prefs As New SmartTestPreferences(controller)
+        prefs.DeviceManager = manager
+        prefs.TableSize = controller.Data.Length
+        Dim screen As New MainScreen()
+        screen.InitializeTable(prefs)
+
+        Assert.True(screen.ReadData(1, 0US))
+        screen.CopyData(DataDirection.READ_DATA_TO_OBJECT)
+
+        Assert.Same(manager, screen.DeviceManager)
+        Assert.Equal("1", manager.NumberOFActiveDevicesString(DevicesGroups.MV_FAN))
+        Assert.Equal("2", manager.NumberOFActiveDevicesString(DevicesGroups.ON_OFF_FAN))
+        Assert.Equal("OFF", manager.NumberOFActiveDevicesString(DevicesGroups.LIGHT))
+        Assert.Equal("- - -", manager.NumberOFActiveDevicesString(DevicesGroups.COOL))
+        Assert.Equal(3, manager.GetIONumberByDeviceID(relays(2)))
+
+        ' Relay 3 now reports no device: its fan leaves the relay and no longer counts.
+        relays(2) = none
+        controller.Data = MainScreenBytes(relays, {1S, 0S, 1S, 1S, 0S, 0S, 0S, 0S, 0S, 0S})
+        Assert.True(screen.ReadData(1, 0US))
+        screen.CopyData(DataDirection.READ_DATA_TO_OBJECT)
+        Assert.Equal("1", manager.NumberOFActiveDevicesString(DevicesGroups.ON_OFF_FAN))
+        Assert.Equal(-1, manager.GetIONumberByDeviceID(RelayDevice(DevicesGroups.ON_OFF_FAN, 2)))
+    End Sub
+
+    <Fact>
+    Public Sub RelayChoicesMapToTheirDevicesAndPairedChoicesTakeTheNextRelay()
+        ' As SystemParameters registers relay 4 of a Smart4G5 and saves the chosen option.
+        Dim manager As DeviceManager.clsDeviceManager = Devices(0, 1, 1, 2, 8, 2, 2, 5, 1, 0, 3, 0)
+        Dim names As New Dictionary(Of Byte, String) From {{0, "None"}, {DevicesGroups.ON_OFF_FAN, "Fan"}, {DevicesGroups.CURTAIN_OPEN, "Curtain"}}
+        Dim helper As New RelayOptionManager(Function(group) names(group), "Relay")
+        helper.CreateRelayOptionForSmart(RelaysNames.Relay_1, SmartType.Smart4G5, New DevicesGroups() {DevicesGroups.ON_OFF_FAN}, New String() {"3"})
+        helper.CreateRelayOptionForSmart(RelaysNames.Relay_4, SmartType.Smart4G5,
+                                         New DevicesGroups() {DevicesGroups.ON_OFF_FAN, DevicesGroups.CURTAIN_OPEN}, New String() {"6&7", "1"})
+
+        Assert.Equal({"None", "Fan 6&7", "Curtain 1"}, helper.GetRelayOptionBYRelayNumber(RelaysNames.Relay_4, SmartType.Smart4G5).Cast(Of String)())
+        Assert.Equal("Relay4 & 5", helper.GetRelayHeaderForRelay(RelaysNames.Relay_4, SmartType.Smart4G5))
+        Assert.Equal(0, helper.GetDeviceIDByIndex(RelaysNames.Relay_4, SmartType.Smart4G5, 0))
+
+        ' "6&7": on/off fans number from 3, so fan 6 is device 3 and its pair, fan 7, device 4.
+        Dim fan As Integer = helper.GetDeviceIDByIndex(RelaysNames.Relay_4, SmartType.Smart4G5, 1)
+        Assert.Equal(RelayDevice(DevicesGroups.ON_OFF_FAN, 3), fan)
+        Assert.Equal(RelayDevice(DevicesGroups.ON_OFF_FAN, 4), helper.GetHidenRelayDeviceID(fan))
+        ' A curtain opener drives the next output too: the closer of the same curtain number + 1.
+        Dim curtain As Integer = helper.GetDeviceIDByIndex(RelaysNames.Relay_4, SmartType.Smart4G5, 2)
+        Assert.Equal(RelayDevice(DevicesGroups.CURTAIN_OPEN, 0), curtain)
+        Assert.Equal(RelayDevice(DevicesGroups.CURTAIN_OPEN, 1), helper.GetHidenRelayDeviceID(curtain))
+        Assert.Equal("Fan 6&7", helper.GetDeviceIDString(RelaysNames.Relay_4, New DeviceID With {.Addr = fan}, SmartType.Smart4G5))
+
+        manager.ConnectDeviceToIO(fan, RelaysNames.Relay_4 - 1, IO_STATE.Deactive)
+        manager.ConnectDeviceToIO(curtain, RelaysNames.Relay_4 - 1, IO_STATE.Deactive)
+        Assert.Equal(-1, manager.GetIONumberByDeviceID(fan))
+        Assert.Equal(3, manager.GetIONumberByDeviceID(curtain))
+        Assert.False(helper.RelayExist(RelaysNames.Relay_5, SmartType.Smart4G5))
+    End Sub
+
+    ''' <summary>
+    ''' A Settings block (table version 1, no triac): cooling at byte 170, timers at 354, 
+    ''' times at 350 and 352.
+    ''' </summary>
+    Private Shared Function SettingsBytes() As Byte()
+        Dim data(431) As Byte
+        Dim put = Sub(offset As Integer, value As Byte()) Array.Copy(value, 0, data, offset, value.Length)
+        put(170, BitConverter.GetBytes(5.0F))
+        put(174, BitConverter.GetBytes(2.5F))
+        put(178, BitConverter.GetBytes(70S))
+        put(180, BitConverter.GetBytes(30S))
+        put(182, BitConverter.GetBytes(90S))
+        put(350, BitConverter.GetBytes(75S))
+        put(352, BitConverter.GetBytes(615S))
+        put(354, BitConverter.GetBytes(480S))
+        put(356, BitConverter.GetBytes(1020S))
+        Return data
+    End Function
+
+    Private Shared Function OpenSettings(controller As ControllerTableBytes, ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay) As Settings
+        Dim prefs As New SmartTestPreferences(controller)
+        ' Cooling only: no curtains, timers or lights.
+        prefs.DeviceManager = Devices(0, 0, 0, 0, 0, 0, 0, 0, 0, 1, 0, 0)
+        prefs.SmartType = SmartType.SmartCool
+        prefs.NOFRelayForType = New SortedList(Of SmartType, Short) From {{SmartType.SmartCool, 4}, {SmartType.SmartDX, 6}, {SmartType.SmartViewA, 8}, {SmartType.VSDV, 10}}
+        prefs.TableSize = controller.Data.Length
+        prefs.Table_Version = 1
+        Dim table As New Settings()
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(1, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        dg_table = New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim grid As New DataGridView()
+        grid.AllowUserToAddRows = False
+        grid.DataSource = dg_table.GetDataTable
+        grid.BindingContext = New BindingContext()
+        Dim dgFormat As New datagridFormat()
+        dgFormat.Initialize(dg_table.GetDataTable)
+        dg_display = New datagridDisplay(grid, New Label(), dgFormat)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        Return table
+    End Function
+
+    Private Shared Function RowOf(dg_table As datagridTable, key As String) As Integer
+        Return CInt(Utilities.GetRowNumFromGridByName(dg_table, key))
+    End Function
+
+    <Fact>
+    Public Sub SettingsBytesGoToTheGridAndBackWithOnlyTheEditedValueChanged()
+        Dim controller As New ControllerTableBytes()
+        controller.Data = SettingsBytes()
+        Dim dg_table As datagridTable = Nothing, dg_display As datagridDisplay = Nothing
+        Dim table As Settings = OpenSettings(controller, dg_table, dg_display)
+
+        ' Variable fan rows, then the cooling section: a header and five rows.
+        Assert.Equal("5.0", dg_table(RowOf(dg_table, "CoolingSetting.Temp_On"), 1))
+        Assert.Equal("2.5", dg_table(RowOf(dg_table, "CoolingSetting.Temp_Off"), 1))
+        Assert.Equal(70S, dg_table(RowOf(dg_table, "CoolingSetting.To_Hum"), 1))
+        Assert.Equal(-1, CInt(Utilities.GetRowNumFromGridByName(dg_table, "TimerSetting.FromTime#1", 0, -1)))
+
+        dg_table(RowOf(dg_table, "CoolingSetting.To_Hum"), 1) = 80
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(1, 0US))
+
+        Assert.Equal(26S, controller.WrittenCommand)
+        Dim expected As Byte() = SettingsBytes()
+        Array.Copy(BitConverter.GetBytes(80S), 0, expected, 178, 2)
+        Assert.Equal(expected, controller.Written)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsValidationKeepsTheCoolingOnValueAboveOffAndRevertsText()
+        Dim controller As New ControllerTableBytes()
+        controller.Data = SettingsBytes()
+        Dim dg_table As datagridTable = Nothing, dg_display As datagridDisplay = Nothing
+        Dim table As Settings = OpenSettings(controller, dg_table, dg_display)
+        Dim onRow As Integer = RowOf(dg_table, "CoolingSetting.Temp_On")
+        Dim offRow As Integer = RowOf(dg_table, "CoolingSetting.Temp_Off")
+
+        ' Far enough above off: off stays.
+        dg_table(onRow, 1) = "6.0"
+        table.ValueValidation(onRow, 1, dg_table)
+        Assert.Equal("6.0", dg_table(onRow, 1))
+        Assert.Equal(2.5, CDbl(dg_table(offRow, 1)), 3)
+
+        ' Closer than 0.2 to off: off is pushed down to keep the gap.
+        dg_table(onRow, 1) = "2.6"
+        table.ValueValidation(onRow, 1, dg_table)
+        Assert.Equal(2.4, CDbl(dg_table(offRow, 1)), 3)
+
+        ' Text is not a number: the last accepted value comes back.
+        dg_table(onRow, 1) = "abc"
+        table.ValueValidation(onRow, 1, dg_table)
+        Assert.Equal("2.6", dg_table(onRow, 1))
+    End Sub
+
+End Class
