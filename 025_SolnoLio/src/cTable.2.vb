@@ -70,19 +70,38 @@ Partial Public MustInherit Class cTable
 		End Try
 	End Function
 
+	''' <summary>
+	''' Reads the table in the protocol's blocks (MessageAssembly.GetBlocksData); each block lands in
+	''' buffer after the ones before it.
+	''' </summary>
 	Private Function ReadTableBytes(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Short, ByVal TableSize As UShort, ByVal Offset As UShort, ByVal TableVersion As TableVersion) As Boolean
 		If buffer Is Nothing OrElse buffer.Length < TableSize + 1 Then ReDim Preserve buffer(TableSize)
 		Try
-			Return m_objTableInitSet.CommunicationMessageAssembly.ReadMessage(buffer, Primary, TableCommand, TableSize, Offset, CByte(TableVersion))
+			Dim objMessageAssembly As Object = m_objTableInitSet.CommunicationMessageAssembly
+			For Each objBlock As Object In objMessageAssembly.GetBlocksData(TableSize)
+				Dim bytBlock(objBlock.BlockSize) As Byte
+				If Not objMessageAssembly.ReadMainScreen(bytBlock, Primary, TableCommand, CUShort(objBlock.BlockSize), CUShort(Offset + objBlock.BlockOffset), CByte(TableVersion)) Then Return False
+				Array.Copy(bytBlock, 0, buffer, 1 + objBlock.BlockOffset, objBlock.BlockSize)
+			Next
+			Return True
 		Catch ex As Exception
 			WriteErrorToFile("cTable", "ReadData", Primary, TableCommand, ex.ToString)
 			Return False
 		End Try
 	End Function
 
+	''' <summary>
+	''' Writes the table (buffer from index 1) in the same blocks through the protocol object.
+	''' </summary>
 	Private Function WriteTableBytes(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Short, ByVal TableVersion As TableVersion, ByVal TableSize As Integer, ByVal Offset As UShort) As Boolean
 		Try
-			Return m_objTableInitSet.CommunicationMessageAssembly.WriteMessage(buffer, Primary, TableCommand, CUShort(TableSize), Offset, CByte(TableVersion))
+			Dim objMessageAssembly As Object = m_objTableInitSet.CommunicationMessageAssembly
+			For Each objBlock As Object In objMessageAssembly.GetBlocksData(TableSize)
+				Dim bytBlock(objBlock.BlockSize - 1) As Byte
+				Array.Copy(buffer, 1 + objBlock.BlockOffset, bytBlock, 0, objBlock.BlockSize)
+				If Not objMessageAssembly.ProtocolObj.TransmitMessage(bytBlock, Primary, TableCommand, CUShort(objBlock.BlockSize), Offset + objBlock.BlockOffset, CByte(TableVersion)) Then Return False
+			Next
+			Return True
 		Catch ex As Exception
 			WriteErrorToFile("cTable", "TransmitData", Primary, TableCommand, ex.ToString)
 			Return False

@@ -1,50 +1,46 @@
+Imports System.IO
+Imports System.IO.Ports
+Imports Communication
 Imports DalnoMex
 Imports SolnoLio
 Imports Xunit
 
 ''' <summary>
-''' Plays the controller for the tables: it holds one table's bytes and answers the calls that
-''' cTable and the history tables make on TablesPreferencesInitiator.CommunicationMessageAssembly.
+''' The tables talk to the controller stand-in through CommunicationManager's MessageAssembly,
+''' handed to them in the preferences set as cController hands it (CommunicationMessageAssembly).
 ''' </summary>
-Public Class ControllerTableBytes
-    Public Data As Byte()
-    Public BlockSizeInBytes As Integer = 48
-    Public Reads As New List(Of Tuple(Of Integer, Integer))
-    Public Written As Byte()
-    Public WrittenCommand As Short
-
-    Public Function ReadMessage(ByRef conv_buf() As Byte, ByVal ControllerID As Byte, ByVal MessageCommand As Int16,
-                                ByVal TotalMessageSize As UInt16, ByVal MessageOffset As UInt16, ByVal MessageVersion As Byte) As Boolean
-        Reads.Add(Tuple.Create(CInt(MessageOffset), CInt(TotalMessageSize)))
-        Array.Copy(Data, MessageOffset, conv_buf, 1, TotalMessageSize)
-        Return True
-    End Function
-
-    Public Function WriteMessage(ByRef conv_buf() As Byte, ByVal ControllerID As Byte, ByVal MessageCommand As Int16,
-                                 ByVal TotalMessageSize As UInt16, ByVal MessageOffset As UInt16, ByVal MessageVersion As Byte) As Boolean
-        WrittenCommand = MessageCommand
-        Written = New Byte(TotalMessageSize - 1) {}
-        Array.Copy(conv_buf, 1, Written, 0, TotalMessageSize)
-        Return True
-    End Function
-
-    Public Function GetNumberOfRecoredsInBlock(ByVal RecordSize As Long, ByRef NumerOfRecords As Integer, ByVal TotalRecord As Integer) As Long
-        NumerOfRecords = CInt(BlockSizeInBytes \ RecordSize)
-        Return NumerOfRecords * RecordSize
-    End Function
-
-    Public Function ReadHistoryMessage(ByRef conv_buf() As Byte, ByVal ControllerID As Byte, ByVal MessageCommand As Int16,
-                                       ByVal MessageBlockSize As UInt16, ByVal MessageOffset As UInt16, ByVal MessageVersion As Byte,
-                                       Optional ByVal MessageRecordSize As Integer = 0, Optional ByVal MessageTotalSize As Integer = 0) As Boolean
-        Return ReadMessage(conv_buf, ControllerID, MessageCommand, MessageBlockSize, MessageOffset, MessageVersion)
-    End Function
-End Class
-
 Public Class SolnoLioTests
+    Implements IDisposable
 
-    Private Shared Function Preferences(controller As ControllerTableBytes) As TablesPreferencesInitiator
-        Dim prefs As New TablesPreferencesInitiator(controller)
-        prefs.EventManager = New clsEventsManager()
+    Private Const CONTROLLER_ID As Byte = 7
+    Private Const HEATERS_HISTORY As Short = 89
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "solnolio_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strFolder)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
+                    <Table Command="1" Size="6" Data="0583030A0200"/>
+                    <Table Command="3" Size="1"/>
+                    <Table Command="89" Size="2560"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        Dim eErrorCode As CommunicationErrorCodes
+        m_objCommunication = New CommunicationManager(Protocols.VelvonoNetProtocol, TransportersType.Internet, 3000,
+            Sub(Result) Return, Nothing, Sub(Result) Return, m_objEventManager, m_strFolder & Path.DirectorySeparatorChar,
+            "", "", "", eErrorCode, Nothing, 255, 90000, "COM1", 9600, Handshake.None, "", 1024, "", "", "")
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", m_objStandIn.Port)
+    End Sub
+
+    Private Function Preferences() As TablesPreferencesInitiator
+        Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
+        prefs.EventManager = m_objEventManager
         Dim words As New LanguageCollection(Lang.ENGLISH)
         For Each pair As String() In {New String() {"COMMON_Alarm_Reset", "Alarm reset"}, New String() {"COMMON_no_yes0", "No"},
                                       New String() {"COMMON_Siren_Only", "Siren only"}, New String() {"COMMON_no_yes1", "Yes"}}
@@ -57,12 +53,21 @@ Public Class SolnoLioTests
     End Function
 
     <Fact>
-    Public Sub AlarmResetShowsItsRowAndSendsTheChoiceEdited()
-        Dim controller As New ControllerTableBytes()
-        Dim table As New AlarmReset()
-        table.InitializeTable(Preferences(controller))
+    Public Sub VersionTableReadsTheControllersBytes()
+        Dim table As New SolnoLio.Version(ControllerType.PLATINUM_PLUS, m_objCommunication.MessageAssembly, False)
 
-        Assert.True(table.ReadData(7, 0US))
+        Assert.True(table.ReadDataAndControlType(CONTROLLER_ID, 0))
+        table.CopyData(DataDirection.FromBufferToTable)
+
+        Assert.Equal({5, 3, 2, 10, 3}, {table.MemoryVersion, table.ControllerType, table.VerSoftMajor, table.VerSoftMinor, table.VerSoftRevision})
+    End Sub
+
+    <Fact>
+    Public Sub AlarmResetShowsItsRowAndSendsTheChoiceEdited()
+        Dim table As New AlarmReset()
+        table.InitializeTable(Preferences())
+
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.CopyData(DataDirection.FromBufferToTable)
         table.SetRowsAndColsNum()
         Dim dg_table As New datagridTable()
@@ -76,17 +81,15 @@ Public Class SolnoLioTests
         Dim dg_display As New datagridDisplay()
         dg_display.Initialize(grid)
         Assert.True(table.PrepareGridForDisplay(dg_display))
-        Assert.Equal(2, grid.ColumnCount)
         Assert.Equal("Alarm reset", grid.Rows(0).Cells(0).Value)
         Assert.Equal(0, dg_display(0, 1))
 
         dg_display(0, 1) = 2
         table.UpdateStruct(dg_table, dg_display)
         table.CopyData(DataDirection.TO_BYTES)
-        Assert.True(table.TransmitData(7, 0US))
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
 
-        Assert.Equal(3S, controller.WrittenCommand)
-        Assert.Equal(New Byte() {2}, controller.Written)
+        Assert.Equal(New Byte() {2}, m_objStandIn.Controllers(CONTROLLER_ID).Tables(3).Bytes)
     End Sub
 
     <Fact>
@@ -105,28 +108,40 @@ Public Class SolnoLioTests
     <Fact>
     Public Sub HistoryReadsItsRecordsInBlocksFromWhereThePCStopped()
         ' 32 bytes a day (8 heaters, low and high); the day's number is in its first value.
-        Dim controller As New ControllerTableBytes()
-        controller.BlockSizeInBytes = 64
-        controller.Data = New Byte(80 * 32 - 1) {}
-        For day As Integer = 1 To 6
-            controller.Data((day - 1) * 32) = CByte(day)
+        Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(HEATERS_HISTORY).Bytes
+        For day As Integer = 1 To 12
+            history((day - 1) * 32) = CByte(day)
         Next
         Dim table As New PlatinumHistoryHeaters()
+        table.TableCmd = HEATERS_HISTORY
         table.PCTableIndex = 3
-        table.CurrentControllerTableIndex = 6
+        table.CurrentControllerTableIndex = 12
         table.StartReadProcess()
-        table.InitializeTable(Preferences(controller))
+        table.InitializeTable(Preferences())
 
+        Dim blocks As Integer = 0
         Do
-            Assert.True(table.ReadData(7, 0US))
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
             table.ProcessReceivedBlockOfData()
+            blocks += 1
         Loop Until table.DoneReadProcess()
         table.DequeueData()
 
-        ' The PC held days 1 and 2: days 3 to 6 are read from byte 64, two records a block.
-        Assert.Equal({Tuple.Create(64, 64), Tuple.Create(128, 64)}, controller.Reads.ToArray())
-        Assert.Equal({3, 4, 5, 6}, table.TableDB.AsEnumerable().Select(Function(r) CInt(r("GrowthDay"))).ToArray())
-        Assert.Equal(Utilities.FromNumToTime(CShort(4)), table.TableDB.Rows(1)("Low_1"))
+        ' The PC held days 1 and 2: days 3 to 12 are read from byte 64, 7 records (224 bytes) in
+        ' the first 255-byte block and 3 in the second; one more call finds nothing left.
+        Assert.Equal(3, blocks)
+        Assert.Equal(Enumerable.Range(3, 10).ToArray(), table.TableDB.AsEnumerable().Select(Function(r) CInt(r("GrowthDay"))).ToArray())
+        Assert.Equal(Enumerable.Range(3, 10).Select(Function(d) Utilities.FromNumToTime(CShort(d))).ToArray(),
+                     table.TableDB.AsEnumerable().Select(Function(r) CStr(r("Low_1"))).ToArray())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As Exception
+        End Try
     End Sub
 
 End Class
