@@ -194,7 +194,7 @@ Public Class NetAlarm
     End Sub
 
 
-    Public Property ag() As cNetAlarm
+    Public Property NetAlarm() As cNetAlarm
         Get
             Return Me.alarms
         End Get

@@ -38,6 +38,20 @@ Partial Public MustInherit Class cTable
 	End Function
 
 	''' <summary>
+	''' The alarm tables (NetAlarm, ActiveAlarm) are read as any table is.
+	''' </summary>
+	Public Function ReadAlarm(ByVal Primary As Byte) As Boolean
+		Return ReadData(Primary, 0US)
+	End Function
+
+	''' <summary>
+	''' Moves the bytes read into the structure.
+	''' </summary>
+	Public Overloads Sub CopyData()
+		CopyData(DataDirection.DATA_TO_PC)
+	End Sub
+
+	''' <summary>
 	''' Sends TableSize bytes of buffer (from index 1) to the given command at Offset.
 	''' </summary>
 	Public Overridable Function TransmitData(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Byte, ByVal TableVersion As TableVersion, ByVal TableSize As UShort, ByVal Offset As UShort, ByVal DataType As Byte) As Boolean
