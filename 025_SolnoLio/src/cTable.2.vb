@@ -105,10 +105,16 @@ Partial Public MustInherit Class cTable
 	End Function
 
 	''' <summary>
-	''' Writes the table (buffer from index 1) in the same blocks through the protocol object.
+	''' Writes the table (buffer from index 1) in the same blocks through the protocol object. In
+	''' the write off-line mode (IsWriteOffLineMode of the preferences set) the buffer goes to the
+	''' table's off-line file instead.
 	''' </summary>
 	Private Function WriteTableBytes(ByRef buffer() As Byte, ByVal Primary As Byte, ByVal TableCommand As Short, ByVal TableVersion As TableVersion, ByVal TableSize As Integer, ByVal Offset As UShort) As Boolean
 		Try
+			If m_objTableInitSet.IsWriteOffLineMode Then
+				BytesToHex(buffer, TableCommand)
+				Return True
+			End If
 			Dim objMessageAssembly As Object = m_objTableInitSet.CommunicationMessageAssembly
 			For Each objBlock As Object In objMessageAssembly.GetBlocksData(TableSize)
 				Dim bytBlock(objBlock.BlockSize - 1) As Byte
