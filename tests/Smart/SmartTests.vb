@@ -1,3 +1,6 @@
+Imports System.IO
+Imports System.IO.Ports
+Imports Communication
 Imports DalnoMex
 Imports DeviceManager
 Imports SolnoLio
@@ -22,7 +25,55 @@ Public Class SmartTestPreferences
     End Sub
 End Class
 
+''' <summary>
+''' The Smart tables talk to the controller stand-in through CommunicationManager's
+''' MessageAssembly, as cControl_Smart hands it to them.
+''' </summary>
 Public Class SmartTests
+    Implements IDisposable
+
+    Private Const CONTROLLER_ID As Byte = 5
+    Private Const MAIN_SCREEN As Integer = 11
+    Private Const SETTINGS As Integer = 26
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "smart_" & Guid.NewGuid().ToString("N"))
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strFolder)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="5" Type="2" ProtocolVersion="515" SubType="0" BigEndian="false">
+                    <Table Command="11" Size="153"/>
+                    <Table Command="26" Size="432"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        Dim eErrorCode As CommunicationErrorCodes
+        m_objCommunication = New CommunicationManager(Protocols.VelvonoNetProtocol, TransportersType.Internet, 3000,
+            Sub(Result) Return, Nothing, Sub(Result) Return, New clsEventsManager(), m_strFolder & Path.DirectorySeparatorChar,
+            "", "", "", eErrorCode, Nothing, 255, 90000, "COM1", 9600, Handshake.None, "", 1024, "", "", "")
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", m_objStandIn.Port)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Property TableBytes(command As Integer) As Byte()
+        Get
+            Return m_objStandIn.Controllers(CONTROLLER_ID).Tables(command).Bytes
+        End Get
+        Set(value As Byte())
+            m_objStandIn.Controllers(CONTROLLER_ID).Tables(command).Bytes = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' A device manager as cControl_Smart builds it from ReceiveOnce: every DevicesGroups value, with
@@ -67,15 +118,14 @@ Public Class SmartTests
         Dim relays As Integer() = {RelayDevice(DevicesGroups.MV_FAN, 0), RelayDevice(DevicesGroups.MV_FAN, 1),
                                    RelayDevice(DevicesGroups.ON_OFF_FAN, 2), RelayDevice(DevicesGroups.ON_OFF_FAN, 3),
                                    RelayDevice(DevicesGroups.LIGHT, 0), none, none, none, none, none}
-        Dim controller As New ControllerTableBytes()
-        controller.Data = MainScreenBytes(relays, {1S, 0S, 1S, 1S, 0S, 0S, 0S, 0S, 0S, 0S})
-        Dim prefs As New SmartTestPreferences(controller)
+        TableBytes(MAIN_SCREEN) = MainScreenBytes(relays, {1S, 0S, 1S, 1S, 0S, 0S, 0S, 0S, 0S, 0S})
+        Dim prefs As New SmartTestPreferences(m_objCommunication.MessageAssembly)
         prefs.DeviceManager = manager
-        prefs.TableSize = controller.Data.Length
+        prefs.TableSize = 153
         Dim screen As New MainScreen()
         screen.InitializeTable(prefs)
 
-        Assert.True(screen.ReadData(1, 0US))
+        Assert.True(screen.ReadData(CONTROLLER_ID, 0US))
         screen.CopyData(DataDirection.READ_DATA_TO_OBJECT)
 
         Assert.Same(manager, screen.DeviceManager)
@@ -87,8 +137,8 @@ Public Class SmartTests
 
         ' Relay 3 now reports no device: its fan leaves the relay and no longer counts.
         relays(2) = none
-        controller.Data = MainScreenBytes(relays, {1S, 0S, 1S, 1S, 0S, 0S, 0S, 0S, 0S, 0S})
-        Assert.True(screen.ReadData(1, 0US))
+        TableBytes(MAIN_SCREEN) = MainScreenBytes(relays, {1S, 0S, 1S, 1S, 0S, 0S, 0S, 0S, 0S, 0S})
+        Assert.True(screen.ReadData(CONTROLLER_ID, 0US))
         screen.CopyData(DataDirection.READ_DATA_TO_OBJECT)
         Assert.Equal("1", manager.NumberOFActiveDevicesString(DevicesGroups.ON_OFF_FAN))
         Assert.Equal(-1, manager.GetIONumberByDeviceID(RelayDevice(DevicesGroups.ON_OFF_FAN, 2)))
@@ -144,17 +194,18 @@ Public Class SmartTests
         Return data
     End Function
 
-    Private Shared Function OpenSettings(controller As ControllerTableBytes, ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay) As Settings
-        Dim prefs As New SmartTestPreferences(controller)
+    Private Function OpenSettings(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay) As Settings
+        TableBytes(SETTINGS) = SettingsBytes()
+        Dim prefs As New SmartTestPreferences(m_objCommunication.MessageAssembly)
         ' Cooling only: no curtains, timers or lights.
         prefs.DeviceManager = Devices(0, 0, 0, 0, 0, 0, 0, 0, 0, 1, 0, 0)
         prefs.SmartType = SmartType.SmartCool
         prefs.NOFRelayForType = New SortedList(Of SmartType, Short) From {{SmartType.SmartCool, 4}, {SmartType.SmartDX, 6}, {SmartType.SmartViewA, 8}, {SmartType.VSDV, 10}}
-        prefs.TableSize = controller.Data.Length
+        prefs.TableSize = 432
         prefs.Table_Version = 1
         Dim table As New Settings()
         table.InitializeTable(prefs)
-        Assert.True(table.ReadData(1, 0US))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.CopyData(DataDirection.FromBufferToTable)
         table.SetRowsAndColsNum()
         dg_table = New datagridTable()
@@ -178,10 +229,8 @@ Public Class SmartTests
 
     <Fact>
     Public Sub SettingsBytesGoToTheGridAndBackWithOnlyTheEditedValueChanged()
-        Dim controller As New ControllerTableBytes()
-        controller.Data = SettingsBytes()
         Dim dg_table As datagridTable = Nothing, dg_display As datagridDisplay = Nothing
-        Dim table As Settings = OpenSettings(controller, dg_table, dg_display)
+        Dim table As Settings = OpenSettings(dg_table, dg_display)
 
         ' Variable fan rows, then the cooling section: a header and five rows.
         Assert.Equal("5.0", dg_table(RowOf(dg_table, "CoolingSetting.Temp_On"), 1))
@@ -192,20 +241,18 @@ Public Class SmartTests
         dg_table(RowOf(dg_table, "CoolingSetting.To_Hum"), 1) = 80
         table.UpdateStruct(dg_table, dg_display)
         table.CopyData(DataDirection.TO_BYTES)
-        Assert.True(table.TransmitData(1, 0US))
+        TableBytes(SETTINGS) = New Byte(431) {}
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
 
-        Assert.Equal(26S, controller.WrittenCommand)
         Dim expected As Byte() = SettingsBytes()
         Array.Copy(BitConverter.GetBytes(80S), 0, expected, 178, 2)
-        Assert.Equal(expected, controller.Written)
+        Assert.Equal(expected, TableBytes(SETTINGS))
     End Sub
 
     <Fact>
     Public Sub SettingsValidationKeepsTheCoolingOnValueAboveOffAndRevertsText()
-        Dim controller As New ControllerTableBytes()
-        controller.Data = SettingsBytes()
         Dim dg_table As datagridTable = Nothing, dg_display As datagridDisplay = Nothing
-        Dim table As Settings = OpenSettings(controller, dg_table, dg_display)
+        Dim table As Settings = OpenSettings(dg_table, dg_display)
         Dim onRow As Integer = RowOf(dg_table, "CoolingSetting.Temp_On")
         Dim offRow As Integer = RowOf(dg_table, "CoolingSetting.Temp_Off")
 
