@@ -79,7 +79,7 @@ Partial Public Class Settings
         End If
     End Sub
     ''' <summary>
-    ''' Adds the NATURAL section. It needs both a Natural device group and m_enumAllowNatural = YES;
+    ''' Adds the NATURAL section. It needs both a curtain (CURTAIN_OPEN) group and m_enumAllowNatural = YES;
     ''' otherwise it adds nothing.
     ''' </summary>
     Private Sub AddNaturalSetting(ByRef dg_table As datagridTable)

@@ -35,7 +35,7 @@ Partial Public Class Settings
 
                 End If
 
-                ' Min_Vent_Pos6 and Min_Vent_Pos7 are read only when smart fan group 0 or 1
+                ' Min_Vent_Pos6 and Min_Vent_Pos7 are read only when minimum ventilation fan 0 or 1
                 ' exists.
                 If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 0) Then .Min_Vent_Pos6 = GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan1#" & (I + 1), CInt(0), CInt(0), .Min_Vent_Pos6)
                 If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 1) Then .Min_Vent_Pos7 = GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan2#" & (I + 1), CInt(0), CInt(0), .Min_Vent_Pos7)

@@ -70,7 +70,7 @@ Partial Public Class Settings
                 End Select
 
 
-                ' Pos6 and Pos7 are read only when ventilation vent group 0 or 1 exists.
+                ' Pos6 and Pos7 are read only when minimum ventilation fan 0 or 1 exists.
                 ' Otherwise they keep what the record already held.
                 If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 0) = True Then
                     .Min_Vent_Pos6 = GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan1#" & i + 1, , , m_structSettings.CurtainSetting(i).Min_Vent_Pos6)
