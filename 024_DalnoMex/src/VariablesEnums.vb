@@ -129,7 +129,7 @@ Public Enum SignatureType As Integer
     DeviceMap = 2
     NONE = 3
     All
-    MASER
+    MASER = MasterDB
     TABLE = Program
     ''' <summary>
     ''' The controller's signature table holds three signatures in this order (cSignature): the

@@ -113,8 +113,8 @@ Public Class clsEventsManager
         CONTROLLER_DB_PROPERTY_READ_DONE
         CONTROLLER_DB_PROPERTY_READ_START
         HISTORY_TABLE_READ_PROCESS_END
-        PauseRefreshing
-        READ_SET_FAILED
+        PauseRefreshing = DoneRefreshingTable
+        READ_SET_FAILED = 97
         SaveLoad_StartProcessForController
         SaveLoad_StartTableProcess
         SaveLoad_StartTableUploadProcess
