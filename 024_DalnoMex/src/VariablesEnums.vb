@@ -67,12 +67,12 @@ Public Enum SmartType As Byte
     Smart256
     Smart256TriX
     Smart288Bat
-    Smart4
-    Smart4G5
-    Smart4G5S4
+    Smart4 = Controller_Smart_4C
+    Smart4G5 = Controller_Smart_8C
+    Smart4G5S4 = 50
     Smart4PLC
-    Smart4S4
-    Smart5
+    Smart4S4 = Controller_Smart_10D
+    Smart5 = 53
     Smart64
     Smart64Bat
     Smart64Plus
