@@ -355,8 +355,8 @@ Partial Public Class clsSensorDBManager
     End Sub
 
     Private Function IsUplaodRealTimeDataInProcess() As Boolean
-        ' Any state other than IDEL counts as busy.
-        If m_enumRealTimeUploadState = RealTimeUploadStates.IDEL Then
+        ' Any state other than IDLE counts as busy.
+        If m_enumRealTimeUploadState = RealTimeUploadStates.IDLE Then
             Return False
         Else
             Return True

@@ -314,7 +314,7 @@ Partial Public Class clsSensorDBManager
             Case clsSensorDBManager.SensorUnitType.Digital
             Case clsSensorDBManager.SensorUnitType.Length
                 If (IsNumeric(sensorValue)) Then
-                    ReturnValue = LengthConvert(CSng(sensorValue), DalnoMex.DataDirection.SendToOperator, False)
+                    ReturnValue = LengthConvert(CSng(sensorValue), DalnoMex.DataDirection.From_Bord_Data, False)
                 End If
             Case clsSensorDBManager.SensorUnitType.Number
             Case clsSensorDBManager.SensorUnitType.Percent
@@ -397,7 +397,7 @@ Partial Public Class clsSensorDBManager
 
     Public Sub UploadData(ByVal SensorTableData As DataTable, ByVal HouseNumber As Integer,
                 ByVal RoomNumber As Integer, ByVal ControllerType As Integer, ByVal Flock As Integer,
-                CurrentLengthUnit As LengthUnits, currentWeightUnit As WeightUnits, CurrentTempUnit As TempUnits, currentPressureUnit As PressureUnits, currentCapacityUnit As CapcityUnits, currentWindSpeedUnit As SpeedUnits, ByVal TableSignature As UInt32)
+                CurrentLengthUnit As LengthUnits, currentWeightUnit As WeightUnits, CurrentTempUnit As TempUnits, currentPressureUnit As PressureUnits, currentCapacityUnit As CapcityUnits, currentWindSpeedUnit As SpeedUnits, Optional ByVal TableSignature As UInt32 = 0)
 
         Dim ControlerRoom As Integer = RoomNumber
 
@@ -462,8 +462,8 @@ Partial Public Class clsSensorDBManager
             ' These checks return False before anything changes, so the last-download time
             ' stays as it was.
             If (IsUplaodTagsDataInProcess()) Then Return False ' Upload Tags Data is In Process 
-            If CInt(m_enumRealTimeUploadState) <> RealTimeUploadStates.Ready Then Return False
-            If CInt(m_enumUploadState) <> UploadStates.Ready Then Return False
+            If CInt(m_enumRealTimeUploadState) <> RealTimeUploadStates.IDLE Then Return False
+            If CInt(m_enumUploadState) <> UploadStates.IDLE Then Return False
             ' A DataSet that is Nothing or has no tables throws here. Like every other failure
             ' in this Try, it sets Active to False.
             objDTHolder = m_objWCF.GetClientSystemConfiguration(m_objStructConfig.AccountID).Tables(0)

@@ -283,7 +283,7 @@ Partial Public Class clsSensorDBManager
         ' When no account is connected, False is returned and TimeToCollectInSeconds is left
         ' unchanged.
         If m_boolAccountConnected Then
-            Return m_objStructConfig.TimeToCollect(TimeToCollectInSeconds, LogProcess, False)
+            Return m_objStructConfig.TimeToCollect(TimeToCollectInSeconds, False, LogProcess)
         Else
             Return False
         End If

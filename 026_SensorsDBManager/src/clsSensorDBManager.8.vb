@@ -148,5 +148,13 @@ Partial Public Class clsSensorDBManager : Inherits cUnits
         DONE
     End Enum
 
+    ''' <summary>
+    ''' Level of a WEBConfig log line, written in the house field of the log (OK leaves it out).
+    ''' </summary>
+    Friend Enum ERRORLEVELS As Byte
+        OK = 0
+        FATALERROR
+    End Enum
+
 
 End Class

@@ -132,7 +132,7 @@ Partial Public Class clsSensorDBManager
     ''' </summary>
     ''' <param name="WCFConnectResult"></param>
     ''' <remarks></remarks>
-    Private Event ConnectWCFToServerResult(ByVal WCFConnectResult As Boolean)
+    Private Event ConnectWCFToServerResult As ConnectWCFToServerResultEventHandler
     ''' <summary>
     ''' Set when reading the last records from the server fails.
     ''' </summary>
