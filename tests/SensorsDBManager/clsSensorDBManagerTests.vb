@@ -71,9 +71,17 @@ Public Class clsSensorDBManagerTests
     End Sub
 
     <Fact>
-    Public Sub UploadData_MainScreen_RealTimeValuesReachServer()
+    Public Sub UploadData_MainScreenAndAlarms_RealTimeValuesReachServer()
         Using objServer As New SensorsStandIn()
             Dim objManager As clsSensorDBManager = ConnectedManager(objServer)
+            ' Alarms wait in their queue and go out after the main screen values.
+            Dim dtAlarms As DataTable = objManager.GetTableTamplate(clsSensorDBManager.ServerTablesTamplates.RealTimeAlarms)
+            dtAlarms.Rows.Add(dtAlarms.NewRow)
+            dtAlarms.Rows(0)("TagID") = "31#Alarms#Alarm#1"
+            dtAlarms.Rows(0)("RValue") = "High Temp^On"
+            dtAlarms.Rows(0)("HouseID") = 1
+            dtAlarms.Rows(0)("FarmID") = objManager.AccountID
+            Upload(objManager, dtAlarms)
             Dim dtMainScreen As New DataTable("Main Screen")
             dtMainScreen.Columns.Add("Growth_Day")
             dtMainScreen.Columns.Add("Flock")
@@ -89,6 +97,27 @@ Public Class clsSensorDBManagerTests
             Assert.Equal(12, CInt(objRow("GrowthDay")))
             Assert.Equal(5, CInt(objRow("FlockID")))
             Assert.Equal(1, CInt(objRow("HouseID")))
+            Dim dtServerAlarms As DataTable = objServer.Store.Table("RealTimeAlarms")
+            Assert.True(SensorsStandIn.WaitFor(Function() dtServerAlarms.Rows.Count = 1))
+            Assert.Equal("High Temp^On", CStr(dtServerAlarms.Rows(0)("RValue")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UploadMainScreenMetaData_SensorsAddedForTheHouse_ReachServer()
+        Using objServer As New SensorsStandIn()
+            Dim objManager As clsSensorDBManager = ConnectedManager(objServer)
+            objManager.ClearMetaDataTable()
+            objManager.AddMainScreenSensorMetaData(1, ControllerType.AC2000_PLUS_BROILER, New ControllerDate(5, 3, 24), "14:05", "OutSideTemp", "5", 2,
+                                                   MDT_DeviceType.DT_AnalogSensor, MDT_UnitTypes.UT_Temperature)
+
+            Assert.True(objManager.UploadMainScreenMetaData(1, 0, ControllerType.AC2000_PLUS_BROILER, 5))
+
+            Dim objRow As DataRow = objServer.Store.Table("TagsMetaData").Rows(0)
+            Assert.Equal("31#MainScreen#OutSideTemp", CStr(objRow("TagID")))
+            Assert.Equal(New Date(2024, 3, 5, 14, 5, 0), CDate(objRow("ControllerDT")))
+            Assert.Equal(2, CInt(objRow("TotalDevices")))
+            Assert.Equal(CInt(MDT_UnitTypes.UT_Temperature), CInt(objRow("UnitType")))
         End Using
     End Sub
 
