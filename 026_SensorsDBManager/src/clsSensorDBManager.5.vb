@@ -314,7 +314,7 @@ Partial Public Class clsSensorDBManager
             Case clsSensorDBManager.SensorUnitType.Digital
             Case clsSensorDBManager.SensorUnitType.Length
                 If (IsNumeric(sensorValue)) Then
-                    ReturnValue = LengthConvert(CSng(sensorValue), DalnoMex.DataDirection.From_Bord_Data, False)
+                    ReturnValue = LengthConvert(CSng(sensorValue), DalnoMex.DataDirection.SendToOperator, False)
                 End If
             Case clsSensorDBManager.SensorUnitType.Number
             Case clsSensorDBManager.SensorUnitType.Percent

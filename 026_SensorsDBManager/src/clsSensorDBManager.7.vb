@@ -226,19 +226,19 @@ Partial Public Class clsSensorDBManager
         End Function
         Private Sub SetNextUploadTimeParameters(ByRef Intervals As DateInterval, ByRef returnFormat As COLLECT_RESULOTION_TIME_FORMAT, Optional LogProcess As Boolean = False)
             Try
-                m_intTimeIntervalAsHour = Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.InHour, REFERENCE_TIME.Midnight)
+                m_intTimeIntervalAsHour = Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.HOURS, REFERENCE_TIME.DATABASE_MARKUP)
             Catch ex As Exception
                 Utilities.WriteErrorToFile("DataUploader", "TimeToCollect", ERRORLEVELS.FATALERROR, , "in  Utilities.ConvertCollectTimeResulotion {A}" + ex.ToString, , , "DataUploader", )
             End Try
 
             Select Case UploadIntervals
-                Case Is <= COLLECT_RESULOTION.One_Hour
+                Case Is <= COLLECT_RESULOTION.EHours
                     Intervals = DateInterval.Second
                     Try
                         ' For these short intervals the count is recomputed in returnFormat
                         ' and later used with DateInterval.Second, so the field then holds a
                         ' count of seconds, not hours.
-                        m_intTimeIntervalAsHour = Utilities.ConvertCollectTimeResulotion(UploadIntervals, returnFormat, REFERENCE_TIME.Midnight)
+                        m_intTimeIntervalAsHour = Utilities.ConvertCollectTimeResulotion(UploadIntervals, returnFormat, REFERENCE_TIME.DATABASE_MARKUP)
                         Utilities.WriteLoggerFile("DataUploader", "TimeToCollect", ERRORLEVELS.OK, , "UploadIntervals = " + UploadIntervals.ToString + " returnFormat=" + returnFormat.ToString + " m_intTimeIntervalAsHour=" + m_intTimeIntervalAsHour.ToString, , LogProcess, , "DataUploader", )
                     Catch ex As Exception
                         Utilities.WriteErrorToFile("DataUploader", "TimeToCollect", ERRORLEVELS.FATALERROR, , "in  Utilities.ConvertCollectTimeResulotion {B}" + ex.ToString, , , "DataUploader", )
@@ -246,14 +246,14 @@ Partial Public Class clsSensorDBManager
                 Case Else
                     ' Intervals keeps the caller's DateInterval.Hour for hour and daily
                     ' intervals.
-                    returnFormat = COLLECT_RESULOTION_TIME_FORMAT.InTime
+                    returnFormat = COLLECT_RESULOTION_TIME_FORMAT.DATE_ONLY
             End Select
         End Sub
         Private Sub SetNextUploadTime(ByRef TimeToCollectInSeconds As Integer, Intervals As DateInterval, returnFormat As COLLECT_RESULOTION_TIME_FORMAT, CurrentUploadState As UploadStates, Optional LogProcess As Boolean = False)
-            If UploadIntervals = COLLECT_RESULOTION.OnceADay Then
+            If UploadIntervals = COLLECT_RESULOTION.E1Day Then
                 SetNextUploadTimeForOnceADayInterval(CurrentUploadState)
             Else
-                If UploadIntervals > COLLECT_RESULOTION.One_Hour Then
+                If UploadIntervals > COLLECT_RESULOTION.EHours Then
                     SetNextUploadTimeForHoursIntervals(Intervals, returnFormat, LogProcess)
                 Else
                     SetNextUploadTimeForMinutesIntervals(Intervals, LogProcess)
@@ -290,14 +290,14 @@ Partial Public Class clsSensorDBManager
                 ' then 08:00 (1 hour behind), so the next upload is 12:00. The step uses the
                 ' same hour count as the bound, set in SetNextUploadTimeParameters for this
                 ' range.
-                If DateDiff(Intervals, m_objTempTime, Now) >= Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.InHour, REFERENCE_TIME.Midnight) Then
+                If DateDiff(Intervals, m_objTempTime, Now) >= Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.HOURS, REFERENCE_TIME.DATABASE_MARKUP) Then
                     'must adjust to today 
-                    Do While DateDiff(Intervals, m_objTempTime, Now) >= Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.InHour, REFERENCE_TIME.Midnight)
+                    Do While DateDiff(Intervals, m_objTempTime, Now) >= Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.HOURS, REFERENCE_TIME.DATABASE_MARKUP)
                         m_objTempTime = DateAdd(Intervals, m_intTimeIntervalAsHour, m_objTempTime)
                     Loop
                     m_objNextTimeToUpload = DateAdd(Intervals, m_intTimeIntervalAsHour, m_objTempTime)
 
-                ElseIf DateDiff(Intervals, m_objTempTime, Now) < Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.InHour, REFERENCE_TIME.Midnight) And (DateDiff(Intervals, m_objTempTime, Now) > 0) Then
+                ElseIf DateDiff(Intervals, m_objTempTime, Now) < Utilities.ConvertCollectTimeResulotion(UploadIntervals, COLLECT_RESULOTION_TIME_FORMAT.HOURS, REFERENCE_TIME.DATABASE_MARKUP) And (DateDiff(Intervals, m_objTempTime, Now) > 0) Then
                     m_objNextTimeToUpload = DateAdd(Intervals, m_intTimeIntervalAsHour, m_objTempTime)
                 ElseIf DateDiff(Intervals, m_objTempTime, Now) <= 0 Then 'Bigger or the same
                     'LEAVE AS IS - IT IS OK
@@ -339,14 +339,14 @@ Partial Public Class clsSensorDBManager
             If ContinueCollect Then
                 Select Case UploadIntervals
                     ' These ranges rely on the COLLECT_RESULOTION order: minute intervals up
-                    ' to One_Hour, then hour intervals, then OnceADay.
-                    Case COLLECT_RESULOTION.Five_Minutes To COLLECT_RESULOTION.One_Hour
+                    ' to EHours, then hour intervals, then E1Day.
+                    Case COLLECT_RESULOTION.E5Minutes To COLLECT_RESULOTION.EHours
                         ' Setting this marker date makes StartNewCountdown return true, so the
                         ' next call starts a fresh countdown from that moment.
                         m_objTimeToCollect = New Date(2010, 1, 1, 0, 0, 0)
                     ' For hour intervals, the next time moves on by one interval. The set flag
                     ' was cleared above, so the next call recomputes it anyway.
-                    Case COLLECT_RESULOTION.One_Hour + 1 To COLLECT_RESULOTION.OnceADay - 1
+                    Case COLLECT_RESULOTION.EHours + 1 To COLLECT_RESULOTION.E1Day - 1
                         m_objNextTimeToUpload = DateAdd(Intervals, m_intTimeIntervalAsHour, m_objNextTimeToUpload)
                 End Select
             End If
