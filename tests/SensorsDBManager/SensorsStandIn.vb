@@ -65,6 +65,10 @@ Public Class SensorsStandIn
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_objHost.Dispose()
+        Try
+            Directory.Delete(Folder, True)
+        Catch ex As IOException
+        End Try
     End Sub
 End Class
 

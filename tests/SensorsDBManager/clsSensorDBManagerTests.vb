@@ -137,13 +137,14 @@ Public Class clsSensorDBManagerTests
 
     <Fact>
     Public Sub RegisterForServices_NoServer_FailsAsEndpointNotFound()
-        Dim objServer As New SensorsStandIn()
-        objServer.StopServer()
-        Dim strError As String = ""
-        Dim objManager As clsSensorDBManager = objServer.NewManager("", 0, "", "")
+        Using objServer As New SensorsStandIn()
+            objServer.StopServer()
+            Dim strError As String = ""
+            Dim objManager As clsSensorDBManager = objServer.NewManager("", 0, "", "")
 
-        Assert.False(objManager.RegisterForServices(objServer.ServerIP, "farm", "secret", strError))
-        Assert.Equal("Err_EndPointNotFound", strError)
+            Assert.False(objManager.RegisterForServices(objServer.ServerIP, "farm", "secret", strError))
+            Assert.Equal("Err_EndPointNotFound", strError)
+        End Using
     End Sub
 
     <Fact>
