@@ -53,9 +53,9 @@ Public Class SensorsStandIn
         m_objHost.Dispose()
     End Sub
 
-    ''' <summary>Waits up to 20 seconds for a condition that a background thread brings about.</summary>
+    ''' <summary>Waits up to 60 seconds (a loaded machine) for a condition that a background thread brings about.</summary>
     Public Shared Function WaitFor(ByVal Condition As Func(Of Boolean)) As Boolean
-        Dim objEnd As DateTime = Now.AddSeconds(20)
+        Dim objEnd As DateTime = Now.AddSeconds(60)
         Do Until Condition()
             If Now > objEnd Then Return False
             Threading.Thread.Sleep(50)

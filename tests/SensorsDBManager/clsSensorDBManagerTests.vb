@@ -24,7 +24,8 @@ Public Class clsSensorDBManagerTests
     Private Shared Function ConnectedManager(ByVal objServer As SensorsStandIn) As clsSensorDBManager
         Dim intID As Integer = objServer.AddAccount("farm", "secret", "Daily History")
         Dim objManager As clsSensorDBManager = objServer.NewManager(objServer.ServerIP, intID, "farm", "secret")
-        Assert.True(SensorsStandIn.WaitFor(Function() objManager.ISRegister AndAlso objManager.IsActive))
+        ' The connect thread ends with the server's date culture.
+        Assert.True(SensorsStandIn.WaitFor(Function() objManager.ISRegister AndAlso objManager.IsActive AndAlso objManager.ServerCulrute IsNot Nothing))
         objManager.UploadSiteConfigurationToServer(New List(Of Object) From {New SiteHouse(1, ControllerType.AC2000_PLUS_BROILER)})
         Return objManager
     End Function
