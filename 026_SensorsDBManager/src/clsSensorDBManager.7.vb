@@ -206,7 +206,7 @@ Partial Public Class clsSensorDBManager
         End Function
         Public Function TimeToCollect(ByRef TimeToCollectInSeconds As Integer, CurrentUploadState As UploadStates, Optional LogProcess As Boolean = False) As Boolean
             Dim intTimeInterval As DateInterval = DateInterval.Hour
-            Dim IntervalFormat As COLLECT_RESULOTION_TIME_FORMAT = COLLECT_RESULOTION_TIME_FORMAT.TIME 'initialize
+            Dim IntervalFormat As COLLECT_RESULOTION_TIME_FORMAT = COLLECT_RESULOTION_TIME_FORMAT.InSecoconds 'initialize
             Dim ContinueCollect As Boolean = False
 
 
@@ -280,7 +280,7 @@ Partial Public Class clsSensorDBManager
             Try
                 Try
                     ' If the conversion fails, the base time keeps its previous value.
-                    m_objTempTime = Utilities.ConvertCollectTimeResulotion(UploadIntervals, returnFormat, REFERENCE_TIME.DATABASE_MARKUP, , True)
+                    m_objTempTime = Utilities.ConvertCollectTimeResulotion(UploadIntervals, returnFormat, REFERENCE_TIME.Midnight, , True)
                 Catch ex As Exception
                     Utilities.WriteErrorToFile("DataUploader", "TimeToCollect", ERRORLEVELS.FATALERROR, , "in  Utilities.ConvertCollectTimeResulotion {C}" + ex.ToString, , , "DataUploader", )
                 End Try
