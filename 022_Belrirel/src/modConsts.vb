@@ -1,4 +1,4 @@
-Module modConsts
+Public Module modConsts
     ''' <summary>
     ''' Feeds the AS_RELAY_40 arithmetic. Above 101 the last AS relay would reach 247 and collide
     ''' with OUTSIDE.
