@@ -29,7 +29,7 @@ Public Class CurtainSetup
 
     End Sub
     Private Sub CopyDataVer4(ByVal data_direction As DataDirection)
-        Dim conv_offset As Int32 = offset
+        Dim conv_offset As Int32 = 1
         Dim j As Integer = 0
         Dim upper_data_limit As Int32 = m_intTotalTableDataSize
         ' Len gives the packed size of one record, so the loop runs once per record; a data

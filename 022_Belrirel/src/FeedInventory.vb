@@ -342,7 +342,7 @@ Public Class FeedInventory
         Dim l_intScaleLoopIndex As Integer
 
         For l_intScaleLoopIndex = 0 To 3
-            If m_objScaleLayout(l_intScaleLoopIndex) = ScaleType.Feed_Silo1 Or m_objScaleLayout(l_intScaleLoopIndex) = ScaleType.Feed_Silo2 Then
+            If m_objScaleLayout(l_intScaleLoopIndex) = ScaleTypes.Feed_Silo1 Or m_objScaleLayout(l_intScaleLoopIndex) = ScaleTypes.Feed_Silo2 Then
                 m_boolFeedBinSelect = True
                 Exit For
             End If

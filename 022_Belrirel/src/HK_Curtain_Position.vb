@@ -138,7 +138,7 @@ Public Class HK_Curtain_Position
         Next
         ' run on all relays. if found  one in use, set the relay in the flag
         For i = 1 To 40
-            Select Case m_objRelayLayout.Relay_Layout(i)
+            Select Case m_objRelayLayout.Relay(i)
                 Case modConsts.Relays.CURT1_OP
                     m_objCurtainRelays(0) = True
                 Case modConsts.Relays.CURT2_OP

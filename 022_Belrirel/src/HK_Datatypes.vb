@@ -323,6 +323,11 @@ Public Enum Mixed_Devices As Integer
     Female_2
     Male_2
     Average
+    ''' <summary>
+    ''' The last of the four sex scales: ScaleHistory reads and writes Female_1 to these.
+    ''' </summary>
+    Scale_4_Sex = Male_2
+    Female_3 = Male_2
 End Enum
 
 ''' <summary>

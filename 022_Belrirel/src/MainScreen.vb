@@ -24,7 +24,7 @@ Public Class MainScreen
             If relay_index = -1 Then Return False
             Dim status As RelayStatus = main_screen.Outputs(relay_index)
             ' Only Normal and Test_And_Interlock count as on. Every other status is off.
-            If status = RelayStatus.Normal Or status = RelayStatus.Test_And_Interlock Then
+            If status = DalnoMex.RelayStatus.Normal Or status = DalnoMex.RelayStatus.Test_And_Interlock Then
                 Return True
             Else
                 Return False

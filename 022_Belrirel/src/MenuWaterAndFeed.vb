@@ -281,17 +281,17 @@ Partial Public Class WaterAndFeed
         'Water Relay
         For index = 1 To 40
             ' Layout positions 1 to 40 are scanned. Each matching position adds one column.
-            Dim device As Relays = m_objRelayLayout.RelayLayout(index)
+            Dim device As Relays = m_objRelayLayout.Relay(index)
             If (device = Relays.WATER1 OrElse device = Relays.WATER2) Then
                 ' The slot index is the offset from WATER1, and from FEED1 and AUGER1 below. It
                 ' fits the two-entry arrays only while each pair has consecutive values.
-                water_relay(m_objRelayLayout.RelayLayout(index) - Relays.WATER1) = 1
+                water_relay(m_objRelayLayout.Relay(index) - Relays.WATER1) = 1
                 m_intTableTotalColumns += 1
             ElseIf (device >= Relays.FEED1 AndAlso device <= Relays.FEED2) Then
-                feed_relay(m_objRelayLayout.RelayLayout(index) - Relays.FEED1) = 1
+                feed_relay(m_objRelayLayout.Relay(index) - Relays.FEED1) = 1
                 m_intTableTotalColumns += 1
             ElseIf (device >= Relays.AUGER1 AndAlso device <= Relays.AUGER2) Then
-                auger_relay(m_objRelayLayout.RelayLayout(index) - Relays.AUGER1) = 1
+                auger_relay(m_objRelayLayout.Relay(index) - Relays.AUGER1) = 1
                 m_intTableTotalColumns += 1
 
             End If

@@ -36,7 +36,7 @@ Public Class RelaysTest
     Public ReadOnly Property RelayImage(ByVal index As Integer, ByVal card_num As Integer) As Integer
         Get
             'Figure out the default image and the Card Type
-            Select Case m_objSwitches.Item(card_num)
+            Select Case m_objSwitches.CardsType(card_num)
                 Case RelayCardType.NONE
                     Return 0
 

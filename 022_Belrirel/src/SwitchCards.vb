@@ -19,7 +19,7 @@ Public Class SwitchCards
         m_intTableCommandID = 21
     End Sub
 
-    Default Public ReadOnly Property SwitchCard(ByVal index As Integer) As RelayCardType
+    Default Public ReadOnly Property CardsType(ByVal index As Integer) As RelayCardType
         Get
             ' Card numbers run from 1 to 8. Any other number shows a message box and reads as
             ' No_Card instead of throwing.

@@ -434,7 +434,7 @@ Public Class LpcVersion
         Me.m_intTableCommandID = 127
     End Sub
 
-    Default Public ReadOnly Property Item(ByVal index As Int32) As Byte
+    Default Public ReadOnly Property NumOfVersions(ByVal index As Int32) As Byte
         Get
             ' Valid indices are 1 to 8. Any other index shows a message box and returns 0.
             If index > 0 And index < 9 Then

@@ -50,7 +50,7 @@ Public Class TempDefinition
 
     End Sub
     Private Sub CopyDataVer6(ByVal data_direction As DataDirection)
-        Dim conv_offset As Int32 = offset
+        Dim conv_offset As Int32 = 1
         Dim j As Integer = 0
         Dim upper_data_limit As Int32 = m_intTotalTableDataSize
         Dim element_size As Int32 = Len(temp_definition(0))
