@@ -166,12 +166,12 @@ Public Class HK_Curtain_Position
             End Select
         Next
         ' run on all analogs. if found one in use, set the relay in the flag
-        For i = 1 To modConsts.Curtains
-            ' Only the first modConsts.Curtains analog outputs are checked. A value from CURT1 to
+        For i = 1 To m_objAnalogOutput.AnalogOutCount
+            ' Every analog output is checked. A value from CURT1 to
             ' CURT12 maps to curtain index value - CURT1; for example, CURT1 + 3 marks the fourth
             ' curtain. This relies on CURT1..CURT12 being consecutive.
-            If m_objAnalogOutput.Analog_Output(i - 1) >= modConsts.Analogs.CURT1 And m_objAnalogOutput.Analog_Output(i - 1) <= modConsts.Analogs.CURT12 Then
-                m_objCurtainRelays(m_objAnalogOutput.Analog_Output(i - 1) - modConsts.Analogs.CURT1) = True
+            If m_objAnalogOutput.AnalogOut(i - 1) >= modConsts.Analogs.CURT1 And m_objAnalogOutput.AnalogOut(i - 1) <= modConsts.Analogs.CURT12 Then
+                m_objCurtainRelays(m_objAnalogOutput.AnalogOut(i - 1) - modConsts.Analogs.CURT1) = True
             End If
         Next
         '-------------------------------------
@@ -186,7 +186,7 @@ Public Class HK_Curtain_Position
             If m_objCurtainRelays(i) Then
 
                 ' Curtain names are read with index i + 1, one above the row index.
-                dg_table(i, 1) = m_objSetCurtain.Curtains(i + 1)
+                dg_table(i, 1) = m_objSetCurtain.Mode(i + 1)
                 ' Values of 0 or less show Close, 100 or more show Open, and anything in between
                 ' shows the number.
                 If m_objHotKeys.hot_keys.Curtain(i, 0) <= 0 Then

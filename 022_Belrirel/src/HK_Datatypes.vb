@@ -6,6 +6,13 @@ Public Enum LightDimmer As Integer
     LightDimmer2 = 6
     LightDimmer3 = 7
     LightDimmer4 = 8
+    ''' <summary>
+    ''' The names FarmNet's main screen uses for the dimmers of light relays 1 and 2 and on.
+    ''' </summary>
+    AnalogOutput6 = LightDimmer1
+    AnalogOutput7 = LightDimmer2
+    AnalogOutput8 = LightDimmer3
+    AnalogOutput9 = LightDimmer4
 End Enum
 
 'Original PC caption: Feed History

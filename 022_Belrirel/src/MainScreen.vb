@@ -36,6 +36,25 @@ Public Class MainScreen
             Return main_screen
         End Get
     End Property
+    ''' <summary>
+    ''' The name FarmNet's cControl2_82 reads the record under.
+    ''' </summary>
+    Public ReadOnly Property MainScreen() As MainScreen_Struct
+        Get
+            Return main_screen
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' FarmNet's main screen read: reads the whole table through the message assembly and answers
+    ''' in Communication.ProtocolError values, 0 when the read succeeded, else the last Nack.
+    ''' </summary>
+    Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
+        m_intControllerID = Primary
+        ReDim conv_buf(m_intTotalTableDataSize)
+        If m_objTableInitSet.CommunicationMessageAssembly.ReadMainScreen(conv_buf, Primary, m_intTableCommandID, CUShort(m_intTotalTableDataSize), 0US, CByte(Table_Version)) Then Return 0
+        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
+    End Function
 
 #Region "Room and Ambient"
 

@@ -231,7 +231,7 @@ Public Class SpeedFanLevels
         ' num is an output number from 1 to 4. It is compared against the numbers held in the
         ' AnalogOutput list, not against list positions.
         For i = 1 To m_objAnalogOutput.AnalogOutCount
-            If m_objAnalogOutput.Item(i - 1) = num Then
+            If m_objAnalogOutput.AnalogOut(i - 1) = num Then
                 Return True
             End If
         Next

@@ -63,6 +63,25 @@ Public Module modConsts
 
     Public Const MAX_DIGITAL_INTPUT As Short = 2
 
+    Public Const Curtains As Short = TOTAL_CURTAINS
+
+    ''' <summary>
+    ''' Function codes of the analog outputs (AnalogOutput, PPE_Install_Analog_Out_Combo0 to 26):
+    ''' 1 to 4 are the variable speeds (VARIABLE_SPEED), 5 to 8 the light dimmers (LightDimmer) and
+    ''' the twelve curtains follow.
+    ''' </summary>
+    Public Enum Analogs As Byte
+        CURT1 = 9
+        CURT12 = CURT1 + TOTAL_CURTAINS - 1
+    End Enum
+
+    ''' <summary>
+    ''' Sys_CurtainLevel.StagesForCalibration reads 0 while no stages are set for calibration.
+    ''' </summary>
+    Public Enum Hmi_Relays As Byte
+        Not_Used = 0
+    End Enum
+
     '**********************************************************'
     Public Enum LevelControl
         CM_ByDay                '0
