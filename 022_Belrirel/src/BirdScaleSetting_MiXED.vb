@@ -54,7 +54,7 @@ Partial Public Class BirdScaleSetting_MIXED
 
         If Not m_objScaleTimes Is Nothing Then
             ' The times object's CopyData runs right before its own TransmitData.
-            m_objScaleTimes.CopyData()
+            m_objScaleTimes.CopyData(DalnoMex.DataDirection.DATA_TO_CONTROLLER)
             If Not m_objScaleTimes.TransmitData(Primery, offset) Then
                 Return False
             End If

@@ -25,3 +25,13 @@ Public Enum HotKeyLayout As Byte
     Curve_Setup = 1
     Cycle = 1
 End Enum
+
+''' <summary>
+''' Command numbers named after their menu table. The menu 1 tables take 30 to 40 in menu order
+''' (Menu_1_5P NaturalConditions 36, Menu_1_10P ControlMode 39, Menu_1_9P SystemParameters 40), so
+''' the natural curtain (1.6) and wind program (1.7) tables take the free 37 and 38.
+''' </summary>
+Public Enum TABLES As Short
+    Menu_1_6P_curtains = 37
+    Menu_1_7P_windProgram = 38
+End Enum

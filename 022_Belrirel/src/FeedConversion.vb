@@ -95,12 +95,12 @@ Public Class FeedConversion
 
         If m_enumScaleMode = ScaleMode.SEXED Then
             For index = 0 To m_intTableTotalRows - 1
-                dg_table.Item(index, 1) = WeightToViewNoFormat(Me.Item(index, 
+                dg_table.Item(index, 1) = WeightToViewNoFormat(Me(index, 
                                                                        Sexed_Devices.Average).Weight)
             Next
         Else
             For index = 0 To m_intTableTotalRows - 1
-                dg_table.Item(index, 1) = WeightToViewNoFormat(Me(index, 
+                dg_table.Item(index, 1) = WeightToViewNoFormat(GetMixedData(index, 
                                                                   Mixed_Devices.Average).Weight)
             Next
         End If

@@ -110,7 +110,7 @@ Public Class Last100Weights
     Private Function DisplayDataGridVer1(ByRef dg_display As datagridDisplay) As Boolean
         Dim k As Integer
 
-        For k = 0 To Me.table_total_columns - 1
+        For k = 0 To Me.TableTotalColumns - 1
             dg_display.ColumnAlignment(k) = DataGridViewContentAlignment.MiddleCenter
             ' Header keys differ by mode: count mode uses PPE_Scale_Last1 to Last6, static mode
             ' PPE_Scale_LastM0 to LastM3.

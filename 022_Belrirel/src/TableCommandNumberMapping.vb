@@ -337,7 +337,6 @@ Public Class PlugAndPlay
         ''' leaves digital as Nothing, which makes Digital and CopyData throw.
         ''' </summary>
         Sub New(PNP_TableVersion As TableVersion)
-            Me = New PlugAndPlay_Struct()
             ReDim slot(NUMBER_OF_SLOTS - 1)
             ReDim analog_in(1)
             Select Case PNP_TableVersion

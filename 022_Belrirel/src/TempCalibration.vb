@@ -66,7 +66,7 @@ Public Class TempCalibration
     Private Function DisplayDataGridVer5(ByRef dg_display As datagridDisplay) As Boolean
         Dim i As Integer
 
-        For i = 0 To Me.table_total_columns - 1
+        For i = 0 To Me.TableTotalColumns - 1
             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
         Next i
 
@@ -93,7 +93,7 @@ Public Class TempCalibration
             End If
         Next
 
-        For i = 0 To Me.table_total_rows - 1
+        For i = 0 To Me.TableTotalRows - 1
             If IsNumeric(dg_display.Item(i, 2)) = False Then
                 ' Any calibration cell that is not numeric is shown as "-----".
                 dg_display.Item(i, 2) = "-----"
@@ -124,7 +124,7 @@ Public Class TempCalibration
     Private Sub UpdateDataGridVer5(ByRef dg_table As datagridTable)
         Dim index As Integer
 
-        For index = 0 To Me.table_total_rows - 1
+        For index = 0 To Me.TableTotalRows - 1
             dg_table.AddData(index + 1, index, 0)
 
             'Show devices with no Temp sensor
