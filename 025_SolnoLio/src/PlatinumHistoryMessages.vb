@@ -254,6 +254,15 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
         DayOff
         [Time]
         TimeOff
+        ''' <summary>
+        ''' The names Belrirel's NewHistoryAlarm and NewHistoryEvent (2.82) fill the record under.
+        ''' </summary>
+        CONTROLLER_NUMBER = Number
+        CONTROLLER_SOURCE = Source
+        CONTROLLER_DAY = Day
+        CONTROLLER_DAY_OFF = DayOff
+        CONTROLLER_TIME = [Time]
+        CONTROLLER_TIME_OFF = TimeOff
     End Enum
 
     Protected Structure MessagesHistoryRecordData 'fake structure only used as type for construction

@@ -114,6 +114,14 @@ Public Class SensorHistory
         Public MaximumValue As Single
     End Structure
 #End Region
+    ''' <summary>
+    ''' The value a 2.82 controller puts in a day's minimum when the sensor could not be read
+    ''' (Belrirel's NewHistoryCO2 and NewHistoryHumidity show PP_na then); the same 10000 marks a
+    ''' missing temperature sensor on its main screen (Belrirel.TempCalibration).
+    ''' </summary>
+    Public Enum SensorHistoryStructType
+        SensorsParameterPointingProblem = 10000
+    End Enum
     Protected Enum SensorStructMembers
         Average = 0
         Minimum = 1
