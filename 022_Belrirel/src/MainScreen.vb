@@ -46,13 +46,11 @@ Public Class MainScreen
     End Property
 
     ''' <summary>
-    ''' FarmNet's main screen read: reads the whole table through the message assembly and answers
-    ''' in Communication.ProtocolError values, 0 when the read succeeded, else the last Nack.
+    ''' FarmNet's main screen read: reads the whole table and answers in Communication.ProtocolError
+    ''' values, 0 when the read succeeded, else the message assembly's last Nack.
     ''' </summary>
     Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
-        m_intControllerID = Primary
-        ReDim conv_buf(m_intTotalTableDataSize)
-        If m_objTableInitSet.CommunicationMessageAssembly.ReadMainScreen(conv_buf, Primary, m_intTableCommandID, CUShort(m_intTotalTableDataSize), 0US, CByte(Table_Version)) Then Return 0
+        If ReadData(Primary, 0US) Then Return 0
         Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
     End Function
 

@@ -29,6 +29,7 @@ Public Class BelrirelTests
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="9" Type="28" ProtocolVersion="515" SubType="0" BigEndian="false">
                     <Table Command="30" Size="242"/>
+                    <Table Command="126" Size="164"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -43,7 +44,10 @@ Public Class BelrirelTests
         Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
         prefs.EventManager = m_objEventManager
         prefs.LangCollection = New LanguageCollection(Lang.ENGLISH)
-        prefs.m_objControllerCommandsSet = <Commands><Command_30><Size>242</Size><Version>1</Version></Command_30></Commands>
+        prefs.m_objControllerCommandsSet = <Commands>
+                                              <Command_30><Size>242</Size><Version>1</Version></Command_30>
+                                              <Command_126><Size>164</Size><Version>6</Version></Command_126>
+                                          </Commands>
         Return prefs
     End Function
 
@@ -72,6 +76,28 @@ Public Class BelrirelTests
         table.ConvertDataFromStructureToDataTable(dg_table)
         Return dg_table
     End Function
+
+    <Fact>
+    Public Sub MainScreenReadAsFarmNetReadsItGivesTheRecordAndTheNack()
+        ' Alarm block: one critical alarm (5); relay output 3 in Normal; growth day 21.
+        Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(126).Bytes
+        BitConverter.GetBytes(&H101S).CopyTo(bytes, 0)
+        BitConverter.GetBytes(5S).CopyTo(bytes, 2)
+        bytes(32 + 3) = RelayStatus.Normal
+        BitConverter.GetBytes(21S).CopyTo(bytes, 74)
+        Dim screen As New Belrirel.MainScreen()
+        screen.InitializeTable(Preferences())
+
+        Assert.Equal(CInt(ProtocolError.SUCCESS), screen.ReadMainScreen(CONTROLLER_ID, False))
+        screen.CopyData(DataDirection.FROM_RAW_DATA_TO_TABLE)
+        Assert.Equal(21S, screen.MainScreen.Day)
+        Assert.True(screen.RelayStatusOn(3))
+        Assert.False(screen.RelayStatusOn(4))
+        Assert.Equal(Alarm_Status.Critical_Alarm, screen.Global_Alarm_Status)
+
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables.Remove(126)
+        Assert.Equal(CInt(ProtocolError.NackUnknown), screen.ReadMainScreen(CONTROLLER_ID, False))
+    End Sub
 
     <Fact>
     Public Sub TemperatureCurveShowsTheControllersBytesAndSendsTheEditBack()
