@@ -43,7 +43,7 @@ Public Class FanAirCapacity
     End Sub
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         Dim i As Integer
-        Dim conv_offset As Integer = 0
+        Dim conv_offset As Integer = 1
 
 
         For i = 0 To m_sngFanCapacity.Length - 1
@@ -56,7 +56,7 @@ Public Class FanAirCapacity
     ''' </summary>
     Private Sub CopyDataVer2(ByVal data_direction As DataDirection)
         Dim i As Integer
-        Dim conv_offset As Integer = 0
+        Dim conv_offset As Integer = 1
 
         For i = 0 To m_sngFanCapacity.Length - 1
             ElementConverter(conv_buf, m_sngFanCapacity(i), data_direction, conv_offset, IsBigEndian)
