@@ -70,8 +70,8 @@ Partial Public Class Settings
         For idx_id As Timers = Timers.Timer1 To Timers.Timer3
             ' Only the start and end times go through FromTimeToNum. TimeOn and TimeOff are
             ' stored as entered.
-            m_structSettings.TimerSetting(idx_id).FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.FromTime#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).FromTime))
-            m_structSettings.TimerSetting(idx_id).ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.ToTime#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).ToTime))
+            m_structSettings.TimerSetting(idx_id).FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.FromTime#" & idx_id + 1, , , FromNumToTime(m_structSettings.TimerSetting(idx_id).FromTime)))
+            m_structSettings.TimerSetting(idx_id).ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "TimerSetting.ToTime#" & idx_id + 1, , , FromNumToTime(m_structSettings.TimerSetting(idx_id).ToTime)))
             m_structSettings.TimerSetting(idx_id).TimeOn = GetValueFromGridByName(dg_table, "TimerSetting.TimeOn#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).TimeOn)
             m_structSettings.TimerSetting(idx_id).TimeOff = GetValueFromGridByName(dg_table, "TimerSetting.TimeOff#" & idx_id + 1, , , m_structSettings.TimerSetting(idx_id).TimeOff)
         Next
@@ -93,7 +93,7 @@ Partial Public Class Settings
 
         ' Here the row suffix is the enum value itself, with no plus one, so the grid rows for
         ' these fans must be named to match.
-        For index As ON_OFF_FAN = ON_OFF_FAN.Fan3 To Settings.ON_OFF_FAN.Cooling2
+        For index As ON_OFF_FAN = ON_OFF_FAN.Fan3 To ON_OFF_FAN.Fan9
             m_structSettings.OnOffFanSetting(index).Temp_On = DiffToTransmit(GetValueFromGridByName(dg_table, "OnOffFanSetting.Temp_On#" & index, , , m_structSettings.OnOffFanSetting(index).Temp_On))
             m_structSettings.OnOffFanSetting(index).Temp_Off = DiffToTransmit(GetValueFromGridByName(dg_table, "OnOffFanSetting.Temp_Off#" & index, , , m_structSettings.OnOffFanSetting(index).Temp_Off))
 
