@@ -24,7 +24,7 @@ Public Class MainScreen
             If relay_index = -1 Then Return False
             Dim status As RelayStatus = main_screen.Outputs(relay_index)
             ' Only Normal and Test_And_Interlock count as on. Every other status is off.
-            If status = RelayStatus.Normal Or status = RelayStatus.Test_And_Interlock Then
+            If status = DalnoMex.RelayStatus.Normal Or status = DalnoMex.RelayStatus.Test_And_Interlock Then
                 Return True
             Else
                 Return False
@@ -36,6 +36,23 @@ Public Class MainScreen
             Return main_screen
         End Get
     End Property
+    ''' <summary>
+    ''' The name FarmNet's cControl2_82 reads the record under.
+    ''' </summary>
+    Public ReadOnly Property MainScreen() As MainScreen_Struct
+        Get
+            Return main_screen
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' FarmNet's main screen read: reads the whole table and answers in Communication.ProtocolError
+    ''' values, 0 when the read succeeded, else the message assembly's last Nack.
+    ''' </summary>
+    Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
+        If ReadData(Primary, 0US) Then Return 0
+        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
+    End Function
 
 #Region "Room and Ambient"
 
