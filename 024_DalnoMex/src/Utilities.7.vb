@@ -8,7 +8,7 @@ Partial Public Class Utilities
 
     Public Shared Function ConvertCollectTimeResulotion(TimeIntervals As COLLECT_RESULOTION, returnFormat As COLLECT_RESULOTION_TIME_FORMAT,
                                                   referenceTime As REFERENCE_TIME, Optional selectTime As DateTime = Nothing,
-                                                  Optional ReturnValueAsDate As Boolean = True) As Object
+                                                  Optional ReturnValueAsDate As Boolean = False) As Object
         ' Starts at one minute in seconds and is multiplied by the interval's minutes: Two_Hours
         ' gives 60 * 120 = 7200 s. Unknown values fall back to one day, 86400 s, or 86,400,000 ms,
         ' which still fits an Integer.
@@ -83,8 +83,8 @@ Partial Public Class Utilities
                 End Select
 
         End Select
-        ' With the default ReturnValueAsDate = True, a non-InTime result is added to Now as a
-        ' number of seconds. Pass False to get the number itself.
+        ' With ReturnValueAsDate = True, a non-InTime result is added to Now as a number of
+        ' seconds. By default the number itself is returned.
         If returnFormat <> COLLECT_RESULOTION_TIME_FORMAT.InTime And ReturnValueAsDate = True Then ret_val = DateAdd(DateInterval.Second, CDbl(ret_val), Now)
         Return ret_val
     End Function
