@@ -121,13 +121,7 @@ Partial Class mfrmMain
     ''' not in Use
     ''' </summary>
     ''' <remarks></remarks>
-    Public MessageBlinkerTimer As New System.Windows.Forms.Timer
-
-    ''' <summary>
-    ''' not in Use
-    ''' </summary>
-    ''' <remarks></remarks>
-    Public IgnoreClearingSetting As Boolean = False
+    Public WithEvents MessageBlinkerTimer As New System.Windows.Forms.Timer
 
     ''' <summary>
     ''' not in Use

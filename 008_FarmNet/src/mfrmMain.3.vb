@@ -6,7 +6,6 @@ Partial Friend Class mfrmMain
     Inherits System.Windows.Forms.Form
 
 
-    Private WithEvents MessageBlinkerTimer As System.Windows.Forms.Timer
     Public ReadOnly Property OnMainScreen() As Boolean
         Get
             Return m_boolOnMainScreen

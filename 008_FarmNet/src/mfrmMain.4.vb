@@ -94,8 +94,8 @@ Partial Class mfrmMain
             ShowApplicationLogFileToolStripMenuItem.Text = Language("COMMON_Application_Logs")
             ShowLogToolStripMenuItem.Text = Language("COMMON_Core_Log")
 
-            ViewRotemNetLogToolStripMenuItem.Text = Language("COMMON_View_Log")
-            ResetRotemNetLogToolStripMenuItem.Text = Language("COMMON_Reset_Log")
+            ViewVelvonoNetLogToolStripMenuItem.Text = Language("COMMON_View_Log")
+            ResetVelvonoNetLogToolStripMenuItem.Text = Language("COMMON_Reset_Log")
 
             RestartLogToolStripMenuItem.Text = Language("COMMON_Devices_Log")
 
@@ -107,7 +107,7 @@ Partial Class mfrmMain
             ViewRNPLogToolStripMenuItem.Text = Language("COMMON_View_Log")
             ResetRNPLogToolStripMenuItem.Text = Language("COMMON_Reset_Log")
 
-            OpenRotemNetFolderToolStripMenuItem.Text = Language("COMMON_Open") & " " & My.Application.Info.ProductName & " " & Language("COMMON_Folder")
+            OpenVelvonoNetFolderToolStripMenuItem.Text = Language("COMMON_Open") & " " & My.Application.Info.ProductName & " " & Language("COMMON_Folder")
 
         Catch ex As Exception
 
@@ -317,6 +317,9 @@ Partial Class mfrmMain
 
 #Region "Windows Main Handlers"
     Private Sub mfrmMain_Load(eventSender As System.Object, eventArgs As System.EventArgs) Handles MyBase.Load
+
+        ' Sets the blinker timer of the main screen message.
+        modMain.Main()
 
         InitGlobalObject()
 

@@ -518,7 +518,7 @@ Partial Friend Class mfrmMain
     End Sub
 
 
-    Private Sub RotemNet_New_Features_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RotemNet_New_Features.Click
+    Private Sub RotemNet_New_Features_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles VelvonoNet_New_Features.Click
         Try
             ' A missing file returns silently, with no message.
             If IO.File.Exists(DalnoMex.ManualsFolder & My.Application.Info.ProductName & " new features.pdf") = False Then Exit Sub
@@ -658,7 +658,7 @@ Partial Friend Class mfrmMain
             Process.Start(SettingFolder & "Config.xml")
         End If
     End Sub
-    Private Sub OpenRotemNetFolderToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OpenRotemNetFolderToolStripMenuItem.Click
+    Private Sub OpenRotemNetFolderToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OpenVelvonoNetFolderToolStripMenuItem.Click
         Dim si As New ProcessStartInfo
         If GetTechnicianPwd() = True Then
             ' Explorer is started directly with the folder as its argument, not through the shell.
@@ -676,11 +676,11 @@ Partial Friend Class mfrmMain
 
     End Sub
 
-    Private Sub ViewRotemNetLogToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewRotemNetLogToolStripMenuItem.Click
+    Private Sub ViewRotemNetLogToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewVelvonoNetLogToolStripMenuItem.Click
         ViewLog(My.Application.Info.ProductName)
     End Sub
 
-    Private Sub ResetRotemNetLogToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ResetRotemNetLogToolStripMenuItem.Click
+    Private Sub ResetRotemNetLogToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ResetVelvonoNetLogToolStripMenuItem.Click
         RestartLog("RotenNet")
     End Sub
     Private Sub ViewTransporterLogToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewTransporterLogToolStripMenuItem.Click

@@ -1,0 +1,141 @@
+Imports System.IO
+Imports DalnoMex
+
+''' <summary>
+''' The members of the main window that its own files and the site call: the tables menu of the
+''' house in focus, the communication message, the log menu items and the form helpers.
+''' </summary>
+Partial Friend Class mfrmMain
+
+    ''' <summary>
+    ''' Closes the form held in frm, then shows NewForm in its place: modal when Modal is True
+    ''' (the caller reads the result after it closes), else modeless.
+    ''' </summary>
+    Public Sub OpenForm(ByRef frm As Form, NewForm As Form, Optional Modal As Boolean = False)
+        CloseForm(frm)
+        frm = NewForm
+        If Modal Then
+            frm.ShowDialog(Me)
+        Else
+            frm.Show()
+        End If
+    End Sub
+
+    Public Sub CloseForm(ByRef frm As Form)
+        If frm Is Nothing Then Exit Sub
+        If Not frm.IsDisposed Then
+            frm.Close()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Fills the tables menu (the tree at the side of the setting screen) with the main menus of the
+    ''' house in focus, each with its tables under it.
+    ''' </summary>
+    Public Sub BuildMenuForSelectedController()
+        m_treeViewCtrlSubMenuItems.Nodes.Clear()
+        If Not PanelTablesMenu.Controls.Contains(m_treeViewCtrlSubMenuItems) Then
+            m_treeViewCtrlSubMenuItems.Dock = DockStyle.Fill
+            m_treeViewCtrlSubMenuItems.ImageList = ImageListTablesMenu
+            PanelTablesMenu.Controls.Add(m_treeViewCtrlSubMenuItems)
+        End If
+        If mySite Is Nothing OrElse mySite.m_objHouseInFocus Is Nothing Then Exit Sub
+        Dim control As cController = mySite.m_objHouseInFocus.Value
+        If Not control.MenuCreated() Then Exit Sub
+        For Each mainItem As KeyValuePair(Of String, String) In control.MainMenuItems
+            Dim mainNode As TreeNode = m_treeViewCtrlSubMenuItems.Nodes.Add(mainItem.Key, mainItem.Value)
+            For intItem As Integer = 0 To control.get_NumberOfMenuItems(mainItem.Key) - 1
+                mainNode.Nodes.Add(control.get_MenuItemKey(mainItem.Key, CByte(intItem)), control.get_MenuItemName(mainItem.Key, CByte(intItem)))
+            Next
+        Next
+        SetMenuPanelWidth()
+    End Sub
+
+    ''' <summary>
+    ''' Widens the tables menu to its longest item, once per start unless m_boolResetMenuWidth is
+    ''' set again.
+    ''' </summary>
+    Public Sub SetMenuPanelWidth()
+        If Not m_boolResetMenuWidth And m_intMenuWidth > 0 Then
+            PanelTablesMenu.Width = m_intMenuWidth
+            Exit Sub
+        End If
+        Dim intWidth As Integer = PanelTablesMenu.MinimumSize.Width
+        For Each node As TreeNode In m_treeViewCtrlSubMenuItems.Nodes
+            intWidth = Math.Max(intWidth, TextRenderer.MeasureText(node.Text, m_treeViewCtrlSubMenuItems.Font).Width + 40)
+            For Each subNode As TreeNode In node.Nodes
+                intWidth = Math.Max(intWidth, TextRenderer.MeasureText(subNode.Text, m_treeViewCtrlSubMenuItems.Font).Width + 60)
+            Next
+        Next
+        If intWidth > 0 Then
+            m_intMenuWidth = intWidth
+            PanelTablesMenu.Width = m_intMenuWidth
+            m_boolResetMenuWidth = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Opens again the table last chosen in the tables menu.
+    ''' </summary>
+    Public Sub ReLoadTable()
+        If m_strSelectedTableKey = "" Then Exit Sub
+        Dim nodes() As TreeNode = m_treeViewCtrlSubMenuItems.Nodes.Find(m_strSelectedTableKey, True)
+        If nodes.Length > 0 Then
+            m_treeViewCtrlSubMenuItems.SelectedNode = Nothing
+            m_treeViewCtrlSubMenuItems.SelectedNode = nodes(0)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the "please wait" message while data goes to or comes from a house.
+    ''' </summary>
+    Public Sub ShowCommunicationInfoForm(Direction As DataDirection)
+        DisplayUserMessage("", 0)
+    End Sub
+
+    Public Sub CloseCommunicationInfoForm()
+        HideUserMessage()
+    End Sub
+
+    ''' <summary>
+    ''' Opens a log file (LogsFolder\NAME.Log) with the program the system gives for it.
+    ''' </summary>
+    Private Sub ViewLog(LogName As String)
+        Dim strFile As String = LogsFolder & LogName & ".Log"
+        If File.Exists(strFile) Then
+            Process.Start(strFile)
+        Else
+            MessageBox.Show(strFile, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The program's own log is reset through its logger; the others are archived and emptied.
+    ''' </summary>
+    Private Sub RestartLog(LogName As String)
+        If LogName = "RotenNet" Then
+            Utilities.ResetLog()
+            Exit Sub
+        End If
+        Dim strFile As String = LogsFolder & LogName & ".Log"
+        If File.Exists(strFile) Then
+            Directory.CreateDirectory(LogsFolder & "Archive")
+            File.Copy(strFile, LogsFolder & "Archive\" & LogName & "_" & Format(Now, "yyyyMMdd_HHmmss") & ".Log", True)
+            File.WriteAllText(strFile, "")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' True when the house in focus is an AC2000 controller (broiler, breeder or pigs).
+    ''' </summary>
+    Private Function AC2000FamilyController() As Boolean
+        If mySite Is Nothing OrElse mySite.m_objHouseInFocus Is Nothing Then Return False
+        Return TypeOf mySite.m_objHouseInFocus.Value Is cControl_AC2000Broiler Or TypeOf mySite.m_objHouseInFocus.Value Is cControl_AC2000Breeder
+    End Function
+
+    Private Sub ShowWEBServicesRegistrationForm()
+        Dim frmRegister As New frmSensorsDBServiceRegister
+        frmRegister.ShowDialog(Me)
+    End Sub
+
+End Class
