@@ -273,9 +273,9 @@ Partial Public MustInherit Class cController
         End If
         'this section is not released m_objControllerMenus in load farmsList from DB
 
-        For intMenuItemIndex As Byte = 0 To CByte(get_NumberOfMenuItems("History") - 1)
-            listTableKeys.Add(get_MenuItemKey("History", intMenuItemIndex))
-            listTablesNames.Add(get_MenuItemName("History", intMenuItemIndex))
+        For intMenuItemIndex As Byte = 0 To CByte(NumberOfMenuItems("History") - 1)
+            listTableKeys.Add(MenuItemKey("History", intMenuItemIndex))
+            listTablesNames.Add(MenuItemName("History", intMenuItemIndex))
         Next
         ' These entries are matched by key, not by display name. Keys and names are removed at the
         ' same index so the two lists stay aligned.
@@ -296,7 +296,7 @@ Partial Public MustInherit Class cController
             ' Scale History lives under the Scale menu, so it is added separately with its name in
             ' the current language.
             listTableKeys.Add("Scale History")
-            listTablesNames.Add(m_objControllerMenus.get_MenuItemName("Scale", "Scale History", config_set.global_set.languageIndex))
+            listTablesNames.Add(m_objControllerMenus.MenuItemName("Scale", "Scale History", config_set.global_set.languageIndex))
         End If
 
         For intIndex = 0 To listTableKeys.Count - 1
@@ -343,10 +343,10 @@ Partial Public MustInherit Class cController
             TableObj.TableName = TableNameKey
             ' The History menu is tried first. Scale keys fall back to the Scale menu when History
             ' gives an empty name.
-            TableObj.TableLangaugeName = get_SubMenuItemLangaugeNameByKey("History", TableNameKey)
+            TableObj.TableLangaugeName = SubMenuItemLangaugeNameByKey("History", TableNameKey)
             If TableObj.TableLangaugeName = "" Then
                 If TableNameKey.Contains("Scale") Then
-                    TableObj.TableLangaugeName = get_SubMenuItemLangaugeNameByKey("Scale", TableNameKey)
+                    TableObj.TableLangaugeName = SubMenuItemLangaugeNameByKey("Scale", TableNameKey)
                 End If
             End If
             
@@ -505,7 +505,7 @@ Partial Public MustInherit Class cController
                 If Not m_enumControllerType.ToString.Contains("AC") AndAlso m_listStrNamesOfTablesSelectedForCollect.Item(_intTableItems).Contains("Scale") Then
                     strmenu = "Scale"
                 End If
-                strTableLanguageName = get_SubMenuItemLangaugeNameByKey(strmenu, strTableKey)
+                strTableLanguageName = SubMenuItemLangaugeNameByKey(strmenu, strTableKey)
                 ' Tables with no language name are left out, and a key seen twice is kept only
                 ' once.
                 If strTableLanguageName <> "" Then

@@ -53,7 +53,6 @@ Partial Public MustInherit Class cController
         End Try
 
     End Sub
-    Private Delegate Sub ShowSetFormDelegate()
     Private Sub ShowSetForm()
         ' The form is touched only on its own UI thread, so calls from other threads are passed
         ' through Invoke.

@@ -41,13 +41,6 @@ Partial Class clsSite
         MAIN_SCREEN        ' Dispaly one of the main screen
         TABLE_READING      ' One of the tables is being worked on
     End Enum
-    Private Structure HotKeysContainer
-        Public m_objHotKey As cTable
-        Public m_frmHotKeyForm As FrmHotKeys
-        Public m_intHotKeyNumber As Integer
-        Public m_intHotKeyHouseID As Integer
-    End Structure
-
     Public Enum CollectStates
         COLLECT_GET_HOUSE
         COLLECT_GET_HOUSE_COLLECT_TABLES

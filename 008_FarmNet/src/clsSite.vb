@@ -323,9 +323,9 @@ Partial Friend Class clsSite
 
 
     ''' <summary>
-    ''' True if any of the given types exists in the site. With no arguments it returns False.
+    ''' True if any of the given types exists in the site. With an empty list it returns False.
     ''' </summary>
-    Default Public ReadOnly Property ControllerTypeExistInSite(ByVal ParamArray TypeOfControllerList() As ControllerType) As Boolean
+    Default Public ReadOnly Property ControllerTypeExistInSite(ByVal TypeOfControllerList() As ControllerType) As Boolean
         Get
             For Each TypeOfController As ControllerType In TypeOfControllerList
                 If m_enumListSiteControllersTypes.Contains(TypeOfController) Then

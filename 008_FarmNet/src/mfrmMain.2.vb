@@ -17,13 +17,13 @@ Partial Class mfrmMain
     ''' the main passivis data
     ''' </summary>
     ''' <remarks></remarks>
-    Private dt_main_screen As New DataTable("mydatatable")
+    Friend dt_main_screen As New DataTable("mydatatable")
     Private m_dtMainScreen As New DataTable("mydatatable")
     ''' <summary>
     ''' The settings data
     ''' </summary>
     ''' <remarks></remarks>
-    Private dt_tables As New DataTable("mydatatable2")
+    Friend dt_tables As New DataTable("mydatatable2")
 
     ''' <summary>
     ''' True if we are currently in the main screen, false if we are in the setting tables screen
@@ -62,7 +62,7 @@ Partial Class mfrmMain
     ''' <summary>
     ''' Created in the signaled state, so a wait on it returns at once until something calls Reset.
     ''' </summary>
-    Dim _TableReadInProcessMutex As New ManualResetEvent(True)
+    Friend _TableReadInProcessMutex As New ManualResetEvent(True)
 
     Dim m_objSize As SizeF = New SizeF
 

@@ -42,10 +42,11 @@ Partial Friend Class mfrmMain
         If mySite Is Nothing OrElse mySite.m_objHouseInFocus Is Nothing Then Exit Sub
         Dim control As cController = mySite.m_objHouseInFocus.Value
         If Not control.MenuCreated() Then Exit Sub
-        For Each mainItem As KeyValuePair(Of String, String) In control.MainMenuItems
-            Dim mainNode As TreeNode = m_treeViewCtrlSubMenuItems.Nodes.Add(mainItem.Key, mainItem.Value)
-            For intItem As Integer = 0 To control.get_NumberOfMenuItems(mainItem.Key) - 1
-                mainNode.Nodes.Add(control.get_MenuItemKey(mainItem.Key, CByte(intItem)), control.get_MenuItemName(mainItem.Key, CByte(intItem)))
+        For intMain As Integer = 0 To control.NumberOfMainMenuItems - 1
+            Dim strMenuKey As String = control.MainMenuItemKey(CByte(intMain))
+            Dim mainNode As TreeNode = m_treeViewCtrlSubMenuItems.Nodes.Add(strMenuKey, control.MainMenuItemName(CByte(intMain)))
+            For intItem As Integer = 0 To control.NumberOfMenuItems(strMenuKey) - 1
+                mainNode.Nodes.Add(control.MenuItemKey(strMenuKey, CByte(intItem)), control.MenuItemName(strMenuKey, CByte(intItem)))
             Next
         Next
         SetMenuPanelWidth()

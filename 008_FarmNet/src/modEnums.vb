@@ -21,4 +21,15 @@ Public Module modEnums
     Public Enum ERROR_RETURN_CODES As Byte
         NONE = 0
     End Enum
+
+    ''' <summary>
+    ''' The severity and level the internet connection form gives its log lines.
+    ''' </summary>
+    Public Enum ErrorSeverity As Byte
+        Normal = 0
+    End Enum
+
+    Public Enum LogLevel
+        Normal = 0
+    End Enum
 End Module
