@@ -490,7 +490,7 @@ Partial Public MustInherit Class cController
         Dim strmenu As String = "History"
         Dim strTableKey As String
         ' The farm name comes from the global settings entry for the current connection type.
-        Dim _strFarmName As String = config_set.global_set.Item(config_set.comm_set.conn_type)
+        Dim _strFarmName As String = config_set.global_set.FarmName(config_set.comm_set.conn_type)
         If m_listStrNamesOfTablesSelectedForCollect Is Nothing Then
             ' Loaded only when no list has been set. It is then kept on the member, so later calls
             ' reuse it instead of reloading.

@@ -225,7 +225,7 @@ Public Class clsSaveAndLoad
         AddHandler EventManagerObj.ProtocolError, AddressOf HandleProtocolErrorEvent
         m_strDBFolder = DBFolder
         m_strReportFileFolder = LogFolder & "Save And Load Reports\"
-        m_strFarmName = config_set.global_set.Item(config_set.comm_set.conn_type)
+        m_strFarmName = config_set.global_set.FarmName(config_set.comm_set.conn_type)
         m_strTableNameTitle = Language.Item("COMMON_Table") & " " & Language.Item("COMMON_Name")
         m_objDownloadForm = New frmNewSaveSetting
         m_objUploadForm = New frmUploadSettingToController

@@ -240,7 +240,7 @@ Partial Friend Class clsSite
 	''' <param name="ControllerNumber"></param>
 	''' <remarks></remarks>
 	Public Sub SetCurrentControllerInSettingMode(ControllerNumber As Integer)
-		Dim node_house_in_focus = Me.get_Node(ControllerNumber)
+		Dim node_house_in_focus = Me.Node(ControllerNumber)
 
 		' An unknown controller number leaves the house in focus unchanged.
 		If Not node_house_in_focus Is Nothing Then
@@ -283,8 +283,8 @@ Partial Friend Class clsSite
 					Utilities.WriteLoggerFile("clsSite", "UpdateSettingTabs", 0, 0, "Add {1} Tab for house: " + controllerBeeingValidatedID.ToString + " current # tabPages: " + g_frmMainForm.HousesSettingTablesTabs.TabPages.Count.ToString, 0, True, False, "", False, False)
 
 					TabKey = controllerBeeingValidatedID.ToString
-					If Not Me.get_Node(controllerBeeingValidatedID.ToString).Value.NameItem = "" Then
-						TabKey = Language.Item("COMMON_House") & " " & Me.get_Node(controllerBeeingValidatedID.ToString).Value.NameItem
+					If Not Me.Node(controllerBeeingValidatedID.ToString).Value.NameItem = "" Then
+						TabKey = Language.Item("COMMON_House") & " " & Me.Node(controllerBeeingValidatedID.ToString).Value.NameItem
 					End If
 
 					TabName = controllerBeeingValidatedID.ToString
@@ -487,7 +487,7 @@ Partial Friend Class clsSite
 
 		Dim intSetResulotionAccordingToSeconds As Integer = 60
 
-		Dim datCurrentDateTime As Date = CurrentControllerInMainScreenProcess.Value.Item(RequestedDataToCollect)
+		Dim datCurrentDateTime As Date = CurrentControllerInMainScreenProcess.Value.LastCollectTime(RequestedDataToCollect)
 		Dim datControllerCurrentDateTime As Date
 
 		Dim boolTimeForCollect As Boolean = False
@@ -548,7 +548,7 @@ Partial Friend Class clsSite
 		If boolTimeForCollect Then
 			' The stamp is reset only when a collect is due, so the next check measures from
 			' this moment.
-			Me.CurrentControllerInMainScreenProcess.Value.Item(RequestedDataToCollect) = Date.Now
+			Me.CurrentControllerInMainScreenProcess.Value.LastCollectTime(RequestedDataToCollect) = Date.Now
 		End If
 
 		Return boolTimeForCollect

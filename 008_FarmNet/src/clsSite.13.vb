@@ -52,6 +52,7 @@ Partial Class clsSite
         COLLECT_ERROR
         COLLECT_START_UPLOAD_FILE
         COLLECT_NONE_HISTORY_TABLE
+        NONE = 0
     End Enum
 
     Private Enum TransportEvents

@@ -29,7 +29,7 @@ Partial Friend Class clsSite
                     config_set.comm_set.conn_type = NewConnectionTypeRequested
                     ' The farm-name dialog opens only for a local cable link with no name stored
                     ' for that transport.
-                    If config_set.global_set.FarmNameByIDTransportType(config_set.comm_set.conn_type) = "" And NewConnectionTypeRequested = DalnoMex.Utilities.TransportDevices.LocalSerial Then
+                    If config_set.global_set.FarmName(config_set.comm_set.conn_type) = "" And NewConnectionTypeRequested = DalnoMex.Utilities.TransportDevices.LocalSerial Then
                         Dim frmFarmNamesetting As New frmFarmName
                         frmFarmNamesetting.ShowDialog()
                         DisposeObject(frmFarmNamesetting)
@@ -47,7 +47,7 @@ Partial Friend Class clsSite
             End If
         Else
             config_set.comm_set.conn_type = NewConnectionTypeRequested
-            If config_set.global_set.FarmNameByIDTransportType(config_set.comm_set.conn_type) = "" And NewConnectionTypeRequested = DalnoMex.Utilities.TransportDevices.LocalSerial Then
+            If config_set.global_set.FarmName(config_set.comm_set.conn_type) = "" And NewConnectionTypeRequested = DalnoMex.Utilities.TransportDevices.LocalSerial Then
                 Dim frmFarmNamesetting As New frmFarmName
                 frmFarmNamesetting.ShowDialog()
                 DisposeObject(frmFarmNamesetting)
@@ -164,7 +164,7 @@ Partial Friend Class clsSite
         If ConnectResult Then
             If ConnectResult Then
                 StartSearchControllerInSite()
-                m_strFarmName = config_set.global_set.FarmNameByIDTransportType(config_set.comm_set.conn_type)
+                m_strFarmName = config_set.global_set.FarmName(config_set.comm_set.conn_type)
                 config_set.CollectSetting.AddFarm(m_strFarmName)
                 g_frmMainForm.SetApplicationCaption(True)
             Else
@@ -487,7 +487,7 @@ Partial Friend Class clsSite
                     config_set.SiteHousesImageForLocalConnection_Set.copy_exist_set(m_structSiteHousesImage.GetFoundHousesIDs, m_structSiteHousesImage.HousesControllersAttribute)
                     config_set.Save()
                 Else
-                    g_objFarmListDBManager.HousesControllersAttribute(False) = m_structSiteHousesImage.HousesControllersAttribute
+                    g_objFarmListDBManager.SiteControllersAttributeImage(False) = m_structSiteHousesImage.HousesControllersAttribute
                     g_objFarmListDBManager.SiteControllersIDImage = m_structSiteHousesImage.GetFoundHousesIDs
                     g_objFarmListDBManager.SaveRecord()
                 End If
@@ -500,7 +500,7 @@ Partial Friend Class clsSite
     Private Sub LoadImage()
         WriteLoggerFile("clsSite", "LoadImage", 0, 0, "LOAD IMAGE", 0, True, True, "", False, True)
         If config_set.comm_set.conn_type <> DalnoMex.Utilities.TransportDevices.LocalSerial Then
-            m_structSiteHousesImage = New SiteHousesImage(g_objFarmListDBManager.SiteControllersIDImage, g_objFarmListDBManager.HousesControllersAttribute(True), False)
+            m_structSiteHousesImage = New SiteHousesImage(g_objFarmListDBManager.SiteControllersIDImage, g_objFarmListDBManager.SiteControllersAttributeImage(True), False)
             ' No stored controller IDs for this farm, so a new image is started for the site's
             ' controller count.
             If g_objFarmListDBManager.SiteControllersIDImage.Count = 0 Then

@@ -457,7 +457,7 @@ Partial Friend Class clsSite
             Case ControllerType.NoController
                 control = New EmptyController
                 control.ControllerNeedToValidate = True
-                control.NameItem = config_set.global_set.get_ControllerName(config_set.comm_set.conn_type,
+                control.NameItem = config_set.global_set.ControllerName(config_set.comm_set.conn_type,
                                                                             control.ControlNumber)
             Case Else
                 ' An unsupported type shows a modal message box, so the scan waits until the user
@@ -479,7 +479,7 @@ Partial Friend Class clsSite
         control.ProtocolVersion = m_structDeviceProtocolInfo.ProtocolVersion
         control.IsBigEndian = m_structDeviceProtocolInfo.IsBigEndian
         control.IsWriteOffLineMode = config_set.DebugSet.WriteOffLineMode
-        control.NameItem = config_set.global_set.get_ControllerName(config_set.comm_set.conn_type,
+        control.NameItem = config_set.global_set.ControllerName(config_set.comm_set.conn_type,
                                                                     control.ControlNumber)
         If add_to_list Then
             Return AddNodeToList(control)

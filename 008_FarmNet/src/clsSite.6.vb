@@ -345,7 +345,7 @@ Partial Class clsSite
             ' Grid columns run from 1 to the number of IDs; column 0 is the house name column,
             ' whose width is set after this loop.
             For objMainScreenColumn = 1 To m_listIntSiteExistControllersIDs.Count
-                htmp = Me.Find_Controller(objMainScreenColumn)
+                htmp = Me.NodeByMainGridIndex(objMainScreenColumn)?.Value
                 ShowController(objMainScreenColumn)
 
                 ' hidden_columns holds one bit mask per connection type, and bit (column - 1) set

@@ -356,7 +356,7 @@ End Structure
 
             End If
 
-            Return modGlobals.g_objFarmListDBManager.GetName(Utilities.FARMS_NAME_TYPE.CONTROLLER_NAME, ControllerID)
+            Return modGlobals.g_objFarmListDBManager.ControllerName(ControllerID)
 
         End Get
         Set(value As String)
@@ -370,7 +370,7 @@ End Structure
                 Return
             End If
 
-            modGlobals.g_objFarmListDBManager.SetName(Utilities.FARMS_NAME_TYPE.CONTROLLER_NAME, ControllerID, value)
+            modGlobals.g_objFarmListDBManager.ControllerName(ControllerID) = value
         End Set
     End Property
 

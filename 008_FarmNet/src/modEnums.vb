@@ -32,4 +32,36 @@ Public Module modEnums
     Public Enum LogLevel
         Normal = 0
     End Enum
+
+    ''' <summary>
+    ''' Severity the site, the collect settings and the uploader write in the logger's number field.
+    ''' </summary>
+    Public Enum enumSeverityLevel As Byte
+        Info = 0
+        Warning = 1
+        Severe = 2
+    End Enum
+
+    Public Enum ErrorLevelEnum As Byte
+        Info = 0
+    End Enum
+
+    Public Enum ERROR_CODE As Byte
+        COLLECT_CONTROLLER_TABLE_HISTORY_FAILED = 1
+    End Enum
+
+    ''' <summary>
+    ''' The uploader's log lines belong to no house.
+    ''' </summary>
+    Public Enum SiteIDType As Byte
+        NON_SITE = 0
+    End Enum
+
+    ''' <summary>
+    ''' Statuses a controller hands to modMain.Table_Status: TABLE_DISPLAYED (300) closes the
+    ''' communication message once the table is on screen.
+    ''' </summary>
+    Public Enum TableGuiState
+        TABLE_DISPLAYED = 300
+    End Enum
 End Module

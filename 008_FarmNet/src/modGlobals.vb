@@ -10,6 +10,10 @@ Public Module modGlobals
     ''' Houses a site can hold: controller IDs run 1 to 64.
     ''' </summary>
     Public Const MAXIMUM_CONTROLLER_NUM As Byte = 64
+    ''' <summary>
+    ''' Largest block a modem connection reads at once (comm_settings.block_size is kept from 24 up to it).
+    ''' </summary>
+    Public Const C_DAFAULT_MODEM_CONN_BLOCK_SIZE As Integer = 256
 
     ''' <summary>
     ''' The program's settings, read from Setting\Config.xml (defaults where it is missing).
