@@ -17,5 +17,5 @@ os.makedirs(os.path.join(src, 'LanguageFiles'), exist_ok=True)
 for coll, name in (('Language', 'Language.csv'), ('Language_Alarm', 'Alarm.csv')):
     with open(os.path.join(src, 'LanguageFiles', name), 'w', encoding='utf-8', newline='\r\n') as out:
         for key in sorted(keys[coll]):
-            out.write('\t'.join([key] + [english(key)] * 15) + '\n')
+            out.write('\t'.join([key] + [english(key)] * 19) + '\n')
     print(name, len(keys[coll]))
