@@ -78,7 +78,7 @@ Public Class CollectSetting
     End Sub
 #End Region 'Add House Definition
 
-    Public Function GetHouseTablesMarkedForCollect(FarmName As String, SelectedHouseNumber As Integer) As List(Of String)
+    Public Function GetHouseTablesMarkedForCollect(FarmName As String, Optional SelectedHouseNumber As Integer = -1) As List(Of String)
         GetHouseTablesMarkedForCollect = New List(Of String)
         Dim intFarmIndex As Integer
 

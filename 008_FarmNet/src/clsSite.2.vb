@@ -177,7 +177,7 @@ Partial Friend Class clsSite
             OpenCommunicationForm(ConnectionFormsType.None)
         End If
     End Sub
-    Public Sub UpdateUserMessage(ByVal msg_2_dspl As String, ByVal dspl_time As Integer, Optional ByVal ShowIcon As Boolean = True, Optional ByVal showProgressBar As Boolean = True, Optional ByVal BlinkMessage As Boolean = True)
+    Public Sub UpdateUserMessage(ByVal msg_2_dspl As String, Optional ByVal dspl_time As Integer = 0, Optional ByVal ShowIcon As Boolean = True, Optional ByVal showProgressBar As Boolean = True, Optional ByVal BlinkMessage As Boolean = True)
         WriteLoggerFile("clsSite", "UpdateUserMessage", 0, 0, msg_2_dspl)
         g_frmMainForm.DisplayUserMessage(msg_2_dspl, dspl_time, ShowIcon, showProgressBar, BlinkMessage)
     End Sub

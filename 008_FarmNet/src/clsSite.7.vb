@@ -69,7 +69,7 @@ Partial Friend Class clsSite
                     Dim paramKey As MainScreenParametersKeys = CType([Enum].Parse(GetType(MainScreenParametersKeys), mainScreenParams(index).ParameterKey), MainScreenParametersKeys)
 
                     If m_objMainScreenParametersManager.ItemRelevant(paramKey) Then
-                        mainScreenParams(index).UpdateRelevantStatus()
+                        mainScreenParams(index).UpdateRelevantStatus(True)
                     End If
 
                     m_objMainScreenParametersManager.UpdateItemsDisplayStatusByKey(paramKey, mainScreenParams(index).ParameterIsDisplay)

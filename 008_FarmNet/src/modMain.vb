@@ -716,7 +716,7 @@ Module modMain
                 g_frmMainForm.CloseCommunicationInfoForm()
         End Select
     End Sub
-    Public Sub ShowCommStatus(ByVal str_status As String, ByVal icon_num As Integer, ByVal font_color As System.Drawing.Color)
+    Public Sub ShowCommStatus(ByVal str_status As String, Optional ByVal icon_num As Integer = 0, Optional ByVal font_color As System.Drawing.Color = Nothing)
         ' The status is posted through a countdown, not applied directly, and is dropped while
         ' ConnectionShutdown is True.
         If mySite.ConnectionShutdown = False Then ApplicationTimersClassObj.StartCoundown("Main", CountdownEventsID.ShowCommStatus, 1, New List(Of Object)({str_status, icon_num, font_color}))
