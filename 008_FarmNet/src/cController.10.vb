@@ -30,7 +30,7 @@ Partial Public MustInherit Class cController
                 End If
 
                 Utilities.DisposeObject(m_objLanguageControl)
-                m_objLanguageControl = New LanguageCollection
+                m_objLanguageControl = New LanguageCollection(config_set.global_set.languageIndex)
                 lines = System.IO.File.ReadAllLines(m_strControlTypeLanguageFile).ToList
 
                 ' Relies on the ControllerType enum order: every value declared between CHK32 and
@@ -232,7 +232,7 @@ Partial Public MustInherit Class cController
             g_frmMainForm.btnGraph.Enabled = TableObj.EnableDisableGraph
             g_frmMainForm.PrepareForShowControllerTableData(m_dtObjTableData.GetDataTable)
             ' Caption font name, size and style are each looked up by the current connection type.
-            m_oblDataGridDisplay.Initialize(config_set.font_set.TableCaption_FontName.Item(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontSize.Item(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontStyle.Item(CInt(config_set.comm_set.conn_type)))
+            m_oblDataGridDisplay.Initialize(config_set.font_set.TableCaption_FontName(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontSize(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontStyle(CInt(config_set.comm_set.conn_type)))
 
             If ConvertTableRawDataToGridView(True) Then
                 SetGUILayout()
@@ -292,7 +292,7 @@ Partial Public MustInherit Class cController
 
         'get scale History languge name in  get_MenuItemName
         'ini file are updated with scale history GRSW-295
-        If m_objControllerMenus.get_MenuItemKeyExist("Scale", "Scale History") Then
+        If m_objControllerMenus.MenuItemKeyExist("Scale", "Scale History") Then
             ' Scale History lives under the Scale menu, so it is added separately with its name in
             ' the current language.
             listTableKeys.Add("Scale History")

@@ -889,7 +889,7 @@ Partial Public MustInherit Class cController
 			If m_objControllerMenus.MenuItemName(MenuKeyName, ItemIndex, modGlobals.config_set.global_set.languageIndex) = String.Empty Then
 				' Same fallback to language 1 as for the main menu, here looked up by menu name
 				' and item position.
-				Return m_objControllerMenus.MenuItemName(MenuKeyName, ItemIndex, 1)
+				Return m_objControllerMenus.MenuItemName(MenuKeyName, ItemIndex, Lang.ENGLISH)
 			Else
 				Return m_objControllerMenus.MenuItemName(MenuKeyName, ItemIndex, modGlobals.config_set.global_set.languageIndex)
 			End If
@@ -900,7 +900,7 @@ Partial Public MustInherit Class cController
 		Get
 			If m_objControllerMenus.MenuItemName(MenuKeyName, ItemKey, modGlobals.config_set.global_set.languageIndex) = String.Empty Then
 				' Same fallback to language 1, looked up by menu name and item key.
-				Return m_objControllerMenus.MenuItemName(MenuKeyName, ItemKey, 1)
+				Return m_objControllerMenus.MenuItemName(MenuKeyName, ItemKey, Lang.ENGLISH)
 			Else
 				Return m_objControllerMenus.MenuItemName(MenuKeyName, ItemKey, modGlobals.config_set.global_set.languageIndex)
 			End If

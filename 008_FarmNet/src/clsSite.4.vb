@@ -157,9 +157,9 @@ Partial Friend Class clsSite
                     End If
                     ' USB_Ready marks a house rebuilt from the image; USB_Connected marks one that
                     ' answered the ping.
-                    new_node.Value.StatusItem = ConnectionStatus.USB_Ready
+                    new_node.Value.StatusItem = DalnoMex.ConnectionStatus.USB_Ready
                 Else
-                    new_node.Value.StatusItem = ConnectionStatus.USB_Connected
+                    new_node.Value.StatusItem = DalnoMex.ConnectionStatus.USB_Connected
                 End If
 
                 ' Counts both answering and rebuilt houses.

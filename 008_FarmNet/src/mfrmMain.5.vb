@@ -345,7 +345,7 @@ Partial Friend Class mfrmMain
 
                 m_boolFinishLoadTable = False
                 If e.TabPageIndex < 0 Then Exit Sub
-                If mySite.get_Node(indexOfControllerInSiteList) Is Nothing Then Exit Sub
+                If mySite.Node(indexOfControllerInSiteList) Is Nothing Then Exit Sub
 
                 ' Any open setting form and real-time chart belong to the house being left, so
                 ' they are closed before switching.
