@@ -412,7 +412,7 @@ Public Class BasePlatinumController
 
     Protected Overrides Function GetInstalledRelaysNames() As List(Of String)
         ' Empty relay slots are skipped; the remaining names keep their layout order.
-        Return (From w In _RelaysLayout Where w IsNot Nothing Select w.ToString).ToList
+        Return (From w In _RelaysLayout Where w IsNot Nothing Select Name = w.ToString).ToList
     End Function
 
 #End Region
