@@ -79,11 +79,11 @@ Partial Public Class Settings
         End If
     End Sub
     ''' <summary>
-    ''' Adds the NATURAL section. It needs both a Natural device group and m_enumAllowNatural = YES;
+    ''' Adds the NATURAL section. It needs both a curtain (CURTAIN_OPEN) group and m_enumAllowNatural = YES;
     ''' otherwise it adds nothing.
     ''' </summary>
     Private Sub AddNaturalSetting(ByRef dg_table As datagridTable)
-        If m_objDeviceManager.DeviceGroupExist(eDeviceType.Natural) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.CURTAIN_OPEN) Then
             If m_enumAllowNatural = YES_NO.YES Then
                 dg_table.AddRow()
                 ' The header index is recorded before the row index advances, so it names the
