@@ -11,4 +11,12 @@ Partial Friend Class clsSite
         End Get
     End Property
 
+    ''' <summary>
+    ''' The collect task's body (StartCollectStateMachine runs it on the thread pool): the collect
+    ''' state machine, under the watchdog token made for this collect.
+    ''' </summary>
+    Private Sub RunCollectTask()
+        CollectStateMachine(m_objCollectTaskCancelToken.Token)
+    End Sub
+
 End Class

@@ -65,3 +65,14 @@ Public Module modEnums
         TABLE_DISPLAYED = 300
     End Enum
 End Module
+
+''' <summary>
+''' The communication icons of the status bar: ShowCommStatus's icon number n shows
+''' SkinFolder\CommonIcons\NetworkIcon{n}.ico (mfrmMain.UpdateCOMStatus).
+''' </summary>
+Public NotInheritable Class AppImages
+    Public Enum Images
+        Empty = 0
+        Error_Images = 1
+    End Enum
+End Class

@@ -26,7 +26,7 @@ Public Class MainFormStartTests
         Directory.CreateDirectory(modConsts.DBFolder)
         Directory.CreateDirectory(modConsts.SettingFolder)
         Dim strProgram As String = Path.GetDirectoryName(GetType(FarmNet.modGlobals).Assembly.Location)
-        For Each strDir As String In {"LanguageFiles", Path.Combine("Skins", "Skin", "Icons")}
+        For Each strDir As String In {"LanguageFiles", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
             Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
             For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
                 File.Copy(strFile, Path.Combine(m_strFolder, strDir, Path.GetFileName(strFile)))
