@@ -9,7 +9,7 @@ Public Class ControlMode
     ''' the other mislabels the level-control row.
     ''' </summary>
     Dim LevelControlStrings As New List(Of String) From {"LevelControlByDays", "LevelControlByTime", "LevelControlSoftMin"}
-    Dim Level_Control As New List(Of LevelControl) From {LevelControl.CM_ByDay, LevelControl.CM_ByTime, LevelControl.CM_SoftMin}
+    Dim Level_Control As New List(Of LevelControl) From {modConsts.LevelControl.CM_ByDay, modConsts.LevelControl.CM_ByTime, modConsts.LevelControl.CM_SoftMin}
     Const ByDaysCurveIndex As Short = 1
     Sub New()
         m_intTableCommandID = 43

@@ -128,7 +128,7 @@ Public Class HotKeys
     ''' Dispatches on Table_Version. Any other version copies nothing and leaves the structs
     ''' unchanged.
     ''' </summary>
-    Public Overrides Sub CopyData(Optional ByVal data_direction As DataDirection = DataDirection.FromStructureToBuffer)
+    Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         If Table_Version = 4 Then
             CopyDataVer4(data_direction)
         ElseIf Table_Version = 5 Then

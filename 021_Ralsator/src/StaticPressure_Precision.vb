@@ -582,4 +582,11 @@ Public Class StaticPressure_Precision
         End If
     End Sub
 
+    ''' <summary>
+    ''' Sizes the struct's arrays before the buffer is read into it.
+    ''' </summary>
+    Private Sub InitTableStruct()
+        static_pressure.Initialize()
+    End Sub
+
 End Class
