@@ -254,6 +254,7 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
         DayOff
         [Time]
         TimeOff
+        dummy
     End Enum
 
     Protected Structure MessagesHistoryRecordData 'fake structure only used as type for construction
@@ -282,6 +283,8 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
                     ControllerData.Time = Value
                 Case MessagesStructMember.TimeOff
                     ControllerData.TimeOff = Value
+                Case MessagesStructMember.dummy
+                    ControllerData.dummy = Value
             End Select
         End Sub
     End Structure

@@ -273,11 +273,11 @@ Public Class cPlatinumTable
         End Set
     End Property
 
-    Property VentMode() As Byte
+    Property VentMode() As VentMode
         Get
             Return m_enumVentMode
         End Get
-        Set(ByVal Value As Byte)
+        Set(ByVal Value As VentMode)
             m_enumVentMode = Value
         End Set
     End Property
