@@ -209,7 +209,7 @@ Public Class HK_LightStatus
 
         ' Needs _MainScreen from InitializeTable. ON_STATUS and OFF_WITHOUT_ALARM both count as on
         ' (1); every other status is off (0).
-        If _MainScreen.Output(idx) = RelayStatus.ON_STATUS Or _MainScreen.Output(idx) = RelayStatus.OFF_WITHOUT_ALARM Then
+        If _MainScreen.Output(idx) = DalnoMex.RelayStatus.ON_STATUS Or _MainScreen.Output(idx) = DalnoMex.RelayStatus.OFF_WITHOUT_ALARM Then
             LightRelayStatus = 1
         Else
             LightRelayStatus = 0

@@ -59,9 +59,9 @@ Public Structure HistoryViewItemsDefinition_Struct
             Return itemValue
         End Get
         Set(ByVal value)
-            ' NO_ITEM and HISTORY_TIME items are never replaced by "---".
+            ' GROWTH_DAY and HISTORY_TIME items are never replaced by "---".
             If (value = NAValue) And
-                (ItemType <> HISTORY_VIEW_ITEMS.NO_ITEM And
+                (ItemType <> HISTORY_VIEW_ITEMS.GROWTH_DAY And
                 ItemType <> HISTORY_VIEW_ITEMS.HISTORY_TIME) Then
                 itemValue = "---"
             Else

@@ -106,7 +106,7 @@ Public Class HotKeys
             _HotKeyFlag.flag = 1
             ' Prepare Flag
             _HotKeyFlag.ReadData(Primary, offset)
-            _HotKeyFlag.CopyData()
+            _HotKeyFlag.CopyData(DataDirection.FromStructureToBuffer)
             ' A failed flag transmit is only logged, and the table read below still runs.
             If _HotKeyFlag.TransmitData(Primary) = False Then
                 WriteErrorToFile("2.23HotKey", "", m_intControllerID, 0, "Failed to transmit hot key flag", 0, 0)

@@ -9,7 +9,7 @@ Public Class LpcVersion
     ''' The index is 1-based, 1 to 16. Out of range shows a message box and returns 0 rather than
     ''' throwing.
     ''' </summary>
-    Default Public ReadOnly Property Item(ByVal index As Integer) As Byte
+    Default Public ReadOnly Property Card_Index(ByVal index As Integer) As Byte
         Get
             If ((index > 0) And (index < 17)) Then
                 Return lpc(index - 1)

@@ -72,7 +72,7 @@ Public Class MainScreen
 
             ' Manual mode counts as on, so a relay forced by hand is reported the same as one
             ' switched on automatically.
-            If RelayValue = RelayStatus.ON Or RelayValue = RelayStatus.MANUAL Then
+            If RelayValue = DalnoMex.RelayStatus.ON Or RelayValue = DalnoMex.RelayStatus.MANUAL Then
                 Return True
             Else
                 Return False

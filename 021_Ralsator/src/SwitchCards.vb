@@ -7,7 +7,7 @@ Public Class SwitchCards
     ''' The index is 1-based, 1 to 16. An out-of-range index shows a message box and returns None
     ''' instead of throwing.
     ''' </summary>
-    Default Public ReadOnly Property SwitchCard(ByVal index As Integer) As DalnoMex.RelayCardType
+    Default Public ReadOnly Property Card_Index(ByVal index As Integer) As DalnoMex.RelayCardType
         Get
             If ((index > 0) And (index < 17)) Then
                 Return switch_cards(index - 1)

@@ -122,6 +122,12 @@ Public Module modConsts
         VARIABLE_STIR_FAN_2
         VARIABLE_STIR_FAN_3
         VARIABLE_STIR_FAN_4
+        HEAT_DIMMER_1
+        HEAT_DIMMER_2
+        HEAT_DIMMER_3
+        RETURN_VENT_1
+        RETURN_VENT_2
+        EMPTY = NONE
     End Enum
 
     Public Enum Installed_Scales
@@ -219,6 +225,8 @@ Public Module modConsts
         NOF_TABLES
     End Enum
 
+    ' HISTORY_VIEW_ITEMS stands in enmHistoryViewItems.vb with the attic items and LEVEL; this copy stays out.
+#If False Then
     Public Enum HISTORY_VIEW_ITEMS
         GROWTH_DAY
         HISTORY_TIME
@@ -286,6 +294,7 @@ Public Module modConsts
         ''' </summary>
         BROWSER_ITEMS
     End Enum
+#End If
 
     ''' <summary>
     ''' Same names as SiloStatus but with values 0 and 1 instead of 4 and 5. The two enums cannot be
