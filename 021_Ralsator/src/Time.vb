@@ -229,7 +229,7 @@ Partial Public Class Time
             End If
             ' The date reaches the week table's buffer before the time is parsed, so a bad
             ' time string still leaves the new date copied.
-            _WeekOfFlock.CopyData(Primery)
+            _WeekOfFlock.CopyData(DataDirection.FromStructureToBuffer)
             Time_str = dg_display.Item(0, 1)
             _DeviceTime = Utilities.FromTimeToNum(Time_str)
         Catch exc As Exception
