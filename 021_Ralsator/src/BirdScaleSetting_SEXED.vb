@@ -236,4 +236,35 @@ Partial Public Class BirdScaleSetting_SEXED
     End Sub
 
 
+    ''' <summary>
+    ''' Rows 0 and 1 are the start and end times (HH:MM), rows 2 and 3 the range bytes (0 to 255)
+    ''' and rows 4 and 5 the reference weights (not negative). A rejected entry gives back the
+    ''' last accepted value.
+    ''' </summary>
+    Private Sub ValueValidationVer5(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        Dim value As Object = dg_table(row_num, col_num)
+        If value.ToString = "" Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+        Select Case row_num
+            Case 0, 1
+                If Not IsTimeOfDay(value) Then
+                    dg_table(row_num, col_num) = help_array(row_num, col_num)
+                    Exit Sub
+                End If
+            Case Else
+                If Utilities.CheckMinus(value) = False Or IsNumeric(value) = False Then
+                    dg_table(row_num, col_num) = help_array(row_num, col_num)
+                    Exit Sub
+                End If
+                If (row_num = 2 Or row_num = 3) AndAlso Utilities.CheckMinMaxValue(value, 0, 255) = False Then
+                    Utilities.ShowMinMaxMsg(CStr(Language("PB_Message5")), 0, 255)
+                    dg_table(row_num, col_num) = help_array(row_num, col_num)
+                    Exit Sub
+                End If
+        End Select
+        help_array(row_num, col_num) = value
+    End Sub
+
 End Class

@@ -158,6 +158,35 @@ Partial Public Class NippleFlush
         End Select
     End Sub
 
+    ''' <summary>
+    ''' Column 0 is the start time (HH:MM), column 1 the minutes on (a byte, 0 to 255) and column 2
+    ''' the status combo. A rejected entry gives back the last accepted value.
+    ''' </summary>
+    Private Sub ValueValidationVer7(row_num As Integer, col_num As Integer, ByRef dg_table As datagridTable)
+        Dim value As Object = dg_table(row_num, col_num, -1)
+        If col_num = 2 Then Exit Sub
+        If value.ToString = "" Then
+            dg_table(row_num, col_num, -1) = Me.help_array(row_num, col_num)
+            Exit Sub
+        End If
+        If col_num = 0 Then
+            If IsTimeOfDay(value) Then
+                Me.help_array(row_num, col_num) = value
+            Else
+                dg_table(row_num, col_num, -1) = Me.help_array(row_num, col_num)
+            End If
+            Exit Sub
+        End If
+        If Utilities.CheckMinus(value) = False Or IsNumeric(value) = False Then
+            dg_table(row_num, col_num, -1) = Me.help_array(row_num, col_num)
+        ElseIf Utilities.CheckMinMaxValue(value, 0, 255) = False Then
+            Utilities.ShowMinMaxMsg(Language("PB_Message5"), 0, 255)
+            dg_table(row_num, col_num, -1) = Me.help_array(row_num, col_num)
+        Else
+            Me.help_array(row_num, col_num) = value
+        End If
+    End Sub
+
 End Class
 
 Public Class GoldPlug

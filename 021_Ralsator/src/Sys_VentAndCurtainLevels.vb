@@ -1214,4 +1214,77 @@ Public Class Sys_VentAndCurtainLevels
 
     End Sub
 
+    ''' <summary>
+    ''' Version 7 rows carry their field name in column 2, so the limits go by name, the same as
+    ''' version 6 gives those fields. Headers and the combo rows (relay lock, power-up
+    ''' calibration, attic stop fan) are not checked; the attic times must be HH:MM.
+    ''' </summary>
+    Private Sub ValueValidationVer7(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+
+        Dim minval, maxval As Object
+        Dim field_name As String = CStr(dg_table(row_num, 2) & "").Replace("Sys_CurtainsSetup_Struct.", "")
+        Dim val4chk As Object = dg_table(row_num, col_num)
+
+        Select Case field_name
+            Case "", "CurtRelayLock", "Power_Up_Calib", "Attic_Stop_Fan"
+                Exit Sub
+        End Select
+
+        If val4chk.ToString = "" Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+
+        If field_name = "Attic_From_Time" Or field_name = "Attic_To_Time" Then
+            If IsTimeOfDay(val4chk) Then
+                help_array(row_num, col_num) = val4chk
+            Else
+                dg_table(row_num, col_num) = help_array(row_num, col_num)
+            End If
+            Exit Sub
+        End If
+
+        If CheckMinus(val4chk) = False Or IsNumeric(val4chk) = False Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+
+        minval = 0
+        maxval = 0
+        Select Case field_name
+            Case "Step_Size"
+                minval = 0 : maxval = 100
+            Case "Curtain_Step", "Inlet2_Calib"
+                minval = 3 : maxval = 99
+            Case "Stage_Delay"
+                minval = 1 : maxval = 5
+            Case "TR_Curt_Stop_Fan"
+                minval = 0 : maxval = 500
+            Case "Curt_Stop_Fan"
+                minval = 0 : maxval = 400
+            Case "Inlet2_Day"
+                minval = -2 : maxval = 999
+            Case "Inlet2_Level", "Attic_To_Level"
+                minval = 1 : maxval = 30
+            Case "Attic_To_Day"
+                minval = 1 : maxval = 999
+            Case "TemperatureToDisableAttic"
+                If temp_unit = TempUnits.F Then
+                    maxval = CDbl(158)
+                    minval = CDbl(32.9)
+                Else
+                    maxval = TempToView(70)
+                    minval = TempToView(0.5)
+                End If
+        End Select
+
+        If CheckMinMaxValue(val4chk, minval, maxval) = False Then
+            Call ShowMinMaxMsg(CStr(Language("PP_Message5")), minval, maxval)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = val4chk
+        End If
+
+    End Sub
+
 End Class

@@ -44,6 +44,56 @@ Partial Public Class SystemParameters
 
     End Sub
 
+    Private Sub ValueValidationVer5P(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        ValueValidationByRow(row_num, col_num, dg_table, header_rows)
+    End Sub
+
+    Private Sub ValueValidationVer5S(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        ValueValidationByRow(row_num, col_num, dg_table, header_rows)
+    End Sub
+
+    Private Sub ValueValidationVer6P(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        ValueValidationByRow(row_num, col_num, dg_table, header_rows)
+    End Sub
+
+    Private Sub ValueValidationVer7P(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        ValueValidationByRow(row_num, col_num, dg_table, header_rows_list)
+    End Sub
+
+    Private Sub ValueValidationVer7S(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        ValueValidationByRow(row_num, col_num, dg_table, header_rows_list)
+    End Sub
+
+    ''' <summary>
+    ''' Header rows take no value. An emptied cell gets back its last accepted value. A cell that
+    ''' held a number must get a number, one that held a time (HH:MM) a time; a combo cell holds
+    ''' its text and is taken as chosen. A rejected entry gives back the last accepted value.
+    ''' </summary>
+    Private Sub ValueValidationByRow(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable, ByVal headers As IEnumerable)
+        If headers IsNot Nothing Then
+            For Each header_row In headers
+                If CInt(header_row) = row_num Then Exit Sub
+            Next
+        End If
+        Dim value As Object = dg_table(row_num, col_num)
+        Dim last_value As Object = help_array(row_num, col_num)
+        If value.ToString = "" Then
+            dg_table(row_num, col_num) = last_value
+            Exit Sub
+        End If
+        Dim accepted As Boolean = True
+        If IsNumeric(last_value) Then
+            accepted = IsNumeric(value)
+        ElseIf IsTimeOfDay(last_value) Then
+            accepted = IsTimeOfDay(value)
+        End If
+        If accepted Then
+            help_array(row_num, col_num) = value
+        Else
+            dg_table(row_num, col_num) = last_value
+        End If
+    End Sub
+
 
 
 #End Region

@@ -289,4 +289,18 @@ Partial Public Class Time
 
     End Sub
 
+    ''' <summary>
+    ''' Only the time row is typed in: the date comes from the calendar and the day from its combo.
+    ''' A time that is not HH:MM (00:00 to 23:59) gives back the last accepted one.
+    ''' </summary>
+    Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        If row_num <> 0 Or col_num <> 1 Then Exit Sub
+        Dim value As Object = dg_table(row_num, col_num)
+        If value.ToString = "" Or Not IsTimeOfDay(value) Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = value
+        End If
+    End Sub
+
 End Class

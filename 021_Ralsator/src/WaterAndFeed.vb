@@ -325,4 +325,33 @@ Partial Public Class WaterAndFeed
 
     End Sub
 
+    ''' <summary>
+    ''' Column 0 is the day (0 to 999) and column 1 the time (HH:MM); the relay columns are check
+    ''' boxes. A rejected entry gives back the last accepted value.
+    ''' </summary>
+    Private Sub ValueValidationVer5(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Dim value As Object = dg_table(row_num, col_num)
+        If col_num > 1 Then Exit Sub
+        If value.ToString = "" Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+        If col_num = 1 Then
+            If IsTimeOfDay(value) Then
+                help_array(row_num, col_num) = value
+            Else
+                dg_table(row_num, col_num) = help_array(row_num, col_num)
+            End If
+            Exit Sub
+        End If
+        If CheckMinus(value) = False Or IsNumeric(value) = False Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        ElseIf CheckMinMaxValue(value, 0, 999) = False Then
+            ShowMinMaxMsg(CStr(Language("PB_Message5")), 0, 999)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = value
+        End If
+    End Sub
+
 End Class
