@@ -1769,7 +1769,7 @@ Public Enum DataDirection
     FromDataGridtoStruct = DATA_TO_CONTROLLER
     FromDataSourceToController = DATA_TO_CONTROLLER
     FromDataToBuf = DATA_TO_CONTROLLER
-    FromDgToStruct = DATA_TO_CONTROLLER
+    FromDgToStruct = DATA_TO_PC
     FromElementToByte = DATA_TO_CONTROLLER
     FromElementToByteArray = DATA_TO_CONTROLLER
     FromElementToConverter = DATA_TO_CONTROLLER
