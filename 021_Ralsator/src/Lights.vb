@@ -247,4 +247,43 @@ Partial Public Class Light
 
     End Sub
 
+    ''' <summary>
+    ''' Column 0 is the day (0 to 999) and column 1 the start time (HH:MM); the relay columns are
+    ''' check boxes and the dimmer columns after them take an intensity of 0 to 100 percent. A
+    ''' rejected entry gives back the last accepted value.
+    ''' </summary>
+    Private Sub ValueValidationVer4(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Dim value As Object = dg_table(row_num, col_num)
+        Dim first_dimmer_col As Integer = 2
+        Dim max_value As Integer = 999
+        Dim j As Integer
+
+        For j = 0 To 3
+            If Light_Relay(j) = 1 Then first_dimmer_col += 1
+        Next
+        If col_num > 1 And col_num < first_dimmer_col Then Exit Sub
+        If col_num >= first_dimmer_col Then max_value = 100
+
+        If value.ToString = "" Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+        If col_num = 1 Then
+            If IsTimeOfDay(value) Then
+                help_array(row_num, col_num) = value
+            Else
+                dg_table(row_num, col_num) = help_array(row_num, col_num)
+            End If
+            Exit Sub
+        End If
+        If CheckMinus(value) = False Or IsNumeric(value) = False Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        ElseIf CheckMinMaxValue(value, 0, max_value) = False Then
+            ShowMinMaxMsg(CStr(Language("PB_Message5")), 0, max_value)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = value
+        End If
+    End Sub
+
 End Class

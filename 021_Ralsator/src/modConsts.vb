@@ -420,6 +420,10 @@ Public Module modConsts
         EXH_FAN8
         EXH_FAN9
         EXH_FAN10
+        ''' <summary>
+        ''' The last exhaust fan (94); STIRFAN1 still follows EXH_FAN10.
+        ''' </summary>
+        EXH_FAN_SUP = EXH_FAN10
         STIRFAN1
         STIRFAN2
         STIRFAN3
