@@ -7,4 +7,8 @@ Public Enum Mixed_Devices
     Female_2
     Male_2
     Average
+    ''' <summary>
+    ''' The fifth device, the last one ScaleHistory reads.
+    ''' </summary>
+    Mixed_5 = Average
 End Enum

@@ -62,22 +62,22 @@ Public Class RelaysTest
             Select Case _SwitchCards(card_num)
                 Case DalnoMex.RelayCardType.RELAY_CARD_I, DalnoMex.RelayCardType.VALVE_CARD
                     Select Case _MainScreen.Output(index)
-                        Case RelayStatus.ManualClosed
+                        Case DalnoMex.RelayStatus.ManualClosed
                             image_index = 1
-                        Case RelayStatus.AutoClosed, RelayStatus.ManualAutoClosed
+                        Case DalnoMex.RelayStatus.AutoClosed, DalnoMex.RelayStatus.ManualAutoClosed
                             image_index = 3
-                        Case RelayStatus.ManualOpen
+                        Case DalnoMex.RelayStatus.ManualOpen
                             image_index = 2
                         Case Else
                             image_index = 0
                     End Select
                 Case DalnoMex.RelayCardType.RELAY_CARD_III, DalnoMex.RelayCardType.DAMPER_CARD
                     Select Case _MainScreen.Output(index)
-                        Case RelayStatus.ManualClosed
+                        Case DalnoMex.RelayStatus.ManualClosed
                             image_index = 2
-                        Case RelayStatus.AutoClosed, RelayStatus.ManualAutoClosed
+                        Case DalnoMex.RelayStatus.AutoClosed, DalnoMex.RelayStatus.ManualAutoClosed
                             image_index = 3
-                        Case RelayStatus.ManualOpen
+                        Case DalnoMex.RelayStatus.ManualOpen
                             image_index = 1
                         Case Else
                             image_index = 0
@@ -89,9 +89,9 @@ Public Class RelaysTest
                     Select Case index Mod 5
                         Case 0, 2
                             Select Case _MainScreen.Output(index)
-                                Case RelayStatus.ManualClosed
+                                Case DalnoMex.RelayStatus.ManualClosed
                                     image_index = 1
-                                Case RelayStatus.AutoClosed, RelayStatus.ManualAutoClosed
+                                Case DalnoMex.RelayStatus.AutoClosed, DalnoMex.RelayStatus.ManualAutoClosed
                                     image_index = 3
                                 Case Else
                                     image_index = 0
@@ -100,18 +100,18 @@ Public Class RelaysTest
                             ' There is no Case Else here, so other statuses leave image_index
                             ' at 0 from its declaration.
                             Select Case _MainScreen.Output(index)
-                                Case RelayStatus.ManualOpen, RelayStatus.AutoOpen
+                                Case DalnoMex.RelayStatus.ManualOpen, DalnoMex.RelayStatus.AutoOpen
                                     image_index = 0
-                                Case RelayStatus.AutoClosed, RelayStatus.ManualAutoClosed
+                                Case DalnoMex.RelayStatus.AutoClosed, DalnoMex.RelayStatus.ManualAutoClosed
                                     image_index = 2
                             End Select
                         Case 4
                             Select Case _MainScreen.Output(index)
-                                Case RelayStatus.AutoClosed, RelayStatus.ManualAutoClosed
+                                Case DalnoMex.RelayStatus.AutoClosed, DalnoMex.RelayStatus.ManualAutoClosed
                                     image_index = 3
-                                Case RelayStatus.ManualOpen
+                                Case DalnoMex.RelayStatus.ManualOpen
                                     image_index = 2
-                                Case RelayStatus.ManualClosed
+                                Case DalnoMex.RelayStatus.ManualClosed
                                     image_index = 1
                                 Case Else
                                     image_index = 0
@@ -128,7 +128,7 @@ Public Class RelaysTest
 
             ' The light is on only for the two manual-closed states. AutoClosed gives 0.
             Select Case _MainScreen.Output(index)
-                Case RelayStatus.ManualClosed, RelayStatus.ManualAutoClosed
+                Case DalnoMex.RelayStatus.ManualClosed, DalnoMex.RelayStatus.ManualAutoClosed
                     Return 1
                 Case Else
                     Return 0

@@ -53,11 +53,12 @@ Public Class ScaleCalibration
 
     Private Sub CopyDataVer3(ByVal data_direction As DataDirection)
         Dim i As Integer
+        Dim idx As Integer = 1
         For i = 0 To 3
             ' Offset and factor alternate per channel, so this call order sets the layout in
             ' conv_buf.
-            ElementConverterA(conv_buf, scale_calibration.Scale_Offset(i), data_direction)
-            ElementConverterA(conv_buf, scale_calibration.Scale_Factor(i), data_direction)
+            ElementConverterA(conv_buf, scale_calibration.Scale_Offset(i), data_direction, idx)
+            ElementConverterA(conv_buf, scale_calibration.Scale_Factor(i), data_direction, idx)
         Next
     End Sub
 

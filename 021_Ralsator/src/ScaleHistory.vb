@@ -248,7 +248,7 @@ Public Class ScaleHistory
         Dim current_table As DataTable = New DataTable
         ' The chart gets its own copy of the grid data, so later grid changes do not reach it.
         current_table = dg_table.GetDataTable.Copy
-        m_objChart = New Chart(current_table, form_title, file_path, Me.TableCaption, 15, 0)
+        m_objChart = New ZalviNo.Chart(current_table, form_title, file_path, Me.TableCaption, 15, 0)
 
         m_objChart.Language = Me.LangCollection
         m_objChart.AllowUpdateChart = False
