@@ -23,7 +23,7 @@ End Enum
 Public Enum TempUnits As Byte
     C
     F
-    Celsius
+    Celsius = C
     Cel = C
     Celcius = C
     Fahrenhait = F
