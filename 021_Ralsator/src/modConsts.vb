@@ -98,6 +98,7 @@ Public Module modConsts
         Pressure
         Alarm
         Extention
+        AnalogInput = Analog_Input_1
     End Enum
     Public Enum CARD_STATUS
         NOT_EXIST = 0
@@ -315,6 +316,26 @@ Public Module modConsts
         CM_ByTime
         CM_SoftMin
         CM_NONE
+        ''' <summary>
+        ''' The level control that has set points (Sys_SoftMinMaxLevel), as DalnoMex.LevelControl names it.
+        ''' </summary>
+        BY_DAY_TIME = CM_ByDay
+    End Enum
+
+    ''' <summary>
+    ''' Hot key numbers, as the 2.23 controller numbers its hot keys (0 temperature and humidity,
+    ''' 3 scales, 4 light, 5 analog outputs) and the 4.03 one adds its own (6 water and feed,
+    ''' 7 air status); feed bin and stir fan come after them.
+    ''' </summary>
+    Public Enum HotKeys
+        HK_TempAndHumidity = 0
+        HK_Scales = 3
+        HK_Light = 4
+        HK_AnalogOutput = 5
+        HK_WatreAndFeed = 6
+        HK_AirStatus = 7
+        HK_FeedBin = 8
+        HK_StirFan = 9
     End Enum
 
     Public Const SWITCHED_CARDS As Int16 = 16
