@@ -568,4 +568,7 @@ Public Enum ScalesTypes As Integer
     FemaleScale2 = Female2
     MaleScale2 = Male2
     CommonScale = Common
+    Scale_2Male1 = Scale2Male1
+    Female_2 = Female2
+    Male_2 = Male2
 End Enum
