@@ -102,9 +102,7 @@ Public Class RalsatorTests
         Return bytes.ToArray()
     End Function
 
-    Private Const NO_TABLE_MESSAGES As String = "Communication.MessageAssembly has no ReadMessage/WriteMessage yet (cTable reads and sends through them)"
-
-    <Fact(Skip:=NO_TABLE_MESSAGES)>
+    <Fact>
     Public Sub CurtainLevelsShowTheControllersValuesInTheUsersUnitAndSendTheEditBack()
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(CURTAIN_LEVELS).Bytes = CurtainLevelsBytes()
         Dim table As New Sys_VentAndCurtainLevels()
@@ -198,7 +196,7 @@ Public Class RalsatorTests
         Assert.Equal("30.0", dg_table(ROW_ATTIC_TEMPERATURE, 1).ToString)
     End Sub
 
-    <Fact(Skip:=NO_TABLE_MESSAGES)>
+    <Fact>
     Public Sub WaterAndFeedReadsItsRecordsIntoTheGrid()
         ' Record 0 is not shown: grid row 0 is record 1 (day 3 at 06:30), 10 bytes a record.
         Dim bytes(509) As Byte
@@ -206,7 +204,9 @@ Public Class RalsatorTests
         BitConverter.GetBytes(CShort(390)).CopyTo(bytes, 12)
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(WATER_AND_FEED).Bytes = bytes
         Dim table As New WaterAndFeed()
-        Dim dg_table As datagridTable = OpenTable(table, Preferences(WATER_AND_FEED, 510, 5))
+        Dim prefs As TablesPreferencesInitiator = Preferences(WATER_AND_FEED, 510, 5)
+        prefs.RelaysLayout = Enumerable.Repeat(Of Object)(0, 81).ToArray()
+        Dim dg_table As datagridTable = OpenTable(table, prefs)
 
         Assert.Equal("3", dg_table(0, 0).ToString)
         Assert.Equal("06:30", dg_table(0, 1).ToString)
