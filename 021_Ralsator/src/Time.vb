@@ -229,7 +229,7 @@ Partial Public Class Time
             End If
             ' The date reaches the week table's buffer before the time is parsed, so a bad
             ' time string still leaves the new date copied.
-            _WeekOfFlock.CopyData(Primery)
+            _WeekOfFlock.CopyData(DataDirection.FromStructureToBuffer)
             Time_str = dg_display.Item(0, 1)
             _DeviceTime = Utilities.FromTimeToNum(Time_str)
         Catch exc As Exception
@@ -287,6 +287,20 @@ Partial Public Class Time
             MessageBox.Show(exc.Message)
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Only the time row is typed in: the date comes from the calendar and the day from its combo.
+    ''' A time that is not HH:MM (00:00 to 23:59) gives back the last accepted one.
+    ''' </summary>
+    Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        If row_num <> 0 Or col_num <> 1 Then Exit Sub
+        Dim value As Object = dg_table(row_num, col_num)
+        If value.ToString = "" Or Not IsTimeOfDay(value) Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = value
+        End If
     End Sub
 
 End Class

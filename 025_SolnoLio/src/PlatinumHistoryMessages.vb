@@ -254,6 +254,7 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
         DayOff
         [Time]
         TimeOff
+        dummy
         ''' <summary>
         ''' The names Belrirel's NewHistoryAlarm and NewHistoryEvent (2.82) fill the record under.
         ''' </summary>
@@ -291,6 +292,8 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
                     ControllerData.Time = Value
                 Case MessagesStructMember.TimeOff
                     ControllerData.TimeOff = Value
+                Case MessagesStructMember.dummy
+                    ControllerData.dummy = Value
             End Select
         End Sub
     End Structure
