@@ -6,6 +6,13 @@ Public Enum LightDimmer As Integer
     LightDimmer2 = 6
     LightDimmer3 = 7
     LightDimmer4 = 8
+    ''' <summary>
+    ''' The names FarmNet's main screen uses for the dimmers of light relays 1 and 2 and on.
+    ''' </summary>
+    AnalogOutput6 = LightDimmer1
+    AnalogOutput7 = LightDimmer2
+    AnalogOutput8 = LightDimmer3
+    AnalogOutput9 = LightDimmer4
 End Enum
 
 'Original PC caption: Feed History
@@ -323,6 +330,11 @@ Public Enum Mixed_Devices As Integer
     Female_2
     Male_2
     Average
+    ''' <summary>
+    ''' The last of the four sex scales: ScaleHistory reads and writes Female_1 to these.
+    ''' </summary>
+    Scale_4_Sex = Male_2
+    Female_3 = Male_2
 End Enum
 
 ''' <summary>

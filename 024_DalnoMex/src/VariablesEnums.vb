@@ -67,12 +67,12 @@ Public Enum SmartType As Byte
     Smart256
     Smart256TriX
     Smart288Bat
-    Smart4
-    Smart4G5
-    Smart4G5S4
+    Smart4 = Controller_Smart_4C
+    Smart4G5 = Controller_Smart_8C
+    Smart4G5S4 = 50
     Smart4PLC
-    Smart4S4
-    Smart5
+    Smart4S4 = Controller_Smart_10D
+    Smart5 = 53
     Smart64
     Smart64Bat
     Smart64Plus
@@ -129,7 +129,7 @@ Public Enum SignatureType As Integer
     DeviceMap = 2
     NONE = 3
     All
-    MASER
+    MASER = MasterDB
     TABLE = Program
     ''' <summary>
     ''' The controller's signature table holds three signatures in this order (cSignature): the
