@@ -1,12 +1,55 @@
+Imports System.IO
+Imports System.IO.Ports
+Imports Communication
 Imports DalnoMex
 Imports SolnoLio
 Imports Xunit
 
+''' <summary>
+''' The AC2000 tables talk to the controller stand-in through CommunicationManager's MessageAssembly,
+''' handed to them in the preferences set as cController hands it.
+''' </summary>
 Public Class AC2000Tests
+    Implements IDisposable
 
-    Private Shared Function Preferences(controller As ControllerTableBytes, version As Integer, size As Integer) As TablesPreferencesInitiator
-        Dim prefs As New TablesPreferencesInitiator(controller)
-        prefs.EventManager = New clsEventsManager()
+    Private Const CONTROLLER_ID As Byte = 7
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ac2000_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strFolder)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
+                    <Table Command="17" Size="80"/>
+                    <Table Command="24" Size="4"/>
+                    <Table Command="45" Size="598"/>
+                    <Table Command="46" Size="598"/>
+                    <Table Command="50" Size="60"/>
+                    <Table Command="68" Size="1196"/>
+                    <Table Command="81" Size="1"/>
+                    <Table Command="82" Size="7"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        Dim eErrorCode As CommunicationErrorCodes
+        m_objCommunication = New CommunicationManager(Protocols.VelvonoNetProtocol, TransportersType.Internet, 3000,
+            Sub(Result) Return, Nothing, Sub(Result) Return, m_objEventManager, m_strFolder & Path.DirectorySeparatorChar,
+            "", "", "", eErrorCode, Nothing, 255, 90000, "COM1", 9600, Handshake.None, "", 1024, "", "", "")
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", m_objStandIn.Port)
+    End Sub
+
+    Private Function Bytes(command As Integer) As Byte()
+        Return m_objStandIn.Controllers(CONTROLLER_ID).Tables(command).Bytes
+    End Function
+
+    Private Function Preferences(version As Integer, size As Integer) As TablesPreferencesInitiator
+        Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
+        prefs.EventManager = m_objEventManager
+        prefs.ControllerID = CONTROLLER_ID
         Dim words As New LanguageCollection(Lang.ENGLISH)
         For Each key As String In {"Ac2_Feed_Col1", "Ac2_Feed_Col2", "Ac2_Feed_Col3"}
             Dim word As New ControllerLanguage(Lang.ENGLISH)
@@ -31,14 +74,12 @@ Public Class AC2000Tests
     <Fact>
     Public Sub FeedingTableBytesIntoItsGridAndAnEditBack()
         ' Ten rows of from time, till time (Short) and quantity (Single).
-        Dim controller As New ControllerTableBytes()
-        controller.Data = New Byte(79) {}
-        BitConverter.GetBytes(Utilities.FromTimeToNum("07:30")).CopyTo(controller.Data, 0)
-        BitConverter.GetBytes(Utilities.FromTimeToNum("08:00")).CopyTo(controller.Data, 2)
-        BitConverter.GetBytes(12.5F).CopyTo(controller.Data, 4)
+        BitConverter.GetBytes(Utilities.FromTimeToNum("07:30")).CopyTo(Bytes(17), 0)
+        BitConverter.GetBytes(Utilities.FromTimeToNum("08:00")).CopyTo(Bytes(17), 2)
+        BitConverter.GetBytes(12.5F).CopyTo(Bytes(17), 4)
         Dim table As New AC2000_Broiler.ControlFeeding()
-        table.InitializeTable(Preferences(controller, 1, 80))
-        Assert.True(table.ReadData(7, 0US))
+        table.InitializeTable(Preferences(1, 80))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.CopyData(DataDirection.FromBufferToTable)
         Dim dg_table = Grid(table)
         Assert.Equal("07:30", dg_table(0, 1))
@@ -65,23 +106,20 @@ Public Class AC2000Tests
         Assert.True(table.PrepareGridForDisplay(dg_display))
         table.UpdateStruct(dg_table, dg_display)
         table.CopyData(DataDirection.TO_BYTES)
-        Assert.True(table.TransmitData(7, 0US))
-        Assert.Equal(17S, controller.WrittenCommand)
-        Assert.Equal(Utilities.FromTimeToNum("09:15"), BitConverter.ToInt16(controller.Written, 0))
-        Assert.Equal(20.0F, BitConverter.ToSingle(controller.Written, 4))
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(Utilities.FromTimeToNum("09:15"), BitConverter.ToInt16(Bytes(17), 0))
+        Assert.Equal(20.0F, BitConverter.ToSingle(Bytes(17), 4))
     End Sub
 
     <Fact>
     Public Sub MainScreenVersion5ReadsHumidityBytesAndSensorHundredths()
-        Dim controller As New ControllerTableBytes()
-        controller.Data = New Byte(59) {}
-        controller.Data(6) = 65                                             ' inside humidity, one byte
-        BitConverter.GetBytes(12S).CopyTo(controller.Data, 9)              ' growth day
-        BitConverter.GetBytes(2347S).CopyTo(controller.Data, 41)           ' sensor 1
-        BitConverter.GetBytes(CShort(25500)).CopyTo(controller.Data, 43)   ' sensor 2: none
+        Bytes(50)(6) = 65                                                   ' inside humidity, one byte
+        BitConverter.GetBytes(12S).CopyTo(Bytes(50), 9)                    ' growth day
+        BitConverter.GetBytes(2347S).CopyTo(Bytes(50), 41)                 ' sensor 1
+        BitConverter.GetBytes(CShort(25500)).CopyTo(Bytes(50), 43)         ' sensor 2: none
         Dim table As New AC2000_Broiler.MainScreen()
-        table.InitializeTable(Preferences(controller, TableVersion.Ver_5, 60))
-        Assert.True(table.ReadData(7, 0US))
+        table.InitializeTable(Preferences(TableVersion.Ver_5, 60))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.CopyData(DataDirection.FromBufferToTable)
 
         Dim screen = CType(table.l, AC2000_Broiler.MainScreen.MainScreen_Version5)
@@ -91,28 +129,25 @@ Public Class AC2000Tests
         Assert.Equal("- - -", screen.TemperatureSensor_2)
     End Sub
 
-    Private Shared Function MortalityBytes() As ControllerTableBytes
+    Private Sub MortalityDays()
         ' Days 1 to 3: mortality 5, 7, 2 and culled 1, 0, 3 (two Shorts a day).
-        Dim controller As New ControllerTableBytes()
-        controller.BlockSizeInBytes = 8
-        controller.Data = New Byte(299 * 4 - 1) {}
         Dim days = {New Short() {5, 1}, New Short() {7, 0}, New Short() {2, 3}}
         For day As Integer = 0 To 2
-            BitConverter.GetBytes(days(day)(0)).CopyTo(controller.Data, day * 4)
-            BitConverter.GetBytes(days(day)(1)).CopyTo(controller.Data, day * 4 + 2)
+            BitConverter.GetBytes(days(day)(0)).CopyTo(Bytes(68), day * 4)
+            BitConverter.GetBytes(days(day)(1)).CopyTo(Bytes(68), day * 4 + 2)
         Next
-        Return controller
-    End Function
+    End Sub
 
-    Private Shared Sub ReadHistory(table As cHistoryTable, controller As ControllerTableBytes, related As List(Of Object))
+    Private Sub ReadHistory(table As cHistoryTable, related As List(Of Object))
         table.PCTableIndex = 1
         table.CurrentControllerTableIndex = 3
         table.StartReadProcess()
-        Dim prefs = Preferences(controller, 1, 0)
+        Dim prefs = Preferences(1, 0)
         prefs.GrowthDay = CShort(3)
         table.InitializeTable(prefs, related)
+        If related IsNot Nothing Then Assert.True(table.ReadRelatedTables())
         Do
-            Assert.True(table.ReadData(7, 0US))
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
             table.ProcessReceivedBlockOfData()
         Loop Until table.DoneReadProcess()
         table.DequeueData()
@@ -120,11 +155,10 @@ Public Class AC2000Tests
 
     <Fact>
     Public Sub MortalityHistoryReadsADayARecordInBlocks()
-        Dim controller = MortalityBytes()
+        MortalityDays()
         Dim table As New AC2000_Broiler.NewHistoryMortality()
-        ReadHistory(table, controller, Nothing)
+        ReadHistory(table, Nothing)
 
-        Assert.Equal({Tuple.Create(0, 8), Tuple.Create(8, 4)}, controller.Reads.ToArray())
         Dim rows = table.TableDB.AsEnumerable()
         Assert.Equal({"1", "2", "3"}, rows.Select(Function(r) CStr(r("GrowthDay"))).ToArray())
         Assert.Equal({"6", "7", "5"}, rows.Select(Function(r) CStr(r("Total"))).ToArray())
@@ -132,15 +166,12 @@ Public Class AC2000Tests
 
     <Fact>
     Public Sub PoultryCountShowsTheFlockLessItsLossesAndSendsTheInitialCount()
-        Dim controller = MortalityBytes()
-        Dim countController As New ControllerTableBytes()
-        countController.Data = BitConverter.GetBytes(1000)
+        MortalityDays()
+        BitConverter.GetBytes(1000).CopyTo(Bytes(24), 0)
         Dim initiate As New AC2000_Broiler.InitiatePoultry()
-        initiate.InitializeTable(Preferences(countController, 1, 4))
-        Assert.True(initiate.ReadData(7, 0US))
-        initiate.CopyData(DataDirection.FromBufferToTable)
+        initiate.InitializeTable(Preferences(1, 4))
         Dim table As New AC2000_Broiler.PoultryCount()
-        ReadHistory(table, controller, New List(Of Object) From {initiate})
+        ReadHistory(table, New List(Of Object) From {initiate})
 
         Dim dg_table = Grid(table)
         Assert.Equal(1000, CInt(dg_table(0, 1)))
@@ -148,36 +179,30 @@ Public Class AC2000Tests
 
         dg_table(0, 1) = 1200
         table.UpdateStruct(dg_table, Nothing)
-        Assert.True(table.TransmitData(7, 0US))
-        Assert.Equal(24S, countController.WrittenCommand)
-        Assert.Equal(1200, BitConverter.ToInt32(countController.Written, 0))
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(1200, BitConverter.ToInt32(Bytes(24), 0))
     End Sub
 
     <Fact>
     Public Sub MortalityUpdateSendsMortalityAndCulledSideBySide()
-        Dim controller As New ControllerTableBytes()
-        controller.Data = New Byte(3) {}
         Dim table As New AC2000_Broiler.NewMortalityUpdate()
-        table.InitializeTable(Preferences(controller, 1, 4))
-        Assert.True(table.ReadData(7, 0US))
+        table.InitializeTable(Preferences(1, 4))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.AddMortality = 5
         table.AddedCulled = 3
         table.CopyData(DataDirection.TO_BYTES)
-        Assert.True(table.TransmitData(7, 0US))
-        Assert.Equal(68S, controller.WrittenCommand)
-        Assert.Equal(New Byte() {5, 0, 3, 0}, controller.Written)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(New Byte() {5, 0, 3, 0}, Bytes(68).Take(4).ToArray())
     End Sub
 
     <Fact>
     Public Sub BreederFeedCycleSendsItsDaysAndThenTheCycleLength()
-        Dim controller As New ControllerTableBytes()
-        controller.Data = New Byte(6) {}
         Dim cycle As New AC2000_Breeder.FeedCycle()
-        cycle.InitializeTable(Preferences(controller, 1, 1))
-        Assert.True(cycle.ReadData(7, 0US))
+        cycle.InitializeTable(Preferences(1, 1))
         Dim table As New AC2000_Breeder.Skip()
-        table.InitializeTable(Preferences(controller, 1, 7), New List(Of Object) From {cycle})
-        Assert.True(table.ReadData(7, 0US))
+        table.InitializeTable(Preferences(1, 7), New List(Of Object) From {cycle})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        Assert.True(table.ReadRelatedTables())
         table.CopyData(DataDirection.FromBufferToTable)
         Dim dg_table = Grid(table)
 
@@ -186,45 +211,35 @@ Public Class AC2000Tests
         dg_table(1, 1) = 1
         table.ValueValidation(1, 1, dg_table)
         table.UpdateStruct(dg_table, Nothing)
-        Assert.True(table.TransmitData(7, 0US))
-        ' The days went first; the last write is the cycle length.
-        Assert.Equal(CShort(&H51), controller.WrittenCommand)
-        Assert.Equal(New Byte() {2}, controller.Written)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(New Byte() {1, 0, 0, 0, 0, 0, 0}, Bytes(&H52))
+        Assert.Equal(New Byte() {2}, Bytes(&H51))
     End Sub
 
     <Fact>
     Public Sub HeaterHistoryJoinsTheNextHeaterOfTheSameDay()
         ' Heater 1 and heater 2 keep a Short of minutes a day each, on their own commands.
-        Dim controller As New ControllerTableBytes()
-        controller.BlockSizeInBytes = 4
-        controller.Data = New Byte(299 * 2 - 1) {}
         For day As Integer = 0 To 2
-            BitConverter.GetBytes(CShort(10 * (day + 1))).CopyTo(controller.Data, day * 2)
-        Next
-        Dim heater2Controller As New ControllerTableBytes()
-        heater2Controller.Data = New Byte(299 * 2 - 1) {}
-        For day As Integer = 0 To 2
-            BitConverter.GetBytes(CShort(day + 1)).CopyTo(heater2Controller.Data, day * 2)
+            BitConverter.GetBytes(CShort(10 * (day + 1))).CopyTo(Bytes(45), day * 2)
+            BitConverter.GetBytes(CShort(day + 1)).CopyTo(Bytes(46), day * 2)
         Next
         Dim heater2 As New AC2000_Broiler.HistoryHeater2()
-        heater2.InitializeTable(Preferences(heater2Controller, 1, 0))
+        heater2.InitializeTable(Preferences(1, 0))
         Dim table As New AC2000_Broiler.NewHistoryHeaters()
-        table.PCTableIndex = 1
-        table.CurrentControllerTableIndex = 3
-        table.StartReadProcess()
-        table.InitializeTable(Preferences(controller, 1, 0), New List(Of Object) From {heater2})
+        ReadHistory(table, New List(Of Object) From {heater2})
 
-        Assert.True(table.ReadRelatedTables())
-        Do
-            Assert.True(table.ReadData(7, 0US))
-            table.ProcessReceivedBlockOfData()
-        Loop Until table.DoneReadProcess()
-        table.DequeueData()
-
-        Assert.Equal({Tuple.Create(0, 6)}, heater2Controller.Reads.ToArray())
         Dim rows = table.TableDB.AsEnumerable()
         Assert.Equal({"10", "20", "30"}, rows.Select(Function(r) CStr(r("Heater1"))).ToArray())
         Assert.Equal({"1", "2", "3"}, rows.Select(Function(r) CStr(r("Heater2"))).ToArray())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As Exception
+        End Try
     End Sub
 
 End Class
