@@ -3,10 +3,23 @@
 ''' Platinum history buffer is (record size, buffer size in bytes, spin over the buffer), so the
 ''' AC2000 tables take SolnoLio's cPlatinumHistoryBaseClass under the name they use. The AC2000
 ''' tables advance m_intCurrentPCIndex (bytes) themselves in CopyData, so each block is read from
-''' there, wrapped into the controller's circular buffer.
+''' there, wrapped into the controller's circular buffer, and PCTableIndex reads back in records.
 ''' </summary>
 Public MustInherit Class HistoryBaseClass
     Inherits cPlatinumHistoryBaseClass
+
+    ''' <summary>
+    ''' Read back as the number of the last record read (its growth day), which is what the PC
+    ''' keeps and hands back before the next read.
+    ''' </summary>
+    Public Overrides Property PCTableIndex() As Long
+        Get
+            Return m_intCurrentPCIndex \ m_intRecordSize
+        End Get
+        Set(ByVal value As Long)
+            MyBase.PCTableIndex = value
+        End Set
+    End Property
 
     Protected Overrides Sub CalculateOffsetAndByteToRead()
         If m_intTotalNofRecordsToComplete <= 0 Then

@@ -162,6 +162,8 @@ Public Class AC2000Tests
         Dim rows = table.TableDB.AsEnumerable()
         Assert.Equal({"1", "2", "3"}, rows.Select(Function(r) CStr(r("GrowthDay"))).ToArray())
         Assert.Equal({"6", "7", "5"}, rows.Select(Function(r) CStr(r("Total"))).ToArray())
+        ' The PC keeps the last day read.
+        Assert.Equal(3L, table.PCTableIndex)
     End Sub
 
     <Fact>
