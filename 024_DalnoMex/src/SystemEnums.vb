@@ -145,3 +145,10 @@ Public Enum TableInterfaceVersion As Integer
     Rev_3 = 128
     Rev_4 = 192
 End Enum
+
+''' <summary>
+''' How a dialog form was left; a form that was closed without saving holds 0.
+''' </summary>
+Public Enum eFormDialogResult
+    Save = 1
+End Enum

@@ -632,17 +632,25 @@ Partial Public Class Utilities
 
 End Class
 
-Public Module UtilitiesExtensions
+Namespace Extensions
     ''' <summary>
-    ''' Utilities.has_valid_value called on the value itself; the default it takes is written back.
+    ''' In its own namespace, which DalnoMex alone imports, so that the other parts' unqualified
+    ''' calls of Utilities.has_valid_value don't meet it.
     ''' </summary>
-    <System.Runtime.CompilerServices.Extension()>
-    Public Function has_valid_value(Of T)(ByRef value As T, Optional invalid_val As Object = Nothing, Optional defualt_value As Object = Nothing) As Boolean
-        Dim boxed As Object = value
-        has_valid_value = Utilities.has_valid_value(boxed, invalid_val, defualt_value)
-        value = CType(boxed, T)
-    End Function
+    Public Module UtilitiesValueExtensions
+        ''' <summary>
+        ''' Utilities.has_valid_value called on the value itself; the default it takes is written back.
+        ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
+        Public Function has_valid_value(Of T)(ByRef value As T, Optional invalid_val As Object = Nothing, Optional defualt_value As Object = Nothing) As Boolean
+            Dim boxed As Object = value
+            has_valid_value = Utilities.has_valid_value(boxed, invalid_val, defualt_value)
+            value = CType(boxed, T)
+        End Function
+    End Module
+End Namespace
 
+Public Module UtilitiesExtensions
     ''' <summary>
     ''' Lets a LinkedList take a collection initializer: each item goes to the end.
     ''' </summary>

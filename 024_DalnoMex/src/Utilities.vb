@@ -145,6 +145,13 @@ Partial Public Class Utilities
         _Error = 0
     End Enum
 
+    ''' <summary>
+    ''' Weight of a logged error, given to WriteErrorToFile in the place of the house number.
+    ''' </summary>
+    Public Enum ErrorLevel As Byte
+        Minor = 0
+    End Enum
+
     Public Shared Sub WriteErrorToFile(Optional ByVal module_nm As String = "",
                                        Optional ByVal func_nm As String = "",
                                        Optional ByVal control_num As Byte = 0,

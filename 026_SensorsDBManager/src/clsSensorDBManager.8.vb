@@ -118,6 +118,7 @@ Partial Public Class clsSensorDBManager : Inherits cUnits
         Alarms
         RealTimeAlarms
         TagsMetaData
+        ALARMS_TABLE = Alarms
     End Enum
 
     ''' <summary>
