@@ -1,0 +1,147 @@
+Imports System.IO
+Imports System.IO.Ports
+Imports Communication
+Imports DalnoMex
+Imports SolnoLio
+Imports Xunit
+
+''' <summary>
+''' The tables talk to the controller stand-in through CommunicationManager's MessageAssembly,
+''' handed to them in the preferences set as cController hands it (CommunicationMessageAssembly).
+''' </summary>
+Public Class SolnoLioTests
+    Implements IDisposable
+
+    Private Const CONTROLLER_ID As Byte = 7
+    Private Const HEATERS_HISTORY As Short = 89
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "solnolio_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strFolder)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
+                    <Table Command="1" Size="6" Data="0583030A0200"/>
+                    <Table Command="3" Size="1"/>
+                    <Table Command="89" Size="2560"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        Dim eErrorCode As CommunicationErrorCodes
+        m_objCommunication = New CommunicationManager(Protocols.VelvonoNetProtocol, TransportersType.Internet, 3000,
+            Sub(Result) Return, Nothing, Sub(Result) Return, m_objEventManager, m_strFolder & Path.DirectorySeparatorChar,
+            "", "", "", eErrorCode, Nothing, 255, 90000, "COM1", 9600, Handshake.None, "", 1024, "", "", "")
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", m_objStandIn.Port)
+    End Sub
+
+    Private Function Preferences() As TablesPreferencesInitiator
+        Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
+        prefs.EventManager = m_objEventManager
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        For Each pair As String() In {New String() {"COMMON_Alarm_Reset", "Alarm reset"}, New String() {"COMMON_no_yes0", "No"},
+                                      New String() {"COMMON_Siren_Only", "Siren only"}, New String() {"COMMON_no_yes1", "Yes"}}
+            Dim word As New ControllerLanguage(Lang.ENGLISH)
+            word.KeyLanguagesStr.AddRange({pair(0), pair(1), ""})
+            words.Add(word, pair(0))
+        Next
+        prefs.LangCollection = words
+        Return prefs
+    End Function
+
+    <Fact>
+    Public Sub VersionTableReadsTheControllersBytes()
+        Dim table As New SolnoLio.Version(ControllerType.PLATINUM_PLUS, m_objCommunication.MessageAssembly, False)
+
+        Assert.True(table.ReadDataAndControlType(CONTROLLER_ID, 0))
+        table.CopyData(DataDirection.FromBufferToTable)
+
+        Assert.Equal({5, 3, 2, 10, 3}, {table.MemoryVersion, table.ControllerType, table.VerSoftMajor, table.VerSoftMinor, table.VerSoftRevision})
+    End Sub
+
+    <Fact>
+    Public Sub AlarmResetShowsItsRowAndSendsTheChoiceEdited()
+        Dim table As New AlarmReset()
+        table.InitializeTable(Preferences())
+
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+
+        Dim grid As New DataGridView()
+        grid.DataSource = dg_table.GetDataTable
+        grid.BindingContext = New BindingContext()
+        Dim dg_display As New datagridDisplay()
+        dg_display.Initialize(grid)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        Assert.Equal("Alarm reset", grid.Rows(0).Cells(0).Value)
+        Assert.Equal(0, dg_display(0, 1))
+
+        dg_display(0, 1) = 2
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Assert.Equal(New Byte() {2}, m_objStandIn.Controllers(CONTROLLER_ID).Tables(3).Bytes)
+    End Sub
+
+    <Fact>
+    Public Sub UnitsConvertToViewAndBackToTheControllerValue()
+        Dim units As New cUnits()
+        units.TemperatureUnit = TempUnits.Fahrenhait
+        Assert.Equal("77.0", units.TempToView(25))
+        Assert.Equal(25.0F, units.TempToTransmit(77), 3)
+
+        units.WeightUnit = WeightUnits.Pound
+        Dim shown As Single = units.WeightToViewNoFormat(2.5F)
+        Assert.Equal(5.5065F, shown, 3)
+        Assert.Equal(2.5F, units.WeightToTransmit(shown), 3)
+    End Sub
+
+    <Fact>
+    Public Sub HistoryReadsItsRecordsInBlocksFromWhereThePCStopped()
+        ' 32 bytes a day (8 heaters, low and high); the day's number is in its first value.
+        Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(HEATERS_HISTORY).Bytes
+        For day As Integer = 1 To 12
+            history((day - 1) * 32) = CByte(day)
+        Next
+        Dim table As New PlatinumHistoryHeaters()
+        table.TableCmd = HEATERS_HISTORY
+        table.PCTableIndex = 3
+        table.CurrentControllerTableIndex = 12
+        table.StartReadProcess()
+        table.InitializeTable(Preferences())
+
+        Dim blocks As Integer = 0
+        Do
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.ProcessReceivedBlockOfData()
+            blocks += 1
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        ' The PC held days 1 and 2: days 3 to 12 are read from byte 64, 7 records (224 bytes) in
+        ' the first 255-byte block and 3 in the second; one more call finds nothing left.
+        Assert.Equal(3, blocks)
+        Assert.Equal(Enumerable.Range(3, 10).ToArray(), table.TableDB.AsEnumerable().Select(Function(r) CInt(r("GrowthDay"))).ToArray())
+        Assert.Equal(Enumerable.Range(3, 10).Select(Function(d) Utilities.FromNumToTime(CShort(d))).ToArray(),
+                     table.TableDB.AsEnumerable().Select(Function(r) CStr(r("Low_1"))).ToArray())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+End Class
