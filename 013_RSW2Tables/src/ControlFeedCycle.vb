@@ -23,7 +23,7 @@ Public Class ControlFeedCycle
 
     '===========================================================================
     Private Sub CopyDataVer2(ByVal data_direction As DataDirection)
-        conv_buf.ElementConverter(RSW2_Feed_Cycle, data_direction)
+        Utilities.ElementConverter(conv_buf, RSW2_Feed_Cycle, data_direction, 1, IsBigEndian)
     End Sub
 
     '===========================================================================

@@ -37,14 +37,14 @@ Partial Public Class ControlFeedTime
 
     '===========================================================================
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
-        Dim I As Byte
+        Dim I As Byte, index As Integer = 1
 
 
         For I = 0 To (FEED_TIME_LINE - 1)
-            conv_buf.ElementConverter(m_structFeedTime(I).FromTime, data_direction)
-            conv_buf.ElementConverter(m_structFeedTime(I).ToTime, data_direction)
-            conv_buf.ElementConverter(m_structFeedTime(I).OnTime, data_direction)
-            conv_buf.ElementConverter(m_structFeedTime(I).OffTime, data_direction)
+            ElementConverter(conv_buf, m_structFeedTime(I).FromTime, data_direction, index, IsBigEndian)
+            ElementConverter(conv_buf, m_structFeedTime(I).ToTime, data_direction, index, IsBigEndian)
+            ElementConverter(conv_buf, m_structFeedTime(I).OnTime, data_direction, index, IsBigEndian)
+            ElementConverter(conv_buf, m_structFeedTime(I).OffTime, data_direction, index, IsBigEndian)
         Next
 
 

@@ -50,11 +50,11 @@ Partial Public Class ControlLight
         End If
     End Sub
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
-        Dim I As Byte
+        Dim I As Byte, index As Integer = 1
 
         For I = 0 To (LIGHT_LINE - 1)
-            conv_buf.ElementConverter(m_structLight(I).FromTime, data_direction)
-            conv_buf.ElementConverter(m_structLight(I).ToTime, data_direction)
+            ElementConverter(conv_buf, m_structLight(I).FromTime, data_direction, index, IsBigEndian)
+            ElementConverter(conv_buf, m_structLight(I).ToTime, data_direction, index, IsBigEndian)
         Next
 
     End Sub

@@ -68,20 +68,20 @@ Partial Public Class MaleFilling
     '===========================================================================
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         Dim I As Byte
-        Dim Cnt As Byte
+        Dim Cnt As Byte, index As Integer = 1
 
 
         For I = 0 To (FILL_LINE - 1)
             For Cnt = 0 To (HOPPER_LINE)
-                conv_buf.ElementConverter(m_structMaleFilling.Line(I).Hopper(Cnt), data_direction)
+                ElementConverter(conv_buf, m_structMaleFilling.Line(I).Hopper(Cnt), data_direction, index, IsBigEndian)
             Next
-            conv_buf.ElementConverter(m_structMaleFilling.Line(I).StartTime, data_direction)
-            conv_buf.ElementConverter(m_structMaleFilling.Line(I).FeederOn, data_direction)
+            ElementConverter(conv_buf, m_structMaleFilling.Line(I).StartTime, data_direction, index, IsBigEndian)
+            ElementConverter(conv_buf, m_structMaleFilling.Line(I).FeederOn, data_direction, index, IsBigEndian)
         Next
 
         'here we insert the valuse of m_structMaleFilling.Status()
         For I = 0 To 9
-            conv_buf.ElementConverter(m_structMaleFilling.Status(I), data_direction)
+            ElementConverter(conv_buf, m_structMaleFilling.Status(I), data_direction, index, IsBigEndian)
         Next
 
     End Sub
