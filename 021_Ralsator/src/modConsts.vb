@@ -98,6 +98,7 @@ Public Module modConsts
         Pressure
         Alarm
         Extention
+        AnalogInput = Analog_Input_1
     End Enum
     Public Enum CARD_STATUS
         NOT_EXIST = 0
@@ -122,6 +123,12 @@ Public Module modConsts
         VARIABLE_STIR_FAN_2
         VARIABLE_STIR_FAN_3
         VARIABLE_STIR_FAN_4
+        HEAT_DIMMER_1
+        HEAT_DIMMER_2
+        HEAT_DIMMER_3
+        RETURN_VENT_1
+        RETURN_VENT_2
+        EMPTY = NONE
     End Enum
 
     Public Enum Installed_Scales
@@ -219,6 +226,8 @@ Public Module modConsts
         NOF_TABLES
     End Enum
 
+    ' HISTORY_VIEW_ITEMS stands in enmHistoryViewItems.vb with the attic items and LEVEL; this copy stays out.
+#If False Then
     Public Enum HISTORY_VIEW_ITEMS
         GROWTH_DAY
         HISTORY_TIME
@@ -286,6 +295,7 @@ Public Module modConsts
         ''' </summary>
         BROWSER_ITEMS
     End Enum
+#End If
 
     ''' <summary>
     ''' Same names as SiloStatus but with values 0 and 1 instead of 4 and 5. The two enums cannot be
@@ -306,6 +316,26 @@ Public Module modConsts
         CM_ByTime
         CM_SoftMin
         CM_NONE
+        ''' <summary>
+        ''' The level control that has set points (Sys_SoftMinMaxLevel), as DalnoMex.LevelControl names it.
+        ''' </summary>
+        BY_DAY_TIME = CM_ByDay
+    End Enum
+
+    ''' <summary>
+    ''' Hot key numbers, as the 2.23 controller numbers its hot keys (0 temperature and humidity,
+    ''' 3 scales, 4 light, 5 analog outputs) and the 4.03 one adds its own (6 water and feed,
+    ''' 7 air status); feed bin and stir fan come after them.
+    ''' </summary>
+    Public Enum HotKeys
+        HK_TempAndHumidity = 0
+        HK_Scales = 3
+        HK_Light = 4
+        HK_AnalogOutput = 5
+        HK_WatreAndFeed = 6
+        HK_AirStatus = 7
+        HK_FeedBin = 8
+        HK_StirFan = 9
     End Enum
 
     Public Const SWITCHED_CARDS As Int16 = 16
@@ -411,6 +441,10 @@ Public Module modConsts
         EXH_FAN8
         EXH_FAN9
         EXH_FAN10
+        ''' <summary>
+        ''' The last exhaust fan (94); STIRFAN1 still follows EXH_FAN10.
+        ''' </summary>
+        EXH_FAN_SUP = EXH_FAN10
         STIRFAN1
         STIRFAN2
         STIRFAN3

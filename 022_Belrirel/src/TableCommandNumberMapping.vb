@@ -337,7 +337,6 @@ Public Class PlugAndPlay
         ''' leaves digital as Nothing, which makes Digital and CopyData throw.
         ''' </summary>
         Sub New(PNP_TableVersion As TableVersion)
-            Me = New PlugAndPlay_Struct()
             ReDim slot(NUMBER_OF_SLOTS - 1)
             ReDim analog_in(1)
             Select Case PNP_TableVersion
@@ -434,7 +433,7 @@ Public Class LpcVersion
         Me.m_intTableCommandID = 127
     End Sub
 
-    Default Public ReadOnly Property Item(ByVal index As Int32) As Byte
+    Default Public ReadOnly Property NumOfVersions(ByVal index As Int32) As Byte
         Get
             ' Valid indices are 1 to 8. Any other index shows a message box and returns 0.
             If index > 0 And index < 9 Then
