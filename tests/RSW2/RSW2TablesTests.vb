@@ -45,6 +45,7 @@ Public Class RSW2TablesTests
                     <Table Command="20" Size="4" Data="0000003F"/>
                     <Table Command="79" Size="40" Data=<%= BreederSystemBytes() %>/>
                     <Table Command="26" Size="120" RecordSize="12"/>
+                    <Table Command="44" Size="26" Data="00000000000000000000000096005000A00FB80B000100000101"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -103,6 +104,23 @@ Public Class RSW2TablesTests
     Private Function StoredBytes(ByVal command As Integer) As Byte()
         Return m_objStandIn.Controllers(CONTROLLER_ID).Tables(command).Bytes
     End Function
+
+    <Fact>
+    Public Sub MainScreenReadsTheFeedAndSiloValues()
+        ' Version 3: the alarm part (12 bytes), daily feed 150 and 80, silo 4000 and 3000, mode,
+        ' auger 1 on, auger 2 off, alarm, feed by quantity and feed cycle on.
+        Dim prefs As Rsw2Preferences = Preferences(26)
+        prefs.Table_Version = 3
+        Dim table As New MainScreen()
+        table.InitializeTable(prefs)
+
+        Assert.Equal(0, table.ReadMainScreen(CONTROLLER_ID, False))
+        table.CopyData(DataDirection.FromController)
+
+        Assert.Equal({150.0F, 80.0F, 4000.0F, 3000.0F}, {table.DailyFeed1, table.DailyFeed2, CSng(table.Silo1), CSng(table.Silo2)})
+        Assert.True(table.Feed_By_Qty)
+        Assert.True(table.RSW2Feed_Cycle)
+    End Sub
 
     <Fact>
     Public Sub FeedTimeShowsTheControllersLinesAndSendsAnEditedTimeBack()
