@@ -424,7 +424,7 @@ Public Class ControlFeedTime : Inherits cRFS6Table
         ElseIf Table_Version = 2 Then
             ' A version 2 Feeder uses the single-hopper version 1 headers, with four columns over
             ' ten rows.
-            If m_enumRFS6Type = RFS6Type.Feeder Then Return DisplayDataGridVer1(dg_display) Else Return DisplayDataGridVer2(dg_display)
+            If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then Return DisplayDataGridVer1(dg_display) Else Return DisplayDataGridVer2(dg_display)
         Else
             Return True
         End If
@@ -457,7 +457,7 @@ Public Class ControlFeedTime : Inherits cRFS6Table
         ElseIf Table_Version = 2 Then
             ' Three fixed columns (row number, from, to) plus one per line. For example, 3 lines
             ' give 6 columns. The line quantity must not exceed 4, the size of Hopper.
-            If m_enumRFS6Type = RFS6Type.Feeder Then m_intTableTotalColumns = 4 Else m_intTableTotalColumns = 3 + Me.m_ByteRFS6LineQty
+            If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then m_intTableTotalColumns = 4 Else m_intTableTotalColumns = 3 + Me.m_ByteRFS6LineQty
             m_intTableTotalRows = NEW_FEED_ROWS
         End If
     End Sub
@@ -476,7 +476,7 @@ Public Class ControlFeedTime : Inherits cRFS6Table
         UpdateHelpArray(dg_table)
     End Sub
     Private Sub UpdateDataGridVer2(ByRef dg_table As DataGridTable)
-        If m_enumRFS6Type = RFS6Type.Feeder Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             For i As Integer = 0 To m_intTableTotalRows - 1
                 dg_table.AddData(i + 1, i, 0)
                 dg_table.AddData(FromNumToTime(m_objfeed.m_structFeedTime(i).FromTime), i, 1)
@@ -511,7 +511,7 @@ Public Class ControlFeedTime : Inherits cRFS6Table
 
         ' For a Feeder only Hopper(0) is taken from the grid. Hoppers 1 to 3 keep the values last
         ' received and are sent back unchanged by CopyDataVer2.
-        If m_enumRFS6Type = RFS6Type.Feeder Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             For i As Integer = 0 To m_intTableTotalRows - 1
                 m_objfeed.m_structFeedTime(i).FromTime = FromTimeToNum(dg_table(i, 1))
                 m_objfeed.m_structFeedTime(i).ToTime = FromTimeToNum(dg_table(i, 2))

@@ -153,7 +153,7 @@ Public Class SysVar
     Private Function DisplayDataGridVer2(ByRef dg_display As datagridDisplay) As Boolean
         ' Single units in version 2 use the ten-row version 1 layout, matching the row count set
         ' in SetRowsAndColsNum.
-        If m_enumRFS6Type = Type_Constants.RFS6_Single Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             DisplayForSingle(dg_display)
             Return True
         End If
@@ -194,7 +194,7 @@ Public Class SysVar
         If Table_Version = 1 Then
             m_intTableTotalRows = VAR_LINE
         ElseIf Table_Version = 2 Then
-            If m_enumRFS6Type = Type_Constants.RFS6_Single Then
+            If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
                 m_intTableTotalRows = VAR_LINE
             Else
                 m_intTableTotalRows = VAR_LINE_MULTI
@@ -234,7 +234,7 @@ Public Class SysVar
     End Sub
 
     Private Sub UpdateDataGridVer2(ByRef dg_table As datagridTable)
-        If m_enumRFS6Type = Type_Constants.RFS6_Single Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             UpdateDataSingle(dg_table)
             Return
         End If
@@ -280,7 +280,7 @@ Public Class SysVar
         End If
     End Sub
     Private Sub UpdateStructVer2(ByVal dg_table As datagridTable, dg_display As datagridDisplay)
-        If m_enumRFS6Type = Type_Constants.RFS6_Single Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             UpdateStructSingle(dg_table, dg_display)
             Return
         End If
@@ -357,7 +357,7 @@ Public Class SysVar
         End If
     End Sub
     Private Sub ValueValidationVer2(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
-        If m_enumRFS6Type = Type_Constants.RFS6_Single Then
+        If m_enumRFS6Type = RFS6_TYPES.RFS6_SINGLE_LINE Then
             ValueValidationSingle(row_num, col_num, dg_table)
             Return
         End If
