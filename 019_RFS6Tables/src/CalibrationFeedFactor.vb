@@ -62,19 +62,13 @@ Public Class CalibrationFeedFactor
     End Sub
 
     ''' <summary>
-    ''' Rejected input (minus, non-numeric, out of range) goes back to the last accepted value; the
-    ''' factor must be above 0 to give any weight.
+    ''' Minus or non-numeric input goes back to the last accepted value.
     ''' </summary>
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
-        Dim min_value As Object = String.Format("{0:0.000}", 0.001)
-        Dim max_value As Object = String.Format("{0:0.000}", 999)
         Dim new_data As Object = dg_table(row_num, col_num, -1)
 
         If Table_Version <> 1 Then Return
         If Not CheckMinus(new_data) Or Not IsNumeric(new_data) Then
-            dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
-        ElseIf CheckMinMaxValue(new_data, min_value, max_value) = False Then
-            ShowMinMaxMsg(Language("RFS_Msg0"), min_value, max_value)
             dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
         Else
             help_array(row_num, col_num) = new_data
