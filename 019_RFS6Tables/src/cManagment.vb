@@ -445,6 +445,16 @@ Public Class ManagmentAlarmReset
     End Sub
 
     ''' <summary>
+    ''' The choice is the table's one byte, at index 1 of conv_buf. ReadData reads nothing, so the
+    ''' buffer is made here.
+    ''' </summary>
+    Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
+        m_intTotalTableDataSize = 1
+        ReDim conv_buf(m_intTotalTableDataSize)
+        ElementConverter(conv_buf, Alarm_Reset, data_direction, 1, isBigEndian)
+    End Sub
+
+    ''' <summary>
     ''' When Alarm_Reset is not 1 nothing is sent and True is returned, so choosing "no" counts as a
     ''' successful transmit.
     ''' </summary>
