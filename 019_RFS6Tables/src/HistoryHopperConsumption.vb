@@ -54,7 +54,9 @@ Public Class HistoryHopperConsumption
 
         ' The column list is settled here, so SetLanguageColumns below creates one label per
         ' DB column.
+        m_objHistoryRecord = New HopperConsumption_Struct(NUM_OF_HOPPER)
         struct_size = sizeof(m_objHistoryRecord)
+        DisposeObject(m_objHistoryRecord)
         CreateHistoryDBTable()
 
         ' The record size follows the size measured above.
