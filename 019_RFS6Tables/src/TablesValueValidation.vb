@@ -3,7 +3,7 @@ Imports SolnoLio
 
 ' The checks the RFS6 tables run on a cell the user edited, as SysVar and ManagmentSiloWeight do
 ' theirs: a rejected entry goes back to the last accepted value in help_array, an accepted one
-' becomes the new fallback. Time cells go through Check_Time, which writes "930" as "09:30".
+' becomes the new fallback. Time cells go through Check_Time, which writes "0930" as "09:30".
 
 Partial Public Class ControlFeedTime
     ''' <summary>
