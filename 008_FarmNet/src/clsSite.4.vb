@@ -157,9 +157,9 @@ Partial Friend Class clsSite
                     End If
                     ' USB_Ready marks a house rebuilt from the image; USB_Connected marks one that
                     ' answered the ping.
-                    new_node.Value.StatusItem = ConnectionStatus.USB_Ready
+                    new_node.Value.StatusItem = DalnoMex.ConnectionStatus.USB_Ready
                 Else
-                    new_node.Value.StatusItem = ConnectionStatus.USB_Connected
+                    new_node.Value.StatusItem = DalnoMex.ConnectionStatus.USB_Connected
                 End If
 
                 ' Counts both answering and rebuilt houses.
@@ -457,7 +457,7 @@ Partial Friend Class clsSite
             Case ControllerType.NoController
                 control = New EmptyController
                 control.ControllerNeedToValidate = True
-                control.NameItem = config_set.global_set.get_ControllerName(config_set.comm_set.conn_type,
+                control.NameItem = config_set.global_set.ControllerName(config_set.comm_set.conn_type,
                                                                             control.ControlNumber)
             Case Else
                 ' An unsupported type shows a modal message box, so the scan waits until the user
@@ -479,7 +479,7 @@ Partial Friend Class clsSite
         control.ProtocolVersion = m_structDeviceProtocolInfo.ProtocolVersion
         control.IsBigEndian = m_structDeviceProtocolInfo.IsBigEndian
         control.IsWriteOffLineMode = config_set.DebugSet.WriteOffLineMode
-        control.NameItem = config_set.global_set.get_ControllerName(config_set.comm_set.conn_type,
+        control.NameItem = config_set.global_set.ControllerName(config_set.comm_set.conn_type,
                                                                     control.ControlNumber)
         If add_to_list Then
             Return AddNodeToList(control)

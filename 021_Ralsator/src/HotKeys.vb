@@ -106,7 +106,7 @@ Public Class HotKeys
             _HotKeyFlag.flag = 1
             ' Prepare Flag
             _HotKeyFlag.ReadData(Primary, offset)
-            _HotKeyFlag.CopyData()
+            _HotKeyFlag.CopyData(DataDirection.FromStructureToBuffer)
             ' A failed flag transmit is only logged, and the table read below still runs.
             If _HotKeyFlag.TransmitData(Primary) = False Then
                 WriteErrorToFile("2.23HotKey", "", m_intControllerID, 0, "Failed to transmit hot key flag", 0, 0)
@@ -128,7 +128,7 @@ Public Class HotKeys
     ''' Dispatches on Table_Version. Any other version copies nothing and leaves the structs
     ''' unchanged.
     ''' </summary>
-    Public Overrides Sub CopyData(Optional ByVal data_direction As DataDirection = DataDirection.FromStructureToBuffer)
+    Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         If Table_Version = 4 Then
             CopyDataVer4(data_direction)
         ElseIf Table_Version = 5 Then

@@ -254,6 +254,16 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
         DayOff
         [Time]
         TimeOff
+        dummy
+        ''' <summary>
+        ''' The names Belrirel's NewHistoryAlarm and NewHistoryEvent (2.82) fill the record under.
+        ''' </summary>
+        CONTROLLER_NUMBER = Number
+        CONTROLLER_SOURCE = Source
+        CONTROLLER_DAY = Day
+        CONTROLLER_DAY_OFF = DayOff
+        CONTROLLER_TIME = [Time]
+        CONTROLLER_TIME_OFF = TimeOff
     End Enum
 
     Protected Structure MessagesHistoryRecordData 'fake structure only used as type for construction
@@ -282,6 +292,8 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
                     ControllerData.Time = Value
                 Case MessagesStructMember.TimeOff
                     ControllerData.TimeOff = Value
+                Case MessagesStructMember.dummy
+                    ControllerData.dummy = Value
             End Select
         End Sub
     End Structure

@@ -70,13 +70,13 @@ Partial Public Class Settings
                 End Select
 
 
-                ' Pos6 and Pos7 are read only when ventilation vent group 0 or 1 exists.
+                ' Pos6 and Pos7 are read only when minimum ventilation fan 0 or 1 exists.
                 ' Otherwise they keep what the record already held.
-                If m_objDeviceManager.DeviceGroupExist(DeviceType.VENTILATION_VENT, 0) = True Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 0) = True Then
                     .Min_Vent_Pos6 = GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan1#" & i + 1, , , m_structSettings.CurtainSetting(i).Min_Vent_Pos6)
                 End If
 
-                If m_objDeviceManager.DeviceGroupExist(DeviceType.VENTILATION_VENT, 1) = True Then
+                If m_objDeviceManager.DeviceGroupExist(DevicesGroups.MV_FAN, 1) = True Then
                     .Min_Vent_Pos7 = GetValueFromGridByName(dg_table, "CurtainSetting.MinVentPosMVFan2#" & i + 1, , , m_structSettings.CurtainSetting(i).Min_Vent_Pos7)
                 End If
 
@@ -148,8 +148,8 @@ Partial Public Class Settings
             .ToDay = GetValueFromGridByName(dg_table, "Natural.ToDay", , , m_structSettings.NaturalSeeting.ToDay)
             ' Times are stored in the numeric form FromTimeToNum returns; days are stored as
             ' read.
-            .FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.FromTime", , , m_structSettings.NaturalSeeting.FromTime))
-            .ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.ToTime", , , m_structSettings.NaturalSeeting.ToTime))
+            .FromTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.FromTime", , , FromNumToTime(m_structSettings.NaturalSeeting.FromTime)))
+            .ToTime = FromTimeToNum(GetValueFromGridByName(dg_table, "Natural.ToTime", , , FromNumToTime(m_structSettings.NaturalSeeting.ToTime)))
 
             ' All five temperature values go through DiffToTransmit. The two wind speeds are
             ' stored unconverted.

@@ -1,0 +1,78 @@
+''' <summary>
+''' Enums of the main window and the site.
+''' </summary>
+Public Module modEnums
+    ''' <summary>
+    ''' Index into the main window's blink arrays: BlinkOn shows the message, BlinkOff hides it.
+    ''' </summary>
+    Public Enum BlinkMsgState
+        BlinkOn = 0
+        BlinkOff = 1
+    End Enum
+
+    Public Enum enumUserMessage
+        SHOW
+        HIDE
+    End Enum
+
+    ''' <summary>
+    ''' Passed where the logger takes a controller number: NONE is no controller.
+    ''' </summary>
+    Public Enum ERROR_RETURN_CODES As Byte
+        NONE = 0
+    End Enum
+
+    ''' <summary>
+    ''' The severity and level the internet connection form gives its log lines.
+    ''' </summary>
+    Public Enum ErrorSeverity As Byte
+        Normal = 0
+    End Enum
+
+    Public Enum LogLevel
+        Normal = 0
+    End Enum
+
+    ''' <summary>
+    ''' Severity the site, the collect settings and the uploader write in the logger's number field.
+    ''' </summary>
+    Public Enum enumSeverityLevel As Byte
+        Info = 0
+        Warning = 1
+        Severe = 2
+    End Enum
+
+    Public Enum ErrorLevelEnum As Byte
+        Info = 0
+    End Enum
+
+    Public Enum ERROR_CODE As Byte
+        COLLECT_CONTROLLER_TABLE_HISTORY_FAILED = 1
+    End Enum
+
+    ''' <summary>
+    ''' The uploader's log lines belong to no house.
+    ''' </summary>
+    Public Enum SiteIDType As Byte
+        NON_SITE = 0
+    End Enum
+
+    ''' <summary>
+    ''' Statuses a controller hands to modMain.Table_Status: TABLE_DISPLAYED (300) closes the
+    ''' communication message once the table is on screen.
+    ''' </summary>
+    Public Enum TableGuiState
+        TABLE_DISPLAYED = 300
+    End Enum
+End Module
+
+''' <summary>
+''' The communication icons of the status bar: ShowCommStatus's icon number n shows
+''' SkinFolder\CommonIcons\NetworkIcon{n}.ico (mfrmMain.UpdateCOMStatus).
+''' </summary>
+Public NotInheritable Class AppImages
+    Public Enum Images
+        Empty = 0
+        Error_Images = 1
+    End Enum
+End Class
