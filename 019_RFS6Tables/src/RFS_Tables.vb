@@ -288,6 +288,15 @@ Public Class MainScreen : Inherits cEmptyTable
             Return Language("RFS6_OFF_ON" & main_screen.Relays(5))
         End Get
     End Property
+    ''' <summary>
+    ''' cControl_RFS6's main screen read: reads the whole table and answers in
+    ''' Communication.ProtocolError values, 0 when the read succeeded, else the message assembly's
+    ''' last Nack.
+    ''' </summary>
+    Public Overloads Function ReadData(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
+        If ReadData(Primary, 0US) Then Return 0
+        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
+    End Function
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         If Table_Version = 1 Then CopyDataVer1(data_direction)
     End Sub

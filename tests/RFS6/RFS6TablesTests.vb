@@ -44,6 +44,7 @@ Public Class RFS6TablesTests
                     <Table Command="1" Size="6" Data="128305000000"/>
                     <Table Command="3" Size="1"/>
                     <Table Command="11" Size="25"/>
+                    <Table Command="21" Size="42"/>
                     <Table Command="24" Size="180" RecordSize="18"/>
                     <Table Command="30" Size="12"/>
                 </Controller>
@@ -68,12 +69,14 @@ Public Class RFS6TablesTests
                 <Command_9><Size>120</Size><Version>2</Version></Command_9>
                 <Command_11><Size>25</Size><Version>2</Version></Command_11>
                 <Command_15><Size>4</Size><Version>1</Version></Command_15>
+                <Command_21><Size>42</Size><Version>1</Version></Command_21>
                 <Command_24><Size>18</Size><Version>3</Version></Command_24>
                 <Command_30><Size>12</Size><Version>1</Version></Command_30>
             </Version_50200>
         Dim words As New LanguageCollection(Lang.ENGLISH)
         For Each pair As String() In {New String() {"RFS_Sys_Var10", "Auger 2 time"}, New String() {"RFS_Sys_Var11", "Travel time"},
-                                      New String() {"RFS6_NO_YES0", "No"}, New String() {"RFS6_NO_YES1", "Yes"}}
+                                      New String() {"RFS6_NO_YES0", "No"}, New String() {"RFS6_NO_YES1", "Yes"},
+                                      New String() {"RFS_Mode2", "Feeding"}, New String() {"RFS6_OFF_ON1", "On"}}
             Dim word As New ControllerLanguage(Lang.ENGLISH)
             word.KeyLanguagesStr.AddRange({pair(0), pair(1), ""})
             words.Add(word, pair(0))
@@ -101,6 +104,24 @@ Public Class RFS6TablesTests
         Assert.True(table.PrepareGridForDisplay(dg_display))
         Return dg_display
     End Function
+
+    <Fact>
+    Public Sub MainScreenIsReadAsCControlRFS6ReadsIt()
+        ' The alarm part (info and five alarms, 12 bytes), mode, stage, ten relays, hopper sensor,
+        ' yellow tank, silo quantity, feed supply, target feed, feed weight.
+        Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(21).Bytes
+        bytes(12) = 2
+        bytes(17) = 1                                       ' Relays(3)
+        BitConverter.GetBytes(2500.0F).CopyTo(bytes, 26)    ' Silo_Qty
+        BitConverter.GetBytes(640UI).CopyTo(bytes, 34)      ' Target_Feed
+        Dim main_screen As Object = New MainScreen()
+        main_screen.InitializeTable(Preferences(RFS6_TYPES.RFS6_SINGLE_LINE, 1))
+
+        Assert.Equal(Communication.ProtocolError.SUCCESSFUL, CType(main_screen.ReadData(CONTROLLER_ID, False), Communication.ProtocolError))
+        main_screen.CopyData(DataDirection.Read)
+
+        Assert.Equal({"Feeding", "On", "2500", "640"}, {CStr(main_screen.Mode), CStr(main_screen.Relays2), CStr(main_screen.Silo_Qty), CStr(main_screen.Target_Feed)})
+    End Sub
 
     <Fact>
     Public Sub SystemParametersOfAMultiLineFeederShowItsSecondAugerAndSendTheEditBack()
