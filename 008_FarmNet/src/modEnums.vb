@@ -64,6 +64,19 @@ Public Module modEnums
     Public Enum TableGuiState
         TABLE_DISPLAYED = 300
     End Enum
+    ''' <summary>
+    ''' The Platinum controllers' hot keys (BasePlatinumController): the number the controller knows
+    ''' each hot key table by, which the main window's hot key item carries in its Tag.
+    ''' </summary>
+    Public Enum HotKeysCaptionsIndexes
+        TempAndRH = 0
+        Curve = 1
+        Curtain = 2
+        Scales = 3
+        Light = 4
+        Analog_Output = 5
+    End Enum
+
 End Module
 
 ''' <summary>

@@ -1,0 +1,62 @@
+''' <summary>
+''' Asks for a controller's password (clsSite.LoadPassword). The typed number is checked against
+''' the controller's passwords of each level (owner to visitor); the first that matches becomes
+''' the controller's MainPassword and PasswordLevel and the dialog returns OK. A wrong password is
+''' refused and the dialog stays open. When DisplayTime seconds pass without a right password the
+''' dialog closes with OK and TimerExpire set, which the site takes as a failed login.
+''' </summary>
+Public Class frmLoginNew
+
+    Public ControllerObj As cController
+    Public controller_to_load As Byte
+    ''' <summary>
+    ''' Seconds the dialog waits; 0 waits without limit.
+    ''' </summary>
+    Public DisplayTime As Integer = 0
+    Public TimerExpire As Boolean = False
+
+    Private m_intSecondsShown As Integer = 0
+
+    Private Sub frmLoginNew_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Text = Language("COMMON_House") & " " & controller_to_load
+        lblHouse.Text = Language("COMMON_House") & " " & controller_to_load
+        TimerExpire = False
+        m_intSecondsShown = 0
+        tmrDisplayTime.Enabled = DisplayTime > 0
+    End Sub
+
+    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+        Dim shortPassword As Short
+        If Not Short.TryParse(txtPassword.Text.Trim, shortPassword) Then shortPassword = -1
+        For passLevel As DalnoMex.PasswordLevel = DalnoMex.PasswordLevel.OWNER To DalnoMex.PasswordLevel.VISITOR
+            If shortPassword >= 0 AndAlso ControllerObj.ControlPassword(passLevel) = shortPassword Then
+                ControllerObj.MainPassword = shortPassword
+                ControllerObj.PasswordLevel = passLevel
+                tmrDisplayTime.Enabled = False
+                Me.DialogResult = Windows.Forms.DialogResult.OK
+                Me.Close()
+                Exit Sub
+            End If
+        Next
+        MessageBox.Show("Incorrect Password!", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        txtPassword.SelectAll()
+        txtPassword.Focus()
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        tmrDisplayTime.Enabled = False
+        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+    Private Sub tmrDisplayTime_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrDisplayTime.Tick
+        m_intSecondsShown += 1
+        If m_intSecondsShown >= DisplayTime Then
+            tmrDisplayTime.Enabled = False
+            TimerExpire = True
+            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.Close()
+        End If
+    End Sub
+
+End Class

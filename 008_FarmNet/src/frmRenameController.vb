@@ -1,0 +1,30 @@
+''' <summary>
+''' Renames a house column of the main screen: current_name in; Save gives new_name and
+''' dialog_selection = Save, Cancel leaves dialog_selection = Cancel.
+''' </summary>
+Public Class frmRenameController
+
+    Public current_name As String = ""
+    Public new_name As String = ""
+    Public dialog_selection As DalnoMex.eFormDialogResult = DalnoMex.eFormDialogResult.Cancel
+
+    Private Sub frmRenameController_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        lblName.Text = current_name
+        txtName.Text = current_name
+        txtName.SelectAll()
+    End Sub
+
+    Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
+        new_name = txtName.Text.Trim
+        ' An empty name keeps the old one.
+        If new_name = "" Then Exit Sub
+        dialog_selection = DalnoMex.eFormDialogResult.Save
+        Me.Close()
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        dialog_selection = DalnoMex.eFormDialogResult.Cancel
+        Me.Close()
+    End Sub
+
+End Class

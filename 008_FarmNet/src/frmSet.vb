@@ -1,0 +1,211 @@
+Imports DalnoMex
+
+''' <summary>
+''' The set table window: the controller (cController.Show_Set / ReadSetDataDone) binds the set
+''' table it read to datagrid through dt, dgFormat and its datagridDisplay; edits are checked by
+''' the controller cell by cell (CheckValSet) and sent back by Send (TransmitSet). A table with a
+''' lower grid fills datagrid2 through ConfigureDownGrid / UpdateDownGrid.
+''' </summary>
+Public Class frmSet
+
+    Public dt As DataTable
+    Public dgFormat As New datagridFormat
+    ''' <summary>
+    ''' The grid events the set table asked for (SetTableObj.RegisterForGridEvents).
+    ''' </summary>
+    Public ListSetTablesGridEventRequest As New List(Of TableGridEventsHandlerDefinition)
+
+    Private m_boolTablesAreReadOnly As Boolean
+
+    ''' <summary>
+    ''' A read-only table (user password level) can't be edited or sent.
+    ''' </summary>
+    Public Property TableAreReadOnly As Boolean
+        Get
+            Return m_boolTablesAreReadOnly
+        End Get
+        Set(value As Boolean)
+            m_boolTablesAreReadOnly = value
+            datagrid.ReadOnly = value
+            datagrid2.ReadOnly = value
+            datagrid3.ReadOnly = value
+            cmdSend.Visible = Not value
+        End Set
+    End Property
+
+    Public ReadOnly Property MainGridCaptionLabelHeight As Integer
+        Get
+            Return lblGridCaption.Height
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Sizes the grid to its columns and rows (the special columns' texts widen their columns),
+    ''' places the lower grid and the Send button under it and fits the window around them.
+    ''' </summary>
+    Public Sub BuildFormLayout(ByVal SpecialColumnsText As SortedList(Of Integer, String))
+        Dim intWidth As Integer = 0
+        Dim intHeight As Integer = 0
+        If SpecialColumnsText IsNot Nothing Then
+            For Each col As KeyValuePair(Of Integer, String) In SpecialColumnsText
+                If col.Key < datagrid.Columns.Count Then
+                    datagrid.Columns(col.Key).Width = Math.Max(datagrid.Columns(col.Key).Width, TextRenderer.MeasureText(col.Value, datagrid.Font).Width + 10)
+                End If
+            Next
+        End If
+        For Each col As DataGridViewColumn In datagrid.Columns
+            If col.Visible Then intWidth += col.Width
+        Next
+        If datagrid.ColumnHeadersVisible Then intHeight = datagrid.ColumnHeadersHeight
+        For Each row As DataGridViewRow In datagrid.Rows
+            If row.Visible Then intHeight += row.Height
+        Next
+        datagrid.ScrollBars = ScrollBars.None
+        datagrid.Left = lblGridCaption.Left
+        datagrid.Top = lblGridCaption.Top + MainGridCaptionLabelHeight
+        datagrid.Width = intWidth + 3
+        datagrid.Height = Math.Min(intHeight + 3, Screen.PrimaryScreen.WorkingArea.Height * 2 \ 3)
+        If datagrid.Height < intHeight + 3 Then
+            datagrid.ScrollBars = ScrollBars.Vertical
+            datagrid.Width += SystemInformation.VerticalScrollBarWidth
+        End If
+        lblGridCaption.Width = datagrid.Width
+        LocateLowerControls()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the lower grid of the table under the main grid (a copy of its data).
+    ''' </summary>
+    Public Sub ConfigureDownGrid(ByVal DownGridProperties As GridProperties)
+        datagrid2.DataSource = Nothing
+        datagrid2.Columns.Clear()
+        If DownGridProperties.Data Is Nothing Then
+            datagrid2.Visible = False
+        Else
+            datagrid2.DataSource = DownGridProperties.Data.Copy
+            datagrid2.ColumnHeadersVisible = DownGridProperties.ShowColumnsHeaders
+            datagrid2.ReadOnly = DownGridProperties.IsReadOnly Or m_boolTablesAreReadOnly
+            datagrid2.Visible = True
+        End If
+        LocateLowerControls()
+    End Sub
+
+    ''' <summary>
+    ''' The table calls this (UpdateLowerGridMethod) when its lower grid's data change, also from
+    ''' the reading thread.
+    ''' </summary>
+    Public Sub UpdateDownGrid(ByVal DownGridProperties As GridProperties)
+        If Me.InvokeRequired Then
+            Me.Invoke(New UpdateDownGridDelegate(AddressOf UpdateDownGrid), New Object() {DownGridProperties})
+        Else
+            ConfigureDownGrid(DownGridProperties)
+        End If
+    End Sub
+
+    Private Sub LocateLowerControls()
+        Dim intTop As Integer = datagrid.Bottom + 6
+        For Each objPair As Control() In {New Control() {Label2, datagrid2}, New Control() {Label3, datagrid3}}
+            If objPair(1).Visible Then
+                If objPair(0).Visible Then
+                    objPair(0).Top = intTop
+                    intTop = objPair(0).Bottom
+                End If
+                objPair(1).Left = datagrid.Left
+                objPair(1).Top = intTop
+                objPair(1).Width = datagrid.Width
+                Dim intRowsHeight As Integer = If(CType(objPair(1), DataGridView).ColumnHeadersVisible, CType(objPair(1), DataGridView).ColumnHeadersHeight, 0)
+                For Each row As DataGridViewRow In CType(objPair(1), DataGridView).Rows
+                    intRowsHeight += row.Height
+                Next
+                objPair(1).Height = intRowsHeight + 3
+                intTop = objPair(1).Bottom + 6
+            End If
+        Next
+        If combo1.Visible Then
+            combo1.Left = datagrid.Left
+            combo1.Top = intTop
+            intTop = combo1.Bottom + 6
+        End If
+        cmdSend.Top = intTop
+        cmdSend.Left = datagrid.Right - cmdSend.Width
+        Me.ClientSize = New Size(Math.Max(datagrid.Right, cmdSend.Right) + datagrid.Left, cmdSend.Bottom + 10)
+    End Sub
+
+    Private Sub cmdSend_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSend.Click
+        datagrid.EndEdit()
+        mySite.m_objHouseInFocus.Value.TransmitSet()
+    End Sub
+
+    Private Sub datagrid_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid.CellEndEdit
+        mySite.m_objHouseInFocus.Value.CheckValSet(e.RowIndex, e.ColumnIndex)
+        Call CheckForRequestForGridEvent(DataGridViewEvents.CellEndEdit, e)
+    End Sub
+
+    Private Sub datagrid2_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid2.CellEndEdit
+        mySite.m_objHouseInFocus.Value.CheckValSet2(e.RowIndex, e.ColumnIndex)
+    End Sub
+
+    Private Sub datagrid3_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid3.CellEndEdit
+        mySite.m_objHouseInFocus.Value.CheckValSet3(e.RowIndex, e.ColumnIndex)
+    End Sub
+
+    Private Sub datagrid_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid.CellClick
+        Call CheckForRequestForGridEvent(DataGridViewEvents.CellClick, e)
+    End Sub
+
+    Private Sub datagrid_CellEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid.CellEnter
+        Call CheckForRequestForGridEvent(DataGridViewEvents.CellEnter, e)
+    End Sub
+
+    Private Sub datagrid_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles datagrid.DataError, datagrid2.DataError, datagrid3.DataError
+        Utilities.WriteErrorToFile("frmSet", "datagrid_DataError", 0, 0, "e.ColumnIndex=" & e.ColumnIndex & vbTab & "e.RowIndex=" & e.RowIndex & vbTab & e.ToString, 0, False, "", False)
+    End Sub
+
+    ''' <summary>
+    ''' As the main window does for its setting grid: each request registered for this event runs
+    ''' its handler, then its action here (calendar, or values written into the grid).
+    ''' </summary>
+    Private Sub CheckForRequestForGridEvent(ByVal GridEvent As DataGridViewEvents, ByVal e As DataGridViewCellEventArgs)
+        If ListSetTablesGridEventRequest Is Nothing OrElse ListSetTablesGridEventRequest.Count = 0 Then Exit Sub
+        Dim GridPropertiesWithData As New GridProperties
+        GridPropertiesWithData.EditedCellColumn = e.ColumnIndex
+        GridPropertiesWithData.EditedCellRow = e.RowIndex
+        If datagrid2.Visible Then GridPropertiesWithData.Data = CType(datagrid2.DataSource, DataTable)
+        For Each request As TableGridEventsHandlerDefinition In ListSetTablesGridEventRequest
+            If request.GridEvent <> GridEvent Then Continue For
+            If request.EventHandler IsNot Nothing Then request.EventHandler.Invoke(GridPropertiesWithData)
+            If Not request.PerformActionInUpperLevel Then Continue For
+            Select Case request.ActionToPerform
+                Case ActionToPerformInUpperLevel.ShowCalender
+                    If datagrid.CurrentCell IsNot Nothing AndAlso request.ActionColumns IsNot Nothing AndAlso datagrid.CurrentCell.ColumnIndex = request.ActionColumns(0) Then
+                        Try
+                            MonthCalendar1.SetDate(Convert.ToDateTime(datagrid.CurrentCell.Value))
+                        Catch ex As Exception
+                        End Try
+                        MonthCalendar1.Visible = True
+                        MonthCalendar1.BringToFront()
+                    Else
+                        MonthCalendar1.Visible = False
+                    End If
+                Case ActionToPerformInUpperLevel.UpdateGrid
+                    If request.ActionRows Is Nothing Then Exit Sub
+                    For row As Integer = 0 To request.ActionRows.Count - 1
+                        Dim cell As DataGridViewCell = datagrid.Rows(request.ActionRows(row)).Cells(request.ActionColumns(row))
+                        If TypeOf cell Is DataGridViewImageCell Then
+                            datagrid.Rows(request.ActionRows(row)).Cells(request.ActionColumns(row)) = CType(request.ActionData(row), DataGridViewCell)
+                        Else
+                            cell.Value = request.ActionData(row)
+                        End If
+                    Next
+            End Select
+        Next
+    End Sub
+
+    Private Sub MonthCalendar1_DateSelected(ByVal sender As Object, ByVal e As DateRangeEventArgs) Handles MonthCalendar1.DateSelected
+        MonthCalendar1.Visible = False
+        If datagrid.CurrentCell IsNot Nothing Then
+            datagrid.CurrentCell.Value = String.Format(SetTableObj.DateFormat, MonthCalendar1.SelectionEnd.Date)
+        End If
+    End Sub
+
+End Class
