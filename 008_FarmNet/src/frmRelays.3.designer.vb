@@ -58,6 +58,7 @@ Partial Class frmRelays
     Public WithEvents lblEmergency7 As System.Windows.Forms.Label
     Friend WithEvents ImgListLight As System.Windows.Forms.ImageList
     Friend WithEvents Light1 As System.Windows.Forms.PictureBox
+    Friend WithEvents Light2 As System.Windows.Forms.PictureBox
     Friend WithEvents Light14 As System.Windows.Forms.PictureBox
     Friend WithEvents Light13 As System.Windows.Forms.PictureBox
     Friend WithEvents Light12 As System.Windows.Forms.PictureBox

@@ -58,4 +58,58 @@ Partial Public Class frmRelays
     ''' </summary>
     Private m_objMouseOffset As Point
     Private m_boolIsMouseDown As Boolean
+    Private m_boolSelectingTab As Boolean
+
+    Private Sub frmRelays_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' With load_tabs the window offers the relays page and the relay extension page as tabs,
+        ' opened on the page the controller reads now.
+        TabControl1.Visible = load_tabs
+        If load_tabs Then
+            m_boolSelectingTab = True
+            TabControl1.SelectedIndex = If(mySite.m_objHouseInFocus.Value.ReadRelayExtension, 1, 0)
+            m_boolSelectingTab = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows or hides the emergency mark of a switch card; the cards of the relay extension
+    ''' (9-16) use the marks of the cards 1-8 on the same places.
+    ''' </summary>
+    Public Sub ShowHideEmergencyLable(ByVal SwitchCard As Integer, ByVal Show As Boolean)
+        Dim objFound() As Control = Me.Controls.Find("lblEmergency" & (((SwitchCard - 1) Mod 8) + 1), True)
+        If objFound.Length > 0 Then objFound(0).Visible = Show
+    End Sub
+
+    ''' <summary>
+    ''' The other page reads the other relays: the controller opens the relay test again for it.
+    ''' </summary>
+    Private Sub TabControl1_Selected(ByVal sender As Object, ByVal e As TabControlEventArgs) Handles TabControl1.Selected
+        If m_boolSelectingTab Then Exit Sub
+        Dim boolExtension As Boolean = (e.TabPageIndex = 1)
+        Me.BeginInvoke(New Action(Sub() mySite.m_objHouseInFocus.Value.LoadRelayTest(True, boolExtension)))
+    End Sub
+
+    ''' <summary>
+    ''' The window is moved by dragging its panels.
+    ''' </summary>
+    Private Sub Panel_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles GroupBox1.MouseDown, GroupBox2.MouseDown, GroupBox3.MouseDown, GroupBox4.MouseDown, MainPanel.MouseDown, Shape2.MouseDown
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        m_objMouseOffset = New Point(Me.Left - Control.MousePosition.X, Me.Top - Control.MousePosition.Y)
+        m_boolIsMouseDown = True
+    End Sub
+
+    Private Sub Panel_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles GroupBox1.MouseMove, GroupBox2.MouseMove, GroupBox3.MouseMove, GroupBox4.MouseMove, MainPanel.MouseMove, Shape2.MouseMove
+        If Not m_boolIsMouseDown Then Exit Sub
+        Dim objMousePosition As Point = Control.MousePosition
+        objMousePosition.Offset(m_objMouseOffset.X, m_objMouseOffset.Y)
+        Me.Location = objMousePosition
+    End Sub
+
+    Private Sub Panel_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles GroupBox1.MouseUp, GroupBox2.MouseUp, GroupBox3.MouseUp, GroupBox4.MouseUp, MainPanel.MouseUp, Shape2.MouseUp
+        If e.Button = MouseButtons.Left Then m_boolIsMouseDown = False
+    End Sub
+
+    Private Sub btnClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
+        Me.Close()
+    End Sub
 End Class

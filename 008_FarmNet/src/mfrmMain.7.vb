@@ -431,7 +431,7 @@ Partial Friend Class mfrmMain
 
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click, ExitToolStripMenuItem1.Click, btnExit.Click
 
         DalnoMex.Utilities.LogApplicationExit("menu")
         Application.Exit()
@@ -791,5 +791,145 @@ Partial Friend Class mfrmMain
         mySite.ShowCollectErrorScreen()
 
     End Sub
+
+#Region "Tool bar and tray handlers"
+
+    ''' <summary>
+    ''' Each hot key item carries in its Tag the number the house in focus knows the hot key by
+    ''' (cController.SetHotKeysCaption); its name ends with its position in the menu.
+    ''' </summary>
+    Private Sub HotKey_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles HotKey0.Click, HotKey1.Click, HotKey2.Click, HotKey3.Click, HotKey4.Click, HotKey5.Click, HotKey6.Click, HotKey7.Click, HotKey8.Click, HotKey9.Click, HotKey10.Click, HotKey11.Click, HotKey12.Click, HotKey13.Click, HotKey14.Click, HotKey15.Click
+        Dim objItem As ToolStripItem = CType(sender, ToolStripItem)
+        If objItem.Tag Is Nothing Then Exit Sub
+        mySite.CreateHotKey(CInt(objItem.Tag), CInt(objItem.Name.Substring("HotKey".Length)))
+    End Sub
+
+    Private Sub btnAlarm_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAlarm.Click
+        mySite.ShowAlarms()
+    End Sub
+
+    Private Sub btnCollect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCollect.Click
+        mySite.LoadCollectSettingForm()
+    End Sub
+
+    ''' <summary>
+    ''' Download saves the houses' settings to a file on the PC; upload loads a file's settings
+    ''' into the houses.
+    ''' </summary>
+    Private Sub btnSaveAndLoadSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownloadSettings.Click, btnUploadSettings.Click
+        If m_objSaveAndLoad Is Nothing Then m_objSaveAndLoad = New clsSaveAndLoad(DBFolder, LogsFolder)
+        If sender Is btnDownloadSettings Then
+            m_objSaveAndLoad.ShowDownloadDataFromControllerToPCForm(config_set.global_set.LastSiteDownloadFolder, CStr(config_set.global_set(config_set.comm_set.conn_type)), mySite.controllers_list)
+        Else
+            m_objSaveAndLoad.ShowUploadDataFromPCToControllerForm(config_set.global_set.LastSiteDownloadFolder, CStr(config_set.global_set(config_set.comm_set.conn_type)), mySite.controllers_list)
+        End If
+    End Sub
+
+    Private Sub btnGraph_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGraph.Click
+        mySite.m_objHouseInFocus.Value.LoadChart()
+    End Sub
+
+    Private Sub btnInternet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnInternet.Click
+        mySite.HideUserMessage()
+        Me.Cursor = Utilities.SetBusyCursor
+        OpenCommunicationForm(ConnectionFormsType.InternetFarmList)
+    End Sub
+
+    Private Sub btnModem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnModem.Click
+        mySite.HideUserMessage()
+        Me.Cursor = Utilities.SetBusyCursor
+        OpenCommunicationForm(ConnectionFormsType.ModemFarmList)
+    End Sub
+
+    Private Sub btnRelay_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRelay.Click
+        mySite.m_objHouseInFocus.Value.LoadRelayTest(False, False)
+    End Sub
+
+    Private Sub btnRelayExtension_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRelayExtension.Click
+        mySite.m_objHouseInFocus.Value.LoadRelayTest(False, True)
+    End Sub
+
+    Private Sub btnSendTo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSendTo.Click
+        mySite.ShowSendTo()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the set point table of the table on screen.
+    ''' </summary>
+    Private Sub btnSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSet.Click
+        mySite.m_objHouseInFocus.Value.Set_Refernce(m_strSelectedTableName)
+    End Sub
+
+    ''' <summary>
+    ''' Leaves the main screen for the table screen of the house selected on it.
+    ''' </summary>
+    Private Sub btnSetting_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSetting.Click
+        If mySite.m_objHouseInFocus Is Nothing Then
+            mySite.UpdateUserMessage(Language("COMMON_NoHouseSelectedForSettingTable"), 10, True, True)
+            Exit Sub
+        End If
+        mySite.ThreadsStop()
+        mySite.StopAllTimers(False)
+        mySite.ChangeFromMainScreenToTableMode(clsSite.SystemGeneralState.TABLE_READING)
+        m_boolOnMainScreen = False
+        MainScreenPanel.Visible = False
+        SettingTablesScreenPanel.Visible = True
+        EnableDisableMainScreenTools(False)
+        BuildMenuForSelectedController()
+    End Sub
+
+    ''' <summary>
+    ''' Prints the table on screen (cPrinter, page by page through PrintDocument1_PrintPage),
+    ''' shown first in the print preview.
+    ''' </summary>
+    Private Sub btnPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPrint.Click
+        PrintDoc.BuildDataGrid(dogGrid)
+        PrintPreviewDialog1.ShowDialog()
+    End Sub
+
+    Private Sub btnVision_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnVision.Click
+        If g_objVision Is Nothing Then g_objVision = New cVision
+        If g_objVision.CheckIfVisionInstalled() = False Then Exit Sub
+        g_objVision.CurrentFarmName = CStr(config_set.global_set(config_set.comm_set.conn_type))
+        If mySite.m_objHouseInFocus IsNot Nothing Then g_objVision.CurrentControllNum = mySite.m_objHouseInFocus.Value.ControlNumber
+        g_objVision.SaveFarmNameAndControllers(g_objVision.CurrentFarmName)
+        g_objVision.OpenVisionSetup()
+    End Sub
+
+    ''' <summary>
+    ''' The tray icon's Open shows the window again.
+    ''' </summary>
+    Private Sub OpenToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click
+        Me.Show()
+        If Me.WindowState = FormWindowState.Minimized Then Me.WindowState = FormWindowState.Normal
+        Me.Activate()
+    End Sub
+
+    Private Sub RelaysTestScreenLayoutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RelaysTestScreenLayoutToolStripMenuItem.Click
+        OpenForm(Me.m_frmForm, New frmRelayTestLayoutConfig, True)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the silo events history table of the house in focus.
+    ''' </summary>
+    Private Sub DisplaySiloEventsTableToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisplaySiloEventsTableToolStripMenuItem.Click
+        m_objListSettingTablesGridEventRequest.Clear()
+        mySite.SettingModeRequest("HISTORY", "Silo Events", "Silo Events", m_objListSettingTablesGridEventRequest)
+    End Sub
+
+    Private Sub dogGrid_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles dogGrid.DataError
+        Utilities.WriteErrorToFile("mfrmMain", "dogGrid_DataError", 0, 0, "e.ColumnIndex=" & e.ColumnIndex & vbTab & "e.RowIndex=" & e.RowIndex & vbTab & e.ToString, 0, False, "", False)
+    End Sub
+
+    ''' <summary>
+    ''' Each tick switches the blink state and gives the message its visibility and colour for it.
+    ''' </summary>
+    Private Sub MessageBlinkerTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MessageBlinkerTimer.Tick
+        m_enumBlinkState = If(m_enumBlinkState = BlinkMsgState.BlinkOn, BlinkMsgState.BlinkOff, BlinkMsgState.BlinkOn)
+        ToolStripMsg.Visible = m_strBlinkVisible(m_enumBlinkState)
+        ToolStripMsg.ForeColor = m_strBlinkMessageColor(m_enumBlinkState)
+    End Sub
+
+#End Region
 
 End Class
