@@ -139,7 +139,7 @@ Friend Class clsCollectExcelFilesManager
         ' Load HouseInfoTable and Coumns Lang file
         Dim strEXCELDirectoryPath As String
         Dim objTableEXCELTable As DataTable
-        Dim objDB As cRotemDB
+        Dim objDB As cVelvonoDB
         Dim strFileName As String
         Dim objHouseInfoTable As DataTable
         Dim IntilzeTablesArr
@@ -156,7 +156,7 @@ Friend Class clsCollectExcelFilesManager
             strFileName = foundFile.Name
         Next
 
-        objDB = New cRotemDB(strEXCELDirectoryPath, strFileName)
+        objDB = New cVelvonoDB(strEXCELDirectoryPath, strFileName)
         objTableEXCELTable = objDB.GetTable("TabelsColumnsLanguages")
 
         objHouseInfoTable = objDB.GetTable("HouseGeneralInfo")
