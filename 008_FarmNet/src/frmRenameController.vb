@@ -1,12 +1,15 @@
 ''' <summary>
 ''' Renames a house column of the main screen: current_name in; Save gives new_name and
-''' dialog_selection = Save, Cancel leaves dialog_selection = Cancel.
+''' dialog_selection = Save; Cancel leaves dialog_selection 0.
 ''' </summary>
 Public Class frmRenameController
 
     Public current_name As String = ""
     Public new_name As String = ""
-    Public dialog_selection As DalnoMex.eFormDialogResult = DalnoMex.eFormDialogResult.Cancel
+    ''' <summary>
+    ''' Save when the user saved a new name; 0 when the form was left otherwise.
+    ''' </summary>
+    Public dialog_selection As DalnoMex.eFormDialogResult
 
     Private Sub frmRenameController_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         lblName.Text = current_name
@@ -23,7 +26,6 @@ Public Class frmRenameController
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        dialog_selection = DalnoMex.eFormDialogResult.Cancel
         Me.Close()
     End Sub
 

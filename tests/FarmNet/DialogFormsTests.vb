@@ -1,0 +1,67 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The small dialogs the main window and the mail settings open, used as their callers use them:
+''' values in through the fields, the user's button, values back out.
+''' </summary>
+<Collection("WinForms")>
+Public Class DialogFormsTests
+
+    Private Shared Sub Click(ByVal form As Form, ByVal button As String)
+        CType(form.Controls(button), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub RenameGivesTheNewNameOnlyWhenSaved()
+        Using form As New FarmNet.frmRenameController With {.current_name = "House 1"}
+            form.Show()
+            CType(form.Controls("txtName"), TextBox).Text = " Broilers A "
+            Click(form, "btnSave")
+            Assert.Equal(DalnoMex.eFormDialogResult.Save, form.dialog_selection)
+            Assert.Equal("Broilers A", form.new_name)
+        End Using
+        Using form As New FarmNet.frmRenameController With {.current_name = "House 1"}
+            form.Show()
+            CType(form.Controls("txtName"), TextBox).Text = "Other"
+            Click(form, "btnCancel")
+            Assert.NotEqual(DalnoMex.eFormDialogResult.Save, form.dialog_selection)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MailAddressEditorReturnsTheEditedAddressAndCancelKeepsIt()
+        Using form As New FarmNet.frmMailAddressEditor With {.MailAddress = "farm@example.org"}
+            form.Show()
+            Assert.Equal("farm@example.org", form.Controls("txtMailAddress").Text)
+            form.Controls("txtMailAddress").Text = "office@example.org"
+            Click(form, "btnOK")
+            Assert.Equal(DialogResult.OK, form.DialogResult)
+            Assert.Equal("office@example.org", form.MailAddress)
+        End Using
+        Using form As New FarmNet.frmMailAddressEditor With {.MailAddress = "farm@example.org"}
+            form.Show()
+            form.Controls("txtMailAddress").Text = "office@example.org"
+            Click(form, "btnCancel")
+            Assert.Equal(DialogResult.Cancel, form.DialogResult)
+            Assert.Equal("farm@example.org", form.MailAddress)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheUserMessageClosesAfterItsDisplayTime()
+        Using form As New FarmNet.frmUserMessages
+            form.Message("Receive data from house: 3", True, True, True)
+            form.MessageDisplayTime = 1
+            form.Show()
+            Assert.Equal("Receive data from house: 3", form.Controls("lblMessage").Text)
+            Dim stopAt As Date = Now.AddSeconds(5)
+            While form.Visible AndAlso Now < stopAt
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.False(form.Visible)
+        End Using
+    End Sub
+
+End Class
