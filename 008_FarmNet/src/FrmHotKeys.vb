@@ -55,6 +55,8 @@ Public Class FrmHotKeys
         datagrid.Height = intHeight + 3
         lblGridCaption.Width = datagrid.Width
         lblUpperInfo.Width = datagrid.Width
+        ' The site hides the grid while the first read is on; it shows once laid out.
+        datagrid.Show()
         LocateDownGrid()
     End Sub
 

@@ -120,6 +120,7 @@ Public Class HotKeysTests
                                     End Function
             Dim grid As DataGridView = CType(form.Controls("datagrid"), DataGridView)
             Dim caption As Label = CType(form.Controls("lblGridCaption"), Label)
+            grid.Hide()
             grid.DataSource = form.dt
             form.dgFormat.Initialize(form.dt)
             form.dgDisplay.Initialize("Arial", 10, FontStyle.Bold)
@@ -127,6 +128,7 @@ Public Class HotKeysTests
             form.BuildFormLayout(2, 2, "Temp & RH", False, False)
             form.dgDisplay.ConfigureTheGridCaption(form.MainGridCaptionLabelHeight, "Temp & RH", Color.Navy.ToArgb, Color.White.ToArgb)
 
+            Assert.True(grid.Visible)
             Assert.Equal(2, grid.Rows.Count)
             Assert.Equal("Humidity", grid.Rows(1).Cells(0).FormattedValue)
             Assert.Equal("Temp & RH", caption.Text)
