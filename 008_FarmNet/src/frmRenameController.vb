@@ -19,8 +19,6 @@ Public Class frmRenameController
 
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
         new_name = txtName.Text.Trim
-        ' An empty name keeps the old one.
-        If new_name = "" Then Exit Sub
         dialog_selection = DalnoMex.eFormDialogResult.Save
         Me.Close()
     End Sub
