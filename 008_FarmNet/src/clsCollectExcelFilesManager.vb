@@ -116,7 +116,7 @@ Friend Class clsCollectExcelFilesManager
                     Next
 
                     Dim newRow As DataRow = Nothing
-                    For Row = 1 To xcelStat.NumberOfRows
+                    For Row = 1 To xcelStat.NumberOfRows - 1
                         newRow = excelTable.NewRow()
                         For Col = 1 To xcelStat.NumberOfColumns
                             ' Table row n reads sheet row n+1. Every loaded column is String, so
@@ -139,13 +139,13 @@ Friend Class clsCollectExcelFilesManager
         ' Load HouseInfoTable and Coumns Lang file
         Dim strEXCELDirectoryPath As String
         Dim objTableEXCELTable As DataTable
-        Dim objDB As cRotemDB
+        Dim objDB As cVelvonoDB
         Dim strFileName As String
         Dim objHouseInfoTable As DataTable
         Dim IntilzeTablesArr
         Dim CollectsTablesArr
         ' For example "C:\H1\EXCEL_Files\a.xlsx" gives "C:\H1", the folder holding the .RDB file.
-        strEXCELDirectoryPath = Replace(Path.GetDirectoryName(CollectResult.CollectTargetEXCELFile), "\EXCEL_Files", "")
+        strEXCELDirectoryPath = Replace(Path.GetDirectoryName(CollectResult.CollectTargetEXCELFile), Path.DirectorySeparatorChar & "EXCEL_Files", "")
 
         ' Find the house data base file
         Dim fi As New System.IO.DirectoryInfo(strEXCELDirectoryPath)
@@ -156,7 +156,7 @@ Friend Class clsCollectExcelFilesManager
             strFileName = foundFile.Name
         Next
 
-        objDB = New cRotemDB(strEXCELDirectoryPath, strFileName)
+        objDB = New cVelvonoDB(strEXCELDirectoryPath, strFileName)
         objTableEXCELTable = objDB.GetTable("TabelsColumnsLanguages")
 
         objHouseInfoTable = objDB.GetTable("HouseGeneralInfo")
