@@ -390,4 +390,8 @@ Public Class ExtraSystems : Inherits SolnoLio.cTable
         Next
     End Sub
 
+    Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+
+    End Sub
+
 End Class

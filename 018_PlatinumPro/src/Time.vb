@@ -232,4 +232,8 @@ Public Class Time
         End Try
     End Sub
 
+    Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+
+    End Sub
+
 End Class

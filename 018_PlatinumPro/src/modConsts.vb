@@ -4,6 +4,7 @@ Imports DalnoMex
 Imports System.Windows.Forms
 
 Public Module modConsts
+    Public Delegate Function ValueConvertor(ByVal ValToConvert As Object) As Object
     Friend Const NOT_DEFINE As Short = 10000
     Friend Const MAX_LEVEL As Integer = 30
     ''' <summary>
