@@ -176,8 +176,8 @@ Public Class CurtainSetup
         dg_display.TheDataGrid.Columns.Item(4).HeaderText = Language("PP_Close_sec")
         ' Platinum2021_Ver3_11 has no wind direction column, so in version 3 the stop fan header
         ' moves to column 5.
-        If Table_Version = 2 And Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then dg_display.TheDataGrid.Columns.Item(5).HeaderText = Language("WindDir")
-        If Table_Version = 3 And Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then
+        If Table_Version = 2 And Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then dg_display.TheDataGrid.Columns.Item(5).HeaderText = Language("WindDir")
+        If Table_Version = 3 And Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then
             dg_display.TheDataGrid.Columns.Item(5).HeaderText = Language("WindDir")
             dg_display.TheDataGrid.Columns.Item(6).HeaderText = Language("StopFan")
         ElseIf Table_Version = 3 Then
@@ -195,9 +195,9 @@ Public Class CurtainSetup
     ''' </summary>
     Public Overrides Sub SetRowsAndColsNum()
         m_intTableTotalColumns = 5
-        If Table_Version = 2 And Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then m_intTableTotalColumns += 1
-        If Table_Version = 3 And Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then m_intTableTotalColumns += 2
-        If Table_Version = 3 And PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11 Then m_intTableTotalColumns += 1
+        If Table_Version = 2 And Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then m_intTableTotalColumns += 1
+        If Table_Version = 3 And Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then m_intTableTotalColumns += 2
+        If Table_Version = 3 And PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11 Then m_intTableTotalColumns += 1
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
@@ -233,7 +233,7 @@ Public Class CurtainSetup
 
             ' On Platinum2021_Ver3_11 wind direction is neither shown nor edited, so the value
             ' read from the controller is written back unchanged.
-            If Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then
+            If Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then
 
                 dg_table.AddData(DirectCast(m_structCurtainSetup, structCurtainSetup_Ver2).mWindDir, lngRowIndex, WIN_DIR_COLUMN)
             End If
@@ -250,7 +250,7 @@ Public Class CurtainSetup
             dg_table.AddData(m_structCurtainSetup.mOpenTime, lngRowIndex, TIME_OPEN_COLUMN)
             dg_table.AddData(m_structCurtainSetup.mCloseTime, lngRowIndex, TIME_CLOSE_COLUMN)
 
-            If Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then
+            If Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then
 
                 dg_table.AddData(DirectCast(m_structCurtainSetup, structCurtainSetup_Ver2).mWindDir, lngRowIndex, WIN_DIR_COLUMN)
 
@@ -300,7 +300,7 @@ Public Class CurtainSetup
             UpdateStructWithChaneData(m_structCurtainSetup.mStructCurtainData, dg_table, dg_display, lngRowIndex)
             m_structCurtainSetup.mOpenTime = dg_table.Item(lngRowIndex, TIME_OPEN_COLUMN)
             m_structCurtainSetup.mCloseTime = dg_table.Item(lngRowIndex, TIME_CLOSE_COLUMN)
-            If Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then DirectCast(m_structCurtainSetup, structCurtainSetup_Ver2).mWindDir = dg_table.Item(lngRowIndex, WIN_DIR_COLUMN)
+            If Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then DirectCast(m_structCurtainSetup, structCurtainSetup_Ver2).mWindDir = dg_table.Item(lngRowIndex, WIN_DIR_COLUMN)
             m_listStructCurtainSetup.Insert(lngRowIndex, m_structCurtainSetup)
         Next
     End Sub
@@ -313,7 +313,7 @@ Public Class CurtainSetup
             UpdateStructWithChaneData(m_structCurtainSetup.mStructCurtainData, dg_table, dg_display, lngRowIndex)
             m_structCurtainSetup.mOpenTime = dg_table.Item(lngRowIndex, TIME_OPEN_COLUMN)
             m_structCurtainSetup.mCloseTime = dg_table.Item(lngRowIndex, TIME_CLOSE_COLUMN)
-            If Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then
+            If Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then
                 DirectCast(m_structCurtainSetup, structCurtainSetup_Ver2).mWindDir = dg_table.Item(lngRowIndex, WIN_DIR_COLUMN)
                 ' The stop fan cell in dg_table holds translated text, so the value is read from
                 ' dg_display instead.
@@ -340,7 +340,7 @@ Public Class CurtainSetup
             ' The stop fan column is 6 in version 3 off Platinum2021_Ver3_11, otherwise 5. Edits
             ' there are reverted for groups whose name contains "Vent" or "Attic", and the method
             ' returns before the range checks.
-            If Table_Version = 3 And Not (PlatinumType = DalnoMex.PLATINUM_TYPE.Platinum2021_Ver3_11) Then
+            If Table_Version = 3 And Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then
                 If col_num = 6 Then
                     If strMasterDeviceGroupName.Contains("Vent") Or strMasterDeviceGroupName.Contains("Attic") Then dg_table.Item(row_num, 6) = help_array(row_num, 6)
                     Exit Sub

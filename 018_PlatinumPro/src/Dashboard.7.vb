@@ -286,7 +286,7 @@ Partial Public Class Dashboard
 
         Public Sub New(ByVal GroupName As String, ByVal GroupNameForDisplay As String, ByVal ID As Integer, ByVal Value As Object, ByVal ActiveZone As Byte, ByVal CardKind As CARD_KIND, ByVal OnString As String, ByVal offString As String, ByVal ValueConverterFunc As Dictionary(Of String, Func(Of Object, Object)))
 
-            mDeviceID.DeviceID = ID
+            mDeviceID.Addr = ID
             mValue = Value
             mCardKind = CardKind
             mValueConvertor = ValueConverterFunc
@@ -302,7 +302,7 @@ Partial Public Class Dashboard
 
         Public Readonly Property ID As Integer
             Get
-                Return mDeviceID.DeviceID
+                Return mDeviceID.Addr
             End Get
         End Property
 

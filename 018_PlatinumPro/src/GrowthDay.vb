@@ -130,8 +130,8 @@ Public Class GrowthDay
             m_intCurrentControllerFlockNumber = m_objFlockNum.FlockNumber
 
             ' These two controller types label the rows as groups instead of flocks.
-            If m_enumPlatinumType = VelvonoUtilities.ControllerPlatinumTypes.FI_1107_2_2_1 Or _
-                m_enumPlatinumType = VelvonoUtilities.ControllerPlatinumTypes.FIF_1107 Then
+            If m_enumPlatinumType = ControllerType.FI_1107_2_2_1 Or _
+                m_enumPlatinumType = ControllerType.FIF_1107 Then
                 For cnt As Int16 = 1 To m_intTableTotalRows
                     dg_table.AddData(Language("PP_Day_Group" + Trim(Str(cnt))), cnt - 1, 0)
                 Next

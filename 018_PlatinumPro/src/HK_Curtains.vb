@@ -7,6 +7,12 @@ Public Class HK_CurtainsBase
 
     Protected Const TOTAL_VENTS As Byte = 15
 
+    ' The grid's columns: the device name, its target, its position and its step.
+    Protected Shared ReadOnly colName As Integer? = 0
+    Protected Shared ReadOnly colTarget As Integer? = 1
+    Protected Shared ReadOnly colTarget2 As Integer? = 2
+    Protected Shared ReadOnly colStep As Integer? = 3
+
     ''' <summary>
     ''' Three parallel arrays indexed by CurtainsDevices value; the same index in each array
     ''' describes the same device.
@@ -98,9 +104,9 @@ Public Class HK_CurtainsBase
         dg_display.TheDataGrid.ReadOnly = True
         dg_display.TheDataGrid.ColumnHeadersHeight = 27
 
-        dg_display.TheDataGrid.Columns(colTarget.Value).HeaderText = Language.PhraseValue("HK_CurtainTargetHeader")
-        dg_display.TheDataGrid.Columns(colTarget2.Value).HeaderText = Language.PhraseValue("HK_CurtainPositionHeader")
-        dg_display.TheDataGrid.Columns(colStep.Value).HeaderText = Language.PhraseValue("HK_CurtainStepHeader")
+        dg_display.TheDataGrid.Columns(colTarget.Value).HeaderText = Language("HK_CurtainTargetHeader")
+        dg_display.TheDataGrid.Columns(colTarget2.Value).HeaderText = Language("HK_CurtainPositionHeader")
+        dg_display.TheDataGrid.Columns(colStep.Value).HeaderText = Language("HK_CurtainStepHeader")
         dg_display.TheDataGrid.Columns(colName.Value).HeaderText = ""
 
         dg_display.ColumnFormat(colTarget2.Value) = "{0:0}"
@@ -121,23 +127,23 @@ Public Class HK_CurtainsBase
 
         For i = 0 To 3
             '--Tunnel Vents
-            dg_table(i, colName.Value, -1) = Language.PhraseValue("VentMode_Tunnel") & " " & i + 1
+            dg_table(i, colName.Value, -1) = Language("VentMode_Tunnel") & " " & i + 1
         Next
         ' Row 4 is an empty separator between the tunnel rows and the inlet and attic rows.
         dg_table(4, colName.Value, -1) = ""
 
         If m_enumVentMode = VentMode.Temperature_Compensated_Time Then
-            dg_table(5, colName.Value, -1) = Language.PhraseValue("FirstVent")
-            dg_table(6, colName.Value, -1) = Language.PhraseValue("SecondVent")
+            dg_table(5, colName.Value, -1) = Language("FirstVent")
+            dg_table(6, colName.Value, -1) = Language("SecondVent")
         End If
 
-        dg_table(7, colName.Value, -1) = Language.PhraseValue("Sys_Param_Attic_Header")
+        dg_table(7, colName.Value, -1) = Language("Sys_Param_Attic_Header")
 
         i = 0
         ' This relies on Tunnel_Curtain_1 to Auxilary_Vent_2 being consecutive enum values written
         ' to rows from 0 upward. Rows 4 to 7 reached here are overwritten below, so the range must
         ' fit within the 8 rows.
-        For vent = CurtainsDevices.Tunnel_Curtain_1 To CurtainsDevices.Auxilary_Vent_2
+        For vent = CurtainsDevices.Tunnel_Curtain_1 To CurtainsDevices.Attic
             dg_table(i, colTarget.Value, -1) = m_structHK.VentTarget(vent)
             dg_table(i, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(vent))
             dg_table(i, colStep.Value, -1) = m_structHK.StepNo(vent)
@@ -157,14 +163,14 @@ Public Class HK_CurtainsBase
 
 
         '--Inlet
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(5, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_1) / 10.0) Else dg_table(5, colTarget2.Value, -1) = ""
-        dg_table(5, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_1)
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(5, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet1) / 10.0) Else dg_table(5, colTarget2.Value, -1) = ""
+        dg_table(5, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet1)
 
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(6, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_2)) Else dg_table(6, colTarget2.Value, -1) = ""
-        dg_table(6, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_2)
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(6, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2)) Else dg_table(6, colTarget2.Value, -1) = ""
+        dg_table(6, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet2)
 
         '--Aux
-        dg_table(7, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Auxilary_Vent_2))
+        dg_table(7, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic))
 
     End Sub
 
@@ -186,9 +192,9 @@ Public Class HK_CurtainsBroiler
 
         dg_display.TheDataGrid.ColumnHeadersHeight = 27
 
-        dg_display.TheDataGrid.Columns(colTarget.Value).HeaderText = Language.PhraseValue("HK_CurtainTargetHeader")
-        dg_display.TheDataGrid.Columns(colTarget2.Value).HeaderText = Language.PhraseValue("HK_CurtainPositionHeader")
-        dg_display.TheDataGrid.Columns(colStep.Value).HeaderText = Language.PhraseValue("HK_CurtainStepHeader")
+        dg_display.TheDataGrid.Columns(colTarget.Value).HeaderText = Language("HK_CurtainTargetHeader")
+        dg_display.TheDataGrid.Columns(colTarget2.Value).HeaderText = Language("HK_CurtainPositionHeader")
+        dg_display.TheDataGrid.Columns(colStep.Value).HeaderText = Language("HK_CurtainStepHeader")
         dg_display.TheDataGrid.Columns(colName.Value).HeaderText = ""
 
         dg_display.ColumnFormat(colTarget2.Value) = "{0:0}"
@@ -209,23 +215,23 @@ Public Class HK_CurtainsBroiler
         '--Attic-Inverse
         If m_enumVentMode = VentMode.Temperature_Compensated_Time Then
             For i = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("CurtainOpen", 1) - 1
-                dg_table(i, colName.Value, -1) = Language.PhraseValue("PP_Curtain") & " " & i + 1
+                dg_table(i, colName.Value, -1) = Language("PP_Curtain") & " " & i + 1
             Next
 
             For i = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", 1) - 1
                 ' Tunnel names start at the row equal to the tunnel group size. Row 8 is then
                 ' cleared as a separator, so curtain and tunnel rows together must fit in rows 0
                 ' to 7.
-                dg_table(i + m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", 1), colName.Value, -1) = Language.PhraseValue("VentMode_Tunnel") & " " & i + 1
+                dg_table(i + m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", 1), colName.Value, -1) = Language("VentMode_Tunnel") & " " & i + 1
             Next
             dg_table(8, colName.Value, -1) = ""
-            dg_table(9, colName.Value, -1) = Language.PhraseValue("FirstVent")
-            dg_table(10, colName.Value, -1) = Language.PhraseValue("SecondVent")
-            dg_table(11, colName.Value, -1) = Language.PhraseValue("Sys_Param_Attic_Header")
+            dg_table(9, colName.Value, -1) = Language("FirstVent")
+            dg_table(10, colName.Value, -1) = Language("SecondVent")
+            dg_table(11, colName.Value, -1) = Language("Sys_Param_Attic_Header")
             i = 0
             ' Curtain data fills rows from 0 upward, and i carries on into the tunnel loop, so
             ' tunnel data follows directly after the last curtain row.
-            For vent = CurtainsDevices.Curtain_1 To CurtainsDevices.Fan_Cooler_Vent
+            For vent = CurtainsDevices.Curtain_1 To CurtainsDevices.Curtain_4
                 dg_table(i, colTarget.Value, -1) = m_structHK.VentTarget(vent)
 
                 If m_objDevicesGroupsManager.IsDeviceConnected("CurtainOpen", dev_addr, 1) Then
@@ -266,15 +272,15 @@ Public Class HK_CurtainsBroiler
             dg_table(11, colStep.Value, -1) = ""
 
             '--Inlet
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(9, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_1) / 10.0) Else dg_table(9, colTarget2.Value, -1) = "---"
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(9, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet1) / 10.0) Else dg_table(9, colTarget2.Value, -1) = "---"
 
-            dg_table(9, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_1)
+            dg_table(9, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet1)
 
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(10, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_2) / 10.0) Else dg_table(10, colTarget2.Value, -1) = "---"
-            dg_table(10, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_2)
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(10, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2) / 10.0) Else dg_table(10, colTarget2.Value, -1) = "---"
+            dg_table(10, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet2)
 
             '--Aux
-            dg_table(11, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Auxilary_Vent_2) / 10.0)
+            dg_table(11, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic) / 10.0)
             ' This runs after all rows are filled, so under natural ventilation it blanks every
             ' target, including the curtain and tunnel rows set above.
             If m_enumNaturalVentilation = YES_NO.YES Then
@@ -289,13 +295,13 @@ Public Class HK_CurtainsBroiler
 
             For i = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", 1) - 1
                 '--Tunnel Vents
-                dg_table(i, colName.Value, -1) = Language.PhraseValue("VentMode_Tunnel") & " " & i + 1
+                dg_table(i, colName.Value, -1) = Language("VentMode_Tunnel") & " " & i + 1
             Next
             dg_table(4, colName.Value, -1) = ""
 
-            dg_table(5, colName.Value, -1) = Language.PhraseValue("FirstVent")
-            dg_table(6, colName.Value, -1) = Language.PhraseValue("SecondVent")
-            dg_table(7, colName.Value, -1) = Language.PhraseValue("Sys_Param_Attic_Header")
+            dg_table(5, colName.Value, -1) = Language("FirstVent")
+            dg_table(6, colName.Value, -1) = Language("SecondVent")
+            dg_table(7, colName.Value, -1) = Language("Sys_Param_Attic_Header")
 
             i = 0
             ' Outside Temperature_Compensated_Time mode, tunnel rows show position and step only;
@@ -318,13 +324,13 @@ Public Class HK_CurtainsBroiler
             dg_table(7, colStep.Value, -1) = ""
 
             '--Inlet
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(5, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_1) / 10.0) Else dg_table(5, colTarget2.Value, -1) = "---"
-            dg_table(5, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_1)
-            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(6, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_2) / 10.0) Else dg_table(6, colTarget2.Value, -1) = "---"
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(5, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet1) / 10.0) Else dg_table(5, colTarget2.Value, -1) = "---"
+            dg_table(5, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet1)
+            If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(6, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2) / 10.0) Else dg_table(6, colTarget2.Value, -1) = "---"
 
-            dg_table(6, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_2)
+            dg_table(6, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet2)
             '--Aux
-            dg_table(7, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Auxilary_Vent_2) / 10.0)
+            dg_table(7, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic) / 10.0)
         End If
     End Sub
 
@@ -367,20 +373,20 @@ Public Class HK_CurtainsLayers
         '--Attic-Inverse
 
         For i = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("CurtainOpen", 1) - 1
-            dg_table(i, colName.Value, -1) = Language.PhraseValue("PP_Curtain") & " " & i + 1
+            dg_table(i, colName.Value, -1) = Language("PP_Curtain") & " " & i + 1
         Next
 
 
         For i = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", 1) - 1
-            dg_table(i + m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", 1), colName.Value, -1) = Language.PhraseValue("VentMode_Tunnel") & " " & i + 1
+            dg_table(i + m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", 1), colName.Value, -1) = Language("VentMode_Tunnel") & " " & i + 1
         Next
 
         dg_table(8, colName.Value, -1) = ""
-        dg_table(9, colName.Value, -1) = Language.PhraseValue("FirstVent")
-        dg_table(10, colName.Value, -1) = Language.PhraseValue("SecondVent")
-        dg_table(11, colName.Value, -1) = Language.PhraseValue("Sys_Param_Attic_Header")
+        dg_table(9, colName.Value, -1) = Language("FirstVent")
+        dg_table(10, colName.Value, -1) = Language("SecondVent")
+        dg_table(11, colName.Value, -1) = Language("Sys_Param_Attic_Header")
         i = 0
-        For vent = CurtainsDevices.Curtain_1 To CurtainsDevices.Fan_Cooler_Vent
+        For vent = CurtainsDevices.Curtain_1 To CurtainsDevices.Curtain_4
             ' Natural ventilation is read from the program setup and checked per row, so targets
             ' are never written when it is on.
             If m_objProgramSetup.NaturalVentilation = YES_NO.YES Then
@@ -427,15 +433,15 @@ Public Class HK_CurtainsLayers
         dg_table(11, colStep.Value, -1) = ""
 
         '--Inlet
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(9, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_1) / 10.0) Else dg_table(9, colTarget2.Value, -1) = "---"
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(9, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet1) / 10.0) Else dg_table(9, colTarget2.Value, -1) = "---"
 
-        dg_table(9, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_1)
+        dg_table(9, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet1)
 
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(10, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_2) / 10.0) Else dg_table(10, colTarget2.Value, -1) = "---"
-        dg_table(10, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet_2)
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(10, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2) / 10.0) Else dg_table(10, colTarget2.Value, -1) = "---"
+        dg_table(10, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet2)
 
         '--Aux
-        dg_table(11, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Auxilary_Vent_2) / 10.0)
+        dg_table(11, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic) / 10.0)
 
     End Sub
 

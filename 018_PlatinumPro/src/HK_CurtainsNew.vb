@@ -190,7 +190,7 @@ Public Class HK_CurtainsNew
       vent_number_in_controller += 1
     Else
       dg_table(10, 2) = "---"
-      dg_table(10, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet_1)
+      dg_table(10, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet1)
     End If
 
     If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, TypeOfIO.Relay) Then
@@ -199,7 +199,7 @@ Public Class HK_CurtainsNew
       vent_number_in_controller += 1
     Else
       dg_table(11, 2) = "---"
-      dg_table(11, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet_2)
+      dg_table(11, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet2)
     End If
 
     If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 3, TypeOfIO.Relay) Then
@@ -208,7 +208,7 @@ Public Class HK_CurtainsNew
       vent_number_in_controller += 1
     Else
       dg_table(12, 2) = "---"
-      dg_table(12, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet_3)
+      dg_table(12, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet3)
     End If
 
     If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 4, TypeOfIO.Relay) Then
@@ -217,7 +217,7 @@ Public Class HK_CurtainsNew
       vent_number_in_controller += 1
     Else
       dg_table(13, 2) = "---"
-      dg_table(13, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet_4)
+      dg_table(13, 3) = m_structHK.StepNo(CurtainsDevicesNew.Inlet4)
     End If
 
     ' The attic is the last slot, so no increment follows it.

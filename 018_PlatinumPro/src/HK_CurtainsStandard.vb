@@ -102,20 +102,20 @@ Public Class HK_CurtainsStandard
       dg_table(8, 2) = ""
 
       If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, TypeOfIO.Relay) Then
-        dg_table(9, 1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_1) / 10)
+        dg_table(9, 1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet1) / 10)
       Else
         dg_table(9, 1) = "---"
       End If
 
-      dg_table(9, 2) = m_structHK.StepNo(CurtainsDevices.Inlet_1)
+      dg_table(9, 2) = m_structHK.StepNo(CurtainsDevices.Inlet1)
 
       If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, TypeOfIO.Relay) Then
-        dg_table(10, 1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_2) / 10)
+        dg_table(10, 1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2) / 10)
       Else
         dg_table(10, 1) = "---"
       End If
 
-      dg_table(10, 2) = m_structHK.StepNo(CurtainsDevices.Inlet_2)
+      dg_table(10, 2) = m_structHK.StepNo(CurtainsDevices.Inlet2)
 
       ' The attic position is shown without a connection check, and the attic has no step.
       dg_table(11, 1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic) / 10)
@@ -158,20 +158,20 @@ Public Class HK_CurtainsStandard
       dg_table(7, 3, -1) = ""
 
       If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, TypeOfIO.Relay) Then
-        dg_table(5, 2) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_1) / 10)
+        dg_table(5, 2) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet1) / 10)
       Else
         dg_table(5, 2) = "---"
       End If
 
-      dg_table(5, 3) = m_structHK.StepNo(CurtainsDevices.Inlet_1)
+      dg_table(5, 3) = m_structHK.StepNo(CurtainsDevices.Inlet1)
 
       If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, TypeOfIO.Relay) Then
-        dg_table(6, 2) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet_2) / 10)
+        dg_table(6, 2) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2) / 10)
       Else
         dg_table(6, 2) = "---"
       End If
 
-      dg_table(6, 3) = m_structHK.StepNo(CurtainsDevices.Inlet_2)
+      dg_table(6, 3) = m_structHK.StepNo(CurtainsDevices.Inlet2)
 
       dg_table(7, 2) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic) / 10)
 

@@ -1063,7 +1063,7 @@ Public Class MainScreen
         Private mValueConvertor As Dictionary(Of String, Func(Of Object, Object))
 
         Public Sub New(ByVal GroupName As String, ByVal GroupNameForDisplay As String, ByVal ID As Integer, ByVal Value As Object, ByVal ActiveZone As Byte, ByVal CardKind As CARD_KIND, ByVal OnString As String, ByVal offString As String, ByVal ValueConverterFunc As Dictionary(Of String, Func(Of Object, Object)))
-            mDeviceID.DeviceID = ID
+            mDeviceID.Addr = ID
             mValue = Value
             mCardKind = CardKind
             mValueConvertor = ValueConverterFunc
@@ -1080,7 +1080,7 @@ Public Class MainScreen
 
         Public ReadOnly Property ID() As Integer
             Get
-                Return mDeviceID.DeviceID
+                Return mDeviceID.Addr
             End Get
         End Property
 

@@ -565,8 +565,8 @@ Public Class Sys_VentAndCurtainLevels
 
                     ' The TR_Curt_Stop_Fan row is left out for these two models. The update skips
                     ' it for the same models, because a lookup by name would not find the row.
-                    If m_enumPlatinumType <> Constants.ePLATINUM_NUM.PLTN_1107 And _
-                       m_enumPlatinumType <> Constants.ePLATINUM_NUM.PLTN_1115 Then
+                    If m_enumPlatinumType <> ControllerType.PLTN_1107 And _
+                       m_enumPlatinumType <> ControllerType.PLTN_1115 Then
                         dg_table.AddRow()
                         .Item(row_num, 0) = Language.Item("Sys_CurtainsSetup_Struct.TR_Curt_Stop_Fan")
                         .Item(row_num, 1) = m_structSysCurtain.TR_Curt_Stop_Fan
@@ -733,8 +733,8 @@ Public Class Sys_VentAndCurtainLevels
         Select Case m_intMemoryVersion
             Case 1 To 10
                 m_structSysCurtain.Curtain_Step = CByte(GetValueFromGridByName(dg_table, m_strCurtainsTunnelStepDisplayString, 0, 0, Nothing))
-                If m_enumPlatinumType <> Constants.ePLATINUM_NUM.PLTN_1107 And _
-                   m_enumPlatinumType <> Constants.ePLATINUM_NUM.PLTN_1115 Then
+                If m_enumPlatinumType <> ControllerType.PLTN_1107 And _
+                   m_enumPlatinumType <> ControllerType.PLTN_1115 Then
                     m_structSysCurtain.TR_Curt_Stop_Fan = CByte(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.TR_Curt_Stop_Fan", 0, 0, Nothing))
                 End If
                 m_structSysCurtain.Inlet2_Day = CShort(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Day", 0, 0, Nothing))

@@ -268,8 +268,8 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
                 If Not IsNothing(m_obDeviceData) Then
                     ' A device ID of 0 or less means the channel is unassigned, so it is left
                     ' for the helper's default.
-                    If m_obDeviceData.DeviceID.DeviceID > 0 Then
-                        m_objHelper.AssignChannel(m_intChannelNumber, m_objDevicesGroupsManager.GroupKeyName(m_obDeviceData.DeviceID.DeviceID), m_obDeviceData.Number, ii, True)
+                    If m_obDeviceData.DeviceID.Addr > 0 Then
+                        m_objHelper.AssignChannel(m_intChannelNumber, m_objDevicesGroupsManager.GroupKeyName(m_obDeviceData.DeviceID.Addr), m_obDeviceData.Number, ii, True)
                     End If
                 End If
             End If

@@ -5,6 +5,28 @@ Imports System.Windows.Forms
 
 Public Module modConsts
     Public Delegate Function ValueConvertor(ByVal ValToConvert As Object) As Object
+
+    ''' <summary>
+    ''' The columns of the alarm setting grids: the parameter's name, its value, the language key
+    ''' of the parameter and the row's number in the parameters list.
+    ''' </summary>
+    Public Enum LogicColumn
+        Device_AlarmSetting_Col0Device = 0
+        Device_AlarmSetting_Col1Value = 1
+        Device_AlarmSetting_Col2Variable = 2
+        Device_AlarmSetting_Col3RowNum = 3
+    End Enum
+
+    ''' <summary>
+    ''' The device groups' key names, as cDevicesGroupsManager takes them.
+    ''' </summary>
+    Public NotInheritable Class GroupsKeywordsForSendToMenu
+        Public Const InletOpen As String = "InletOpen"
+        Public Const AtticOpen As String = "AtticOpen"
+        Public Const TunnelOpen As String = "TunnelOpen"
+        Public Const CurtainOpen As String = "CurtainOpen"
+        Public Const ZoneInletOpen As String = "ZoneInletOpen"
+    End Class
     Friend Const NOT_DEFINE As Short = 10000
     Friend Const MAX_LEVEL As Integer = 30
     ''' <summary>
