@@ -148,19 +148,19 @@ Public Class AnalogSensorsTest
                     ' Each lookup has its own Try, so one failing lookup leaves only its field
                     ' empty and the row is still added.
                     Try
-                        tempID.DeviceID = m_objDevicesGroupsManager.GetDeviceIDByChannel(DalnoMex.TypeOfIO.AnalogInput, DalnoMex.CARD_KIND.Win_FCU, m_StructAnalogVer2.Absolute_Channel)
+                        tempID.Addr = m_objDevicesGroupsManager.GetDeviceIDByChannel(DalnoMex.TypeOfIO.AnalogInput, DalnoMex.CARD_KIND.Win_FCU, m_StructAnalogVer2.Absolute_Channel)
                     Catch ex As Exception
 
                     End Try
                     Try
                         ' The + binds before &, so device number 2 is shown as the group name
                         ' followed by " 3".
-                        m_StructAnalogVer2.DeviceName = (m_objDevicesGroupsManager.GroupNameForDisplay(tempID.DeviceID) & " " & tempID.DeviceNumber + 1)
+                        m_StructAnalogVer2.DeviceName = (m_objDevicesGroupsManager.GroupNameForDisplay(tempID.Addr) & " " & tempID.DeviceNumber + 1)
                     Catch ex As Exception
 
                     End Try
                     Try
-                        m_StructAnalogVer2.GroupName = m_objDevicesGroupsManager.GroupKeyName(tempID.DeviceID)
+                        m_StructAnalogVer2.GroupName = m_objDevicesGroupsManager.GroupKeyName(tempID.Addr)
                     Catch ex As Exception
 
                     End Try

@@ -128,7 +128,7 @@ Public Class DigitalSensorsTest
                     ' Each lookup has its own Try, so a failure leaves only that field at its
                     ' default.
                     Try
-                        t.DeviceID = m_objDevicesGroupsManager.GetDeviceIDByChannel(TypeOfIO.IN, CARD_KIND.AIO, m_StructDigitalVer2.Absolute_Channel)
+                        t.Addr = m_objDevicesGroupsManager.GetDeviceIDByChannel(TypeOfIO.IN, CARD_KIND.AIO, m_StructDigitalVer2.Absolute_Channel)
                     Catch ex As Exception
 
                     End Try
@@ -136,13 +136,13 @@ Public Class DigitalSensorsTest
                     Try
                         ' + binds tighter than &, so the device number is shown 1-based. For
                         ' example, number 2 gives "Name 3".
-                        m_StructDigitalVer2.DeviceName = m_objDevicesGroupsManager.GroupNameForDisplay(t.DeviceID) & " " & t.DeviceNumber + 1
+                        m_StructDigitalVer2.DeviceName = m_objDevicesGroupsManager.GroupNameForDisplay(t.Addr) & " " & t.DeviceNumber + 1
                     Catch ex As Exception
 
                     End Try
 
                     Try
-                        m_StructDigitalVer2.GroupName = m_objDevicesGroupsManager.GroupKeyName(t.DeviceID)
+                        m_StructDigitalVer2.GroupName = m_objDevicesGroupsManager.GroupKeyName(t.Addr)
                     Catch ex As Exception
                     End Try
                 Else

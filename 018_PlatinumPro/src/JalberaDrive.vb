@@ -186,7 +186,7 @@ Public Class JalberaDrive
             m_structMDF = m_listStructJalberaDrive.Item(i)
             ' Start from the stored FanDev so that any DeviceID fields not set below keep
             ' their current values.
-            device_id.DeviceID = m_structMDF.FanDev
+            device_id.Addr = m_structMDF.FanDev
             ' The list holds structures, so Item returns a copy. The row is removed and the
             ' edited copy is inserted back at the same index, which keeps the row order.
             m_listStructJalberaDrive.RemoveAt(i)
@@ -203,7 +203,7 @@ Public Class JalberaDrive
                 ' The grid shows 1-based fan numbers, but DeviceNumber is stored 0-based. For
                 ' example, fan 3 in the grid is stored as 2.
                 device_id.DeviceNumber = CShort(dg_table(i, 2) - 1)
-                m_structMDF.FanDev = device_id.DeviceID
+                m_structMDF.FanDev = device_id.Addr
                 ' The type is read from the display grid, not from dg_table.
                 m_structMDF.FanType = dg_display(i, 3)
             End If

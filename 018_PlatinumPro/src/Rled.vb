@@ -43,11 +43,11 @@ Public Class Rled
             LightDimmerID.GroupID = m_objDevicesGroupsManager.GetGroupID("LightDimmer", TypeOfIO.Output)
             LightDimmerID.DeviceNumber = j - 1
             LightDimmerID.IOType = DeviceIOType.L_DIMMER_AO
-            If m_objDevicesGroupsManager.IsDeviceConnected(LightDimmerID.DeviceID) = False Then
-                m_intAvalableLightDimmers.Add(LightDimmerID.DeviceID)
+            If m_objDevicesGroupsManager.IsDeviceConnected(LightDimmerID.Addr) = False Then
+                m_intAvalableLightDimmers.Add(LightDimmerID.Addr)
             End If
             ' Entry 0 of m_listStrRled is "NONE", so combo entry j names device number j - 1.
-            m_listStrRled.Add(m_objDevicesGroupsManager.GroupNameForDisplay(LightDimmerID.DeviceID) & " " & LightDimmerID.DeviceNumber + 1)
+            m_listStrRled.Add(m_objDevicesGroupsManager.GroupNameForDisplay(LightDimmerID.Addr) & " " & LightDimmerID.DeviceNumber + 1)
         Next
 
         notAvalibleLightDimmersTemp.Clear()
@@ -157,9 +157,9 @@ Public Class Rled
             LightDimmer.IOType = DeviceIOType.L_DIMMER_AO
             ' Only dimmers found unconnected during InitializeTable are accepted. On refusal the
             ' cell is restored from help_array and help_array is left unchanged.
-            If m_intAvalableLightDimmers.Contains(LightDimmer.DeviceID) Then
+            If m_intAvalableLightDimmers.Contains(LightDimmer.Addr) Then
                 m_listIntLightDimmerIDNew.Remove(row_num)
-                m_listIntLightDimmerIDNew.Add(row_num, LightDimmer.DeviceID)
+                m_listIntLightDimmerIDNew.Add(row_num, LightDimmer.Addr)
             Else
                 MsgBox(cellContent & " device is already assign")
                 dg_table(row_num, col_num, -1) = help_array(row_num, col_num)

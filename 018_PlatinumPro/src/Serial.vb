@@ -98,12 +98,12 @@ Public Class Serial
                                 ' Only dimmers not already connected to a device are offered.
                                 ' Every dimmer still gets a name so an existing assignment can be
                                 ' displayed.
-                                If m_objDevicesGroupsManager.IsDeviceConnected(iChannelNum.DeviceID) = False Then
-                                    m_intAvalableLightDimmers.Add(iChannelNum.DeviceID)
+                                If m_objDevicesGroupsManager.IsDeviceConnected(iChannelNum.Addr) = False Then
+                                    m_intAvalableLightDimmers.Add(iChannelNum.Addr)
                                 End If
                                 ' Names count from 1 while DeviceNumber counts from 0; "<group> 1"
                                 ' is device number 0.
-                                m_strListLightDimmer.Add(iChannelNum.DeviceID, m_objDevicesGroupsManager.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " " & i)
+                                m_strListLightDimmer.Add(iChannelNum.Addr, m_objDevicesGroupsManager.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " " & i)
                             Next
                         End If
 
@@ -124,10 +124,10 @@ Public Class Serial
                             iChannelNum.GroupID = m_objDevicesGroupsManager.GetGroupID("LightDimmer", TypeOfIO.Output)
                             iChannelNum.DeviceNumber = i - 1
                             iChannelNum.IOType = DeviceIOType.light_dimmers
-                            If m_objDevicesGroupsManager.IsDeviceConnected(iChannelNum.DeviceID) = False Then
-                                m_intAvalableLightDimmers.Add(iChannelNum.DeviceID)
+                            If m_objDevicesGroupsManager.IsDeviceConnected(iChannelNum.Addr) = False Then
+                                m_intAvalableLightDimmers.Add(iChannelNum.Addr)
                             End If
-                            m_strListLightDimmer.Add(iChannelNum.DeviceID, m_objDevicesGroupsManager.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " " & i)
+                            m_strListLightDimmer.Add(iChannelNum.Addr, m_objDevicesGroupsManager.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " " & i)
                         Next
 
                 End Select
@@ -157,10 +157,10 @@ Public Class Serial
                             iChannelNum.GroupID = m_objDevicesGroupsManager.GetGroupID("LightDimmer", TypeOfIO.Output)
                             iChannelNum.DeviceNumber = i - 1
                             iChannelNum.IOType = DeviceIOType.light_dimmers
-                            If m_objDevicesGroupsManager.IsDeviceConnected(iChannelNum.DeviceID) = False Then
-                                m_intAvalableLightDimmers.Add(iChannelNum.DeviceID)
+                            If m_objDevicesGroupsManager.IsDeviceConnected(iChannelNum.Addr) = False Then
+                                m_intAvalableLightDimmers.Add(iChannelNum.Addr)
                             End If
-                            m_strListLightDimmer.Add(iChannelNum.DeviceID, m_objDevicesGroupsManager.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " " & i)
+                            m_strListLightDimmer.Add(iChannelNum.Addr, m_objDevicesGroupsManager.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " " & i)
                         Next
 
                 End Select
@@ -381,18 +381,18 @@ Public Class Serial
             Dim iNum As New DeviceID
             If sTextValue = "NONE" Then
                 ' Finds the ID of the previous choice through its display name in help_array.
-                iNum.DeviceID = (From x In m_strListLightDimmer Where x.Value = help_array(row_num, col_num)).Select(Function(u) u.Key)(0)
+                iNum.Addr = (From x In m_strListLightDimmer Where x.Value = help_array(row_num, col_num)).Select(Function(u) u.Key)(0)
                 help_array(row_num, col_num) = sTextValue
                 m_listIntLightDimmerID(row_num - 3) = m_objDevicesGroupsManager.NONE_DEVICE_ID
             Else
-                iNum.DeviceID = (From x In m_strListLightDimmer Where x.Value = sTextValue).Select(Function(u) u.Key)(0)
+                iNum.Addr = (From x In m_strListLightDimmer Where x.Value = sTextValue).Select(Function(u) u.Key)(0)
 
                 ' A dimmer is accepted only while it is still available. It is then removed so the
                 ' other channels can no longer offer it.
-                If m_intAvalableLightDimmers.Contains(iNum.DeviceID) Then
+                If m_intAvalableLightDimmers.Contains(iNum.Addr) Then
                     help_array(row_num, col_num) = sTextValue
-                    m_intAvalableLightDimmers.Remove(iNum.DeviceID)
-                    m_listIntLightDimmerID(row_num - 3) = iNum.DeviceID
+                    m_intAvalableLightDimmers.Remove(iNum.Addr)
+                    m_listIntLightDimmerID(row_num - 3) = iNum.Addr
                 Else
                     ' A refused choice is replaced by the value shown before the edit.
                     dg_table(row_num, col_num, -1) = help_array(row_num, col_num)

@@ -128,7 +128,7 @@ Public Class Sys_Ammonia_Pre
 
         ' In ToGrid this is the fan id just read from the buffer. It is used below to build the
         ' display name.
-        FanId.DeviceID = m_structAmmonia.Fan
+        FanId.Addr = m_structAmmonia.Fan
 
         If data_direction = DataDirection.ToGrid Then
             ' Modes 0 and 1 show their fixed text. Any other value shows the fan group name with a
@@ -137,7 +137,7 @@ Public Class Sys_Ammonia_Pre
                 Case 0, 1
                     m_strSelectedDevice = Language("PP_TreatmentBy" & m_structAmmonia.Ammonia_Treatment)
                 Case Else
-                    m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(FanId.DeviceID) & CStr(FanId.DeviceNumber + 1)
+                    m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(FanId.Addr) & CStr(FanId.DeviceNumber + 1)
             End Select
         End If
     End Sub

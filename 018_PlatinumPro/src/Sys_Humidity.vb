@@ -219,7 +219,7 @@ Public Class Sys_Humidity
         Call ElementConverterA(conv_buf, DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Fan, data_direction, copy_params_length)
         ' Set after the fan is converted, so when loading into the struct FanId reflects the value
         ' just read.
-        Me.FanId.DeviceID = DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Fan
+        Me.FanId.Addr = DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Fan
 
         ' The display text is rebuilt only when loading from the buffer. In the other direction
         ' m_strSelectedDevice stays as edited.
@@ -232,7 +232,7 @@ Public Class Sys_Humidity
                 Case Else
                     ' Shows the group name followed by DeviceNumber + 1, so DeviceNumber 0 appears
                     ' as 1.
-                    m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(CUInt(Me.FanId.DeviceID)) & (Me.FanId.DeviceNumber + 1)
+                    m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(CUInt(Me.FanId.Addr)) & (Me.FanId.DeviceNumber + 1)
             End Select
         End If
     End Sub
@@ -251,14 +251,14 @@ Public Class Sys_Humidity
 
         Call ElementConverterA(conv_buf, DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Fan, data_direction, copy_params_length)
 
-        Me.FanId.DeviceID = DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Fan
+        Me.FanId.Addr = DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Fan
 
         If data_direction = DataDirection.IntoStruct Then
             Select Case DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Humidity_Treatment
                 Case 0, 1
                     m_strSelectedDevice = Language("PP_TreatmentBy" & DirectCast(m_structHumidty, HumidityTreatment_ExtVer2).Humidity_Treatment)
                 Case Else
-                    m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(CUInt(Me.FanId.DeviceID)) & (Me.FanId.DeviceNumber + 1)
+                    m_strSelectedDevice = m_objDevicesGroupsManager.GroupNameForDisplay(CUInt(Me.FanId.Addr)) & (Me.FanId.DeviceNumber + 1)
             End Select
         End If
     End Sub

@@ -89,7 +89,7 @@ Public Class Sys_NewFeedInventory
                     objDevice.DeviceNumber = CShort(value - 1)
                     objDevice.GroupID = 17
                     objDevice.IOType = DalnoMex.DeviceIOType.Relay
-                    m_intActiveSilo = objDevice.DeviceID
+                    m_intActiveSilo = objDevice.Addr
                 End If
 
             Else
@@ -102,7 +102,7 @@ Public Class Sys_NewFeedInventory
                     objDevice.DeviceNumber = CShort(value - 1)
                     objDevice.GroupID = 17
                     objDevice.IOType = DalnoMex.DeviceIOType.Relay
-                    m_intActiveSilo = objDevice.DeviceID
+                    m_intActiveSilo = objDevice.Addr
                 End If
             End If
         End Set
