@@ -576,6 +576,26 @@ Public Enum ControllerType As Integer
     VENUS_HC_VM
     W
     WaterX
+    AC_10_Plus_Table
+    ePlatinumTypeAqMultiTopSoil
+    ePlatinumTypeGD_Confirm
+    Feed_And_Light_PlugIn
+    FI_1107_2_2_1
+    FIF_1107
+    INLINE
+    KILO_BULLS
+    nuwave_ac10_plus_table_id
+    NVENT
+    Platinum2021_Ver3_11
+    Platinum_Pro_HF
+    Platinum_Pro_Solar_Fan_Energy_HF
+    Platinum_Pro_Solar_Vent_Energy_HF
+    TWINVIEW
+    Type1G_Roma
+    Type3G
+    VG
+    PLTN_1107 = 1107
+    PLTN_1115 = 1115
     PlatinumPIG_1 = 1101
     PlatinumPIG_2 = 1102
     PlatinumPIG_3 = 1103
