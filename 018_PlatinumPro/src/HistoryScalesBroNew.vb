@@ -106,8 +106,8 @@ Public Class HistoryScalesBroNew
             Try
 
                 m_objHistoryRecord = New ScaleHistoryRecordData(4)
-                conv_buf.ElementConverterA(m_objHistoryRecord.GrowthDay, data_direction, index)
-                conv_buf.ElementConverterA(m_objHistoryRecord.RecordIndex, data_direction, index)
+                ElementConverterA(conv_buf, m_objHistoryRecord.GrowthDay, data_direction, index)
+                ElementConverterA(conv_buf, m_objHistoryRecord.RecordIndex, data_direction, index)
 
                 For i As ScalesTypes = ScalesTypes.Scale1 To ScalesTypes.TotalScales - 1
                     GetScaleData(m_objHistoryRecord.ControllerScaleData(i), index)
@@ -145,10 +145,10 @@ Public Class HistoryScalesBroNew
             ' The buffer order inside a scale block is Uniformity, NumOfWeights, Weight,
             ' DailyGain, which differs from the structure's declaration order. The index advances
             ' across all four fields.
-            conv_buf.ElementConverterA(OutputRecordData.Uniformity, DataDirection.FromBytesToElement, index)
-            conv_buf.ElementConverterA(OutputRecordData.NumOfWeights, DataDirection.FromBytesToElement, index)
-            conv_buf.ElementConverterA(OutputRecordData.Weight, DataDirection.FromBytesToElement, index)
-            conv_buf.ElementConverterA(OutputRecordData.DailyGain, DataDirection.FromBytesToElement, index)
+            ElementConverterA(conv_buf, OutputRecordData.Uniformity, DataDirection.FromBytesToElement, index)
+            ElementConverterA(conv_buf, OutputRecordData.NumOfWeights, DataDirection.FromBytesToElement, index)
+            ElementConverterA(conv_buf, OutputRecordData.Weight, DataDirection.FromBytesToElement, index)
+            ElementConverterA(conv_buf, OutputRecordData.DailyGain, DataDirection.FromBytesToElement, index)
 
         Catch ex As Exception
             WriteErrorToFile("HistoryScale", "GetScaleData", m_intControllerID, m_intTableCommandID, ex.ToString)

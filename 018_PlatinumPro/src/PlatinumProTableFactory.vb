@@ -371,7 +371,7 @@ Public Class PlatinumProTableFactory
             Case ControllerType.AllDevicePackageForPro, ControllerType.Pro_Shaklai_1, ControllerType.Breeder_AC2000_3G, ControllerType.Breeder_AC2000_New, ControllerType.BroilerBreeder_R_Controller_new, ControllerType.Preformance, ControllerType.BroilerBreeder_Layers_new200, ControllerType.Boiler_Plus, ControllerType.BroilerGeneralInstallation
                 ' CType to Memory_Version does not check that the value is a named member, so any
                 ' Short version passes through to the table unchanged.
-                m_objTable = New CO2TreatmentSTD(CType(m_intMemoryVersion, Memory_Version))
+                m_objTable = New CO2TreatmentSTD()
             Case Else
                 m_objTable = New CO2Treatment()
         End Select
@@ -385,7 +385,7 @@ Public Class PlatinumProTableFactory
     Private Sub CreateAmmonia()
         Select Case m_enumPaltinumType
             Case ControllerType.AllDevicePackageForPro, ControllerType.Pro_Shaklai_1, ControllerType.Breeder_AC2000_3G, ControllerType.Breeder_AC2000_New, ControllerType.BroilerBreeder_R_Controller_new, ControllerType.Preformance, ControllerType.BroilerBreeder_Layers_new200, ControllerType.Boiler_Plus, ControllerType.BroilerGeneralInstallation
-                m_objTable = New AmmoniaTreatmentSTD(CType(m_intMemoryVersion, Memory_Version))
+                m_objTable = New AmmoniaTreatmentSTD()
             Case Else
                 m_objTable = New AmmoniaTreatmentPre()
         End Select
@@ -729,7 +729,7 @@ LExit:
         m_objTable = New ScaleTest()
     End Sub
     Private Sub ScaleCalibration()
-        m_objTable = New ScaleCalibration(CType(m_intMemoryVersion, Memory_Version))
+        m_objTable = New ScaleCalibration()
     End Sub
     Private Sub Last100Weights()
         Select Case m_enumPaltinumType
@@ -1126,17 +1126,17 @@ LExit:
         m_objTable = New HK_Curve(CType(m_intMemoryVersion, Memory_Version))
     End Sub
     Private Sub CreateHKAnalogOut()
-        m_objTable = New HK_AnalogOutoputBroiler(CType(m_intMemoryVersion, Memory_Version))
+        m_objTable = New HK_AnalogOutoputBroiler()
     End Sub
     Private Sub CreateHKZoneInlet()
         m_objTable = New HK_ZoneInletPosition(CType(m_intMemoryVersion, Memory_Version))
     End Sub
 
     Private Sub CreateHKWaterAndFeed()
-        m_objTable = New HK_WaterAndFeed(CType(m_intMemoryVersion, Memory_Version))
+        m_objTable = New HK_WaterAndFeed()
     End Sub
     Private Sub CreateHKLight()
-        m_objTable = New HK_LightBase(CType(m_intMemoryVersion, Memory_Version))
+        m_objTable = New HK_LightBase()
     End Sub
     Private Sub CreateHKWaterMeter()
         m_objTable = New HK_WaterMeter()
@@ -1184,9 +1184,9 @@ LExit:
     Private Sub CreateHKBirdScale()
         Select Case m_intMemoryVersion
             Case 0 To 23
-                m_objTable = New HK_BirdsScales(CType(m_intMemoryVersion, Memory_Version))
+                m_objTable = New HK_BirdsScales()
             Case Else
-                m_objTable = New HK_BirdsScalesNew(CType(m_intMemoryVersion, Memory_Version))
+                m_objTable = New HK_BirdsScalesNew()
 
         End Select
     End Sub
@@ -1194,7 +1194,7 @@ LExit:
         m_objTable = New HK_AirStatus()
     End Sub
     Private Sub CreateHKnatural()
-        m_objTable = New HK_Natural(CType(m_intMemoryVersion, Memory_Version))
+        m_objTable = New HK_Natural()
     End Sub
     Private Sub CreateHKEggRoom()
         m_objTable = New HK_EggRoom()
@@ -1247,7 +1247,7 @@ LExit:
                 ControllerType.Breeder_AC2000_New,
                 ControllerType.BroilerBreeder_R_Controller_new,
                 ControllerType.Boiler_Plus
-                m_objTable = New Sys_CO2_STD(CType(m_intMemoryVersion, Memory_Version))
+                m_objTable = New Sys_CO2_STD()
             Case Else
                 m_objTable = New Sys_CO2()
 
@@ -1269,7 +1269,7 @@ LExit:
         m_objTable = New Sys_TemperatureCurve()
     End Sub
     Private Sub CreateAnalogOutputSetPoint()
-        m_objTable = New Sys_AnalogOutput(CType(m_intMemoryVersion, Memory_Version))
+        m_objTable = New Sys_AnalogOutput()
     End Sub
     Private Sub CreateSoftMinSetPoint()
         m_objTable = New Sys_SoftMinMaxLevel
@@ -1489,9 +1489,9 @@ LExit:
     Private Sub CreateAmmoniaSetPoint()
         Select Case m_enumPaltinumType
             Case ControllerType.AllDevicePackageForPro, ControllerType.Pro_Shaklai_1, ControllerType.Breeder_AC2000_3G, ControllerType.Breeder_AC2000_New, ControllerType.BroilerBreeder_R_Controller_new, ControllerType.Preformance, ControllerType.BroilerBreeder_Layers_new200, ControllerType.Boiler_Plus, ControllerType.BroilerGeneralInstallation
-                m_objTable = New Sys_Ammonia_STD(CType(m_intMemoryVersion, Memory_Version))
+                m_objTable = New Sys_Ammonia_STD()
             Case Else
-                m_objTable = New Sys_Ammonia_Pre(CType(m_intMemoryVersion, Memory_Version))
+                m_objTable = New Sys_Ammonia_Pre()
         End Select
     End Sub
 

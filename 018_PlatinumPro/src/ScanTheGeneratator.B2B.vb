@@ -26,7 +26,7 @@ Public Class PressureTest
     Public Overrides Sub CopyData(data_direction As DataDirection)
         ' The table data is a single Int16 pressure value, so the controller buffer must hold
         ' exactly that one element.
-        ElementConverter(conv_buf, press, data_direction)
+        ElementConverter(conv_buf, press, data_direction, 0)
     End Sub
 
 

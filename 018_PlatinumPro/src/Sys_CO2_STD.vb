@@ -41,9 +41,9 @@ Public Class Sys_CO2_STD
 
         ' The fields are copied in this fixed order in both directions, so the buffer layout
         ' depends on it; reordering or inserting a field shifts every later value.
-        goUtil.ElementConverterA(conv_buf, m_objStruct.Delay, data_direction, 1)
-        goUtil.ElementConverterA(conv_buf, m_objStruct.MinOffTime, data_direction, 1)
-        goUtil.ElementConverterA(conv_buf, m_objStruct.BelowHeat, data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.Delay, data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.MinOffTime, data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.BelowHeat, data_direction, 1)
 
     End Sub
 
@@ -105,7 +105,7 @@ Public Class Sys_CO2_STD
         If row_num = 2 Then Return
 
         ' A non-numeric entry is replaced with the last accepted value.
-        If goUtil.CheckMinus(val) = False Or _
+        If Utilities.CheckMinus(val) = False Or _
         IsNumeric(val) = False Then
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Return
@@ -121,8 +121,8 @@ Public Class Sys_CO2_STD
                 max_val = 300
         End Select
 
-        If goUtil.CheckMinMaxValue(val, min_val, max_val) = False Then
-            goUtil.ShowMinMaxMsg(CStr(Language("PP_Message5")), min_val, max_val)
+        If Utilities.CheckMinMaxValue(val, min_val, max_val) = False Then
+            Utilities.ShowMinMaxMsg(CStr(Language("PP_Message5")), min_val, max_val)
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Return
         End If

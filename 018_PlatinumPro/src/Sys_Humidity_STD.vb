@@ -85,10 +85,11 @@ Public Class Sys_Humidity_STD
     ''' directions, so reordering it misplaces every later field.
     ''' </summary>
     Public Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.Delay, data_direction)
-        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.MinOffTime, data_direction)
-        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.Band, data_direction)
-        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.BelowHeat, data_direction)
+        Dim index As Integer = 0
+        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.Delay, data_direction, index)
+        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.MinOffTime, data_direction, index)
+        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.Band, data_direction, index)
+        ElementConverterA(conv_buf, Sys_Hum_Treatment_Struct.BelowHeat, data_direction, index)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean

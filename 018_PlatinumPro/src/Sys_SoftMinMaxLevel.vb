@@ -31,9 +31,10 @@ Public Class Sys_SoftMinMaxLevel
     ''' offset.
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
-        ElementConverterA(conv_buf, m_StructMinMaxLevel.Temp_Choice, data_direction)
-        ElementConverterA(conv_buf, m_StructMinMaxLevel.dum, data_direction)
-        ElementConverterA(conv_buf, m_StructMinMaxLevel.Soft_Diff, data_direction)
+        Dim index As Integer = 0
+        ElementConverterA(conv_buf, m_StructMinMaxLevel.Temp_Choice, data_direction, index)
+        ElementConverterA(conv_buf, m_StructMinMaxLevel.dum, data_direction, index)
+        ElementConverterA(conv_buf, m_StructMinMaxLevel.Soft_Diff, data_direction, index)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean

@@ -23,7 +23,7 @@ Partial Public Class SystemParameters
             '==========================================
 
             'Update  3300 
-            If (Me.m_intMemoryVersion >= VERSION.ANIMAL_MEMORY_VER11) Then
+            If (Me.m_intMemoryVersion >= Memory_Version.VER11) Then
                 'Update Sys_Humidity_Setup parameters and struct 
                 ' *** ENGLAND ***
                 m_objSysHumidity_STD.Sys_Hum_Treatment_Struct.Band = GetValueFromGridByName(dg_table, "Sys_Hum_Treatment_Struct.Band")
@@ -40,7 +40,7 @@ Partial Public Class SystemParameters
             End If
 
             'Update 3800 
-            If m_intMemoryVersion >= VERSION.SYS_CO2_VER18 Then
+            If m_intMemoryVersion >= Memory_Version.VER18 Then
                 '*** STD ***
                 m_objSys_CO2_STD.Delay = GetValueFromGridByName(dg_table, "Sys_CO2_STD.DelayBeforeTreatment")
                 ' CO2 and ammonia are written only from SYS_CO2_VER18 up; the standard variants
@@ -129,7 +129,7 @@ Partial Public Class SystemParameters
             End If
 
             'Update  5100          
-            If m_intMemoryVersion >= VERSION.ANIMAL_2216_Ver17 Then
+            If m_intMemoryVersion >= Memory_Version.VER17 Then
                 m_objSysSTD_Curtain.MinPosition = GetValueFromGridByName(dg_table, "m_structCurtain.MinPosition")
                 m_objSysSTD_Curtain.StepsDelay = GetValueFromGridByName(dg_table, "m_structCurtain.StepsDelay")
                 m_objSysSTD_Curtain.StepSizePercent = GetValueFromGridByName(dg_table, "m_structCurtain.StepSizePercent")
@@ -148,7 +148,7 @@ Partial Public Class SystemParameters
                 ' refers to a different list depending on the version.
                 m_objSys_VentAndCurtainLevels.AtticStopFanNew = m_listFans.Keys(CInt(dg_display(GetRowNumFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"), 1)))
                 'End Attic
-            ElseIf m_intMemoryVersion >= VERSION.SYS_ATTIC_VER16 AndAlso m_intMemoryVersion <= VERSION.SYS_ATTIC_VER17 Then
+            ElseIf m_intMemoryVersion >= Memory_Version.VER16 AndAlso m_intMemoryVersion <= Memory_Version.VER17 Then
                 ' 5400 (Table(21) & Table(41))
                 m_objSys_VentAndCurtainLevelsNew.AtticMinTemp = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.AtticMinTemp"))
 
@@ -164,7 +164,7 @@ Partial Public Class SystemParameters
                 m_objSys_VentAndCurtainLevelsNew.AtticMaxTemp = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.MaxTempForAttic"))
                 'End new
 
-            ElseIf m_intMemoryVersion >= VERSION.SYS_ATTIC_VER18 AndAlso m_intMemoryVersion <= VERSION.SYS_ATTIC_VER23 Then
+            ElseIf m_intMemoryVersion >= Memory_Version.VER18 AndAlso m_intMemoryVersion <= Memory_Version.VER23 Then
                 ' 5400 (Table(21) & Table(41))
                 m_objSys_VentAndCurtainLevelsTableVer5.AtticMinTemp = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.AtticMinTemp"))
                 m_objSys_VentAndCurtainLevelsTableVer5.AtticToLevel = CByte(CShort(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Attic_To_Level")))
@@ -219,7 +219,7 @@ Partial Public Class SystemParameters
                         ' Breeders at WATER_AND_FEED_MODFY_VER23 or later use the newer structure,
                         ' which also carries FeedCycle. Older breeders use the earlier structure,
                         ' which has no FeedCycle, and convert the cycle times to Short.
-                        If m_intMemoryVersion >= VERSION.WATER_AND_FEED_MODFY_VER23 Then
+                        If m_intMemoryVersion >= Memory_Version.VER23 Then
                             m_objSys_WaterAndFeed_Bre_New.TargetFrom = FromTimeToNum(GetValueFromGridByName(dg_table, "WaterAndFeedBreeder.TargetFrom").ToString)
                             m_objSys_WaterAndFeed_Bre_New.TargetTo = FromTimeToNum(GetValueFromGridByName(dg_table, "WaterAndFeedBreeder.TargetTo").ToString)
                             m_objSys_WaterAndFeed_Bre_New.TargetOffset = DiffToTransmit(GetValueFromGridByName(dg_table, "WaterAndFeedBreeder.TargetOffset"))
@@ -299,7 +299,7 @@ Partial Public Class SystemParameters
             If (PlatinumType <> ControllerType.Rotem2200E_Layer) Then
                 ' Only the single type compared above is excluded, so the other layer types still
                 ' reach this block. It also requires SYS_FLOOR_HEAT_VER11 or later.
-                If Me.m_intMemoryVersion >= VERSION.SYS_FLOOR_HEAT_VER11 Then
+                If Me.m_intMemoryVersion >= Memory_Version.VER11 Then
                     m_objSysWaterOnDemand.Flush_Pressure = Me.PressureToTransmit(GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure"))
                     ' The display value is a position in m_listWOD. The key at that position is
                     ' stored, converted to UInteger.

@@ -10,6 +10,19 @@ Public Module modConsts
     ''' The columns of the alarm setting grids: the parameter's name, its value, the language key
     ''' of the parameter and the row's number in the parameters list.
     ''' </summary>
+    ''' <summary>
+    ''' How an alarm setting parameter's value shows: a plain value, a header row, a combo box, a
+    ''' time, a temperature or a temperature difference.
+    ''' </summary>
+    Public Enum eALARM_SET_PARAMETERS_TITLE
+        ASP_TITLE_NONE = 0
+        ASP_TITLE_HEADER = 1
+        ASP_TITLE_COMBO = 2
+        ASP_TITLE_TIME = 3
+        ASP_TITLE_TEMPERATURE = 4
+        ASP_TITLE_DIFF = 5
+    End Enum
+
     Public Enum LogicColumn
         Device_AlarmSetting_Col0Device = 0
         Device_AlarmSetting_Col1Value = 1
