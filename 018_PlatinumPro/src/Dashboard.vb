@@ -331,15 +331,15 @@ Partial Public Class Dashboard
                 Return ""
             End If
 
-            If m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.GroupName = DeviceGroupName) Is Nothing Then
+            If m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.DeviceGroupName = DeviceGroupName) Is Nothing Then
                 Return ""
             End If
 
-            If m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.GroupName = DeviceGroupName AndAlso objDeviceValue.DeviceNumber = DeviceNumber) Is Nothing Then
+            If m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.DeviceGroupName = DeviceGroupName AndAlso objDeviceValue.DeviceNumber = DeviceNumber) Is Nothing Then
                 Return ""
             End If
 
-            Return m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.GroupName = DeviceGroupName AndAlso objDeviceValue.DeviceNumber = DeviceNumber).Value
+            Return m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.DeviceGroupName = DeviceGroupName AndAlso objDeviceValue.DeviceNumber = DeviceNumber).Value
         End Get
     End Property
 
@@ -375,7 +375,7 @@ Partial Public Class Dashboard
                 Return ""
             End If
 
-            FoundDevice = m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.GroupName = DeviceGroupName)
+            FoundDevice = m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.DeviceGroupName = DeviceGroupName)
 
             If FoundDevice Is Nothing Then
                 Return ""
@@ -383,7 +383,7 @@ Partial Public Class Dashboard
 
             ' Every active entry in the group is counted, duplicates included.
             ActiveDevices = (From objDeviceValue As cDeviceValue In m_structMainScreen.m_listObjDevicesValues
-                                     Where objDeviceValue.GroupName = DeviceGroupName AndAlso objDeviceValue.IsActive).ToList
+                                     Where objDeviceValue.DeviceGroupName = DeviceGroupName AndAlso objDeviceValue.IsActive).ToList
 
             ' No active devices shows the off text instead of "0". A group with no entries returns
             ' an empty string.
@@ -402,7 +402,7 @@ Partial Public Class Dashboard
             Dim FoundDevice As cDeviceValue
             ' The group and number must exist in the list; with no match, FoundDevice is Nothing
             ' before IsActive is read.
-            FoundDevice = m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.GroupName = DeviceGroupName AndAlso objDeviceValue.DeviceNumber = DeviceNumber)
+            FoundDevice = m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.DeviceGroupName = DeviceGroupName AndAlso objDeviceValue.DeviceNumber = DeviceNumber)
 
             Return FoundDevice.IsActive
         End Get

@@ -775,7 +775,7 @@ Public Class LevelsOfVentilation
     ''' By weight, the on and off columns are hidden and neither edited nor shown.
     ''' </summary>
     Private Function ByWeight() As Boolean
-        Return (m_objProgramSetup.LevelControl = LevelControl.ByWeight)
+        Return (m_objProgramSetup.LevelControl = DalnoMex.LevelControl.ByWeight)
     End Function
 
 #Region "Devices Columns Painting"

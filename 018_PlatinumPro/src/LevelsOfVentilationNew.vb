@@ -945,7 +945,7 @@ Inherits cPlatinumProTable
 
 #Region "Private Functions Region"
     Private Function ByWeight() As Boolean
-        Return m_objProgramSetup.LevelControl = LevelControl.ByWeight
+        Return m_objProgramSetup.LevelControl = DalnoMex.LevelControl.ByWeight
     End Function
 
     ''' <summary>

@@ -207,7 +207,7 @@ Partial Public Class SystemParameters
                 m_objSys_StaticPressure.m_structSysPressure.Press_Produce_Time = Utilities.GetValueFromGridByName(dg_table, "Sys_StaticPressure_Struct.Press_Produce_Time")
                 m_objSys_StaticPressure.m_structSysPressure.AtticAdvanceOpen = Utilities.GetValueFromGridByName(dg_table, "Sys_StaticPressure_Struct.AtticAdvanceOpen")
                 ' 'Sys_VentilationLevelsByWeight_Struct
-                If m_objProgramSetup.LevelControl = LevelControl.ByWeight Then
+                If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.ByWeight Then
                     Select Case m_objSys_VentilationLevelsByWeight.Table_Version
                         Case TableVersion.Ver_1, TableVersion.Ver_2
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.WarmTemperature = DiffToTransmit(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.WarmTemperature"))
@@ -400,7 +400,7 @@ Partial Public Class SystemParameters
 
 
             ' ' 'SoftMin
-            If m_objProgramSetup.LevelControl = LevelControl.SoftMin Then
+            If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.SoftMin Then
                 ' The SoftMin set point is updated only when level control is SoftMin, and only
                 ' after all the structures above have been written.
                 Call UpdateSoftMinSetPoint(dg_table, dg_display)

@@ -222,9 +222,9 @@ Partial Public Class SystemParameters
         UpdatePressureSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
 
         ' Any other LevelControl value adds neither weight-based section.
-        If m_objProgramSetup.LevelControl = LevelControl.BY_WEIGHT_BIN Then
+        If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.BY_WEIGHT_BIN Then
             UpdateVentLevelsByWeghtSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
-        ElseIf m_objProgramSetup.LevelControl = LevelControl.MIN_MAX_WEIGHT Then
+        ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MIN_MAX_WEIGHT Then
             UpdateMinMaxLevelSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End If
 
@@ -262,14 +262,14 @@ Partial Public Class SystemParameters
         End Select
         ' The natural program appears on version 6 or version 8 and up, never on Platinum_Lite.
         If m_intMemoryVersion = 6 Or m_intMemoryVersion >= 8 Then
-            If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+            If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
                 UpdateNaturalProgram(dg_table, Row, Col, Offset2, TreeLevel)
             End If
         End If
 
         ' Water on demand appears from version 11, never on Platinum_Lite.
         If m_intMemoryVersion >= 11 Then
-            If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+            If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
                 UpdateWaterOnDemand(dg_table, Row, Col, Offset2, TreeLevel)
             End If
         End If
@@ -323,7 +323,7 @@ Partial Public Class SystemParameters
                 UpdateEmergencySetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End Select
 
-        If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+        If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
             UpdateNaturalProgram(dg_table, Row, Col, Offset2, TreeLevel)
         End If
         UpdateAlarmSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
@@ -415,7 +415,7 @@ Partial Public Class SystemParameters
         UpdateVSpeedSetInGridForSTD(dg_table, Row, Col, Offset2, TreeLevel)
 
         If m_intMemoryVersion >= 11 Then
-            If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+            If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
                 UpdateWaterOnDemand(dg_table, Row, Col, Offset2, TreeLevel)
             End If
         End If
@@ -443,9 +443,9 @@ Partial Public Class SystemParameters
             UpdateAmmoniaSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End If
         UpdatePressureSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
-        If m_objProgramSetup.LevelControl = LevelControl.BY_WEIGHT_BIN Then
+        If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.BY_WEIGHT_BIN Then
             UpdateVentLevelsByWeghtSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
-        ElseIf m_objProgramSetup.LevelControl = LevelControl.MIN_MAX_WEIGHT Then
+        ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MIN_MAX_WEIGHT Then
             UpdateMinMaxLevelSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End If
         UpdateVentLevelsSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)

@@ -61,7 +61,7 @@ Partial Public Class WaterAndFeedNew
             ' With feed by quantity, an end time column goes in at position 2.
             m_intEndTimeColumn = 2
             m_listStrTableDevicesGroup.Insert(m_intEndTimeColumn, "TO_TIME")
-            m_listenumTableDevicesGroup.Insert(m_intEndTimeColumn, COLUMN_TYPE.DAY_TIME)
+            m_listenumTableDevicesGroup.Insert(m_intEndTimeColumn, COLUMN_TYPE.TO_TIME)
             m_listenumTableGroupsTypeOfIO.Insert(m_intEndTimeColumn, TypeOfIO.NotAssigned)
             m_listenumTableGroupsCardsKind.Insert(m_intEndTimeColumn, CARD_KIND.NONE)
 
@@ -72,7 +72,7 @@ Partial Public Class WaterAndFeedNew
             m_intIndex = m_listStrTableDevicesGroup.IndexOf("Feed") + 1
             For iIndex As Short = 1 To m_intTotalSilo
                 m_listStrTableDevicesGroup.Insert(m_intIndex, "Silo")
-                m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.EDITABLE)
+                m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.SILO)
                 m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.InputOnly)
                 m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.ANALOG_INPUT)
             Next
@@ -86,15 +86,15 @@ Partial Public Class WaterAndFeedNew
                         ControllerType.Platinum_120ai_24ao_8aux1_sil, ControllerType.Platinum_80ai_40ao_8aux1_sil
                         If m_objProgramSetup.FeedScaleFlag = False Then
                             m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
-                            m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.ACTIVE_COMMAND_NO_INPUT)
+                            m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.AUGER)
                         End If
                     Case Else
                         m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
-                        m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.ACTIVE_COMMAND_NO_INPUT)
+                        m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.AUGER)
                 End Select
             Else
                 m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
-                m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.ACTIVE_COMMAND_NO_INPUT)
+                m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.AUGER)
             End If
             m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.RelativeControl)
             m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.RELAY)
@@ -201,7 +201,7 @@ Public Class WaterAndFeedBreeder
             m_structColumnTemplate.mDeviceNumber = -1
             Select Case m_listenumTableDevicesGroupBreeder.Item(iIndex)
 
-                Case COLUMN_TYPE.DAY, COLUMN_TYPE.DAY_TIME
+                Case COLUMN_TYPE.DAY, COLUMN_TYPE.TO_TIME
 
                     ' The header is taken by the same index as the group list, so the time headers
                     ' must line up with the first entries of m_listStrTableDevicesGroupBreeder.
