@@ -594,6 +594,13 @@ Public Enum ControllerType As Integer
     Type1G_Roma
     Type3G
     VG
+    Auto5
+    Auto8
+    ELTunnelSBType
+    ELTunnelType
+    ptpprof2cHEN
+    ptpprofcTom
+    UnitgPLmkV
     PLTN_1107 = 1107
     PLTN_1115 = 1115
     PlatinumPIG_1 = 1101

@@ -267,6 +267,8 @@ Public Enum VentMode As Byte
     Vent_Natural
     vent_only
     VentMode_tunnel
+    Etanering
+    wall
     PRECISION_VENT = PRECISION
     PrecisionMode = PRECISION
     PrecisionVentilation = PRECISION
