@@ -60,7 +60,7 @@ Public Class AlarmSettingTableVer4
     Public Sub New()
         ' m_boolReadTableSizeFromController makes the TableSize setter derive the record count
         ' from the byte size the controller reports.
-        m_intTableCommandID = SysCmdType.AlarmSettingVer4
+        m_intTableCommandID = 59
         _ShowColumnsHeader = False
         enable_send_to = True
 

@@ -429,7 +429,7 @@ Public Class AlarmSettingTableVer9Layers
 
         Catch ex As Exception
             ' Errors are logged, not rethrown; rows added before the failure stay in the table.
-            WriteErrorToFile("NewAlaramSetting", "ConvertDataFromStructureToDataTable", m_intControllerID, e_Source.AlarmSetting, ex.ToString(), eSeverity.SeverityLow)
+            WriteErrorToFile("NewAlaramSetting", "ConvertDataFromStructureToDataTable", m_intControllerID, , ex.ToString())
         End Try
     End Sub
 
@@ -551,7 +551,7 @@ Public Class AlarmSettingTableVer9Layers
             End With
 
         Catch ex As Exception
-            WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, e_Source.AlarmSetting, ex.ToString(), eSeverity.SeverityLow)
+            WriteErrorToFile("NewAlaramSetting", "UpdateStruct", m_intControllerID, , ex.ToString())
         End Try
     End Sub
 

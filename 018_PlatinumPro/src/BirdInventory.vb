@@ -220,7 +220,7 @@ Public Class BirdInventory
             ' These two device types use the PP_PIG_INVENTORY label keys and all others use
             ' PP_BIRD_INVENTORY. Labels 1 to 4 go on rows 0 to 3 and labels 7 to 10 on rows 5 to
             ' 8, so row 4 gets no label.
-            If m_enumPlatinumType = PlatinumPro.DeviceType.ptpprof2cHEN Or m_enumPlatinumType = PlatinumPro.DeviceType.ptpprofcTom Then
+            If m_enumPlatinumType = ControllerType.ptpprof2cHEN Or m_enumPlatinumType = ControllerType.ptpprofcTom Then
                 For i = 0 To 3
                     ' Str puts a leading space before positive numbers. Trim removes it so the key
                     ' has the same form as the ones built with & below.

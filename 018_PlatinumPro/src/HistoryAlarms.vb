@@ -103,6 +103,14 @@ Public Class HistoryAlarms
         Return True
     End Function
 
+    ' The grid's columns, in the order of the DB table's columns.
+    Private Enum Col_Num
+        RecordIndex
+        Message
+        GrowthDay
+        Time
+    End Enum
+
     Protected Overrides Sub SetLanguageColumns()
         'Language
         m_strListLanguageColumnsNames.Clear()

@@ -46,7 +46,7 @@ Public Class HistoryAmmonia
         P_objTable = dg_table.GetDataTable.Copy
 
         ' Charts a copy of the grid's table; this always returns True.
-        m_objChart = New ZalviNo.Chart(P_objTable, form_title, file_path, TableCaption, ZalviNo.ChartType.tbAmmonia, 0)
+        m_objChart = New ZalviNo.Chart(P_objTable, form_title, file_path, TableCaption, table_index.HistoryAmmonia, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.ShowUpToMax = True

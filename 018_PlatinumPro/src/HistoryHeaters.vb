@@ -215,7 +215,7 @@ Public Class HistoryHeaters
         ' Export Data Table to Chart on user's request
         history_data = dg_table.GetDataTable.Copy()
         ' Create ChartForm
-        m_objChart = New ZalviNo.Chart(history_data, form_title, file_path, TableCaption, ZalviNo.Chart.enumChartType.cctPlatinumProHeaters, 0)
+        m_objChart = New ZalviNo.Chart(history_data, form_title, file_path, TableCaption, table_index.HistoryHeaters, 0)
 
         m_objChart.Language = MyBase.LangCollection
 

@@ -47,7 +47,7 @@ Public Class HistoryHumidity
         P_objTable = dg_table.GetDataTable.Copy
 
         ' Charts a copy of the grid's table, so the chart and grid do not share rows.
-        m_objChart = New ZalviNo.Chart(P_objTable, form_title, file_path, TableCaption, ZalviNo.ChartType.tbHumidity, 0)
+        m_objChart = New ZalviNo.Chart(P_objTable, form_title, file_path, TableCaption, table_index.HistoryHumidity, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False
         m_objChart.ShowUpToMax = True

@@ -241,7 +241,7 @@ Public Class HistoryRadiantHeaters
         ' Export Data Table to Chart on user's request
         history_data = dg_table.GetDataTable.Copy()
         ' Create ChartForm
-        m_objChart = New ZalviNo.Chart(history_data, form_title, file_path, TableCaption, ZalviNo.Chart.enumChartType.cctPlatinumProRadiantHeaters, 0)
+        m_objChart = New ZalviNo.Chart(history_data, form_title, file_path, TableCaption, table_index.HistoryRadiantHeaters, 0)
 
         m_objChart.Language = MyBase.LangCollection
 

@@ -472,7 +472,7 @@ Public Class MinMaxLevelDay
             End If
         Next
 
-        m_objChart = New Chart(temp_tbl, form_title, row_counter, file_path, Me.TableCaption, ZalviNo.ChartType.MinMax, ZalviNo.AxisDirection.Horizontal)
+        m_objChart = New Chart(temp_tbl, form_title, row_counter, file_path, Me.TableCaption, table_index.MinMaxLevelDay, 0)
 
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = True

@@ -51,7 +51,7 @@ Public Class RelayCurrentBase
 		' cards × 8 channels = 24 rows.
 		m_intTableTotalRows = (m_objConfigurator.TotalCurrentSenseRelaysCard * m_objConfigurator.NumberOfChannelsPerCard(CARD_KIND.AC_1_PANEL)) + (m_objConfigurator.TotalWintchRelaysCurrentCard * m_objConfigurator.NumberOfChannelsPerCard(CARD_KIND.AC_1_PANEL))
 		m_intTotalTableDataSize = m_intRecordSize * m_intTableTotalRows
-		m_listStrAlarmCombo = New List(Of String)(New String() {Language("PP_Yes_No" & eYesNo.NO), Language("PP_Yes_No" & eYesNo.YES), Language("RelayCurrentNoAlarmAtZero")})
+		m_listStrAlarmCombo = New List(Of String)(New String() {Language("PP_Yes_No" & YES_NO.NO), Language("PP_Yes_No" & YES_NO.YES), Language("RelayCurrentNoAlarmAtZero")})
 	End Sub
 	Protected Overrides Sub CopyDataForReceive()
 		Dim current_index As Integer = 1

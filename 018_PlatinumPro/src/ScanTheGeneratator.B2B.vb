@@ -60,7 +60,7 @@ Public Class PressureTest
         dt.Rows(0).Item(0) = dg_table(0, 1, -1)
 
         'Create chart
-        m_objChart = New Chart(form_title, file_path, Me.TableCaption, chart_types.XYPressure, 0)
+        m_objChart = New Chart(form_title, file_path, Me.TableCaption, table_index.PressureTest, 0)
 
         'Load data + color
         m_objChart.Language = MyBase.LangCollection

@@ -230,7 +230,7 @@ Public Class Sys_CurtainCalibration
         ' Row 6 (PositionAccuracy) is added only for version 2+ outside wall vent mode.
         ' ConvertDataFromStructureToDataTable and UpdateStruct test the same condition, so keep
         ' all three in step.
-        If (Me.Table_Version >= 2 And Me.VentMode <> CatVentEnum.wall) Then
+        If (Me.Table_Version >= 2 And Me.VentMode <> DalnoMex.VentMode.wall) Then
             m_intTableTotalRows = 7
 
         Else
@@ -247,7 +247,7 @@ Public Class Sys_CurtainCalibration
         dg_table(3, 0) = Language("Sys_structCurtainCalibration.PowerUpCalib")
         dg_table(4, 0) = Language("Sys_structCurtainCalibration.Prox2Edge")
         dg_table(5, 0) = Language("Sys_structCurtainCalibration.CloseBelowOutTemp")
-        If (Me.Table_Version >= 2 And Me.VentMode <> CatVentEnum.wall) Then
+        If (Me.Table_Version >= 2 And Me.VentMode <> DalnoMex.VentMode.wall) Then
             dg_table(6, 0) = Language("Sys_structCurtainCalibration.PositionAccuracy")
 
         End If
@@ -265,7 +265,7 @@ Public Class Sys_CurtainCalibration
         ' This converts the stored temperature to display units. UpdateStruct reverses it with
         ' TempToTransmit.
         dg_table(5, 1) = TempToView(Sys_structCurtainCalibration.CloseBelowOutTemp, True)
-        If (Me.Table_Version >= 2 And Me.VentMode <> CatVentEnum.wall) Then
+        If (Me.Table_Version >= 2 And Me.VentMode <> DalnoMex.VentMode.wall) Then
             dg_table(6, 1) = Sys_structCurtainCalibration.PositionAccuracy
 
         End If
@@ -287,7 +287,7 @@ Public Class Sys_CurtainCalibration
 
         ' When the row is hidden, PositionAccuracy keeps its previous value and is still packed
         ' for version 2+.
-        If (Me.Table_Version >= 2 And Me.VentMode <> CatVentEnum.wall) Then
+        If (Me.Table_Version >= 2 And Me.VentMode <> DalnoMex.VentMode.wall) Then
             Sys_structCurtainCalibration.PositionAccuracy = dg_table(6, 1)
 
         End If

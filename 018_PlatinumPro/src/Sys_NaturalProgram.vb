@@ -273,7 +273,7 @@ Public Class Sys_NaturalProgram
 
         Catch ex As Exception
 
-            WriteErrorToFile(IO_errors_file, "", CByte(m_intControllerID), m_intTableCommandID, ex.ToString)
+            WriteErrorToFile("Sys_NaturalProgram", "", CByte(m_intControllerID), m_intTableCommandID, ex.ToString)
 
         End Try
 

@@ -383,7 +383,7 @@ Public Class Sys_VentilationLevels
                     min_val = 0
                 Case 2
                     ' MaxFanToTunnel is capped at 20 on UnitgPLmkV units and at 50 on all others.
-                    If m_enumPlatinumType = Constants.ProductionUnit.UnitgPLmkV Then max_val = 20 Else max_val = 50
+                    If m_enumPlatinumType = ControllerType.UnitgPLmkV Then max_val = 20 Else max_val = 50
                     min_val = 0
                 Case 3
                     ' Each Celsius limit is 1.8 times its Fahrenheit limit, e.g. 36 vs 20 and 0.9
@@ -417,7 +417,7 @@ Public Class Sys_VentilationLevels
                     max_val = 30
                     min_val = 0
                 Case 7
-                    If m_enumPlatinumType = Constants.ProductionUnit.UnitgPLmkV Then max_val = 20 Else max_val = 50
+                    If m_enumPlatinumType = ControllerType.UnitgPLmkV Then max_val = 20 Else max_val = 50
                     min_val = 0
                 Case 8
                     max_val = 300

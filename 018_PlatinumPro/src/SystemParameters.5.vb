@@ -65,7 +65,7 @@ Partial Public Class SystemParameters
 
             ' Etanering mode alone shows the low and high incoming-air pressure set points as
             ' decimal rows.
-            If VentMode = Modes.Etanering Then
+            If VentMode = DalnoMex.VentMode.Etanering Then
                 ' Pressure_Low_Temp 
                 dg_table.AddRow()
                 .FromString(row_num, 0, -1) = Language("Static_pressure_Set_Low_Incoming_Air")
@@ -103,7 +103,7 @@ Partial Public Class SystemParameters
 
             ' Etanering shows low-pressure minimum and tunnel levels. Other modes show tunnel
             ' start settings and the motor speed drop-down instead.
-            If VentMode = Modes.Etanering Then
+            If VentMode = DalnoMex.VentMode.Etanering Then
 
                 ' Pressure_low   
                 dg_table.AddRow()
@@ -155,7 +155,7 @@ Partial Public Class SystemParameters
 
             ' The last row also depends on mode: attic advance opening for Etanering, the second
             ' pressure fan drop-down otherwise.
-            If VentMode = Modes.Etanering Then
+            If VentMode = DalnoMex.VentMode.Etanering Then
 
                 ' AtticAdvanceOpen   
                 dg_table.AddRow()

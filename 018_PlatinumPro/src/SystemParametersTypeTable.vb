@@ -173,7 +173,7 @@ Partial Public Class SystemParameters
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Select Case m_intMemoryVersion
             Case 0 To 7
-                If VentMode = VentModes.PRECISION_MODE Then
+                If VentMode = DalnoMex.VentMode.PrecisionMode Then
                     UpdateDataGridPrecision(dg_table)
                 Else
                     UpdateDataGridVerStandard(dg_table)
@@ -184,7 +184,7 @@ Partial Public Class SystemParameters
                     Case ControllerType.Platinum_Pigs, ControllerType.Platinum_Pigs_HD_Double
                         UpdateDataGridPigs(dg_table)
                     Case Else
-                        If VentMode = VentModes.PRECISION_MODE Then
+                        If VentMode = DalnoMex.VentMode.PrecisionMode Then
                             If m_enumPlatinumType = ControllerType.Platinum_Breeders_HD Or m_enumPlatinumType = ControllerType.Platinum_Layers_HD Then
                                 UpdateDataGridPrecisionBreeder(dg_table)
                             Else

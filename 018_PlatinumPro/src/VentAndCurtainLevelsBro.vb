@@ -42,7 +42,7 @@ Public Class VentAndCurtainLevelsBro
 
         End If
 
-        If m_objProgramSetup.TunnelVentilation = YES_NO.YES Or m_objProgramSetup.SideVentSelection = SIDE_VENT.ON Then
+        If m_objProgramSetup.TunnelVentilation = YES_NO.YES Or m_objProgramSetup.SideVentSelection = DalnoMex.SIDE_VENT.On Then
 
 
             If m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected(GroupsKeywordsForSendToMenu.TunnelOpen, TypeOfIO.Digital_Output) Then

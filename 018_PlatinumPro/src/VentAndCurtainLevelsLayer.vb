@@ -130,7 +130,7 @@ Public Class VentAndCurtainLevelsLayer
 
             ' Tunnel columns need a connected tunnel device and either tunnel ventilation or side
             ' vents switched on.
-            If m_objProgramSetup.TunnelVentilation = YES_NO.YES Or m_objProgramSetup.SideVentSelection = SIDE_VENT.ON Then
+            If m_objProgramSetup.TunnelVentilation = YES_NO.YES Or m_objProgramSetup.SideVentSelection = DalnoMex.SIDE_VENT.On Then
 
                 m_intNumberOfTunnel = m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup(GroupsKeywordsForSendToMenu.TunnelOpen, TypeOfIO.Digital_Output)
                 m_intTableTotalColumns += m_intNumberOfTunnel
