@@ -24,9 +24,7 @@ Public Class HK_WaterAndFeed
         Public WOD_Cur_Pressure As UInt32
 
         Public Sub New(ByVal TotalWaters As Integer, ByVal TotalFeeds As Integer, ByVal TotalAugers As Integer)
-            ' Resetting the whole structure clears the cycle and pressure fields before the arrays
-            ' are allocated. A total of 0 gives an empty array.
-            Me = New HK_WaterAndFeedStruct
+            ' A total of 0 gives an empty array.
             ReDim WaterRelay(TotalWaters - 1)
             ReDim FeedRelay(TotalFeeds - 1)
             ReDim AugerRelay(TotalAugers - 1)

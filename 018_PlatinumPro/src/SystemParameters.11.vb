@@ -36,7 +36,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_WaterAndFeed_Struct.FeedCycle")
-            .Item(row_num, 1) = m_objSys_WaterAndFeed.Item(m_objSys_WaterAndFeed.FeedCycle)
+            .Item(row_num, 1) = m_objSys_WaterAndFeed.FeedCycleOptions(m_objSys_WaterAndFeed.FeedCycle)
             .Item(row_num, 2) = "Sys_WaterAndFeed_Struct.FeedCycle"
             .Item(row_num, 3) = row_num
             define_grid_cell_combo(increase(row_num), 7, "FeedCycle", combo_rows)
@@ -103,7 +103,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
                 For i As Integer = 0 To m_intNumberOfSilos - 1
                     dg_table.AddRow()
                     .Item(row_num, 0) = Language("Sys_FeedInv_Struct.Total_Feed_In_Silo").ToString.Replace("#", (i + 1).ToString)
-                    .Item(row_num, 1) = String.Format("{0:0}", WeightToViewNoFormat(m_objFeedQuantity.Item(i + 1)))
+                    .Item(row_num, 1) = String.Format("{0:0}", WeightToViewNoFormat(m_objFeedQuantity.Silo_Weight(i + 1)))
                     .Item(row_num, 2) = "Sys_FeedInv_Struct.Total_Feed_In_Bin" & (i + 1).ToString
                     .Item(row_num, 3) = increase(row_num)
                 Next

@@ -183,7 +183,7 @@ Partial Public Class SystemParameters
                 ' indexed the same 1-based way.
                 .rc(row_num, 0) = Language("Sys_FeedInv_Struct.Total_Feed_In_Silo").ToString().Replace("#", (i + 1).ToString)
                 ' The "0" format shows a whole number, for example 12.6 becomes "13".
-                .rc(row_num, 1) = String.Format("{0:0}", WeightToViewNoFormat(m_objFeedQuantity.TotalFeedInBin(i + 1)))
+                .rc(row_num, 1) = String.Format("{0:0}", WeightToViewNoFormat(m_objFeedQuantity.Silo_Weight(i + 1)))
                 .rc(row_num, 2) = "Sys_FeedInv_Struct.Total_Feed_In_Bin" & (i + 1).ToString
                 .rc(row_num, 3) = increase(row_num)
             Next

@@ -233,7 +233,7 @@ Partial Public Class SystemParameters
 
             .AddRow()
             .Item(row_num, 0) = Language("Sys_WaterAndFeed_Struct.FeedCycle")
-            .Item(row_num, 1) = m_objSys_WaterAndFeed.Item(m_objSys_WaterAndFeed.FeedCycle)
+            .Item(row_num, 1) = m_objSys_WaterAndFeed.FeedCycleOptions(m_objSys_WaterAndFeed.FeedCycle)
             .Item(row_num, 2) = "Sys_WaterAndFeed_Struct.FeedCycle"
 
             .Item(row_num, 3) = row_num
@@ -278,7 +278,7 @@ Partial Public Class SystemParameters
 
                 ' Feed stock is indexed from 1, and "{0:0}" rounds to a whole number. For example,
                 ' 1234.6 shows as 1235.
-                .Item(row_num, 1) = String.Format("{0:0}", WeightToViewNoFormat(m_objFeedQuantity.Item(n + 1)))
+                .Item(row_num, 1) = String.Format("{0:0}", WeightToViewNoFormat(m_objFeedQuantity.Silo_Weight(n + 1)))
                 ' The key says Bin while the label says Silo. Keep the key as it is, since it
                 ' names the field, not the text.
                 .Item(row_num, 2) = "Sys_FeedInv_Struct.Total_Feed_In_Bin" & (n + 1).ToString

@@ -215,7 +215,7 @@ Partial Public Class SystemParameters
                             ' field with its own converter, because swapping them changes the
                             ' value that is sent.
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.ColdTemperature = TempToTransmit(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.ColdTemperature"))
-                            m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.AirChange = AirWeightConvertor(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"))
+                            m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.AirChange = AirWeightConvertor(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"), DataDirection.ToMemory)
                             ' CShort accepts -32768 to 32767. A larger value throws
                             ' OverflowException, which the Catch below swallows.
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.CycleTime = CShort(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.CycleTime"))
@@ -238,7 +238,7 @@ Partial Public Class SystemParameters
                             End If
 
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.ColdTemperature = TempToTransmit(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.ColdTemperature"))
-                            m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.AirChange = AirWeightConvertor(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"))
+                            m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.AirChange = AirWeightConvertor(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"), DataDirection.ToMemory)
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.CycleTime = CShort(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.CycleTime"))
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.OnTime = CShort(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.OnTime"))
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevelVer3.OffTime = CShort(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.OffTime"))

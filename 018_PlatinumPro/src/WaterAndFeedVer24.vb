@@ -75,8 +75,8 @@ Partial Public Class WaterAndFeedVer24
 
         ' Day, start time and end time are added once per record, not once per device.
         m_intRecordSize += Utilities.sizeof(m_structDeviceData.Day) + Utilities.sizeof(m_structDeviceData.StartTime) + Utilities.sizeof(m_structDeviceData.EndTime)
-        ' The table buffer holds TOTAL_ROWS records of equal size.
-        m_intTotalTableDataSize = m_intRecordSize * CInt(TOTAL_ROWS)
+        ' The table buffer holds TABLE_TOTAL_ROWS records of equal size.
+        m_intTotalTableDataSize = m_intRecordSize * CInt(TABLE_TOTAL_ROWS)
 
         'Load Days Time Columns
         If m_objProgramSetup.FeedByQuantity <> 0 Then
@@ -130,7 +130,7 @@ Partial Public Class WaterAndFeedVer24
         End If
 
         'Total rows
-        m_intTableTotalRows = TOTAL_ROWS
+        m_intTableTotalRows = TABLE_TOTAL_ROWS
 
         'Initialize Data Array
         m_listRowsData.Clear()

@@ -124,8 +124,8 @@ Public Class AnalogOutputBase
         For counter_row = 0 To CShort(m_intTableTotalRows - 1)
 
             ' The configurator takes one-based channel numbers, so row 0 reads channel 1.
-            temp_min_volt = m_objConfigurator.DeviceSpecailDataValue(CShort(counter_row + 1), DeviceSpecailData.MinimumVolt_Out)
-            temp_max_volt = m_objConfigurator.DeviceSpecailDataValue(CShort(counter_row + 1), DeviceSpecailData.MaximumVolt_Out)
+            temp_min_volt = m_objConfigurator.DeviceSpecailDataValue(CShort(counter_row + 1), DeviceSpecailData.AnalogOutMin)
+            temp_max_volt = m_objConfigurator.DeviceSpecailDataValue(CShort(counter_row + 1), DeviceSpecailData.AnalogOutMax)
 
             selectedDeviceID = m_objHelper.SelectedDeviceIDByChannel(CShort(counter_row + 1))
             ' A channel with no device and a stored maximum of 0 shows 10 V as its maximum; the
