@@ -254,6 +254,22 @@ Namespace Global.DevicesGroupsManager
             Return NameInLanguage(objGroup.Names, objGroup.KeyName, m_enumSelectedLanguage)
         End Function
 
+        ''' <summary>
+        ''' False for an ID whose group the controller does not define (a temperature zone).
+        ''' </summary>
+        Public Function IsGroupExist(ByVal DeviceID As Long) As Boolean
+            Return FindGroup(ToStruct(DeviceID).GroupID) IsNot Nothing
+        End Function
+
+        ''' <summary>
+        ''' The temperature-zone name of the ID's device number, in the language for display.
+        ''' </summary>
+        Public Function ZoneDisplayName(ByVal DeviceID As Long) As String
+            Dim objID As DeviceID = ToStruct(DeviceID)
+            If objID.DeviceNumber < 0 OrElse objID.DeviceNumber >= m_listObjZonesNames.Count Then Return ""
+            Return NameInLanguage(m_listObjZonesNames(objID.DeviceNumber), "", m_enumSelectedLanguage)
+        End Function
+
         Public Function GroupKeyName(ByVal DeviceID As Long) As String
             Dim objGroup As GroupData = FindGroup(ToStruct(DeviceID).GroupID)
             If objGroup Is Nothing Then Return ""
