@@ -1089,14 +1089,14 @@ LExit:
     End Sub
 
     Private Sub FansAirCapacity()
-        m_objTable = New FanAirCapacity()
+        m_objTable = New Ralsator.FanAirCapacity()
     End Sub
     Private Sub JalberaDrive()
         m_objTable = New JalberaDrive()
     End Sub
 
     Private Sub HouseDimensions()
-        m_objTable = New HouseDimensions()
+        m_objTable = New Ralsator.HouseDimensions()
     End Sub
     Private Sub Communication()
         m_objTable = New Serial()
