@@ -12,6 +12,7 @@ Public Class ProgramConfig
     Inherits cPlatinumProTable
 
     Protected m_objInstallationData As cProgramConfigData
+    Protected m_enumFeedByQuantity As Byte
 
     Public Sub New()
         ' The whole configuration block is handled as a single record.

@@ -228,7 +228,6 @@ Partial Public Class Sys_WaterAndFeed
         m_enumCycleDays = m_structWaterAndFeed.FeedCycle + 1
 
         m_objProgramSetup.FeedByQuantity = m_structWaterAndFeed.Quantity
-        m_objProgramSetup.FeedByQuantity = m_enumFeedByQuantity
 
         m_boolFeedCycleInCycle = False
         If m_structWaterAndFeed.FeedCycle > CycleDays.Daily Then

@@ -23,6 +23,11 @@ Public Module modConsts
         ASP_TITLE_DIFF = 5
     End Enum
 
+    ' The program setup's FeedByQuantity: 0 feeds by weight, any other value by quantity.
+    Public Enum FeedTypeByQuantity As Byte
+        NotByQuantity = 0
+    End Enum
+
     Public Enum LogicColumn
         Device_AlarmSetting_Col0Device = 0
         Device_AlarmSetting_Col1Value = 1
