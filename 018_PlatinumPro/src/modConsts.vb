@@ -28,6 +28,17 @@ Public Module modConsts
         NotByQuantity = 0
     End Enum
 
+    ''' <summary>
+    ''' Command IDs that tables shared by several commands test: the light tables of no-feed and
+    ''' feed days (206 and 207, as LightForFeedDays and LightForFeedDaysNew write them) and the
+    ''' water-on-demand device table (165, the command of the Platinum water-on-demand table).
+    ''' </summary>
+    Public Enum CommandIDRelatedToTables
+        PP_WaterOnDemand = 165
+        LightNoFeedDays = 206
+        LightFeedDays = 207
+    End Enum
+
     Public Enum LogicColumn
         Device_AlarmSetting_Col0Device = 0
         Device_AlarmSetting_Col1Value = 1
