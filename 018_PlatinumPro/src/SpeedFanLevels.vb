@@ -187,7 +187,7 @@ Public Class SpeedFanLevels
 
             ' The 30 pressure bytes come before all fan records in the buffer, so they must be
             ' read first to keep intGenericIndex aligned.
-            If m_enumTableVersion >= CCATableVersion.Rev3_96_V10_54 Then
+            If m_enumTableVersion >= TableVersion.Ver_3 Then
 
                 If m_objConfigurator.CardExist(CARD_KIND.THREE_D_TUNNEL_FAN) Then
 
@@ -230,7 +230,7 @@ Public Class SpeedFanLevels
 
                 ' Older versions carry no cycle bytes, so every level keeps the default cycle
                 ' state 1 and shows as editable.
-                If m_enumTableVersion >= CCATableVersion.Ver10_28_28_4_LowHalfByte Then
+                If m_enumTableVersion >= TableVersion.Ver_2 Then
 
                     ' מחזור מדרגות 1 - 30
                     For i1 As Integer = 1 To 30
@@ -307,7 +307,7 @@ Public Class SpeedFanLevels
                     ElementConverterA(conv_buf, objFanData.GetSpeedValue(i), DalnoMex.DataDirection.FromDataToBuf, intGenericIndex)
                 Next
 
-                If m_enumTableVersion >= CCATableVersion.Ver10_28_28_4_LowHalfByte Then
+                If m_enumTableVersion >= TableVersion.Ver_2 Then
 
                     ' מחזור מדרגות 1 - 30 הספה למשדר
                     For i As Integer = 1 To 30
@@ -404,7 +404,7 @@ Public Class SpeedFanLevels
             Next
 
             ' טבלה 3.88 ומעלה
-            If m_enumTableVersion >= CCATableVersion.Ver10_28_28_4_LowHalfByte Then
+            If m_enumTableVersion >= TableVersion.Ver_2 Then
 
                 For intColIndex = 1 To m_intTotalSpeedFan
 
@@ -531,7 +531,7 @@ Public Class SpeedFanLevels
 
                     ' Both operands are evaluated, which is harmless because cycle states for
                     ' levels 1-30 always exist from the FanData constructor.
-                    If m_enumTableVersion >= CCATableVersion.Ver10_28_28_4_LowHalfByte And objColumn.GetCycleState(intCycleRow) = FAN_OFF Then
+                    If m_enumTableVersion >= TableVersion.Ver_2 And objColumn.GetCycleState(intCycleRow) = FAN_OFF Then
 
                         ' "---" is not numeric, so UpdateStruct skips it and the stored speed of
                         ' an off level stays unchanged.
