@@ -26,7 +26,7 @@ Public Class PressureTest
     Public Overrides Sub CopyData(data_direction As DataDirection)
         ' The table data is a single Int16 pressure value, so the controller buffer must hold
         ' exactly that one element.
-        ElementConverter(conv_buf, press, data_direction)
+        ElementConverter(conv_buf, press, data_direction, 0)
     End Sub
 
 
@@ -60,7 +60,7 @@ Public Class PressureTest
         dt.Rows(0).Item(0) = dg_table(0, 1, -1)
 
         'Create chart
-        m_objChart = New Chart(form_title, file_path, Me.TableCaption, chart_types.XYPressure, 0)
+        m_objChart = New Chart(form_title, file_path, Me.TableCaption, table_index.PressureTest, 0)
 
         'Load data + color
         m_objChart.Language = MyBase.LangCollection

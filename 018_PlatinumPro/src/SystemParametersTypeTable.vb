@@ -173,7 +173,7 @@ Partial Public Class SystemParameters
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Select Case m_intMemoryVersion
             Case 0 To 7
-                If VentMode = VentModes.PRECISION_MODE Then
+                If VentMode = DalnoMex.VentMode.PrecisionMode Then
                     UpdateDataGridPrecision(dg_table)
                 Else
                     UpdateDataGridVerStandard(dg_table)
@@ -184,7 +184,7 @@ Partial Public Class SystemParameters
                     Case ControllerType.Platinum_Pigs, ControllerType.Platinum_Pigs_HD_Double
                         UpdateDataGridPigs(dg_table)
                     Case Else
-                        If VentMode = VentModes.PRECISION_MODE Then
+                        If VentMode = DalnoMex.VentMode.PrecisionMode Then
                             If m_enumPlatinumType = ControllerType.Platinum_Breeders_HD Or m_enumPlatinumType = ControllerType.Platinum_Layers_HD Then
                                 UpdateDataGridPrecisionBreeder(dg_table)
                             Else
@@ -222,9 +222,9 @@ Partial Public Class SystemParameters
         UpdatePressureSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
 
         ' Any other LevelControl value adds neither weight-based section.
-        If m_objProgramSetup.LevelControl = LevelControl.BY_WEIGHT_BIN Then
+        If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.BY_WEIGHT_BIN Then
             UpdateVentLevelsByWeghtSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
-        ElseIf m_objProgramSetup.LevelControl = LevelControl.MIN_MAX_WEIGHT Then
+        ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MIN_MAX_WEIGHT Then
             UpdateMinMaxLevelSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End If
 
@@ -262,14 +262,14 @@ Partial Public Class SystemParameters
         End Select
         ' The natural program appears on version 6 or version 8 and up, never on Platinum_Lite.
         If m_intMemoryVersion = 6 Or m_intMemoryVersion >= 8 Then
-            If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+            If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
                 UpdateNaturalProgram(dg_table, Row, Col, Offset2, TreeLevel)
             End If
         End If
 
         ' Water on demand appears from version 11, never on Platinum_Lite.
         If m_intMemoryVersion >= 11 Then
-            If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+            If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
                 UpdateWaterOnDemand(dg_table, Row, Col, Offset2, TreeLevel)
             End If
         End If
@@ -323,7 +323,7 @@ Partial Public Class SystemParameters
                 UpdateEmergencySetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End Select
 
-        If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+        If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
             UpdateNaturalProgram(dg_table, Row, Col, Offset2, TreeLevel)
         End If
         UpdateAlarmSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
@@ -415,7 +415,7 @@ Partial Public Class SystemParameters
         UpdateVSpeedSetInGridForSTD(dg_table, Row, Col, Offset2, TreeLevel)
 
         If m_intMemoryVersion >= 11 Then
-            If Not Me.PlatinumType = cSite.ControllerType.Platinum_Lite Then
+            If Not Me.PlatinumType = ControllerType.Platinum_Lite Then
                 UpdateWaterOnDemand(dg_table, Row, Col, Offset2, TreeLevel)
             End If
         End If
@@ -443,9 +443,9 @@ Partial Public Class SystemParameters
             UpdateAmmoniaSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End If
         UpdatePressureSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
-        If m_objProgramSetup.LevelControl = LevelControl.BY_WEIGHT_BIN Then
+        If m_objProgramSetup.LevelControl = DalnoMex.LevelControl.BY_WEIGHT_BIN Then
             UpdateVentLevelsByWeghtSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
-        ElseIf m_objProgramSetup.LevelControl = LevelControl.MIN_MAX_WEIGHT Then
+        ElseIf m_objProgramSetup.LevelControl = DalnoMex.LevelControl.MIN_MAX_WEIGHT Then
             UpdateMinMaxLevelSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)
         End If
         UpdateVentLevelsSetInGrid(dg_table, Row, Col, Offset2, TreeLevel)

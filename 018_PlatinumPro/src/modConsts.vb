@@ -4,6 +4,58 @@ Imports DalnoMex
 Imports System.Windows.Forms
 
 Public Module modConsts
+    Public Delegate Function ValueConvertor(ByVal ValToConvert As Object) As Object
+
+    ''' <summary>
+    ''' The columns of the alarm setting grids: the parameter's name, its value, the language key
+    ''' of the parameter and the row's number in the parameters list.
+    ''' </summary>
+    ''' <summary>
+    ''' How an alarm setting parameter's value shows: a plain value, a header row, a combo box, a
+    ''' time, a temperature or a temperature difference.
+    ''' </summary>
+    Public Enum eALARM_SET_PARAMETERS_TITLE
+        ASP_TITLE_NONE = 0
+        ASP_TITLE_HEADER = 1
+        ASP_TITLE_COMBO = 2
+        ASP_TITLE_TIME = 3
+        ASP_TITLE_TEMPERATURE = 4
+        ASP_TITLE_DIFF = 5
+    End Enum
+
+    ' The program setup's FeedByQuantity: 0 feeds by weight, any other value by quantity.
+    Public Enum FeedTypeByQuantity As Byte
+        NotByQuantity = 0
+    End Enum
+
+    ''' <summary>
+    ''' Command IDs that tables shared by several commands test: the light tables of no-feed and
+    ''' feed days (206 and 207, as LightForFeedDays and LightForFeedDaysNew write them) and the
+    ''' water-on-demand device table (165, the command of the Platinum water-on-demand table).
+    ''' </summary>
+    Public Enum CommandIDRelatedToTables
+        PP_WaterOnDemand = 165
+        LightNoFeedDays = 206
+        LightFeedDays = 207
+    End Enum
+
+    Public Enum LogicColumn
+        Device_AlarmSetting_Col0Device = 0
+        Device_AlarmSetting_Col1Value = 1
+        Device_AlarmSetting_Col2Variable = 2
+        Device_AlarmSetting_Col3RowNum = 3
+    End Enum
+
+    ''' <summary>
+    ''' The device groups' key names, as cDevicesGroupsManager takes them.
+    ''' </summary>
+    Public NotInheritable Class GroupsKeywordsForSendToMenu
+        Public Const InletOpen As String = "InletOpen"
+        Public Const AtticOpen As String = "AtticOpen"
+        Public Const TunnelOpen As String = "TunnelOpen"
+        Public Const CurtainOpen As String = "CurtainOpen"
+        Public Const ZoneInletOpen As String = "ZoneInletOpen"
+    End Class
     Friend Const NOT_DEFINE As Short = 10000
     Friend Const MAX_LEVEL As Integer = 30
     ''' <summary>
