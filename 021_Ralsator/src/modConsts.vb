@@ -87,6 +87,11 @@ Public Module modConsts
         Fifth_Slot = 5
         Sixth_Slot = 6
         Seventh_slot = 7
+        ' The names 4.03's PCI_Info uses: the pressure card sits in slot 8, the sound alarm
+        ' switch after it.
+        EMPTY_SLOT = Card_Not_Exist
+        SLOT_8 = 8
+        SLOT_SOUND_ALARM_SWITCH = 9
     End Enum
 
     Public Enum CARDS_NAMES
@@ -103,6 +108,10 @@ Public Module modConsts
     Public Enum CARD_STATUS
         NOT_EXIST = 0
         EXIST = 1
+        ' The names 4.03's PCI_Info and RelayLayout_PCI use.
+        CARD_NOT_EXISTS = NOT_EXIST
+        NOT_CONNECTED = NOT_EXIST
+        CARD_EXISTS = EXIST
     End Enum
 
     Public Const MAX_DAY As Int16 = 80
