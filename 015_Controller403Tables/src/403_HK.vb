@@ -18,7 +18,6 @@ Public Class HK_WaterAndFeed : Inherits cPlatinumTable
         Dim FeedQty As Int32()
 
         Public Sub New(ByVal TotalWaters As Integer, ByVal TotalFeeds As Integer, ByVal TotalAugers As Integer)
-            Me = New HK_WaterAndFeedStruct()
             ' ReDim takes an upper bound, so each array gets one more slot than the count passed
             ' in. With (3, 1, 1) there are four water slots and two feed, auger and feed-quantity
             ' slots.

@@ -69,7 +69,7 @@ Public Class HK_Light
         ' This list's length sets how many light rows ConvertDataFromStructureToDataTable fills,
         ' and the same index reads the struct arrays. It must not hold more than MaxLights3 + 1
         ' names.
-        For currentRelay As Relays = Relays.LIGHT1 To Relays.LIGHT49
+        For currentRelay As Relays = Relays.LIGHT1 To Relays.LIGHT4
             m_strListLightMultiLang.Add(GetRelayLanguageString(currentRelay))
         Next
     End Sub
@@ -232,7 +232,7 @@ Public Class HK_Light_XA
         strOff = Language.Item("PP_OFF").ToString.ToUpper
         strOn = Language.Item("PP_ONN").ToString.ToUpper
 
-        For currentRelay As Relays = Relays.LIGHT1 To Relays.LIGHT49
+        For currentRelay As Relays = Relays.LIGHT1 To Relays.LIGHT4
             m_strListLightMultiLang.Add(GetRelayLanguageString(currentRelay))
         Next
     End Sub

@@ -10,7 +10,7 @@ Public Class ControlMode
     ''' control_mode.Min_Max is a position in them, not an enum value.
     ''' </summary>
     Dim LevelControlStrings As New List(Of String)(New String() {"LevelControlByDays", "LevelControlByDaysCurve", "LevelControlByTime", "LevelControlSoftMin", "LevelControlByWeight"})
-    Dim Level_Control As New List(Of LevelControl)(New LevelControl() {LevelControl.CM_ByDay, LevelControl.CM_ByDayCurve, LevelControl.CM_ByTime, LevelControl.CM_SoftMin, LevelControl.CM_ByWeight})
+    Dim Level_Control As New List(Of LevelControl)(New LevelControl() {modConsts.LevelControl.CM_ByDay, modConsts.LevelControl.CM_ByDayCurve, modConsts.LevelControl.CM_ByTime, modConsts.LevelControl.CM_SoftMin, modConsts.LevelControl.CM_ByWeight})
     Const ByDaysCurveIndex As Int16 = 1
 
     Public Sub New()
@@ -44,7 +44,7 @@ Public Class ControlMode
         If Table_Version < 71 Then
             ' Removal is by value, so it holds whether or not the curve entry was already removed.
             LevelControlStrings.Remove("LevelControlByWeight")
-            Level_Control.Remove(LevelControl.CM_ByWeight)
+            Level_Control.Remove(modConsts.LevelControl.CM_ByWeight)
         End If
     End Sub
 

@@ -92,7 +92,7 @@ Public Class FeederAndDrinkers
             cellIndex += 1
         End If
         If feeder_line Then
-            If LengthUnit = DataStructures.Units.enumLengthUnits.Metric Then
+            If LengthUnit = LengthUnits.METERIC Then
                 dg_display.TheDataGrid.Columns(cellIndex).HeaderText = Language("PP_Feeder_And_Drinkers3")
             Else
                 dg_display.TheDataGrid.Columns(cellIndex).HeaderText = Language("PP_Feeder_And_Drinkers1")
@@ -100,7 +100,7 @@ Public Class FeederAndDrinkers
             cellIndex += 1
         End If
         If drinker_line Then
-            If LengthUnit = DataStructures.Units.enumLengthUnits.Metric Then
+            If LengthUnit = LengthUnits.METERIC Then
                 dg_display.TheDataGrid.Columns(cellIndex).HeaderText = Language("PP_Feeder_And_Drinkers4")
             Else
                 dg_display.TheDataGrid.Columns(cellIndex).HeaderText = Language("PP_Feeder_And_Drinkers2")

@@ -41,7 +41,7 @@ Public Structure HistoryViewItemsDefinition_Struct
         End Get
         Set(ByVal Value As Object)
             ' Outside temperature and history time are never replaced by "---".
-            If Value = Me.NAValue And (Me.ItemType <> HISTORY_VIEW_ITEMS.OUTSIDE_TEMPERATURE _
+            If Value = Me.NAValue And (Me.ItemType <> HISTORY_VIEW_ITEMS.OUTSIDE_AVG _
                     And Me.ItemType <> HISTORY_VIEW_ITEMS.HISTORY_TIME) Then
                 Me.itemValue = "---"
             Else

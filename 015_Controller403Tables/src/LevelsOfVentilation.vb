@@ -12,7 +12,7 @@ Public Class LevelsOfVentilation
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
         ' With by-weight level control, a note is appended to the capacity help text.
-        If m_enumLevelControl = LevelControl.CM_ByWeight Then
+        If m_enumLevelControl = modConsts.LevelControl.CM_ByWeight Then
             m_boolByWeightLevelControl = True
             m_structVentPanelProperties.CapacityHelperString += Language("PP_MinCapacityNote")
         End If

@@ -33,7 +33,7 @@ Public Class MainScreen
 
 
                 ' Both manual and automatic on count as on; every other status reads as off.
-                If ret = RelayStatus.Manual_ON Or ret = RelayStatus.Auto_ON Then
+                If ret = DalnoMex.RelayStatus.Manual_ON Or ret = DalnoMex.RelayStatus.Auto_ON Then
                     Return True
                 Else
                     Return False

@@ -72,17 +72,17 @@ Public Class MinMaxLevel
             ' By day, by day with curve and soft minimum all keep the day table and differ only in
             ' caption. By weight replaces the caption entirely.
             Select Case CType(m_enumLevelControl, LevelControl)
-                Case LevelControl.CM_ByDay
+                Case modConsts.LevelControl.CM_ByDay
                     RemoveUnUsedRelatedTables({"MinMaxLevelByTime", "MinMaxLevelWeight"})
-                Case LevelControl.CM_ByTime
+                Case modConsts.LevelControl.CM_ByTime
                     RemoveUnUsedRelatedTables({"MinMaxLevelDay", "MinMaxLevelWeight"})
-                Case LevelControl.CM_ByDayCurve
+                Case modConsts.LevelControl.CM_ByDayCurve
                     RemoveUnUsedRelatedTables({"MinMaxLevelByTime", "MinMaxLevelWeight"})
                     m_strTableCaption += " " & Language("PP_WithCurve")
-                Case LevelControl.CM_ByWeight
+                Case modConsts.LevelControl.CM_ByWeight
                     RemoveUnUsedRelatedTables({"MinMaxLevelDay", "MinMaxLevelByTime"})
                     m_strTableCaption = Language("MinMaxLevelByWeightCaption")
-                Case LevelControl.CM_SoftMin
+                Case modConsts.LevelControl.CM_SoftMin
                     RemoveUnUsedRelatedTables({"MinMaxLevelByTime", "MinMaxLevelWeight"})
                     m_strTableCaption = Language("PP_Soft") & " " & m_strTableCaption
             End Select

@@ -12,13 +12,13 @@ Imports Ralsator.modConsts
 Public Class PCI_Info
     Inherits cPlatinumTable
     Private ARRAY_SIZE As Short = 5
-    Private _PCI As modConsts.PCI
+    Private _PCI As Ralsator.modConsts.PCI
     Private _cardsStatus As New List(Of Object)
     Private _relayCardsInfo As New List(Of Object)
     Private _CardsSlotPosition As New List(Of Object)
     Private _SwitchCardOrder() As SWITCHED_CARD_TYPE = {SWITCHED_CARD_TYPE.DIGITAL_OUT, SWITCHED_CARD_TYPE.DIGITAL_IN, SWITCHED_CARD_TYPE.EMERGENCY, SWITCHED_CARD_TYPE.CURTAIN, SWITCHED_CARD_TYPE.CURRENT_SENCE}
 
-    Public Sub New(ByVal pci As modConsts.PCI)
+    Public Sub New(ByVal pci As Ralsator.modConsts.PCI)
         _PCI = pci
         m_intTableCommandID = 20
     End Sub

@@ -227,7 +227,7 @@ Public Class ReciveOnce : Inherits cPlatinumTable
         Dim pcib As New Ralsator.modConsts.PCI
         ' A fresh PCI is filled on every call and then replaces the stored one, so this block
         ' works on pcib, not on m_structReceiveOnce.pci.
-        pcib.init()
+        pcib.init(TableVersion.CURRENT)
         ElementConverterA(conv_buf, pcib.LBus.RAIC11(0), data_direction, startIndex)
         ElementConverterA(conv_buf, pcib.LBus.RAIC11(1), data_direction, startIndex)
         ElementConverterA(conv_buf, pcib.LBus.RAOC8, data_direction, startIndex)

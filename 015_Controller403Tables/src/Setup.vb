@@ -133,19 +133,20 @@ Public Class Setup
     ''' carried through unchanged because the grid never writes them.
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
+        Dim ptr As Integer = 1
 
-        Utilities.ElementConverterA(conv_buf, install_setup.Vent_Mode, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.Language, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.Temp_Unit, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.Pressure_Unit, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.Growing_Zone, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.MinimumVent, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.C_Natural, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.C_Tunnel, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.History_Setup, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.Length_Unit, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.Capacity_unit, data_direction)
-        Utilities.ElementConverterA(conv_buf, install_setup.Weight_Unit, data_direction)
+        Utilities.ElementConverterA(conv_buf, install_setup.Vent_Mode, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.Language, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.Temp_Unit, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.Pressure_Unit, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.Growing_Zone, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.MinimumVent, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.C_Natural, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.C_Tunnel, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.History_Setup, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.Length_Unit, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.Capacity_unit, data_direction, ptr)
+        Utilities.ElementConverterA(conv_buf, install_setup.Weight_Unit, data_direction, ptr)
     End Sub
 
     Public Sub New()

@@ -25,11 +25,11 @@ Partial Public Class Sys_CoolPad
     Private Sub CopyDataVer4(ByVal data_direction As DalnoMex.DataDirection)
         Dim length As Integer = 1
 
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Duration, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Min_Level, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Time, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Temp_Hyst, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Hum_Hyst, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Duration, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Min_Level, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Time, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Temp_Hyst, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Hum_Hyst, data_direction, length)
 
     End Sub
 
@@ -40,12 +40,12 @@ Partial Public Class Sys_CoolPad
     Private Sub CopyDataVer5(ByVal data_direction As DalnoMex.DataDirection)
         Dim length As Integer = 1
 
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Duration, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Min_Level, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Time, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Temp_Hyst, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_Hum_Hyst, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structCoolPad.Cool_PadDiff, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Duration, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Min_Level, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Flush_Time, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Temp_Hyst, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_Hum_Hyst, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structCoolPad.Cool_PadDiff, data_direction, length)
 
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
@@ -129,7 +129,7 @@ Partial Public Class Sys_CoolPad
         ' UpdateStructVer4. The two conversions must stay paired.
         dg_table.AddData(DiffToView(m_structCoolPad.Cool_Temp_Hyst), 0, 1)
         dg_table.AddData(m_structCoolPad.Cool_Hum_Hyst, 1, 1)
-        dg_table.AddData(DalnoMex.FromNumToTime(m_structCoolPad.Cool_Flush_Time), 2, 1)
+        dg_table.AddData(DalnoMex.Utilities.FromNumToTime(m_structCoolPad.Cool_Flush_Time), 2, 1)
         dg_table.AddData(m_structCoolPad.Cool_Flush_Duration, 3, 1)
         If m_enumVentMode = DalnoMex.VentMode.Position Then
             dg_table.AddData(m_structCoolPad.Cool_Min_Level, 4, 1)
@@ -149,7 +149,7 @@ Partial Public Class Sys_CoolPad
         End If
         dg_table.AddData(DiffToView(m_structCoolPad.Cool_Temp_Hyst), 0, 1)
         dg_table.AddData(m_structCoolPad.Cool_Hum_Hyst, 1, 1)
-        dg_table.AddData(DalnoMex.FromNumToTime(m_structCoolPad.Cool_Flush_Time), 2, 1)
+        dg_table.AddData(DalnoMex.Utilities.FromNumToTime(m_structCoolPad.Cool_Flush_Time), 2, 1)
         dg_table.AddData(m_structCoolPad.Cool_Flush_Duration, 3, 1)
         ' Pad difference uses the same DiffToView/DiffToTransmit pair as temperature hysteresis.
         dg_table.AddData(DiffToView(m_structCoolPad.Cool_PadDiff), 4, 1)
@@ -170,7 +170,7 @@ Partial Public Class Sys_CoolPad
         m_structCoolPad.Cool_Temp_Hyst = DiffToTransmit(CType(dg_table(0, 1), Single))
 
         m_structCoolPad.Cool_Hum_Hyst = CType(dg_table(1, 1), Single)
-        m_structCoolPad.Cool_Flush_Time = DalnoMex.FromTimeToNum(CType(dg_table(2, 1), String))
+        m_structCoolPad.Cool_Flush_Time = DalnoMex.Utilities.FromTimeToNum(CType(dg_table(2, 1), String))
         m_structCoolPad.Cool_Flush_Duration = CType(dg_table(3, 1), Byte)
         ' Outside Position mode there is no row 4, so Cool_Min_Level keeps its previous value.
         ' CopyData still writes that value to the buffer.
@@ -182,7 +182,7 @@ Partial Public Class Sys_CoolPad
         m_structCoolPad.Cool_Temp_Hyst = DiffToTransmit(CType(dg_table(0, 1), Single))
 
         m_structCoolPad.Cool_Hum_Hyst = CType(dg_table(1, 1), Single)
-        m_structCoolPad.Cool_Flush_Time = DalnoMex.FromTimeToNum(CType(dg_table(2, 1), String))
+        m_structCoolPad.Cool_Flush_Time = DalnoMex.Utilities.FromTimeToNum(CType(dg_table(2, 1), String))
         m_structCoolPad.Cool_Flush_Duration = CType(dg_table(3, 1), Byte)
         m_structCoolPad.Cool_PadDiff = DiffToTransmit(CType(dg_table(4, 1), Single))
         If m_enumVentMode = DalnoMex.VentMode.Position Then

@@ -23,10 +23,10 @@ Public Class Sys_Foggers
     ''' </summary>
     Private Sub CopyDataVer4(ByVal data_direction As DalnoMex.DataDirection)
         Dim length As Integer = 1
-        DalnoMex.ElementConverterA(conv_buf, m_structFoggers.FoggMinLevel, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structFoggers.FoggMaxLevel, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structFoggers.Foog_Temp_Hyst, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structFoggers.Foog_Hum_Hyst, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structFoggers.FoggMinLevel, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structFoggers.FoggMaxLevel, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structFoggers.Foog_Temp_Hyst, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structFoggers.Foog_Hum_Hyst, data_direction, length)
 
 
     End Sub
@@ -122,7 +122,7 @@ Public Class Sys_Foggers
         End If
         ' Or does not short-circuit, so CheckMinus and IsNumeric are both evaluated for every
         ' entry.
-        If (Not DalnoMex.CheckMinus(cell_val)) Or Not IsNumeric(cell_val) Then
+        If (Not DalnoMex.Utilities.CheckMinus(cell_val)) Or Not IsNumeric(cell_val) Then
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Return
         End If
@@ -148,7 +148,7 @@ Public Class Sys_Foggers
                 max_val = 30
 
                 min_val = 1
-                If DalnoMex.CheckMinMaxValue(cell_val, min_val, max_val) Then
+                If DalnoMex.Utilities.CheckMinMaxValue(cell_val, min_val, max_val) Then
                     If Val(cell_val) > Val(dg_table(row_num + 1, col_num)) Then
                         dg_table(row_num + 1, col_num) = cell_val
 
@@ -158,7 +158,7 @@ Public Class Sys_Foggers
                         help_array(row_num, col_num) = cell_val
                     End If
                 Else
-                    DalnoMex.ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
+                    DalnoMex.Utilities.ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
                     dg_table(row_num, col_num) = help_array(row_num, col_num)
                 End If
                 Return
@@ -175,8 +175,8 @@ Public Class Sys_Foggers
 
 
         ' Rows 0, 1 and 3 end here. An accepted value becomes the new revert point in help_array.
-        If Not DalnoMex.CheckMinMaxValue(cell_val, min_val, max_val) Then
-            DalnoMex.ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
+        If Not DalnoMex.Utilities.CheckMinMaxValue(cell_val, min_val, max_val) Then
+            DalnoMex.Utilities.ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
             dg_table(row_num, col_num) = help_array(row_num, col_num)
         Else
             help_array(row_num, col_num) = cell_val

@@ -28,8 +28,8 @@ Public Class Sys_Humidity
     End Sub
     Private Sub CopyDataVer2(ByVal data_direction As DalnoMex.DataDirection)
         Dim length As Integer = 1
-        DalnoMex.ElementConverterA(conv_buf, m_structHumidty.Humidity_Hyst, data_direction, length)
-        DalnoMex.ElementConverterA(conv_buf, m_structHumidty.Humidity_Below_heat, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structHumidty.Humidity_Hyst, data_direction, length)
+        DalnoMex.Utilities.ElementConverterA(conv_buf, m_structHumidty.Humidity_Below_heat, data_direction, length)
     End Sub
 
 #End Region
@@ -147,7 +147,7 @@ Public Class Sys_Humidity
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Return
         End If
-        If (Not DalnoMex.CheckMinus(val)) Or Not IsNumeric(val) Then
+        If (Not DalnoMex.Utilities.CheckMinus(val)) Or Not IsNumeric(val) Then
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Return
         End If
@@ -162,8 +162,8 @@ Public Class Sys_Humidity
                 Exit Select
         End Select
 
-        If Not DalnoMex.CheckMinMaxValue(val, min_val, max_val) Then
-            DalnoMex.ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
+        If Not DalnoMex.Utilities.CheckMinMaxValue(val, min_val, max_val) Then
+            DalnoMex.Utilities.ShowMinMaxMsg(Language("PP_Message5"), min_val, max_val)
             dg_table(row_num, col_num) = help_array(row_num, col_num)
         Else
             ' An accepted value becomes the new revert point for this cell.

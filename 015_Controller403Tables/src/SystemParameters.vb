@@ -5,6 +5,16 @@ Imports DalnoMex
 Partial Public Class SystemParameters
     Inherits SolnoLio.cPlatinumTable
 
+    ' Grid columns: description, value, then the hidden language key and row number that
+    ' GetValueFromGridByName and GetRowNumFromGridByName look rows up by. GRID writes in place
+    ' (no inserted row).
+    Private Const CNS_DES As Integer = 0
+    Private Const CNS_VALUE As Integer = 1
+    Private Const CNS_COL_NAME_LANG_KEY As Integer = 2
+    Private Const CNS_DECIMAL_COL As Integer = 3
+    Private Const CNS_CONTROL_TYPE As Integer = 3
+    Private Const GRID As Integer = -1
+
     ''' <summary>
     ''' Fills the grid from top to bottom, one block per row. Row indices are positional. Every
     ''' index stored in header_rows_list, Decimal_rows, combo_rows, the control-type and decimal

@@ -81,7 +81,7 @@ Public Class VentAndCurtainLevels
 
                 ut.ElementConverterA(conv_buf, d.VentType, data_direction, start_pos)
 
-                If d.VentType <> Relays.NO_USE Then
+                If d.VentType <> Relays.NONE Then
 
                     ' Read only to step past the relays byte of the slot. The value is not kept.
                     ut.ElementConverterA(conv_buf, relays_bit, data_direction, start_pos)
@@ -129,7 +129,7 @@ Public Class VentAndCurtainLevels
 
                 ut.ElementConverterA(conv_buf, cur.VentType, data_direction, start_pos)
 
-                If cur.VentType <> Relays.NO_USE Then
+                If cur.VentType <> Relays.NONE Then
 
                     ut.ElementConverterA(conv_buf, relays_bit, data_direction, start_pos)
 

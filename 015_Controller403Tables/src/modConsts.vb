@@ -18,6 +18,12 @@ Public Module modConsts
         CM_SoftMin = 3
         CM_ByWeight = 4
         CM_NONE = 5
+        ' The names FarmNet's controller classes test LevelControl against.
+        by_weight = CM_ByWeight
+        cByWeight = CM_ByWeight
+        Soft = CM_SoftMin
+        by_CO2 = CM_SoftMin
+        cByVentilation = CM_SoftMin
     End Enum
 
     ''' <summary>
@@ -94,6 +100,8 @@ Public Module modConsts
         FEED_CON
         LEVEL
         BROWSER_ITEMS
+        ' The last item the history setup keeps (51 items of two bytes, struct_size 102).
+        AIR_INDEX = LEVEL
     End Enum
     Public Enum DigitalSensorsCodes
         None = 0
@@ -116,6 +124,53 @@ Public Module modConsts
         ''' This count includes None: LowWaterPressure is 15, so this is 16.
         ''' </summary>
         NOF_DIGITAL_SENSORS
+        ' The last input, as DigitalSensors lists them.
+        IN15 = LowWaterPressure
+    End Enum
+
+    ''' <summary>
+    ''' The 4.03 analog input codes, 0 to 26, in the order AnalogSensors lists them in its combos.
+    ''' </summary>
+    Public Enum AnalogSensorsCodes
+        NONE
+        DO_N0
+        DO_N1
+        DO_N2
+        DO_N3
+        CO2
+        NH3
+        Passive_1
+        Passive_2
+        Passive_3
+        CurrentInput_0
+        CurrentInput_1
+        CurrentInput_2
+        CurrentInput_3
+        CurrentInput_4
+        CurrentInput_5
+        CurrentInput_6
+        CurrentInput_7
+        CurrentInput_8
+        CurrentInput_9
+        CurrentInput_10
+        CurrentInput_11
+        CurrentInput_12
+        CurrentInput_13
+        Pressure_0
+        Pressure_1
+        Pressure_3
+    End Enum
+
+    ''' <summary>
+    ''' The hot key light table's upper bound: four lights, 0 to 3.
+    ''' </summary>
+    ''' <summary>
+    ''' The scale mode in which the scale hot key shows bird scales (female and male rows).
+    ''' </summary>
+    Public Const BirdScaleAndFeed As Byte = DalnoMex.ScaleMode.SEXED
+
+    Public Enum Lights403
+        MaxLights3 = 3
     End Enum
 
     ''' <summary>
