@@ -365,7 +365,7 @@ Public Class HK_AnalogOutoput
         ' SortedList.Add throws on a duplicate key, so the list is emptied before a repeat
         ' initialisation refills it.
         m_listStrAnalogOutput.Clear()
-        For anaO As Analog_Outputs = 0 To Analog_Outputs.num_ao
+        For anaO As Analog_Outputs = 0 To Analog_Outputs.RETURN_VENT_2
             ' anaO.ToString gives the enum member's name, so the key suffix is that name, not the
             ' number.
             m_listStrAnalogOutput.Add(anaO, Language.Item("PP_AnalogOutput" & anaO.ToString))

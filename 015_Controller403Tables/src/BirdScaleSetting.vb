@@ -39,7 +39,7 @@ Partial Public Class BirdScaleSetting
             dg_display.RowFormat(2) = "{0:0}"
             dg_display.RowFormat(3) = "{0:0}"
             ' Reference weights show three decimals in pounds and two otherwise.
-            If weight_unit = weight_unit.pounds Then
+            If weight_unit = WeightUnits.LB Then
                 dg_display.RowFormat(4) = "{0:0.000}"
                 dg_display.RowFormat(5) = "{0:0.000}"
             Else

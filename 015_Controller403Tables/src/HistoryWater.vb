@@ -190,7 +190,7 @@ Public Class HistoryWater
         chart_table.Columns.RemoveAt(4)
 
         m_objChart = New ZalviNo.Chart(chart_table, form_title, file_path, TableCaption, _
-                                           ZalviNo.Chart.ChartTypes.WaterHistoryTemplate, 0)
+                                           DalnoMex.table_index.HistoryWater, 0)
         m_objChart.Language = DirectCast(LangCollection, MyCol)
 
         m_objChart.AllowUpdateChart = False

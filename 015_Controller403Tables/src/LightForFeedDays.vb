@@ -208,7 +208,7 @@ Public Class LightForFeedDays
     End Sub
 
     Protected Overridable Sub SetDimmerDevicesPreferences()
-        For rel_count As Analog_Outputs = Analog_Outputs.Intensity1_OUT To Analog_Outputs.Intensity4_OUT
+        For rel_count As Analog_Outputs = Analog_Outputs.LIGHT_DIMMER_1 To Analog_Outputs.LIGHT_DIMMER_4
             SearchedValue = rel_count
             If Array.Exists(m_arrayAnalogOutputs, AddressOf FindItemInArray) = True Then
                 m_intTableTotalColumns += 1

@@ -19,7 +19,7 @@ Public Class RelaysTest
 
     Protected Structure Relay_Info
         Dim relay_type As DalnoMex.SWITCHED_CARD_TYPE
-        Dim relay_status As Ralsator.modConsts.SWITCH_STATUS
+        Dim relay_status As modConsts.SWITCH_STATUS
         Dim relay_function As modConsts.Relays
     End Structure
 
@@ -71,13 +71,13 @@ Public Class RelaysTest
 
                     Case DalnoMex.SWITCHED_CARD_TYPE.NC
                         Select Case (_RelaysInfo(index).relay_status)
-                            Case Ralsator.modConsts.SWITCH_STATUS.AUTO_OPEN
+                            Case modConsts.SWITCH_STATUS.AUTO_OPEN
                                 bytResult = 1
 
-                            Case Ralsator.modConsts.SWITCH_STATUS.CLOSE, Ralsator.modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
+                            Case modConsts.SWITCH_STATUS.CLOSE, modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
                                 bytResult = 3
 
-                            Case Ralsator.modConsts.SWITCH_STATUS.OPEN
+                            Case modConsts.SWITCH_STATUS.OPEN
                                 bytResult = 2
 
                             Case Else
@@ -87,16 +87,16 @@ Public Class RelaysTest
                     Case DalnoMex.SWITCHED_CARD_TYPE.Heater, DalnoMex.SWITCHED_CARD_TYPE.NO
 
                         Select Case (_RelaysInfo(index).relay_status)
-                            Case Ralsator.modConsts.SWITCH_STATUS.AUTO_OPEN
+                            Case modConsts.SWITCH_STATUS.AUTO_OPEN
                                 bytResult = 2
 
-                            Case Ralsator.modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
+                            Case modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
                                 bytResult = 1
 
-                            Case Ralsator.modConsts.SWITCH_STATUS.CLOSE
+                            Case modConsts.SWITCH_STATUS.CLOSE
                                 bytResult = 3
 
-                            Case Ralsator.modConsts.SWITCH_STATUS.OPEN
+                            Case modConsts.SWITCH_STATUS.OPEN
                                 bytResult = 1
 
                             Case Else
@@ -111,10 +111,10 @@ Public Class RelaysTest
 
                             Case 1, 3
                                 Select Case (_RelaysInfo(index).relay_status)
-                                    Case Ralsator.modConsts.SWITCH_STATUS.OPEN, Ralsator.modConsts.SWITCH_STATUS.AUTO_OPEN
+                                    Case modConsts.SWITCH_STATUS.OPEN, modConsts.SWITCH_STATUS.AUTO_OPEN
                                         bytResult = 1
 
-                                    Case Ralsator.modConsts.SWITCH_STATUS.CLOSE, Ralsator.modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
+                                    Case modConsts.SWITCH_STATUS.CLOSE, modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
                                         bytResult = 3
 
                                     Case Else
@@ -125,7 +125,7 @@ Public Class RelaysTest
                             ' values not listed anywhere.
                             Case 2, 4
                                 Select Case (_RelaysInfo(index).relay_status)
-                                    Case Ralsator.modConsts.SWITCH_STATUS.MANUAL_OPEN
+                                    Case modConsts.SWITCH_STATUS.MANUAL_OPEN
                                         bytResult = 0
 
                                     Case Else
@@ -134,13 +134,13 @@ Public Class RelaysTest
 
                             Case 0
                                 Select Case (_RelaysInfo(index).relay_status)
-                                    Case Ralsator.modConsts.SWITCH_STATUS.CLOSE, Ralsator.modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
+                                    Case modConsts.SWITCH_STATUS.CLOSE, modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
                                         bytResult = 3
 
-                                    Case Ralsator.modConsts.SWITCH_STATUS.OPEN
+                                    Case modConsts.SWITCH_STATUS.OPEN
                                         bytResult = 2
 
-                                    Case Ralsator.modConsts.SWITCH_STATUS.AUTO_OPEN
+                                    Case modConsts.SWITCH_STATUS.AUTO_OPEN
                                         bytResult = 1
 
                                     Case Else
@@ -150,13 +150,13 @@ Public Class RelaysTest
 
                     Case DalnoMex.SWITCHED_CARD_TYPE.UNKNOWN
                         Select Case (_RelaysInfo(index).relay_status)
-                            Case Ralsator.modConsts.SWITCH_STATUS.AUTO_OPEN
+                            Case modConsts.SWITCH_STATUS.AUTO_OPEN
                                 bytResult = 1
 
-                            Case Ralsator.modConsts.SWITCH_STATUS.CLOSE, Ralsator.modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
+                            Case modConsts.SWITCH_STATUS.CLOSE, modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
                                 bytResult = 3
 
-                            Case Ralsator.modConsts.SWITCH_STATUS.OPEN
+                            Case modConsts.SWITCH_STATUS.OPEN
                                 bytResult = 2
 
                             Case Else
@@ -174,7 +174,7 @@ Public Class RelaysTest
             ' The light is on only for AUTO_OPEN and MANUAL_CLOSE_OPEN. Every other status
             ' returns 0.
             Select Case (_RelaysInfo(index - 1).relay_status)
-                Case Ralsator.modConsts.SWITCH_STATUS.AUTO_OPEN, Ralsator.modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
+                Case modConsts.SWITCH_STATUS.AUTO_OPEN, modConsts.SWITCH_STATUS.MANUAL_CLOSE_OPEN
                     Return 1
             End Select
 

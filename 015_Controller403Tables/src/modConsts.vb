@@ -169,6 +169,18 @@ Public Module modConsts
     ''' </summary>
     Public Const BirdScaleAndFeed As Byte = DalnoMex.ScaleMode.SEXED
 
+    ''' <summary>
+    ''' A relay's three-bit test status as RelaysTest reads it, in the order of the 2.23 codes
+    ''' (off, on, auto off, auto on, then manual open).
+    ''' </summary>
+    Public Enum SWITCH_STATUS
+        OPEN = 0
+        CLOSE = 1
+        AUTO_OPEN = 2
+        MANUAL_CLOSE_OPEN = 3
+        MANUAL_OPEN = 4
+    End Enum
+
     Public Enum Lights403
         MaxLights3 = 3
     End Enum
