@@ -1,0 +1,164 @@
+Imports System.IO
+Imports System.IO.Ports
+Imports Communication
+Imports DalnoMex
+Imports SolnoLio
+Imports Xunit
+
+''' <summary>
+''' The 4.03 tables read from and send to the controller stand-in through CommunicationManager's
+''' MessageAssembly, handed over in the preferences set as cController hands it.
+''' </summary>
+Public Class Controller403Tests
+    Implements IDisposable
+
+    Private Const CONTROLLER_ID As Byte = 7
+    Private Const COOL_PAD As Integer = 106
+    ' Rows of the version 4 cool pad grid.
+    Private Const ROW_HUM_HYST As Integer = 1
+    Private Const ROW_FLUSH_TIME As Integer = 2
+    Private Const ROW_FLUSH_DURATION As Integer = 3
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "c403_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+    Private ReadOnly m_listForms As New List(Of Form)
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strFolder)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
+                    <Table Command="106" Size="12"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        Dim eErrorCode As CommunicationErrorCodes
+        m_objCommunication = New CommunicationManager(Protocols.VelvonoNetProtocol, TransportersType.Internet, 3000,
+            Sub(Result) Return, Nothing, Sub(Result) Return, m_objEventManager, m_strFolder & Path.DirectorySeparatorChar,
+            "", "", "", eErrorCode, Nothing, 255, 90000, "COM1", 9600, Handshake.None, "", 1024, "", "", "")
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", m_objStandIn.Port)
+    End Sub
+
+    Private Function Preferences(command As Integer, size As Integer, version As Integer) As TablesPreferencesInitiator
+        Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
+        prefs.EventManager = m_objEventManager
+        prefs.LangCollection = New LanguageCollection(Lang.ENGLISH)
+        prefs.TemperatureUnit = TempUnits.Celsius
+        prefs.m_objControllerCommandsSet = <Commands><%= New XElement("Command_" & command, <Size><%= size %></Size>, <Version><%= version %></Version>) %></Commands>
+        Return prefs
+    End Function
+
+    Private Function OpenTable(table As cTable, prefs As TablesPreferencesInitiator) As datagridTable
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Return dg_table
+    End Function
+
+    Private Function ShowGrid(dg_table As datagridTable) As datagridDisplay
+        Dim form As New Form
+        Dim grid As New DataGridView
+        Dim caption As New Label
+        form.Controls.Add(grid)
+        form.Controls.Add(caption)
+        form.Show()
+        m_listForms.Add(form)
+        grid.AllowUserToAddRows = False
+        grid.DataSource = dg_table.GetDataTable
+        Dim dgFormat As New datagridFormat
+        dgFormat.Initialize(dg_table.GetDataTable)
+        Return New datagridDisplay(grid, caption, dgFormat)
+    End Function
+
+    ''' <summary>
+    ''' Runs an edit's validation, closing the range message it may show (as the user would).
+    ''' </summary>
+    Private Sub Validate(table As cTable, row As Integer, dg_table As datagridTable)
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If shown.Modal AndAlso Not m_listForms.Contains(shown) Then shown.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            table.ValueValidation(row, 1, dg_table)
+        Finally
+            closer.Stop()
+            closer.Dispose()
+        End Try
+    End Sub
+
+    Private Function CoolPadBytes() As Byte()
+        Dim bytes As New List(Of Byte) From {30, 5}
+        bytes.AddRange(BitConverter.GetBytes(CShort(390)))
+        bytes.AddRange(BitConverter.GetBytes(2.0F))
+        bytes.AddRange(BitConverter.GetBytes(10.0F))
+        Return bytes.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub CoolPadShowsTheControllersBytesAndSendsTheEditBack()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(COOL_PAD).Bytes = CoolPadBytes()
+        Dim table As New Controller_403_Tables.Sys_CoolPad()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(COOL_PAD, 12, 4))
+
+        Assert.Equal("06:30", dg_table(ROW_FLUSH_TIME, 1).ToString)
+        Assert.Equal("30", dg_table(ROW_FLUSH_DURATION, 1).ToString)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        table.UpdateHelpArray(dg_table)
+
+        dg_table(ROW_FLUSH_DURATION, 1) = "45"
+        Validate(table, ROW_FLUSH_DURATION, dg_table)
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(COOL_PAD).Bytes
+        Assert.Equal(CByte(45), sent(0))
+        Assert.Equal(CShort(390), BitConverter.ToInt16(sent, 2))
+        Assert.Equal(10.0F, BitConverter.ToSingle(sent, 8), 3)
+    End Sub
+
+    <Fact>
+    Public Sub CoolPadKeepsTheLastAcceptedValueForWhatAFieldCannotHold()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(COOL_PAD).Bytes = CoolPadBytes()
+        Dim table As New Controller_403_Tables.Sys_CoolPad()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(COOL_PAD, 12, 4))
+        table.UpdateHelpArray(dg_table)
+
+        ' Humidity hysteresis is a percentage.
+        dg_table(ROW_HUM_HYST, 1) = "101"
+        Validate(table, ROW_HUM_HYST, dg_table)
+        Assert.Equal("10", dg_table(ROW_HUM_HYST, 1).ToString)
+        dg_table(ROW_HUM_HYST, 1) = "abc"
+        Validate(table, ROW_HUM_HYST, dg_table)
+        Assert.Equal("10", dg_table(ROW_HUM_HYST, 1).ToString)
+
+        ' The flush time must be HH:MM within the day.
+        dg_table(ROW_FLUSH_TIME, 1) = "25:00"
+        Validate(table, ROW_FLUSH_TIME, dg_table)
+        Assert.Equal("06:30", dg_table(ROW_FLUSH_TIME, 1).ToString)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each form As Form In m_listForms
+            form.Dispose()
+        Next
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
