@@ -15,7 +15,9 @@ Public Class TempTimerSettings
 
 
     Dim _STD As STD
-    Dim _Setup As Setup
+    ' Late bound: the 2.23 Setup or the 4.03 one (Controller_403_Tables.Setup), both with Tunnel
+    ' and NaturalVent.
+    Dim _Setup As Object
 
     ''' <summary>
     ''' Added to 252, 253 and 254 to give the special row codes for natural ventilation (253),
@@ -55,7 +57,7 @@ Public Class TempTimerSettings
         For i = 0 To _RelatedObjects.Count - 1
             Select Case _RelatedObjects(i).GetType.Name
                 Case "Setup"
-                    _Setup = CType(_RelatedObjects(i), Setup)
+                    _Setup = _RelatedObjects(i)
                 Case "STD"
                     _STD = CType(_RelatedObjects(i), STD)
             End Select
