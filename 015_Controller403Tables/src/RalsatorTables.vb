@@ -34,3 +34,11 @@ Public Class HistoryCO2
         m_intTableCommandID = 148
     End Sub
 End Class
+
+''' <summary>
+''' Temperature and timer settings (command 27) with the set temperature from STD and the vent
+''' modes from this part's Setup, both handed in as related tables.
+''' </summary>
+Public Class TempTimerSettings
+    Inherits Ralsator.TempTimerSettings
+End Class
