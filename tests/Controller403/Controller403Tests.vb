@@ -14,6 +14,9 @@ Public Class Controller403Tests
 
     Private Const CONTROLLER_ID As Byte = 7
     Private Const COOL_PAD As Integer = 106
+    Private Const TEMP_TIMER_SETTINGS As Integer = 27
+    Private Const STD_TABLE As Integer = 28
+    Private Const SETUP As Integer = 49
     ' Rows of the version 4 cool pad grid.
     Private Const ROW_HUM_HYST As Integer = 1
     Private Const ROW_FLUSH_TIME As Integer = 2
@@ -31,6 +34,9 @@ Public Class Controller403Tests
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
                     <Table Command="106" Size="12"/>
+                    <Table Command="27" Size="1360"/>
+                    <Table Command="28" Size="20"/>
+                    <Table Command="49" Size="12"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -49,6 +55,12 @@ Public Class Controller403Tests
         prefs.m_objControllerCommandsSet = <Commands><%= New XElement("Command_" & command, <Size><%= size %></Size>, <Version><%= version %></Version>) %></Commands>
         Return prefs
     End Function
+
+    Private Sub ReadTable(table As cTable, prefs As TablesPreferencesInitiator)
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+    End Sub
 
     Private Function OpenTable(table As cTable, prefs As TablesPreferencesInitiator) As datagridTable
         table.InitializeTable(prefs)
@@ -148,6 +160,43 @@ Public Class Controller403Tests
         dg_table(ROW_FLUSH_TIME, 1) = "25:00"
         Validate(table, ROW_FLUSH_TIME, dg_table)
         Assert.Equal("06:30", dg_table(ROW_FLUSH_TIME, 1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Opens Temp And Timer Settings as cControl_403 does: with the 2.23 STD and this part's Setup
+    ''' as related tables; the tunnel row comes only when Setup says the house has a tunnel.
+    ''' </summary>
+    <Theory>
+    <InlineData(1, 2)>
+    <InlineData(0, 1)>
+    Public Sub TempTimerSettingsShowTheTunnelRowWhenSetupHasATunnel(tunnel As Byte, rows As Integer)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes = New Byte() {0, 0, 0, 0, 0, 0, 0, tunnel, 0, 0, 0, 0}
+        Dim stdBytes As New List(Of Byte)
+        For Each value As Single In {20.0F, 2.0F, 1.0F, 0.0F, 0.0F}
+            stdBytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes = stdBytes.ToArray()
+
+        Dim setupTable As New Controller_403_Tables.Setup()
+        ReadTable(setupTable, Preferences(SETUP, 12, 1))
+        Dim stdTable As New Ralsator.STD()
+        ReadTable(stdTable, Preferences(STD_TABLE, 20, 1))
+
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_TIMER_SETTINGS, 1360, 1)
+        ' The controller class hands its relay names in.
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim table As New Controller_403_Tables.TempTimerSettings()
+        table.InitializeTable(prefs, New List(Of Object) From {stdTable, setupTable})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+
+        Assert.Equal(rows, dg_table.GetDataTable.Rows.Count)
+        Assert.Equal(20.0 + 2.0 * tunnel, CDbl(dg_table(0, 1)), 1)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
