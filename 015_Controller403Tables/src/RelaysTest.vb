@@ -315,9 +315,9 @@ Public Class RelaysTest
     ''' Any exception also gives Nothing, so callers cannot tell a failed lookup from an empty
     ''' slot.
     ''' </summary>
-    Public Function GetCardInfoByCardSlot(card_slot As Short) As modConsts.Relay_Card_Info
+    Public Function GetCardInfoByCardSlot(card_slot As Short) As Ralsator.modConsts.Relay_Card_Info
         Try
-            For Each card As modConsts.Relay_Card_Info In _RelaysCardInfo
+            For Each card As Ralsator.modConsts.Relay_Card_Info In _RelaysCardInfo
                 Try
                     For idx2 As Short = 0 To card.card_location.Length - 1
                         If card.card_location(idx2) = card_slot Then
