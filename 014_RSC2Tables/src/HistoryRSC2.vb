@@ -62,13 +62,13 @@ Public Class HistoryRSC2
                 m_objHistoryRecord = New RSC2_HistoryStruct
                 ' Fields are converted in the order they appear in the structure. Reordering these
                 ' calls changes which bytes go into which field.
-                conv_buf.ElementConverter(m_objHistoryRecord.RecordIndex, data_direction, k, IsBigEndian)
-                conv_buf.ElementConverter(m_objHistoryRecord.GrowthDay, data_direction, k, IsBigEndian)
-                conv_buf.ElementConverter(m_objHistoryRecord.Weight, data_direction, k, IsBigEndian)
-                conv_buf.ElementConverter(m_objHistoryRecord.Count, data_direction, k, IsBigEndian)
-                conv_buf.ElementConverter(m_objHistoryRecord.SD, data_direction, k, IsBigEndian)
-                conv_buf.ElementConverter(m_objHistoryRecord.CV, data_direction, k, IsBigEndian)
-                conv_buf.ElementConverter(m_objHistoryRecord.Unif, data_direction, k, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objHistoryRecord.RecordIndex, data_direction, k, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objHistoryRecord.GrowthDay, data_direction, k, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objHistoryRecord.Weight, data_direction, k, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objHistoryRecord.Count, data_direction, k, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objHistoryRecord.SD, data_direction, k, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objHistoryRecord.CV, data_direction, k, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objHistoryRecord.Unif, data_direction, k, IsBigEndian)
 
                 CalculateDailyGain()
 

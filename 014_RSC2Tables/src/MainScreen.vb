@@ -258,32 +258,33 @@ Public Class MainScreen
     ''' field after the change.
     ''' </summary>
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
-        Utilities.ElementConverter(conv_buf, main_screen.AlarmStatus, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.time, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.GrowthDay, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.ScaleType_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.AvWeight_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.ReferenceWeight_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.NoOfWeights_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.S_D_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.Uniformity_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.Daily_Gain_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.C_V_1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.LastWeight_1, data_direction, 1, IsBigEndian)
+        Dim index As Integer = 1
+        Utilities.ElementConverter(conv_buf, main_screen.AlarmStatus, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.time, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.GrowthDay, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.ScaleType_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.AvWeight_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.ReferenceWeight_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.NoOfWeights_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.S_D_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.Uniformity_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.Daily_Gain_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.C_V_1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.LastWeight_1, data_direction, index, IsBigEndian)
         ' The second scale's block repeats the first scale's field order exactly.
-        Utilities.ElementConverter(conv_buf, main_screen.ScaleType_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.AvWeight_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.ReferenceWeight_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.NoOfWeights_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.S_D_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.Uniformity_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.Daily_Gain_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.C_V_2, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.LastWeight_2, data_direction, 1, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.ScaleType_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.AvWeight_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.ReferenceWeight_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.NoOfWeights_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.S_D_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.Uniformity_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.Daily_Gain_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.C_V_2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.LastWeight_2, data_direction, index, IsBigEndian)
         ' The three curve bytes close the record.
-        Utilities.ElementConverter(conv_buf, main_screen.CurveType, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.CurveTypeBreScale1, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, main_screen.CurveTypeBreScale2, data_direction, 1, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.CurveType, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.CurveTypeBreScale1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, main_screen.CurveTypeBreScale2, data_direction, index, IsBigEndian)
     End Sub
 End Class
 
@@ -325,9 +326,10 @@ Public Class ReciveOnce
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
 
+        Dim index As Integer = 1
         ' Type must be read before Unit to match the buffer order.
-        Utilities.ElementConverter(conv_buf, m_structReceiveOnce.Type, data_direction, 1, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_structReceiveOnce.Unit, data_direction, 1, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structReceiveOnce.Type, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_structReceiveOnce.Unit, data_direction, index, IsBigEndian)
 
     End Sub
 
