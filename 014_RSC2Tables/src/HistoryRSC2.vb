@@ -70,8 +70,6 @@ Public Class HistoryRSC2
                 Utilities.ElementConverter(conv_buf, m_objHistoryRecord.CV, data_direction, k, IsBigEndian)
                 Utilities.ElementConverter(conv_buf, m_objHistoryRecord.Unif, data_direction, k, IsBigEndian)
 
-                CalculateDailyGain()
-
                 m_intCurrentPCIndex = m_objHistoryRecord.RecordIndex
                 m_objRecordsQueue.Enqueue(m_objHistoryRecord)
 
@@ -130,6 +128,7 @@ Public Class HistoryRSC2
 
         m_objQueueRecord = m_objRecordsQueue.Dequeue
         m_objTableRecordToAdd = m_dtObjTableDB.NewRow()
+        CalculateDailyGain()
 
         ' Pounds are shown with two decimals and other units with three.
         Dim FormatDigitsString As String = "{0:0.000}"
@@ -178,8 +177,8 @@ Public Class HistoryRSC2
         ' After that it is the difference from the record before: weights 1200 then 1350 give a
         ' gain of 150. Both fields keep their values between calls, so the first record of a new
         ' block is compared with the last record of the previous block.
-        LastDailyGainValue = m_objHistoryRecord.Weight - LastWeightValue
-        LastWeightValue = m_objHistoryRecord.Weight
+        LastDailyGainValue = m_objQueueRecord.Weight - LastWeightValue
+        LastWeightValue = m_objQueueRecord.Weight
 
     End Sub
     Public Overrides Function LoadChart(ByRef dg_table As DalnoMex.datagridTable, ByVal file_path As String, ByVal form_title As String) As Boolean
