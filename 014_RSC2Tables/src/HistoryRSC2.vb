@@ -17,7 +17,7 @@ Public Class HistoryRSC2
         Dim Unif As Byte
     End Structure
 
-    Private LastDailyGainValue As UInt16
+    Private LastDailyGainValue As Int16
     Private LastWeightValue As UInt16
 
     Public Sub New()

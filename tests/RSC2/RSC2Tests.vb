@@ -21,6 +21,7 @@ Public Class RSC2Tests
     Private Const CURVE As Integer = 17
     Private Const REFERENCE As Integer = 21
     Private Const HISTORY As Integer = 25
+    Private Const HISTORY_BREEDER As Integer = 26
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "rsc2_" & Guid.NewGuid().ToString("N"))
     Private m_objStandIn As ControllerStandIn.StandIn
@@ -37,6 +38,7 @@ Public Class RSC2Tests
                     <Table Command="17" Size="284"/>
                     <Table Command="21" Size="4"/>
                     <Table Command="25" Size="120" RecordSize="12"/>
+                    <Table Command="26" Size="60" RecordSize="20"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -264,7 +266,7 @@ Public Class RSC2Tests
             Dim record As New List(Of Byte)
             record.AddRange(BitConverter.GetBytes(CUShort(i + 1)))
             record.AddRange(BitConverter.GetBytes(CShort(20 + i)))
-            record.AddRange(BitConverter.GetBytes(CUShort(1200 + 150 * i)))
+            record.AddRange(BitConverter.GetBytes(New UShort() {1200, 1350, 1500, 1450}(i)))
             record.AddRange(BitConverter.GetBytes(CUShort(100 + i)))
             record.AddRange(BitConverter.GetBytes(95S))
             record.AddRange({8, 80})
@@ -283,12 +285,12 @@ Public Class RSC2Tests
         Loop Until table.DoneReadProcess()
         table.DequeueData()
 
-        ' The PC held record 1 (its next is 2): records 2 to 4 are read. The first gain read is the whole weight,
-        ' then the difference from the day before.
+        ' The PC held record 1 (its next is 2): records 2 to 4 are read. The first gain read is the
+        ' whole weight, then the difference from the day before (a loss below zero).
         Dim rows = table.TableDB.AsEnumerable()
         Assert.Equal({"21", "22", "23"}, rows.Select(Function(r) CStr(r("GrowthDay"))).ToArray())
-        Assert.Equal({"1.350", "1.500", "1.650"}, rows.Select(Function(r) CStr(r("AverageWeights"))).ToArray())
-        Assert.Equal({"1.350", "0.150", "0.150"}, rows.Select(Function(r) CStr(r("Gain"))).ToArray())
+        Assert.Equal({"1.350", "1.500", "1.450"}, rows.Select(Function(r) CStr(r("AverageWeights"))).ToArray())
+        Assert.Equal({"1.350", "0.150", "-0.050"}, rows.Select(Function(r) CStr(r("Gain"))).ToArray())
         Assert.Equal({"0.095", "8", "80", "102"}, {CStr(rows.ElementAt(1)("SD")), CStr(rows.ElementAt(1)("CV")), CStr(rows.ElementAt(1)("Uniformity")), CStr(rows.ElementAt(1)("NumOfWeight"))})
 
         Dim dg_table As New datagridTable()
@@ -296,6 +298,39 @@ Public Class RSC2Tests
         table.ConvertDataFromStructureToDataTable(dg_table)
         Assert.False(dg_table.GetDataTable.Columns.Contains("RecordIndex"))
         Assert.Equal(7, dg_table.GetDataTable.Columns.Count)
+    End Sub
+
+    <Fact>
+    Public Sub BreederHistoryStartsEachScalesGainAtDayZero()
+        ' Days 0 to 2: scale 1 weighs 40, 95, 160 g; scale 2 weighs 50, 45 (a loss), 120 g.
+        Dim bytes As New List(Of Byte)
+        For day As Integer = 0 To 2
+            bytes.AddRange(BitConverter.GetBytes(CUShort(day + 1)))
+            bytes.AddRange(BitConverter.GetBytes(CShort(day)))
+            For Each weight As UShort In {New UShort() {40, 95, 160}(day), New UShort() {50, 45, 120}(day)}
+                bytes.AddRange(BitConverter.GetBytes(weight))
+                bytes.AddRange(BitConverter.GetBytes(CUShort(30)))
+                bytes.AddRange(BitConverter.GetBytes(4S))
+                bytes.AddRange({10, 90})
+            Next
+        Next
+        TableBytes(HISTORY_BREEDER) = bytes.ToArray()
+        Dim table As New HistoryRSC2Bre()
+        table.PCTableIndex = 1
+        table.CurrentControllerTableIndex = 3
+        table.StartReadProcess()
+        table.InitializeTable(Preferences(0))
+
+        Do
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.ProcessReceivedBlockOfData()
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        Dim rows = table.TableDB.AsEnumerable()
+        Assert.Equal({"0.000", "0.055", "0.065"}, rows.Select(Function(r) CStr(r("Gain1"))).ToArray())
+        Assert.Equal({"0.000", "-0.005", "0.075"}, rows.Select(Function(r) CStr(r("Gain2"))).ToArray())
+        Assert.Equal({"0.120", "30", "90"}, {CStr(rows.ElementAt(2)("AverageWeights2")), CStr(rows.ElementAt(2)("NumOfWeight2")), CStr(rows.ElementAt(2)("Uniformity2"))})
     End Sub
 
 End Class
