@@ -30,7 +30,7 @@ Partial Public MustInherit Class cController
                 End If
 
                 Utilities.DisposeObject(m_objLanguageControl)
-                m_objLanguageControl = New LanguageCollection
+                m_objLanguageControl = New LanguageCollection(config_set.global_set.languageIndex)
                 lines = System.IO.File.ReadAllLines(m_strControlTypeLanguageFile).ToList
 
                 ' Relies on the ControllerType enum order: every value declared between CHK32 and
@@ -232,7 +232,7 @@ Partial Public MustInherit Class cController
             g_frmMainForm.btnGraph.Enabled = TableObj.EnableDisableGraph
             g_frmMainForm.PrepareForShowControllerTableData(m_dtObjTableData.GetDataTable)
             ' Caption font name, size and style are each looked up by the current connection type.
-            m_oblDataGridDisplay.Initialize(config_set.font_set.TableCaption_FontName.Item(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontSize.Item(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontStyle.Item(CInt(config_set.comm_set.conn_type)))
+            m_oblDataGridDisplay.Initialize(config_set.font_set.TableCaption_FontName(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontSize(CInt(config_set.comm_set.conn_type)), config_set.font_set.TableCaption_FontStyle(CInt(config_set.comm_set.conn_type)))
 
             If ConvertTableRawDataToGridView(True) Then
                 SetGUILayout()
@@ -273,9 +273,9 @@ Partial Public MustInherit Class cController
         End If
         'this section is not released m_objControllerMenus in load farmsList from DB
 
-        For intMenuItemIndex As Byte = 0 To CByte(get_NumberOfMenuItems("History") - 1)
-            listTableKeys.Add(get_MenuItemKey("History", intMenuItemIndex))
-            listTablesNames.Add(get_MenuItemName("History", intMenuItemIndex))
+        For intMenuItemIndex As Byte = 0 To CByte(NumberOfMenuItems("History") - 1)
+            listTableKeys.Add(MenuItemKey("History", intMenuItemIndex))
+            listTablesNames.Add(MenuItemName("History", intMenuItemIndex))
         Next
         ' These entries are matched by key, not by display name. Keys and names are removed at the
         ' same index so the two lists stay aligned.
@@ -292,11 +292,11 @@ Partial Public MustInherit Class cController
 
         'get scale History languge name in  get_MenuItemName
         'ini file are updated with scale history GRSW-295
-        If m_objControllerMenus.get_MenuItemKeyExist("Scale", "Scale History") Then
+        If m_objControllerMenus.MenuItemKeyExist("Scale", "Scale History") Then
             ' Scale History lives under the Scale menu, so it is added separately with its name in
             ' the current language.
             listTableKeys.Add("Scale History")
-            listTablesNames.Add(m_objControllerMenus.get_MenuItemName("Scale", "Scale History", config_set.global_set.languageIndex))
+            listTablesNames.Add(m_objControllerMenus.MenuItemName("Scale", "Scale History", config_set.global_set.languageIndex))
         End If
 
         For intIndex = 0 To listTableKeys.Count - 1
@@ -343,10 +343,10 @@ Partial Public MustInherit Class cController
             TableObj.TableName = TableNameKey
             ' The History menu is tried first. Scale keys fall back to the Scale menu when History
             ' gives an empty name.
-            TableObj.TableLangaugeName = get_SubMenuItemLangaugeNameByKey("History", TableNameKey)
+            TableObj.TableLangaugeName = SubMenuItemLangaugeNameByKey("History", TableNameKey)
             If TableObj.TableLangaugeName = "" Then
                 If TableNameKey.Contains("Scale") Then
-                    TableObj.TableLangaugeName = get_SubMenuItemLangaugeNameByKey("Scale", TableNameKey)
+                    TableObj.TableLangaugeName = SubMenuItemLangaugeNameByKey("Scale", TableNameKey)
                 End If
             End If
             
@@ -490,7 +490,7 @@ Partial Public MustInherit Class cController
         Dim strmenu As String = "History"
         Dim strTableKey As String
         ' The farm name comes from the global settings entry for the current connection type.
-        Dim _strFarmName As String = config_set.global_set.Item(config_set.comm_set.conn_type)
+        Dim _strFarmName As String = config_set.global_set.FarmName(config_set.comm_set.conn_type)
         If m_listStrNamesOfTablesSelectedForCollect Is Nothing Then
             ' Loaded only when no list has been set. It is then kept on the member, so later calls
             ' reuse it instead of reloading.
@@ -505,7 +505,7 @@ Partial Public MustInherit Class cController
                 If Not m_enumControllerType.ToString.Contains("AC") AndAlso m_listStrNamesOfTablesSelectedForCollect.Item(_intTableItems).Contains("Scale") Then
                     strmenu = "Scale"
                 End If
-                strTableLanguageName = get_SubMenuItemLangaugeNameByKey(strmenu, strTableKey)
+                strTableLanguageName = SubMenuItemLangaugeNameByKey(strmenu, strTableKey)
                 ' Tables with no language name are left out, and a key seen twice is kept only
                 ' once.
                 If strTableLanguageName <> "" Then

@@ -1,4 +1,4 @@
-Module modConsts
+Public Module modConsts
     ''' <summary>
     ''' Feeds the AS_RELAY_40 arithmetic. Above 101 the last AS relay would reach 247 and collide
     ''' with OUTSIDE.
@@ -62,6 +62,25 @@ Module modConsts
     Public Const MAX_ANALOG_INTPUT As Short = 2        'This is number of max ai module that can be and number of ar module we have simulitation of 
 
     Public Const MAX_DIGITAL_INTPUT As Short = 2
+
+    Public Const Curtains As Short = TOTAL_CURTAINS
+
+    ''' <summary>
+    ''' Function codes of the analog outputs (AnalogOutput, PPE_Install_Analog_Out_Combo0 to 26):
+    ''' 1 to 4 are the variable speeds (VARIABLE_SPEED), 5 to 8 the light dimmers (LightDimmer) and
+    ''' the twelve curtains follow.
+    ''' </summary>
+    Public Enum Analogs As Byte
+        CURT1 = 9
+        CURT12 = CURT1 + TOTAL_CURTAINS - 1
+    End Enum
+
+    ''' <summary>
+    ''' Sys_CurtainLevel.StagesForCalibration reads 0 while no stages are set for calibration.
+    ''' </summary>
+    Public Enum Hmi_Relays As Byte
+        Not_Used = 0
+    End Enum
 
     '**********************************************************'
     Public Enum LevelControl
@@ -274,6 +293,37 @@ Module modConsts
         NATURAL_SET = 252
         TUNNEL_SET
         SET_TEMPERATURE
+
+        ''' <summary>
+        ''' Names FarmNet's main screen and Light use for the relay groups above, walking them in
+        ''' code order: heaters, radiant heaters, tunnel, exhaust and stir fans, cool pads,
+        ''' foggers and lights.
+        ''' </summary>
+        VENT_STATUS_1 = HEAT1
+        VENT_STATUS_2 = HEAT_HIGH1
+        VENT_STATUS_15 = HEAT8
+        VENT_STATUS_16 = HEAT_HIGH8
+        VENTILATION_CHANGES_1 = RADIANT1LOW
+        VENTILATION_CHANGES_2 = RADIANT1HIGH
+        VENTILATION_CHANGES_22 = RADIANT8LOW
+        VENTILATION_CHANGES_23 = RADIANT8HIGH
+        VENT_1_1 = TUN_FAN1
+        VENT_1_16 = TUN_FAN16
+        VENT_2_1 = EXH_FAN1
+        VENT_2_16 = EXH_FAN16
+        VENT_3_1 = STIRFAN1
+        VENT_3_11 = STIRFAN11
+        VENT_3_16 = STIRFAN16
+        NATURAL_VENT_1 = COOL_PAD1
+        NATURAL_VENT_2 = COOL_PAD2
+        NATURAL_VENT_3 = COOL_PAD3
+        NATURAL_VENT_4 = COOL_PAD4
+        TUNNEL_VENT_1 = FOGGER1
+        TUNNEL_VENT_4 = FOGGER4
+        LIGHTS_RELAY1 = LIGHT1
+        LIGHTS_RELAY2 = LIGHT2
+        LIGHT39 = LIGHT1
+        LIGHT40 = LIGHT2
     End Enum
     Public Enum HISTORY_VIEW_ITEMS
         GROWTH_DAY

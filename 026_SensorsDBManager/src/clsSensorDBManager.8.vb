@@ -118,6 +118,7 @@ Partial Public Class clsSensorDBManager : Inherits cUnits
         Alarms
         RealTimeAlarms
         TagsMetaData
+        ALARMS_TABLE = Alarms
     End Enum
 
     ''' <summary>
@@ -146,6 +147,14 @@ Partial Public Class clsSensorDBManager : Inherits cUnits
         IN_PROCESS
         ABORT
         DONE
+    End Enum
+
+    ''' <summary>
+    ''' Level of a WEBConfig log line, written in the house field of the log (OK leaves it out).
+    ''' </summary>
+    Friend Enum ERRORLEVELS As Byte
+        OK = 0
+        FATALERROR
     End Enum
 
 
