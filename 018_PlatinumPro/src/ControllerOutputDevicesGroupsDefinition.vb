@@ -1,5 +1,5 @@
 Imports DalnoMex
-Public Class ControllerOutputDevicesGroupsDefinition
+Partial Public Class ControllerOutputDevicesGroupsDefinition
     Inherits ConfigurationData
     Protected Const INPUT As Byte = 0
     Protected Const OUTPUT As Byte = 1

@@ -22,6 +22,11 @@ Public Class FeedScaleProgram
     ''' Total that the four feeding percentages of a row add up to.
     ''' </summary>
     Const PERCENT As Int16 = 100
+
+    ''' <summary>
+    ''' Where CopyDataVer1 starts in conv_buf: index 1, as FeedScaleProgram_Mem23 starts.
+    ''' </summary>
+    Const INT_SIZE As Integer = 1
     Dim FeedScaleStruct(ARRAY_SIZE - 1) As FeedScaleProgram_Struct
 
     Public TotalBirds As Integer

@@ -10,6 +10,11 @@ Public Class MinMaxLevelWeight
 	Private m_objMinMaxLevel As MinMaxLevelWeight_Struct
 	Private my_dt As datagridTable
 	Private MAX_LEVEL As Byte
+	''' <summary>
+	''' Added to one row's size to give the first byte read: the buffer's index 1, past the first
+	''' row the controller sends ahead of the table.
+	''' </summary>
+	Private m_int_extra_size As Integer = 1
 	Private Class MinMaxLevelWeight_Struct
 		Public min, max As Byte
 		Public Day As Short
