@@ -46,6 +46,18 @@ Public Class PlatinumProTableFactory
 #Region "PublicFunction"
 
     ''' <summary>
+    ''' The controller model and memory version pick each key's class; the program setup is read
+    ''' by the feed-scale keys. The keys are registered once, here, after the model is set.
+    ''' </summary>
+    Public Sub New(ByVal PlatinumType As ControllerType, ByVal MemoryVersion As Short, ByVal Setting As cProgramConfigData)
+        m_enumPaltinumType = PlatinumType
+        m_intMemoryVersion = MemoryVersion
+        m_Setting = Setting
+        m_objTablesMenusFunctions = New SortedList(Of String, Action)
+        SetTablesMenuFunctionsPointers()
+    End Sub
+
+    ''' <summary>
     ''' Runs the creator registered for MenuName and TableKeyName and returns its table. Every
     ''' creator that sets a table builds it with New, so each successful call gives a fresh
     ''' instance.

@@ -1,0 +1,160 @@
+Imports System.IO
+Imports System.IO.Ports
+Imports Communication
+Imports DalnoMex
+Imports SolnoLio
+Imports Xunit
+
+''' <summary>
+''' The Platinum Pro tables as cControl_PlatinumPro reaches them: the factory's class for a key by
+''' model and memory version, and a table read from the controller stand-in into its grid, edited
+''' and sent back.
+''' </summary>
+Public Class PlatinumProTests
+    Implements IDisposable
+
+    Private Const CONTROLLER_ID As Byte = 7
+    Private Const NIPPLE_FLUSH As Integer = 139
+    ' 20 start times (Int16), 20 on-times, 20 statuses.
+    Private Const NIPPLE_FLUSH_SIZE As Integer = 80
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "platinumpro_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+    Private ReadOnly m_listForms As New List(Of Form)
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strFolder)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="4" ProtocolVersion="515" SubType="0" BigEndian="false">
+                    <Table Command="139" Size="80"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        Dim eErrorCode As CommunicationErrorCodes
+        m_objCommunication = New CommunicationManager(Protocols.VelvonoNetProtocol, TransportersType.Internet, 3000,
+            Sub(Result) Return, Nothing, Sub(Result) Return, m_objEventManager, m_strFolder & Path.DirectorySeparatorChar,
+            "", "", "", eErrorCode, Nothing, 255, 90000, "COM1", 9600, Handshake.None, "", 1024, "", "", "")
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", m_objStandIn.Port)
+    End Sub
+
+    <Theory>
+    <InlineData(ControllerType.Pro_Xpress_AC2000, 20, GetType(Controller_403_Tables.HistoryScales))>
+    <InlineData(ControllerType.Pro_Xpress_AC2000, 24, GetType(PlatinumPro.HistoryScalesVer23))>
+    <InlineData(ControllerType.Pro_Xpress, 24, GetType(Controller_403_Tables.HistoryScales))>
+    <InlineData(ControllerType.Pro_Xpress, 26, GetType(PlatinumPro.HistoryScalesBreNew))>
+    <InlineData(ControllerType.Pro_Xpress_AC2000, 26, GetType(PlatinumPro.HistoryScalesAC2000))>
+    <InlineData(ControllerType.Pro_Xpress_AC2000, -1, GetType(PlatinumPro.HistoryScalesAC2000))>
+    Public Sub TheFactoryPicksTheScaleHistoryByModelAndMemoryVersion(model As ControllerType, version As Short, expected As Type)
+        Dim factory As New PlatinumPro.PlatinumProTableFactory(model, version, Nothing)
+        Assert.IsType(expected, factory.CreateTable("History", "Scale History"))
+    End Sub
+
+    <Fact>
+    Public Sub TheFactoryAnswersAnUnknownKeyWithNothing()
+        Dim factory As New PlatinumPro.PlatinumProTableFactory(ControllerType.Pro_Xpress, 26, Nothing)
+        Assert.IsType(Of PlatinumPro.ScaleLayout)(factory.CreateTable("scale", "Scale Layout"))
+        Assert.Null(factory.CreateTable("Scale", "Scale layout"))
+    End Sub
+
+    Private Function Preferences(command As Integer, size As Integer, version As Integer) As TablesPreferencesInitiator
+        Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
+        prefs.EventManager = m_objEventManager
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        For Each pair As String() In {New String() {"PP_Stop", "Stop"}, New String() {"PP_Auto", "Auto"}, New String() {"PP_Manual", "Manual"}}
+            Dim word As New ControllerLanguage(Lang.ENGLISH)
+            word.KeyLanguagesStr.AddRange({pair(0), pair(1), ""})
+            words.Add(word, pair(0))
+        Next
+        prefs.LangCollection = words
+        prefs.m_objControllerCommandsSet = <Commands><%= New XElement("Command_" & command, <Size><%= size %></Size>, <Version><%= version %></Version>) %></Commands>
+        Return prefs
+    End Function
+
+    Private Function ShowGrid(dg_table As datagridTable) As datagridDisplay
+        Dim form As New Form
+        Dim grid As New DataGridView
+        Dim caption As New Label
+        form.Controls.Add(grid)
+        form.Controls.Add(caption)
+        form.Show()
+        m_listForms.Add(form)
+        grid.AllowUserToAddRows = False
+        grid.DataSource = dg_table.GetDataTable
+        Dim dgFormat As New datagridFormat
+        dgFormat.Initialize(dg_table.GetDataTable)
+        Return New datagridDisplay(grid, caption, dgFormat)
+    End Function
+
+    ''' <summary>
+    ''' Runs an edit's validation, closing the range message it may show (as the user would).
+    ''' </summary>
+    Private Sub Validate(table As cTable, row As Integer, col As Integer, dg_table As datagridTable)
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If shown.Modal AndAlso Not m_listForms.Contains(shown) Then shown.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            table.ValueValidation(row, col, dg_table)
+        Finally
+            closer.Stop()
+            closer.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NippleFlushingShowsTheControllersProgramAndSendsTheEditBack()
+        Dim bytes(NIPPLE_FLUSH_SIZE - 1) As Byte
+        BitConverter.GetBytes(CShort(390)).CopyTo(bytes, 2)   ' row 1 starts 06:30
+        bytes(41) = 5                                          ' for 5 minutes
+        bytes(61) = 1                                          ' Auto
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(NIPPLE_FLUSH).Bytes = bytes
+        Dim table As cTable = New PlatinumPro.PlatinumProTableFactory(ControllerType.Pro_Xpress, 26, Nothing).CreateTable("Service", "Nipple Flushing")
+
+        table.InitializeTable(Preferences(NIPPLE_FLUSH, NIPPLE_FLUSH_SIZE, 1))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("06:30", dg_table(1, 0).ToString)
+        Assert.Equal("5", dg_table(1, 1).ToString)
+        Assert.Equal("Auto", dg_table(1, 2).ToString)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        ' An on-time is one byte: 300 minutes is refused and the last value comes back.
+        dg_table(1, 1) = "300"
+        Validate(table, 1, 1, dg_table)
+        Assert.Equal("5", dg_table(1, 1).ToString)
+        dg_table(1, 1) = "12"
+        Validate(table, 1, 1, dg_table)
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(NIPPLE_FLUSH).Bytes
+        Assert.Equal(CShort(390), BitConverter.ToInt16(sent, 2))
+        Assert.Equal(CByte(12), sent(41))
+        Assert.Equal(CByte(1), sent(61))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each shown As Form In m_listForms
+            shown.Dispose()
+        Next
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch
+        End Try
+    End Sub
+End Class
