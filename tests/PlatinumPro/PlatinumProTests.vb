@@ -30,6 +30,7 @@ Public Class PlatinumProTests
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="4" ProtocolVersion="515" SubType="0" BigEndian="false">
                     <Table Command="139" Size="80"/>
+                    <Table Command="28" Size="44"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -144,6 +145,41 @@ Public Class PlatinumProTests
         Assert.Equal(CShort(390), BitConverter.ToInt16(sent, 2))
         Assert.Equal(CByte(12), sent(41))
         Assert.Equal(CByte(1), sent(61))
+    End Sub
+
+    <Fact>
+    Public Sub TheOutputMapDownloadGivesEachDeviceItsCard()
+        ' Two 22-byte records: device ID (group, device number, IO type), channel, slot, card
+        ' number, box, card type, card kind, minimum and maximum volt.
+        Dim bytes As New List(Of Byte)
+        For Each device As Byte In {0, 1}
+            bytes.AddRange({3, device, 0, DeviceIOType.Relay})
+            bytes.AddRange(BitConverter.GetBytes(CShort(8 + device)))
+            bytes.AddRange(BitConverter.GetBytes(2S))
+            bytes.AddRange(BitConverter.GetBytes(1S))
+            bytes.AddRange(BitConverter.GetBytes(0S))
+            bytes.AddRange({If(device = 0, RelayCardType.NORMALY_CLOSE, RelayCardType.NORMALY_OPEN), CARD_KIND.RELAY_CARD})
+            bytes.AddRange(BitConverter.GetBytes(0.0F))
+            bytes.AddRange(BitConverter.GetBytes(0.0F))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(28).Bytes = bytes.ToArray()
+        Dim table As New PlatinumPro.ControllerOutputDeviceMap With {.MemoryVersion = 26}
+
+        table.InitializeTable(Preferences(28, 44, 1))
+        ' The program asks the controller for the size of this table (GetCommandSize).
+        Assert.True(table.ReadTableSizeFromController)
+        table.TableSize = 44
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+
+        Dim devices As List(Of DeviceConfigData) = table.GetConfiguration(PlatinumPro.ConfigurationData.ConfigurationType.Output)
+        Assert.Equal(2, devices.Count)
+        Assert.Equal(2S, devices(1).Number)
+        Assert.Equal(CByte(3), devices(1).DeviceID.GroupID)
+        Assert.Equal(9S, devices(1).AbsChannel)
+        Assert.Equal(CARD_KIND.RELAY_CARD, devices(1).CardKind)
+        Assert.Equal(CByte(1), devices(0).NormalyClose)
+        Assert.Equal(CByte(0), devices(1).NormalyClose)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
