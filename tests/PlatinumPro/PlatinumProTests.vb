@@ -54,7 +54,7 @@ Public Class PlatinumProTests
     End Sub
 
     <Fact>
-    Public Sub TheFactoryAnswersAnUnknownKeyWithNothing()
+    Public Sub TheFactoryKeyIgnoresTheMenusCaseButNotTheTables()
         Dim factory As New PlatinumPro.PlatinumProTableFactory(ControllerType.Pro_Xpress, 26, Nothing)
         Assert.IsType(Of PlatinumPro.ScaleLayout)(factory.CreateTable("scale", "Scale Layout"))
         Assert.Null(factory.CreateTable("Scale", "Scale layout"))
