@@ -223,7 +223,7 @@ Public Class cControl2_82
     ''' </summary>
     Private Sub ShowStatusParametersValuesInMainScreen()
         'Status Textbox top:
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.GrowthDay, m_objMainScreen.MainScreen.Day, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Growth_Day, m_objMainScreen.MainScreen.Day, m_intControllerNumber)
         ' The growth day is kept on the controller and copied to the configurator, which every
         ' table is initialised with.
         m_intGrowthDay = m_objMainScreen.MainScreen.Day

@@ -1,4 +1,4 @@
-Imports FarmNet.Controller_403_Tables.modConsts
+Imports Controller_403_Tables.modConsts
 Imports DalnoMex
 Imports SolnoLio
 

@@ -40,7 +40,7 @@ Public Class cControl_AC2000Breeder
                 ' The Feed Cycle menu uses Skip as its main table and carries FeedCycle as the
                 ' related table.
                 TableObj = New AC2000_Breeder.Skip
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.FeedCycle())
+                _TableRelatedObjectList.Add(New AC2000_Breeder.FeedCycle())
             Case Else
                 MyBase.ControlMenuTables(SelectedTableName)
         End Select
@@ -51,14 +51,14 @@ Public Class cControl_AC2000Breeder
                 TableObj = New AC2000_Breeder.ManagementTimeAndGrowthDay
                 ' Growth day and time tables come from the broiler set, while the day and feed
                 ' cycles come from the breeder set.
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Broiler.ACGrowthDay)
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Broiler.ACTimeTable)
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.DayCycle)
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.FeedCycle)
+                _TableRelatedObjectList.Add(New AC2000_Broiler.ACGrowthDay)
+                _TableRelatedObjectList.Add(New AC2000_Broiler.ACTimeTable)
+                _TableRelatedObjectList.Add(New AC2000_Breeder.DayCycle)
+                _TableRelatedObjectList.Add(New AC2000_Breeder.FeedCycle)
             Case "Mortality"
                 TableObj = New AC2000_Breeder.NewMortalityManagement
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.MaleMortalityUpdate)
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.FemaleMortalityUpdate)
+                _TableRelatedObjectList.Add(New AC2000_Breeder.MaleMortalityUpdate)
+                _TableRelatedObjectList.Add(New AC2000_Breeder.FemaleMortalityUpdate)
             Case Else
                 MyBase.ManagmentMenuTables(SelectedTableName)
         End Select
@@ -66,28 +66,28 @@ Public Class cControl_AC2000Breeder
     Public Overrides Sub SetReferenceToHistoryCommand(ByRef _TableObj As SolnoLio.cTable, ByRef RequestedTableKey As String)
         Select Case RequestedTableKey
             Case "Management Mortality"
-                _TableObj = New FarmNet.AC2000_Breeder.MortalityManagement()
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.MaleMortalityHistory())
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.MaleMortalityUpdate)
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.FemaleMortalityUpdate)
+                _TableObj = New AC2000_Breeder.MortalityManagement()
+                _TableRelatedObjectList.Add(New AC2000_Breeder.MaleMortalityHistory())
+                _TableRelatedObjectList.Add(New AC2000_Breeder.MaleMortalityUpdate)
+                _TableRelatedObjectList.Add(New AC2000_Breeder.FemaleMortalityUpdate)
                 ' Clearing the key marks the request as handled by a breeder table.
                 RequestedTableKey = ""
             Case "Mortality"
-                _TableObj = New FarmNet.AC2000_Breeder.NewHistoryMortality()
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.MaleMortalityHistory())
+                _TableObj = New AC2000_Breeder.NewHistoryMortality()
+                _TableRelatedObjectList.Add(New AC2000_Breeder.MaleMortalityHistory())
                 RequestedTableKey = ""
             Case "Management Poultry Count"
-                _TableObj = New FarmNet.AC2000_Breeder.PoultryCount()
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.InitiatePoultry)
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.MaleMortalityHistory())
+                _TableObj = New AC2000_Breeder.PoultryCount()
+                _TableRelatedObjectList.Add(New AC2000_Breeder.InitiatePoultry)
+                _TableRelatedObjectList.Add(New AC2000_Breeder.MaleMortalityHistory())
                 RequestedTableKey = ""
             Case "Eggs"
-                _TableObj = New FarmNet.AC2000_Breeder.NewHistoryEggs
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.HatchesHistory())
+                _TableObj = New AC2000_Breeder.NewHistoryEggs
+                _TableRelatedObjectList.Add(New AC2000_Breeder.HatchesHistory())
                 RequestedTableKey = ""
             Case "Management Egg Inventory"
-                _TableObj = New FarmNet.AC2000_Breeder.ManagementEggs()
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.HatchesHistory())
+                _TableObj = New AC2000_Breeder.ManagementEggs()
+                _TableRelatedObjectList.Add(New AC2000_Breeder.HatchesHistory())
                 _TableRelatedObjectList.Add(New AC2000_Breeder.EggUpdate)
                 _TableRelatedObjectList.Add(New AC2000_Breeder.HatchUpdate)
                 RequestedTableKey = ""
@@ -100,8 +100,8 @@ Public Class cControl_AC2000Breeder
         Select Case SelectedTableName
             Case "Male Female Curve"
                 TableObj = New AC2000_Breeder.MaleFemaleCurve()
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.CurveFemale())
-                _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.CurveMale)
+                _TableRelatedObjectList.Add(New AC2000_Breeder.CurveFemale())
+                _TableRelatedObjectList.Add(New AC2000_Breeder.CurveMale)
             Case "Configuration"
                 TableObj = New AC2000_Breeder.Configuration
             Case Else
@@ -111,7 +111,7 @@ Public Class cControl_AC2000Breeder
 
     Public Overrides Sub CreateMainScreenObject()
         ' The breeder main screen replaces the broiler one for this controller.
-        m_objMainScreen = New FarmNet.AC2000_Breeder.General.MainScreen
+        m_objMainScreen = New AC2000_Breeder.General.MainScreen
     End Sub
 
 
@@ -123,10 +123,10 @@ Public Class cControl_AC2000Breeder
         End If
         Dim _enuMainScreenTableReadProcessState As MainScreenTableReadProcessStates
         Try
-            ' Any result other than NO_ERROR ends the read before alarms or display values are
+            ' A failed read ends the read before alarms or display values are
             ' touched.
-            Dim conPhase As Object = m_objMainScreen.ReadMainScreen(m_intControllerNumber, config_set.comm_set.ReloadProtocolConfig)
-            If conPhase <> ProtocolError.NO_ERROR Then
+            Dim conPhase As Object = m_objMainScreen.ReadData(m_intControllerNumber, 0)
+            If Not conPhase Then
                 Return MainScreenTableReadProcessStates.EXIT_WITH_ERROR
             End If
         Catch ex As Exception
@@ -335,23 +335,23 @@ Public Class cControl_AC2000Breeder
 
                 Select Case _strTableName
                     Case "Last 24", "Water"
-                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "NewWaterPulse", New FarmNet.AC2000_Broiler.NewWaterPulse)
+                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "NewWaterPulse", New AC2000_Broiler.NewWaterPulse)
                     Case "Heaters"
-                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater2", New FarmNet.AC2000_Broiler.HistoryHeater2)
-                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater3", New FarmNet.AC2000_Broiler.HistoryHeater3)
+                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater2", New AC2000_Broiler.HistoryHeater2)
+                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater3", New AC2000_Broiler.HistoryHeater3)
                         ' With a minor version of 2 or less, only heaters 2 and 3 are related.
                         ' Each call overwrites the flag, so the last call decides whether
                         ' InitiateRelatedTable runs.
                         If CtrlVerMinor > 2 Then
-                            m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater4", New FarmNet.AC2000_Broiler.HistoryHeater4)
-                            m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater5", New FarmNet.AC2000_Broiler.HistoryHeater5)
-                            m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater6", New FarmNet.AC2000_Broiler.HistoryHeater6)
+                            m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater4", New AC2000_Broiler.HistoryHeater4)
+                            m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater5", New AC2000_Broiler.HistoryHeater5)
+                            m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HistoryHeater6", New AC2000_Broiler.HistoryHeater6)
                         End If
                     Case "Mortality"
-                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "MaleMortalityHistory", New FarmNet.AC2000_Breeder.MaleMortalityHistory)
+                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "MaleMortalityHistory", New AC2000_Breeder.MaleMortalityHistory)
                     Case "Eggs"
-                        _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.HatchesHistory)
-                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HatchesHistory", New FarmNet.AC2000_Breeder.HatchesHistory)
+                        _TableRelatedObjectList.Add(New AC2000_Breeder.HatchesHistory)
+                        m_boolRelaytedTableAdded = AddRelaytedTableToCollectTable(ListCollectTables(i).TableName, "HatchesHistory", New AC2000_Breeder.HatchesHistory)
                 End Select
 
                 ' This follows m_enumACType, not the IsBreeder property, which always returns True
@@ -373,13 +373,13 @@ Public Class cControl_AC2000Breeder
     End Sub
     Protected Overrides Sub Collect_CreateNoneHistoryTablesObjects(ByRef ListCollectTables As List(Of Object))
         If IsTableSelectForCollect("Poultry Count") Then
-            AddCollectTableToCollectList(ListCollectTables, "Poultry Count", New FarmNet.AC2000_Breeder.PoultryCount)
+            AddCollectTableToCollectList(ListCollectTables, "Poultry Count", New AC2000_Breeder.PoultryCount)
             ' The growth day serves as the controller table index. The same index is set on
             ' MaleMortalityHistory, which is item 1 of the related list.
             ListCollectTables(ListCollectTables.Count - 1).CurrentControllerTableIndex = m_objTablesConfigurator.GrowthDay
             _TableRelatedObjectList = New List(Of Object)
-            _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.InitiatePoultry)
-            _TableRelatedObjectList.Add(New FarmNet.AC2000_Breeder.MaleMortalityHistory)
+            _TableRelatedObjectList.Add(New AC2000_Breeder.InitiatePoultry)
+            _TableRelatedObjectList.Add(New AC2000_Breeder.MaleMortalityHistory)
             _TableRelatedObjectList(1).CurrentControllerTableIndex = m_objTablesConfigurator.GrowthDay
         End If
         ' The base runs after the breeder Poultry Count, so that entry comes first in the list.

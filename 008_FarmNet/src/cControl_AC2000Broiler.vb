@@ -104,7 +104,7 @@ Public Class cControl_AC2000Broiler
 
         Dim data As Object
         Try       'read the main screen array of the controller
-            If CType(m_objMainScreen, AC2000_Broiler.MainScreen).ReadMainScreen(m_intControllerNumber, modGlobals.config_set.comm_set.ReloadProtocolConfig) <> ProtocolError.NONE Then
+            If Not CType(m_objMainScreen, AC2000_Broiler.MainScreen).ReadData(m_intControllerNumber, 0) Then
                 Return MainScreenTableReadProcessStates.READ_ERROR
             End If
         Catch ex As Exception
@@ -158,45 +158,45 @@ Public Class cControl_AC2000Broiler
             ' run and checked.
             load_alarm_value_to_main_screen_array()
 
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.GROWTH_DAY, CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.growth_day, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.GROWTH_DAY, CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.growth_day, m_intControllerNumber)
             ' The growth day kept here becomes the starting table index for history tables in
             ' SetReferenceToHistoryCommand.
-            m_objTablesConfigurator.GrowthDay = CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.growth_day
+            m_objTablesConfigurator.GrowthDay = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.growth_day
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CONTROLLER_TIME, m_strControllerTime, m_intControllerNumber)
 
             ' Set points arrive in hundredths of a degree; for example, 2550 becomes 25.5 before
             ' TempToView converts it to the display unit.
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SET_POINT, CType(MainScreen, AC2000_Broiler.MainScreen).TempToView(CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.target / 100), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_MINIMUM_SET_POINT, CType(MainScreen, AC2000_Broiler.MainScreen).TempToView(CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.heat_temp / 100), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_MAXIMUM_SET_POINT, CType(MainScreen, AC2000_Broiler.MainScreen).TempToView(CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.cool_temp / 100), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SET_POINT, CType(MainScreen, AC2000_Broiler.MainScreen).TempToView(CType(MainScreen, AC2000_Broiler.MainScreen).l.target / 100), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_MINIMUM_SET_POINT, CType(MainScreen, AC2000_Broiler.MainScreen).TempToView(CType(MainScreen, AC2000_Broiler.MainScreen).l.heat_temp / 100), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_MAXIMUM_SET_POINT, CType(MainScreen, AC2000_Broiler.MainScreen).TempToView(CType(MainScreen, AC2000_Broiler.MainScreen).l.cool_temp / 100), m_intControllerNumber)
 
             ' Major and minor are tested separately. So 8.12 and 8.15 pass, but 9.5 does not
             ' because its minor is below 12.
             If (m_intControllerVerMajor >= 8 And m_intControllerVerMinor >= 12) Then
                 ' From this version on, humidity set points arrive in whole percent and are shown
                 ' as they are. Both humidity keys receive the same value.
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.target_humidity, "##0"), m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY2_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.target_humidity, "##0"), m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.target_humidity, "##0"), m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY2_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.target_humidity, "##0"), m_intControllerNumber)
             Else
                 ' Older versions send tenths of a percent; for example, 655 becomes 65.5 and is
                 ' shown without decimals.
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.target_humidity / 10, "##0"), m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY2_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.target_humidity / 10, "##0"), m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.target_humidity / 10, "##0"), m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUMIDITY2_SET_POINT, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.target_humidity / 10, "##0"), m_intControllerNumber)
             End If
             'a new way to view temp
             If (m_intControllerVerMajor >= 8 And m_intControllerVerMinor >= 12) Then
 
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_1, CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.TemperatureSensor_1, m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_2, CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.TemperatureSensor_2, m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_3, CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.TemperatureSensor_3, m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_4, CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.TemperatureSensor_4, m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_5, CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.TemperatureSensor_5, m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_6, CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.TemperatureSensor_6, m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_1, MainScreen.l.TemperatureSensor_1, m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_2, MainScreen.l.TemperatureSensor_2, m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_3, MainScreen.l.TemperatureSensor_3, m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_4, MainScreen.l.TemperatureSensor_4, m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_5, MainScreen.l.TemperatureSensor_5, m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMPERATURE_SENSOR_6, MainScreen.l.TemperatureSensor_6, m_intControllerNumber)
 
             End If
             'End temp
 
-            Dim data_str As Object = CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.target_pressure
+            Dim data_str As Object = CType(MainScreen, AC2000_Broiler.MainScreen).l.target_pressure
 
             ' The pressure conversion depends on type and version. Majors 0 to 7 use the AC2000
             ' form. Later majors with minor 0 to 11 use the PLUS_SE form, and all others use the
@@ -207,7 +207,7 @@ Public Class cControl_AC2000Broiler
                     If (m_intControllerVerMajor >= 0 And m_intControllerVerMajor <= 7) Then
                         data_str = CType(MainScreen, AC2000_Broiler.MainScreen).Pressure_Convert_AC2000(data_str)
                     ElseIf (m_intControllerVerMinor >= 0 And m_intControllerVerMinor <= 11) Then
-                        data_str = CType(MainScreen, AC2000_Broiler.MainScreen).PressureConvert_AC2000PLUS_SE(data_str)
+                        data_str = CType(MainScreen, AC2000_Broiler.MainScreen).PressureConvert_AC2000PLUS_SE(data_str, DataDirection.From_Bord_Data)
                     Else
                         data_str = CType(MainScreen, AC2000_Broiler.MainScreen).PressureConvert_NEW_FOR_AC2000(data_str)
                     End If
@@ -219,13 +219,13 @@ Public Class cControl_AC2000Broiler
 
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VENT_MODE, CType(m_objMainScreen, AC2000_Broiler.MainScreen).VentMode, m_intControllerNumber)    'vent mode
 
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VENT_LEVEL, CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.vent_level, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VENT_LEVEL, CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.vent_level, m_intControllerNumber)
 
-            data = CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.inside_temp
+            data = CType(MainScreen, AC2000_Broiler.MainScreen).l.inside_temp
             data_str = CType(MainScreen, AC2000_Broiler.MainScreen).TempToView_Int(data)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.INSIDE_TEMP, data_str, m_intControllerNumber)
 
-            data = CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.humidity
+            data = CType(MainScreen, AC2000_Broiler.MainScreen).l.humidity
             If (m_intControllerVerMajor >= 8 And m_intControllerVerMinor >= 12) Then
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.INSIDE_RH, Format(data, "#0.0"), m_intControllerNumber)
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.INSIDE_RH2, Format(data, "#0.0"), m_intControllerNumber)
@@ -243,10 +243,10 @@ Public Class cControl_AC2000Broiler
 
             ' Outside temperatures below -2000 or exactly 25500 are shown as "---" and are never
             ' passed to the unit conversion.
-            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.temp_out < -2000) Or (CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.temp_out = 25500) Then
+            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.temp_out < -2000) Or (CType(MainScreen, AC2000_Broiler.MainScreen).l.temp_out = 25500) Then
                 data = "---"
             Else
-                data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.temp_out
+                data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.temp_out
 
                 data = CType(MainScreen, AC2000_Broiler.MainScreen).TempToView_Int(data)
             End If
@@ -259,10 +259,10 @@ Public Class cControl_AC2000Broiler
             ' Wind chill is updated only from minor 8, whatever the major. Values below -2000 are
             ' shown as "---".
             If m_intControllerVerMinor >= 8 Then
-                If CType(MainScreen, AC2000_Broiler.MainScreen).WindChill < -2000 Then
+                If MainScreen.l.WindChill < -2000 Then
                     data = "---"
                 Else
-                    data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).WindChill
+                    data = m_objMainScreen.l.WindChill
                     data = CType(MainScreen, AC2000_Broiler.MainScreen).TempToView_Int(data)
                 End If
                 If (IsNumeric(data)) Then
@@ -272,12 +272,12 @@ Public Class cControl_AC2000Broiler
                 End If
             End If
             If (m_intControllerVerMajor >= 8 And m_intControllerVerMinor >= 12) Then
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.OUTSIDE_RH, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.humidity_out, "#0.0"), m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.OUTSIDE_RH, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.humidity_out, "#0.0"), m_intControllerNumber)
             Else
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.OUTSIDE_RH, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.humidity_out / 10, "#0.0"), m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.OUTSIDE_RH, Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.humidity_out / 10, "#0.0"), m_intControllerNumber)
             End If
 
-            data_str = CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.static_pressure
+            data_str = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.static_pressure
 
             ' Same conversion choice as for the pressure set point, so the set point and the
             ' reading stay in the same unit.
@@ -286,7 +286,7 @@ Public Class cControl_AC2000Broiler
                     If (m_intControllerVerMajor >= 0 And m_intControllerVerMajor <= 7) Then
                         data_str = CType(MainScreen, AC2000_Broiler.MainScreen).Pressure_Convert_AC2000(data_str)
                     ElseIf (m_intControllerVerMinor >= 0 And m_intControllerVerMinor <= 11) Then
-                        data_str = CType(MainScreen, AC2000_Broiler.MainScreen).PressureConvert_AC2000PLUS_SE(data_str)
+                        data_str = CType(MainScreen, AC2000_Broiler.MainScreen).PressureConvert_AC2000PLUS_SE(data_str, DataDirection.From_Bord_Data)
                     Else
                         data_str = CType(MainScreen, AC2000_Broiler.MainScreen).PressureConvert_NEW_FOR_AC2000(data_str)
                     End If
@@ -305,56 +305,56 @@ Public Class cControl_AC2000Broiler
                     ' CO2 is shown only for these three types and only from minor 11. A sensor
                     ' value of -1 means no sensor and is shown as "---".
                     If (m_intControllerVerMinor >= 11) Then     ' hard coded to AC_PRO_2_PLUS 6.0
-                        If CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.CO2Sensor = -1 Then
+                        If MainScreen.l.CO2Sensor = -1 Then
                             data_str = "---"
                             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CO2, data_str, m_intControllerNumber)
                         Else
-                            data_str = CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.CO2Sensor
+                            data_str = MainScreen.l.CO2Sensor
                             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CO2, data_str, m_intControllerNumber)
                         End If
 
-                        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CO2_SETPOINT, CType(MainScreen, AC2000_Broiler.MainScreen).MainScreen.CO2Target, m_intControllerNumber)
+                        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CO2_SETPOINT, MainScreen.l.CO2Target, m_intControllerNumber)
                     End If
 
 
             End Select
 
-            data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).weight(0)
+            data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.weight(0)
             ' Scale weights arrive in grams and are shown in kilograms; for example, 2350 becomes
             ' "2.350".
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.WEIGHT_1, Format(data / 1000, "#0.000"), m_intControllerNumber) 'weight1
 
             ' Weights 2 and 3 are shown only from major 8. Below that, only weight 1 is updated.
             If m_intControllerVerMajor >= 8 And m_intControllerVerMinor < 13 Then
-                data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).weight(1)
+                data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.weight(1)
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.WEIGHT_2, Format(data / 1000, "#0.000"), m_intControllerNumber)
-                data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).weight(2)
+                data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.weight(2)
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.WEIGHT_3, Format(data / 1000, "#0.000"), m_intControllerNumber)
             End If
             If m_intControllerVerMajor >= 8 And m_intControllerVerMinor >= 13 Then
-                data = Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).weight(1) / 1000, "#0.000")
+                data = Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.weight(1) / 1000, "#0.000")
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.WEIGHT_2, data, m_intControllerNumber)
-                data = Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).weight(2) / 1000, "#0.000")
+                data = Format(CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.weight(2) / 1000, "#0.000")
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.WEIGHT_3, data, m_intControllerNumber)
             End If
-            data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).daily_water
+            data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.daily_water
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.DAILY_WATER, Format(data, "#####0"), m_intControllerNumber) 'daily water
-            data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).daily_feed
+            data = CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.daily_feed
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.DAILY_FEED, Format(data, "#####0"), m_intControllerNumber) 'daily feed
             ' A status of exactly 1 means On; any other value is shown as Off.
-            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.heater = 1) Then
+            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.heater = 1) Then
                 data = CType(m_objLanguageControl("Ac2_On"), String)
             Else
                 data = CType(m_objLanguageControl("Ac2_Off"), String)
             End If
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.RELAY_STATUS_126, data, m_intControllerNumber)
-            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.cooling = 1) Then
+            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.cooling = 1) Then
                 data = CType(m_objLanguageControl("Ac2_On"), String)
             Else
                 data = CType(m_objLanguageControl("Ac2_Off"), String)
             End If
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.RELAY_STATUS_133, data, m_intControllerNumber)
-            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).MainScreen.foggers = 1) Then
+            If (CType(m_objMainScreen, AC2000_Broiler.MainScreen).l.foggers = 1) Then
                 data = CType(m_objLanguageControl("Ac2_On"), String)
             Else
                 data = CType(m_objLanguageControl("Ac2_Off"), String)
@@ -1394,7 +1394,7 @@ Public Class cControl_AC2000Broiler
         Return ""
     End Function
 
-    Protected Overrides Function GetTotalInstalledDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As DalnoMex.TypeOfIO = DalnoMex.TypeOfIO.OUT) As Integer
+    Protected Overrides Function GetTotalInstalledDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As DalnoMex.TypeOfIO = DalnoMex.TypeOfIO.Relay) As Integer
         Select Case DeviceGroupName
             Case "Heat"
                 ' Installed heaters are counted as names containing HEAT with LOW plus those
@@ -1435,7 +1435,7 @@ Public Class cControl_AC2000Broiler
     ''' <returns>-1 in the case that the controller not supported unliimt number of devices in the type that requested
     ''' number of max devices for the device type that requested (not includes the not connected devices)</returns>
     ''' <remarks></remarks>
-    Protected Overrides Function GetMaxDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As DalnoMex.TypeOfIO = DalnoMex.TypeOfIO.IN_OUT) As Integer
+    Protected Overrides Function GetMaxDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As DalnoMex.TypeOfIO = DalnoMex.TypeOfIO.Analog) As Integer
         Select Case DeviceGroupName
             Case "Temperature"
                 ' Fixed at six, which matches the six temperature sensor keys on the main screen.
@@ -1443,36 +1443,36 @@ Public Class cControl_AC2000Broiler
             Case "Heat"
                 ' The maximum is counted over every known relay name from the language table, not
                 ' over the installed layout.
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("LOW")) + m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("HIGH"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("LOW")) + m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("HIGH"))
             Case "RadiantLow"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("LOW"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("LOW"))
             Case "RadiantHigh"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("HIGH"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("HIGH"))
 
             Case "TunnelFan"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("GROUP"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("GROUP"))
             Case "StirFan"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("CIRCULATION"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("CIRCULATION"))
             Case "Cool"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("COOL"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("COOL"))
 
             Case "Fogger"
 
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("FOGGER"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("FOGGER"))
             Case "TunnelOpen"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("TUNNEL") And x.ToUpper.Contains("OPEN"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("TUNNEL") And x.ToUpper.Contains("OPEN"))
             Case "CurtainOpen"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("CURT") And x.ToUpper.Contains("OPEN"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("CURT") And x.ToUpper.Contains("OPEN"))
             Case "InletOpen"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("INLET") And x.ToUpper.Contains("OPEN"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("INLET") And x.ToUpper.Contains("OPEN"))
 
             Case "ExtraSystem"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("EXTRA"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("EXTRA"))
 
             Case "Feed"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("FEED"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("FEED"))
             Case "Light"
-                Return m_listStrRelaysEnglishNames.Count(Function(x) x.ToUpper.Contains("LIGHT"))
+                Return m_listStrRelaysEnglishNames.AsEnumerable.Count(Function(x) x.ToUpper.Contains("LIGHT"))
             Case Else
                 Return 0
         End Select

@@ -281,7 +281,7 @@ Public Class cControl_RFS6
 
             m_objControllerMenus = New SolnoLio.clsControllerMenu(m_strControlTypeLanguageFile)
             ' Menus are selected by type and version as {major, minor, revision}, e.g. {5, 2, 0}.
-            boolBuildMenuSucceed = m_objControllerMenus.BuildMenu(enumControllerType, New Integer() {m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision})
+            boolBuildMenuSucceed = m_objControllerMenus.BuildMenu(enumControllerType, New Integer() {m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision}, "")
 
         Catch ex As Exception
             boolBuildMenuSucceed = False

@@ -749,7 +749,7 @@ Public Class cControl_Rsw2
     ''' The device counts are fixed for RSW2. Any other group name returns the Integer default of 0.
     ''' The same rule applies to the maximum counts below.
     ''' </summary>
-    Protected Overrides Function GetTotalInstalledDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As TypeOfIO = TypeOfIO.Relays) As Integer
+    Protected Overrides Function GetTotalInstalledDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As TypeOfIO = TypeOfIO.Relay) As Integer
 
         Select Case DeviceGroupName
             Case "Auger"
@@ -763,7 +763,7 @@ Public Class cControl_Rsw2
         End Select
 
     End Function
-    Protected Overrides Function GetMaxDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As TypeOfIO = TypeOfIO.Relays_Power) As Integer
+    Protected Overrides Function GetMaxDevicesForGroup(ByVal DeviceGroupName As String, Optional ByVal _TypeOfIO As TypeOfIO = TypeOfIO.Analog) As Integer
         Select Case DeviceGroupName
             Case "Auger"
                 Return 2

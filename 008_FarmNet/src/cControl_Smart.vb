@@ -176,18 +176,18 @@ Public Class cControl_Smart
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.AVERAGE_TEMP, m_objMainScreen.AverageTemperature, m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TARGET_TEMP, m_objMainScreen.TargetTemperature, m_intControllerNumber)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_1, m_objMainScreen.TemperatureSensor(TemeratureSensors.Temp_1), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_1, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor1), m_intControllerNumber)
         ' The calibration fields take the live readings on every refresh, so the Calibration
         ' table starts from the latest values.
-        m_objTablesConfigurator.CalibSensor1 = m_objMainScreen.TemperatureSensor(TemeratureSensors.Temp_1)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_2, m_objMainScreen.TemperatureSensor(TemeratureSensors.Temp_2), m_intControllerNumber)
-        m_objTablesConfigurator.CalibSensor2 = m_objMainScreen.TemperatureSensor(TemeratureSensors.Temp_2)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_3, m_objMainScreen.TemperatureSensor(TemeratureSensors.Temp_3), m_intControllerNumber)
+        m_objTablesConfigurator.CalibSensor1 = m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor1)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_2, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor2), m_intControllerNumber)
+        m_objTablesConfigurator.CalibSensor2 = m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor2)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_3, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor3), m_intControllerNumber)
 
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.OUT_TEMP, m_objMainScreen.OutsideTemperatureRead, m_intControllerNumber)
         ' Sensor 3 is read again with the extra flag for calibration. The displayed OUT_TEMP
         ' comes from OutsideTemperatureRead instead.
-        m_objTablesConfigurator.CalibSensor3 = m_objMainScreen.TemperatureSensor(TemeratureSensors.Temp_3, True)
+        m_objTablesConfigurator.CalibSensor3 = m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor3, True)
 
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURRENT_HUM, m_objMainScreen.Humidity, m_intControllerNumber)
         m_objTablesConfigurator.CalibSensor4 = m_objMainScreen.Humidity
@@ -225,13 +225,13 @@ Public Class cControl_Smart
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Pos1, m_objMainScreen.Curtain_Pos1, m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Pos2, m_objMainScreen.Curtain_Pos2, m_intControllerNumber)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HEAT, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.HEAT), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HEAT2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.HEAT2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HEAT, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.FLOOR_HEAT), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HEAT2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.ROOM_HEAT), m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.COOL, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.COOL), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FAN2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.VARIABLE_FAN), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FAN, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.FAN), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURTAIN, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURTAIN2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FAN2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.VAR_SPEED_FAN), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FAN, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.ON_OFF_FAN), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURTAIN, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN_OPEN), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURTAIN2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN_CLOSE), m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.EXTRA_TIME, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.TIMER), m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.LIGHT, m_objMainScreen.Light, m_intControllerNumber)
     End Sub

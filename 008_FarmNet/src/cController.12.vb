@@ -287,7 +287,9 @@ Public Class EmptyController
             For Each assem In Assembly.GetExecutingAssembly.GetReferencedAssemblies
                 If assem.Name = AssemblyName Then
                     'load that assembly
-                    generatedData = CType(Assembly.Load(assem).CreateInstance(AssemblyName + "." + TableClassName), cTable)
+                    ' The table parts keep their tables under their own root namespace (the assembly "4.03 Tables" holds Controller_403_Tables), so the type is taken by its name.
+                    Dim tableType As Type = Assembly.Load(assem).GetTypes().FirstOrDefault(Function(t) t.Name = TableClassName AndAlso Not t.IsNested)
+                    If tableType IsNot Nothing Then generatedData = CType(Activator.CreateInstance(tableType), cTable)
                 End If
             Next
         Catch ex As Exception

@@ -141,7 +141,7 @@ Partial Public MustInherit Class cController
                     ActiveAlarms.Add(alarm)
                 Next
             Else
-                Dim alarms = TryCast(ControllerAlarms, cNetAlarm)
+                Dim alarms = TryCast(ControllerAlarms, SolnoLio.cNetAlarm)
                 If alarms IsNot Nothing AndAlso alarms.AlarmsIDs.Count > 0 Then
                     Dim alarmTime = Now
                     Dim structControllerTime As structDT = Nothing

@@ -82,7 +82,7 @@ Partial Public MustInherit Class cController
             If MainScreenSensorKey = DalnoMex.MainScreenParametersKeys.SampleTime Then
                 m_boolAddTimeColumn = False
             End If
-            If MainScreenSensorKey = DalnoMex.MainScreenParametersKeys.GrowthDay Then
+            If MainScreenSensorKey = DalnoMex.MainScreenParametersKeys.Growth_Day Then
                 m_boolAddGrowthDayColumn = False
             End If
             objSampleData.Name = MainScreenSensorKey.ToString()
@@ -191,7 +191,7 @@ Partial Public MustInherit Class cController
             MainScreenSensorsData.Columns.Add(DalnoMex.MainScreenParametersKeys.SampleTime.ToString)
         End If
         If m_boolAddGrowthDayColumn Then
-            MainScreenSensorsData.Columns.Add(DalnoMex.MainScreenParametersKeys.GrowthDay.ToString)
+            MainScreenSensorsData.Columns.Add(DalnoMex.MainScreenParametersKeys.Growth_Day.ToString)
         End If
         MainScreenSensorsData.Columns.Add("Flock")
         Try
@@ -225,7 +225,7 @@ Partial Public MustInherit Class cController
             rowObj(DalnoMex.MainScreenParametersKeys.SampleTime.ToString) = m_listObjMainScreenSensorSampleData(0).SampleTime
         End If
         If m_boolAddGrowthDayColumn Then
-            rowObj(DalnoMex.MainScreenParametersKeys.GrowthDay.ToString) = m_intGrowthDay
+            rowObj(DalnoMex.MainScreenParametersKeys.Growth_Day.ToString) = m_intGrowthDay
         End If
         rowObj("Flock") = m_intFlockNumber
         rowObj("CFM") = CFM

@@ -1204,7 +1204,7 @@ Public Class clsSaveAndLoad
     End Sub
 
     ''' <summary>
-    ''' This looks for the type "&lt;assembly&gt;.&lt;TableName&gt;" in each listed assembly the
+    ''' This looks for the type named TableName (not nested) in each listed assembly the
     ''' executing assembly references. Only the first reference with a matching name is tried. It
     ''' returns the first instance created, or Nothing.
     ''' </summary>
@@ -1213,7 +1213,9 @@ Public Class clsSaveAndLoad
             For Each RefAssemItem As Reflection.AssemblyName In System.Reflection.Assembly.GetExecutingAssembly.GetReferencedAssemblies
                 If (RefAssemItem.Name = SingleAssemblyToFind) Then
                     Dim assemblyFull As System.Reflection.Assembly = System.Reflection.Assembly.Load(RefAssemItem)
-                    Dim objtable As Object = assemblyFull.CreateInstance(SingleAssemblyToFind & "." & TableName)
+                    ' A part's tables stand under its root namespace, which is not always the assembly's name ("RSW2 Tables" holds RSW2_Tables): the type is taken by its name.
+                    Dim tableType As Type = assemblyFull.GetTypes().FirstOrDefault(Function(t) t.Name = TableName AndAlso Not t.IsNested)
+                    Dim objtable As Object = If(tableType Is Nothing, Nothing, Activator.CreateInstance(tableType))
                     If (objtable IsNot Nothing) Then
                         Return objtable
                     End If

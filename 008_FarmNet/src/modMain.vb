@@ -74,7 +74,7 @@ Module modMain
 
             Dim OldImageHousesIDList As New List(Of Byte)
 
-            Utilities.WriteLoggerFile("mfrmMain", "LoadApplicationConfig_Set", LoggerLevel.Debug, 0, "Load application config and setting data", 0)
+            Utilities.WriteLoggerFile("mfrmMain", "LoadApplicationConfig_Set", TeldaRo.Logger.LoggerLevel.Debug, 0, "Load application config and setting data", 0)
 
             ' These steps rewrite Config.xml on disk before it is deserialized. They share one
             ' Try, so an exception escaping any of them skips every later step. Only
