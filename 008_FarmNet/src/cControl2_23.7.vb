@@ -444,7 +444,7 @@ Partial Public Class cControl2_23
         timeTable.SetTime = "23:59"
         timeTable.CopyData(DataDirection.FromFormToTable)
         timeTable.TransmitData(m_intControllerNumber)
-        timeTable.DisposeObject()
+        DisposeObject(timeTable)
     End Sub
 
     Protected Overrides Sub UpdateMortalityForBITest()
@@ -474,8 +474,8 @@ Partial Public Class cControl2_23
         birdInv.UpdateMortality(randomGenerator.Next(1, 199), randomGenerator.Next(1, 199), randomGenerator.Next(1, 199), randomGenerator.Next(1, 199))
         birdInv.CopyData(DataDirection.FromFormToTable)
         birdInv.TransmitData(m_intControllerNumber)
-        birdInv.DisposeObject()
-        randomGenerator.DisposeObject()
+        DisposeObject(birdInv)
+        DisposeObject(randomGenerator)
 
     End Sub
 
