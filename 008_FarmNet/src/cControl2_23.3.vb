@@ -228,7 +228,7 @@ Partial Public Class cControl2_23
                 TableObj = New AlarmSetting
                 _TableRelatedObjectList.Add(New Sys_Alarm_Setting)
             Case "Alarm Reset"
-                TableObj = New AlarmReset
+                TableObj = New Ralsator.AlarmReset
             Case "Fail Safe Setting"
                 TableObj = New FailSave
             Case "Password"

@@ -224,14 +224,14 @@ Partial Public Class cControl2_23
         Select Case Relay_Group
             Case Is = RelayGruop.Fan
 
-                Dim FanRelays(2, 1) As modConsts.Relays
+                Dim FanRelays(2, 1) As Ralsator.modConsts.Relays
 
-                FanRelays(0, 0) = modConsts.Relays.FAN_1_HI
-                FanRelays(0, 1) = modConsts.Relays.FAN_1_LO
-                FanRelays(1, 0) = modConsts.Relays.FAN_2_HI
-                FanRelays(1, 1) = modConsts.Relays.FAN_2_LO
-                FanRelays(2, 0) = modConsts.Relays.FAN_3_HI
-                FanRelays(2, 1) = modConsts.Relays.FAN_3_LO
+                FanRelays(0, 0) = Ralsator.modConsts.Relays.FAN_1_HI
+                FanRelays(0, 1) = Ralsator.modConsts.Relays.FAN_1_LO
+                FanRelays(1, 0) = Ralsator.modConsts.Relays.FAN_2_HI
+                FanRelays(1, 1) = Ralsator.modConsts.Relays.FAN_2_LO
+                FanRelays(2, 0) = Ralsator.modConsts.Relays.FAN_3_HI
+                FanRelays(2, 1) = Ralsator.modConsts.Relays.FAN_3_LO
                 ' A fan counts only when both its HI and LO relays exist, and the first complete
                 ' pair returns at once. FoundCount restarts for each fan, so if no pair is
                 ' complete it still holds fan 3's count, which the final test below reads.
@@ -250,14 +250,14 @@ Partial Public Class cControl2_23
 
 
             Case Is = RelayGruop.FAN_DIRECTIONAL
-                For CurrentRelay As modConsts.Relays = modConsts.Relays.FAN_DIRECTIONAL_Start To modConsts.Relays.FAN_DIRECTIONAL_End
+                For CurrentRelay As Ralsator.modConsts.Relays = Ralsator.modConsts.Relays.FAN_DIRECTIONAL_Start To Ralsator.modConsts.Relays.FAN_DIRECTIONAL_End
                     If DalnoMex.Utilities.RelayExist(_RelaysLayout, CurrentRelay) Then
                         FoundCount += 1
                     End If
                 Next CurrentRelay
 
             Case Is = RelayGruop.GENERIC
-                For CurrentRelay As modConsts.Relays = modConsts.Relays.GENERIC_1 To modConsts.Relays.GENERIC_16
+                For CurrentRelay As Ralsator.modConsts.Relays = Ralsator.modConsts.Relays.GENERIC_1 To Ralsator.modConsts.Relays.GENERIC_16
                     If DalnoMex.Utilities.RelayExist(_RelaysLayout, CurrentRelay) Then
                         Return RelayGroupExistingStatus.Exist
                     End If
@@ -267,7 +267,7 @@ Partial Public Class cControl2_23
         End Select
 
         ' Both calls always run, since Or does not short-circuit.
-        If Me.AnalogOutputExist(New modConsts.Analog_Outputs() {modConsts.Analog_Outputs.HEATER_PERCENTAGE_VENT}) Or Me.AnalogOutputExist(New modConsts.Analog_Outputs() {modConsts.Analog_Outputs.EZ_TUNNEL_STAGE_A_A_O}) _
+        If Me.AnalogOutputExist(New Ralsator.modConsts.Analog_Outputs() {Ralsator.modConsts.Analog_Outputs.HEATER_PERCENTAGE_VENT}) Or Me.AnalogOutputExist(New Ralsator.modConsts.Analog_Outputs() {Ralsator.modConsts.Analog_Outputs.EZ_TUNNEL_STAGE_A_A_O}) _
             Then
             FoundCount += 1
         End If
@@ -287,10 +287,10 @@ Partial Public Class cControl2_23
     ''' </summary>
     Protected Overridable Function GetRelayLanguageString(RelayCode As Integer) As String
 
-        Dim Switch_Relay_code As modConsts.Relays
+        Dim Switch_Relay_code As Ralsator.modConsts.Relays
         Dim RelayString As String
         If RelayCode < 173 Then
-            Switch_Relay_code = CType(RelayCode, modConsts.Relays)
+            Switch_Relay_code = CType(RelayCode, Ralsator.modConsts.Relays)
             RelayString = CStr(m_objRelaysLanguage.Item("RelayCode_" & Switch_Relay_code.ToString))
         ElseIf RelayCode <= 220 Then
             RelayString = CStr(m_objRelaysLanguage.Item("RelayCode_AS_RELAY_" & CStr(RelayCode - 173 + 1)))
@@ -317,24 +317,24 @@ Partial Public Class cControl2_23
     Protected Overrides Sub VentAndCurtainsLevelBL()
 
         m_boolVentAndCurtainTableCanOpen = False
-        Dim VentAndCurtainRelayList As New List(Of modConsts.Relays)
+        Dim VentAndCurtainRelayList As New List(Of Ralsator.modConsts.Relays)
 
         If m_objTablesConfigurator.MinimumVentilation = YES_NO.YES Then
-            VentAndCurtainRelayList.AddRange({modConsts.Relays.MIN_VENT_ZONE_1, modConsts.Relays.MIN_VENT_ZONE_2, modConsts.Relays.MIN_VENT_ZONE_3})
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.MIN_VENT_ZONE_1, Ralsator.modConsts.Relays.MIN_VENT_ZONE_2, Ralsator.modConsts.Relays.MIN_VENT_ZONE_3})
         End If
 
         If m_objTablesConfigurator.NaturalVentilation = YES_NO.YES Then
-            VentAndCurtainRelayList.AddRange({modConsts.Relays.CURTAIN_NATURAL_UP_1, modConsts.Relays.CURTAIN_NATURAL_DOWN_1, modConsts.Relays.CURTAIN_NATURAL_UP_2, modConsts.Relays.CURTAIN_NATURAL_DOWN_2})
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURTAIN_NATURAL_UP_1, Ralsator.modConsts.Relays.CURTAIN_NATURAL_DOWN_1, Ralsator.modConsts.Relays.CURTAIN_NATURAL_UP_2, Ralsator.modConsts.Relays.CURTAIN_NATURAL_DOWN_2})
         End If
 
         If m_objTablesConfigurator.TunnelVentilation = YES_NO.YES Then
-            VentAndCurtainRelayList.AddRange({modConsts.Relays.CURTAIN_TUNNEL_UP_1})
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1})
         End If
 
         ' Side vents use the same tunnel curtain relay, added only once, so the list counts below
         ' stay exact.
-        If m_enumSideVentSelection = SIDE_VENT.YES And Not VentAndCurtainRelayList.Contains(modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
-            VentAndCurtainRelayList.AddRange({modConsts.Relays.CURTAIN_TUNNEL_UP_1})
+        If m_enumSideVentSelection = SIDE_VENT.YES And Not VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1})
         End If
 
         ' With an empty list, any SIDE_VENT value other than NO exits without touching
@@ -347,7 +347,7 @@ Partial Public Class cControl2_23
             End If
         Else
 
-            For Each currentR As modConsts.Relays In VentAndCurtainRelayList
+            For Each currentR As Ralsator.modConsts.Relays In VentAndCurtainRelayList
                 If DalnoMex.Utilities.RelayExist(_RelaysLayout, currentR) Then
                     m_boolVentAndCurtainTableCanOpen = True
                     Exit For
@@ -366,7 +366,7 @@ Partial Public Class cControl2_23
                     Case Is = 3
                         m_strVentAndCurtainsMsg = "COMMON_NoInletDefine"
                     Case Is = 4
-                        If VentAndCurtainRelayList.Contains(modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
+                        If VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
                             m_strVentAndCurtainsMsg = "COMMON_NoTunnelInletDefine"
                         Else
                             m_strVentAndCurtainsMsg = "COMMON_NoCurtainsDefine"

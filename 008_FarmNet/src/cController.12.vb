@@ -272,7 +272,7 @@ Public Class EmptyController
 
     ''' <summary>
     ''' Searches the assemblies referenced by the executing assembly for the name returned by
-    ''' TablesAssemblyName, then creates "&lt;assembly&gt;.&lt;TableClassName&gt;". It returns
+    ''' TablesAssemblyName, then creates its (not nested) type named TableClassName. It returns
     ''' Nothing when no assembly matches, when the type is not found, or when any exception
     ''' occurs, including a type that is not a cTable.
     ''' </summary>
