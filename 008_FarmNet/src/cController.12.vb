@@ -272,7 +272,7 @@ Public Class EmptyController
 
     ''' <summary>
     ''' Searches the assemblies referenced by the executing assembly for the name returned by
-    ''' TablesAssemblyName, then creates "&lt;assembly&gt;.&lt;TableClassName&gt;". It returns
+    ''' TablesAssemblyName, then creates its (not nested) type named TableClassName. It returns
     ''' Nothing when no assembly matches, when the type is not found, or when any exception
     ''' occurs, including a type that is not a cTable.
     ''' </summary>
@@ -287,7 +287,9 @@ Public Class EmptyController
             For Each assem In Assembly.GetExecutingAssembly.GetReferencedAssemblies
                 If assem.Name = AssemblyName Then
                     'load that assembly
-                    generatedData = CType(Assembly.Load(assem).CreateInstance(AssemblyName + "." + TableClassName), cTable)
+                    ' The table parts keep their tables under their own root namespace (the assembly "4.03 Tables" holds Controller_403_Tables), so the type is taken by its name.
+                    Dim tableType As Type = Assembly.Load(assem).GetTypes().FirstOrDefault(Function(t) t.Name = TableClassName AndAlso Not t.IsNested)
+                    If tableType IsNot Nothing Then generatedData = CType(Activator.CreateInstance(tableType), cTable)
                 End If
             Next
         Catch ex As Exception
