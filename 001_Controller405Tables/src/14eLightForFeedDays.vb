@@ -35,7 +35,7 @@ Public Class LightForFeedDays
                 ' Header, mask and type are added together so the three lists stay parallel,
                 ' with the same index referring to the same relay column.
                 m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - modConsts.Relays.LIGHT1))
-                m_intListColumnRelayType.Add(COLUMN_TYPE.LIGHT_TYPE)
+                m_intListColumnRelayType.Add(COLUMN_TYPE.LIGHT)
             End If
         Next
     End Sub
@@ -77,7 +77,7 @@ Public Class WaterAndFeed
 
                 m_strListRelaysColumnsHeaders.Add(GetRelayLanguageString(CInt(i)))
                 m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - modConsts.Relays.WATER1))
-                m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.WATER_COL)
+                m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.WATER)
             End If
         Next
         'check if any feed relay is present
@@ -90,7 +90,7 @@ Public Class WaterAndFeed
 
                 m_strListRelaysColumnsHeaders.Add(GetRelayLanguageString(CInt(i)))
                 m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - modConsts.Relays.FEED1))
-                m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.FEED_COL)
+                m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.FEED)
             End If
         Next
         'check if any auger relay is present
@@ -103,7 +103,7 @@ Public Class WaterAndFeed
 
                 m_strListRelaysColumnsHeaders.Add(GetRelayLanguageString(CInt(i)))
                 m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - modConsts.Relays.AUGER1))
-                m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.AUGER_COL)
+                m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.AUGER)
             End If
         Next
     End Sub
@@ -140,11 +140,11 @@ Public Class WaterAndFeed
                     If dg_table(row_num, col_num) = "False" Then device_value = 0
 
                     Select Case m_intListColumnRelayType(i)
-                        Case COLUMN_RELAY_TYPE.WATER_COL
+                        Case COLUMN_RELAY_TYPE.WATER
                             Me.m_structWaterFeed(row_num + 1).Water += device_value
-                        Case COLUMN_RELAY_TYPE.FEED_COL
+                        Case COLUMN_RELAY_TYPE.FEED
                             Me.m_structWaterFeed(row_num + 1).Feed += device_value
-                        Case COLUMN_RELAY_TYPE.AUGER_COL
+                        Case COLUMN_RELAY_TYPE.AUGER
                             Me.m_structWaterFeed(row_num + 1).Auger += device_value
                     End Select
 

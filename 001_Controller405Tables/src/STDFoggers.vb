@@ -107,4 +107,32 @@ Public Class STDFoggers
 
     End Sub
 
+    ''' <summary>
+    ''' Times (columns 1 and 2) go through Check_Time; the other cells must be plain numbers in their
+    ''' range (humidity 0 to 100, day and seconds 0 to 999), else the last accepted value comes back.
+    ''' </summary>
+    Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
+        Dim min_value As Object = 0
+        Dim max_value As Object = 999
+        Dim grid_value As Object = dg_table(row_num, col_num)
+
+        If col_num = 1 Or col_num = 2 Then
+            grid_value = DalnoMex.Utilities.Check_Time(grid_value, help_array(row_num, col_num))
+            dg_table(row_num, col_num) = grid_value
+            help_array(row_num, col_num) = grid_value
+            Exit Sub
+        End If
+        If Not (DalnoMex.Utilities.CheckMinus(grid_value)) Or Not IsNumeric(grid_value) Then
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+        If col_num = 3 Then max_value = 100
+        If Not (DalnoMex.Utilities.CheckMinMaxValue(grid_value, min_value, max_value)) Then
+            DalnoMex.Utilities.ShowMinMaxMsg(Language.Item("PP_Message5"), min_value, max_value)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+        Else
+            help_array(row_num, col_num) = grid_value
+        End If
+    End Sub
+
 End Class

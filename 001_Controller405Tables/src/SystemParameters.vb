@@ -743,12 +743,12 @@ Partial Public Class SystemParameters
         Me.StartRowToLockCell = row_index
         ' Me must be a cPlatinumTable here, or the cast fails. The loop adds one row per silo,
         ' from 0 to m_intNumberOfSilos - 1.
-        For x = 0 To CType(Me, SolnoLio.cPlatinumTable).m_intNumberOfSilos - 1
+        For x = 0 To Me.m_intNumberOfSilos - 1
             dg_table.AddRow()
             ' Silo labels are 1-based. For x = 0, each "#" in the label becomes "1".
             aa(row_index, 0) = Language("Sys_FeedInv_Struct.Total_Feed_In_Bin").ToString.Replace("#", (x + 1).ToString)
             ' Shown as a whole number, rounded. For example, 12.6 shows as "13".
-            aa(row_index, 1) = String.Format("{0:0}", CType(Me, SolnoLio.cPlatinumTable).m_snlArrayFeedInventory(x))
+            aa(row_index, 1) = String.Format("{0:0}", Me.m_snlArrayFeedInventory(x))
             ' The key gets the same 1-based suffix. For x = 0 the key is
             ' "Sys_FeedInv_Struct.Total_Feed_In_Bin1".
             aa(row_index, 2) = "Sys_FeedInv_Struct.Total_Feed_In_Bin" & (x + 1).ToString
@@ -764,7 +764,7 @@ Partial Public Class SystemParameters
         aa(row_index, 2) = "Sys_FeedInv_Struct.Active_Silo"
         aa(row_index, 3) = row_index
         ' The combo uses the "PP_ActiveFeedBin" choices and is passed the current silo count.
-        Utilities.define_grid_cell_combo(row_index, CType(Me, SolnoLio.cPlatinumTable).m_intNumberOfSilos, "PP_ActiveFeedBin", combo_rows)
+        Utilities.define_grid_cell_combo(row_index, Me.m_intNumberOfSilos, "PP_ActiveFeedBin", combo_rows)
         row_index += 1
 
 

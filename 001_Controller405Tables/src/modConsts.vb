@@ -371,6 +371,31 @@ Public Module modConsts
         NOF_DIGITAL_SENSORS
     End Enum
 
+
+    ''' <summary>
+    ''' Rows of the Setup table, in the order Controller_403_Tables.Setup fills them.
+    ''' </summary>
+    Public Enum Setups
+        vent_mode_pos
+        Temp_Unit_pos
+        Pressure_Unit_pos
+        Capacity_unit_pos
+        Length_Unit_pos
+        Weight_Unit_pos
+        Growing_Zone_pos
+        c_minimumVentPosition
+        c_Natural_pos
+        c_Tunnel_pos
+        History_Setup_pos
+    End Enum
+
+    ''' <summary>
+    ''' Table command numbers the tables name (the stir fan table is command 162, as in 4.06).
+    ''' </summary>
+    Public Enum TableCommand
+        Stir_Fan = 162
+    End Enum
+
 End Module
 
 Friend Structure FeedBinSetting_Struct
