@@ -271,7 +271,7 @@ Public Class HK_StirFan
     Private Sub GetActualDevices()
         ' Each relay in this range takes one FanModes slot by position. The range must not
         ' span more than the 15 entries FanModes holds.
-        For relay As Relays = Relays.STIRFAN1 To Relays.FAN15
+        For relay As Relays = Relays.STIRFAN1 To Relays.STIRFAN15
             If RelayExist(relay) Then
                 m_listEnumStirFans.Add(relay)
                 m_ListboolExistFans.Add(True)

@@ -389,7 +389,7 @@ Public Class HK_Light
         ' This replaces the base list with one caption per relay from LIGHT1 to LIGHT152
         ' inclusive.
         m_strListLightMultiLang.Clear()
-        For short_i As Short = Relays.LIGHT1 To Relays.LIGHT152
+        For short_i As Short = Relays.LIGHT1 To Relays.LIGHT4
             m_strListLightMultiLang.Add(GetRelayLanguageString(short_i))
         Next
     End Sub
@@ -408,7 +408,7 @@ Public Class HK_Light_XA
         ' This replaces the base list with one caption per relay from LIGHT1 to LIGHT152
         ' inclusive.
         m_strListLightMultiLang.Clear()
-        For short_i As Short = Relays.LIGHT1 To Relays.LIGHT152
+        For short_i As Short = Relays.LIGHT1 To Relays.LIGHT4
             m_strListLightMultiLang.Add(GetRelayLanguageString(short_i))
         Next
     End Sub

@@ -85,7 +85,7 @@ Public Class RelayCurrent
                     Me.m_objRelayCurrentData.IsAuger = False
                     ' Relay functions AUGER1 to AUGER4 inclusive are augers, and those get a
                     ' lower bound of 0 in ValueValidation.
-                    If Me._RelaysLayout(l + 1) >= Ralsator.modConsts.Relays.AUGER1 And Me._RelaysLayout(l + 1) <= Ralsator.modConsts.Relays.AUGER4 Then
+                    If Me._RelaysLayout(l + 1) >= modConsts.Relays.AUGER1 And Me._RelaysLayout(l + 1) <= modConsts.Relays.AUGER4 Then
                         Me.m_objRelayCurrentData.IsAuger = True
                     End If
                     Me.m_objListRelayCurrent.Add(Me.m_objRelayCurrentData.RelayNumber, Me.m_objRelayCurrentData)

@@ -17,7 +17,7 @@ Public Class StirFanLevels
         ' Both lists are cleared before rebuilding, so initializing again adds no duplicate
         ' entries.
         m_listEnumVarSpeed.Clear()
-        GetExistVarSpeedFans(Ralsator.modConsts.Analog_Outputs.Circulates_Shaker, Ralsator.modConsts.Analog_Outputs.IRISPump)
+        GetExistVarSpeedFans(modConsts.Analog_Outputs.VARSTIRSPEED1, modConsts.Analog_Outputs.VARSTIRSPEED4)
         ' Image columns start after one column per variable speed fan; for example, three fans
         ' start images at column 4.
         m_intImagesStartColumn = m_listEnumVarSpeed.Count + 1

@@ -253,6 +253,46 @@ Public Module modConsts
         NATURAL
         TUNNEL
         SET_TEMPERATURE
+
+        ''' <summary>
+        ''' Stages TempTimerSettings gives no timer (FAN_ON_ZERO to TANK, ON2 to HEATER6, LP) and the
+        ''' extraction header of LightForFeedDays. No relay of this layout has these codes; they
+        ''' follow SET_TEMPERATURE so that no code above shifts.
+        ''' </summary>
+        FAN_ON_ZERO
+        TANK
+        ON2
+        HEATER6
+        LP
+        EXTRACTION_OP
+    End Enum
+
+    ''' <summary>
+    ''' Analog output codes, as Controller_403_Tables.HK_AnalogOutoput lists them (0 to RETURN_VENT_2);
+    ''' the four variable speed stir fans are 9 to 12 (AnalogOutput offers 11 and 12 in linear
+    ''' mode), and 4.05 adds the valve and CO2 outputs after them.
+    ''' </summary>
+    Public Enum Analog_Outputs
+        NONE = 0
+        VARIABLE_SPEED_1
+        VARIABLE_SPEED_2
+        VARIABLE_SPEED_3
+        VARIABLE_SPEED_4
+        LIGHT_DIMMER_1
+        LIGHT_DIMMER_2
+        LIGHT_DIMMER_3
+        LIGHT_DIMMER_4
+        VARSTIRSPEED1
+        VARSTIRSPEED2
+        VARSTIRSPEED3
+        VARSTIRSPEED4
+        HEAT_DIMMER_1
+        HEAT_DIMMER_2
+        HEAT_DIMMER_3
+        RETURN_VENT_1
+        RETURN_VENT_2
+        AO_VALVE
+        AO_CO2
     End Enum
 
     ''' <summary>
