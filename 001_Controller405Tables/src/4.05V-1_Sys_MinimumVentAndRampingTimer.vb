@@ -30,7 +30,7 @@ Public Class Sys_MinimumVentAndRampingTimer
         m_listStrFans.Add(Me.GetRelayLanguageString(Relays.NONE))
         For Each _fan As Relays In [Enum].GetValues(GetType(Relays))
             ' This range depends on the Relays enum keeping the fans between TUN_FAN1 and
-            ' SIDE_EXTRACT_FAN11.
+            ' EXH_FAN10.
             If _fan >= Relays.TUN_FAN1 And _fan <= Relays.EXH_FAN10 Then
                 m_listStrFans.Add(Me.GetRelayLanguageString(_fan))
             End If

@@ -386,7 +386,7 @@ Public Class HK_Light
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
-        ' This replaces the base list with one caption per relay from LIGHT1 to LIGHT152
+        ' This replaces the base list with one caption per relay from LIGHT1 to LIGHT4
         ' inclusive.
         m_strListLightMultiLang.Clear()
         For short_i As Short = Relays.LIGHT1 To Relays.LIGHT4
@@ -405,7 +405,7 @@ Public Class HK_Light_XA
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
-        ' This replaces the base list with one caption per relay from LIGHT1 to LIGHT152
+        ' This replaces the base list with one caption per relay from LIGHT1 to LIGHT4
         ' inclusive.
         m_strListLightMultiLang.Clear()
         For short_i As Short = Relays.LIGHT1 To Relays.LIGHT4
