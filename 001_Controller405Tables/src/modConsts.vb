@@ -253,6 +253,46 @@ Public Module modConsts
         NATURAL
         TUNNEL
         SET_TEMPERATURE
+
+        ''' <summary>
+        ''' Stages TempTimerSettings gives no timer (FAN_ON_ZERO to TANK, ON2 to HEATER6, LP) and the
+        ''' extraction header of LightForFeedDays. No relay of this layout has these codes; they
+        ''' follow SET_TEMPERATURE so that no code above shifts.
+        ''' </summary>
+        FAN_ON_ZERO
+        TANK
+        ON2
+        HEATER6
+        LP
+        EXTRACTION_OP
+    End Enum
+
+    ''' <summary>
+    ''' Analog output codes, as Controller_403_Tables.HK_AnalogOutoput lists them (0 to RETURN_VENT_2);
+    ''' the four variable speed stir fans are 9 to 12 (AnalogOutput offers 11 and 12 in linear
+    ''' mode), and 4.05 adds the valve and CO2 outputs after them.
+    ''' </summary>
+    Public Enum Analog_Outputs
+        NONE = 0
+        VARIABLE_SPEED_1
+        VARIABLE_SPEED_2
+        VARIABLE_SPEED_3
+        VARIABLE_SPEED_4
+        LIGHT_DIMMER_1
+        LIGHT_DIMMER_2
+        LIGHT_DIMMER_3
+        LIGHT_DIMMER_4
+        VARSTIRSPEED1
+        VARSTIRSPEED2
+        VARSTIRSPEED3
+        VARSTIRSPEED4
+        HEAT_DIMMER_1
+        HEAT_DIMMER_2
+        HEAT_DIMMER_3
+        RETURN_VENT_1
+        RETURN_VENT_2
+        AO_VALVE
+        AO_CO2
     End Enum
 
     ''' <summary>
@@ -369,6 +409,31 @@ Public Module modConsts
         ''' This is 20, the number of entries before it, counting None.
         ''' </summary>
         NOF_DIGITAL_SENSORS
+    End Enum
+
+
+    ''' <summary>
+    ''' Rows of the Setup table, in the order Controller_403_Tables.Setup fills them.
+    ''' </summary>
+    Public Enum Setups
+        vent_mode_pos
+        Temp_Unit_pos
+        Pressure_Unit_pos
+        Capacity_unit_pos
+        Length_Unit_pos
+        Weight_Unit_pos
+        Growing_Zone_pos
+        c_minimumVentPosition
+        c_Natural_pos
+        c_Tunnel_pos
+        History_Setup_pos
+    End Enum
+
+    ''' <summary>
+    ''' Table command numbers the tables name (the stir fan table is command 162, as in 4.06).
+    ''' </summary>
+    Public Enum TableCommand
+        Stir_Fan = 162
     End Enum
 
 End Module
