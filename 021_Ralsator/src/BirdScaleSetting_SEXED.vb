@@ -83,12 +83,10 @@ Partial Public Class BirdScaleSetting_SEXED
     Public Overrides Sub CopyData(data_direction As DataDirection)
         If Table_Version = 5 Then CopyDataVer5(data_direction)
 
-        ' The related tables are copied here only for FromStructToTable. Other directions leave
-        ' them alone.
-        If data_direction = DataDirection.FromStructToTable Then
-            _ReferenceWeight.CopyData(DataDirection.FromStructToTable)
-            _ScaleTimes.CopyData(DataDirection.FromStructToTable)
-        End If
+        ' The related tables are copied in the same direction, so edited times and reference
+        ' weights are packed before TransmitData sends them.
+        _ReferenceWeight.CopyData(data_direction)
+        _ScaleTimes.CopyData(data_direction)
 
     End Sub
 
