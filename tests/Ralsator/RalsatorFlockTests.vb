@@ -25,12 +25,16 @@ Public Class RalsatorFlockTests
     Private Const REFERENCE_WEIGHT As Integer = 79
     Private Const BIRD_SCALE_SETTING As Integer = 134
     Private Const SCALE_TIMES As Integer = 135
+    Private Const BIRD_CURVE As Integer = 44
+    Private Const SCALE_GENERAL_SETTING As Integer = 132
+    Private Const TIME_OF_DAY As Integer = 93
 
     ' Command, size, version of each table the stand-in holds.
     Private ReadOnly m_arrTables As Integer(,) = {
         {GROWTH_DAY, 2, 1}, {BIRD_INVENTORY, 36, 1}, {FLOCK_NUMBER, 4, 1}, {ALARM_HISTORY, 2, 1},
         {NEW_FLOCK, 1, 5}, {BIRD_INVENTORY_ADD, 36, 1}, {FEEDERS_AND_DRINKERS, 6, 7},
-        {REFERENCE_WEIGHT, 8, 1}, {BIRD_SCALE_SETTING, 4, 5}, {SCALE_TIMES, 4, 5}}
+        {REFERENCE_WEIGHT, 8, 1}, {BIRD_SCALE_SETTING, 4, 5}, {SCALE_TIMES, 4, 5},
+        {BIRD_CURVE, 780, 1}, {SCALE_GENERAL_SETTING, 5, 5}, {TIME_OF_DAY, 2, 1}}
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ralsator_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -255,6 +259,41 @@ Public Class RalsatorFlockTests
 
         Assert.Equal(CShort(1170), BitConverter.ToInt16(Bytes(SCALE_TIMES), 2))
         Assert.NotEqual(0.0F, BitConverter.ToSingle(Bytes(REFERENCE_WEIGHT), 0))
+    End Sub
+
+    <Fact>
+    Public Sub BirdCurveShowsAndSendsTheCurveTheGeneralSettingSelects()
+        ' Curve 1 is selected; the curve's records are 30 days, then 30 weights for each of the
+        ' three curves' two columns, so curve 1's first column starts at 60 + 2 * 120.
+        SetBytes(SCALE_GENERAL_SETTING, New Byte() {0, 0, 0, 0, 1})
+        Dim curve(779) As Byte
+        BitConverter.GetBytes(1S).CopyTo(curve, 0)
+        BitConverter.GetBytes(7S).CopyTo(curve, 2)
+        BitConverter.GetBytes(0.5F).CopyTo(curve, 60)
+        BitConverter.GetBytes(1.25F).CopyTo(curve, 300)
+        BitConverter.GetBytes(1.75F).CopyTo(curve, 304)
+        SetBytes(BIRD_CURVE, curve)
+        Dim prefs As TablesPreferencesInitiator = Preferences()
+        prefs.WeightUnit = WeightUnits.KG
+        Dim table As New BirdCurve()
+        ' The lower grid the program shows below the curve (the host hands the method in).
+        Dim lower_grid As GridProperties = Nothing
+        table.UpdateLowerGridMethod = Sub(grid) lower_grid = grid
+        Dim dg_table As datagridTable = OpenTable(table, prefs, New ReferenceWeight, New GlobalSetting, New Time)
+        Assert.Equal(1.25, CDbl(dg_table(0, 1)), 3)
+        Assert.NotNull(lower_grid)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+
+        dg_table(1, 1) = "2"
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Dim sent As Byte() = Bytes(BIRD_CURVE)
+        Assert.Equal(2.0F, BitConverter.ToSingle(sent, 304), 3)
+        ' Curve 0 is sent as it was read.
+        Assert.Equal(0.5F, BitConverter.ToSingle(sent, 60), 3)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
