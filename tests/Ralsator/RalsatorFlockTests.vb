@@ -28,13 +28,16 @@ Public Class RalsatorFlockTests
     Private Const BIRD_CURVE As Integer = 44
     Private Const SCALE_GENERAL_SETTING As Integer = 132
     Private Const TIME_OF_DAY As Integer = 93
+    Private Const ALARM_SETTING As Integer = 59
+    Private Const ALARM_SET_POINTS As Integer = 114
 
     ' Command, size, version of each table the stand-in holds.
     Private ReadOnly m_arrTables As Integer(,) = {
         {GROWTH_DAY, 2, 1}, {BIRD_INVENTORY, 36, 1}, {FLOCK_NUMBER, 4, 1}, {ALARM_HISTORY, 2, 1},
         {NEW_FLOCK, 1, 5}, {BIRD_INVENTORY_ADD, 36, 1}, {FEEDERS_AND_DRINKERS, 6, 7},
         {REFERENCE_WEIGHT, 8, 1}, {BIRD_SCALE_SETTING, 4, 5}, {SCALE_TIMES, 4, 5},
-        {BIRD_CURVE, 780, 1}, {SCALE_GENERAL_SETTING, 5, 5}, {TIME_OF_DAY, 2, 1}}
+        {BIRD_CURVE, 780, 1}, {SCALE_GENERAL_SETTING, 5, 5}, {TIME_OF_DAY, 2, 1},
+        {ALARM_SETTING, 70, 6}, {ALARM_SET_POINTS, 1, 2}}
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ralsator_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -294,6 +297,35 @@ Public Class RalsatorFlockTests
         Assert.Equal(2.0F, BitConverter.ToSingle(sent, 304), 3)
         ' Curve 0 is sent as it was read.
         Assert.Equal(0.5F, BitConverter.ToSingle(sent, 60), 3)
+    End Sub
+
+    <Fact>
+    Public Sub AlarmSettingShowsTheAdvancedRowsByItsSetPointAndKeepsAByte()
+        Dim alarms(69) As Byte
+        alarms(0) = 4
+        SetBytes(ALARM_SETTING, alarms)
+        SetBytes(ALARM_SET_POINTS, New Byte() {1})
+        Dim advanced As New AlarmSetting()
+        Assert.Equal(45, OpenTable(advanced, Preferences(), New Sys_Alarm_Setting).GetDataTable.Rows.Count)
+
+        SetBytes(ALARM_SET_POINTS, New Byte() {0})
+        Dim table As New AlarmSetting()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(), New Sys_Alarm_Setting)
+        Assert.Equal(14, dg_table.GetDataTable.Rows.Count)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        Assert.Equal("4", dg_table(1, 1).ToString)
+
+        ' The snooze is a byte: 256 is refused, 9 is sent.
+        dg_table(1, 1) = "256"
+        Validate(table, 1, 1, dg_table)
+        Assert.Equal("4", dg_table(1, 1).ToString)
+        dg_table(1, 1) = "9"
+        Validate(table, 1, 1, dg_table)
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(CByte(9), Bytes(ALARM_SETTING)(0))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
