@@ -95,6 +95,21 @@ Partial Public Class HK_StirFan
 
         m_intNofInstalledStirFan = m_listIntExistStirFanIndexInLevelArray.Count
     End Sub
+    Protected Overridable Sub GetExistVarSpeedFans()
+        'Finding the installed variable speed stir fans; their columns follow the stir fans
+        Dim counter As Byte = CByte(m_intNofInstalledStirFan + 1)
+        m_intSpeedVarStartColumn = counter
+        For Each en As Analog_Outputs In m_intVarFanList
+            If DalnoMex.Utilities.RelayExist(Me.m_arrayAnalogOutputs, en) Then
+                m_listIntExistVarFanIndexInLevelArray.Add(DalnoMex.Utilities.RelayIndex(m_intVarFanList.ToArray, en))
+                m_listEnumExistVarSpeed.Add(en)
+                m_ListIntExistVarSpeedFanColumnsIdx.Add(counter)
+                counter += 1
+            End If
+        Next
+
+        m_intNofInstalledVarFan = m_listIntExistVarFanIndexInLevelArray.Count
+    End Sub
     Public Overrides Sub CopyData(data_direction As DataDirection)
         Dim i As Integer, j As Integer
         Dim start_index As Integer = 1

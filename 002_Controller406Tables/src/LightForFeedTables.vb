@@ -19,7 +19,7 @@ Public Class LightForFeedDays
         m_ExistLightRelay.Add(2 ^ (i - Relays.LIGHT1))
         m_strListRelaysColumnsHeaders.Add(GetRelayLanguageString(i))
         m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - Relays.LIGHT1))
-        m_intListColumnRelayType.Add(COLUMN_TYPE.RELAY_OR_EMPTY)
+        m_intListColumnRelayType.Add(COLUMN_TYPE.LIGHT)
       End If
     Next i
 

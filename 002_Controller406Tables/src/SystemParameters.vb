@@ -737,6 +737,74 @@ Public Class SystemParameters
 
     End Sub
 
+    ''' <summary>
+    ''' Light section, as 4.05 shows it. The Signal combo lists no relay, then the lights from
+    ''' LIGHT1, so a stored Signal n shows relay LIGHT1 + n - 1.
+    ''' </summary>
+    Protected Overridable Sub UpdateLightSetInGrid(ByRef dg_table As datagridTable, ByRef row_num As Integer, ByRef combo_row_index As Integer, ByRef header_row_index As Integer, ByRef Decimal_row_index As Integer)
+        Dim ind As Integer
+        With dg_table
+            dg_table.AddRow()
+            header_rows_list.Insert(increase(header_row_index), row_num)
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Param_Lights_Header").ToString.ToUpper)
+            .set_ItemFromTable(increase(row_num), 1, , "")
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.Sunrise"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.Sunrise)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.Sunrise")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.Sunset"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.Sunset)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.Sunset")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.SpikeDay"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.SpikeDay)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.SpikeDay")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.SpikeCycle"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.SpikeCycle)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.SpikeCycle")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.SpikeTime"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.SpikeTime)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.SpikeTime")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.SpikeAdd"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.SpikeAdd)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.SpikeAdd")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.Signal"))
+            ind = m_objSys_Light.m_structSysLight.Signal
+            If ind <> 0 Then ind = Relays.LIGHT1 + ind - 1
+            .set_ItemFromTable(row_num, 1, , Me.GetRelayLanguageString(ind))
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.Signal")
+            .set_ItemFromTable(row_num, 3, , row_num)
+            define_grid_cell_combo(increase(row_num), 4, "Sys_Light_Struct.Signal", combo_rows)
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.SignalBefore"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.SignalBefore)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.SignalBefore")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.SignalDuring"))
+            .set_ItemFromTable(row_num, 1, , m_objSys_Light.m_structSysLight.SignalDuring)
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.SignalDuring")
+            .set_ItemFromTable(row_num, 3, , increase(row_num))
+            dg_table.AddRow()
+            .set_ItemFromTable(row_num, 0, , Language("Sys_Light_Struct.Sensor"))
+            .set_ItemFromTable(row_num, 1, , Language("PP_Yes_No" & m_objSys_Light.m_structSysLight.Sensor))
+            .set_ItemFromTable(row_num, 2, , "Sys_Light_Struct.Sensor")
+            .set_ItemFromTable(row_num, 3, , row_num)
+            define_grid_cell_combo(increase(row_num), 1, "PP_Yes_No", combo_rows)
+        End With
+    End Sub
+
     Protected Overridable Sub UpdateWaterAndFeedSetInGrid(ByRef dg_table As datagridTable, ByRef row_num As Integer, ByRef combo_row_index As Integer, ByRef header_row_index As Integer, ByRef Decimal_row_index As Integer)
         With dg_table
             dg_table.AddRow()
