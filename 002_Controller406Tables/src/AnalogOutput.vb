@@ -104,7 +104,7 @@ Public Class AnalogOutput
             'first validation
             dg_table(row_num, col_num) = help_array(row_num, col_num)
         Else
-            target = [Enum].Parse(GetType(Analog_Outputs), CStr(target))
+            If col_num = 1 Then target = [Enum].Parse(GetType(Analog_Outputs), CStr(target))
             Select Case col_num
                 Case 1
                     'if the user selects a speed, he has to use the speed column for the triangle waves
