@@ -31,11 +31,7 @@ Public Class SolnoLioTests
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
-        Dim eErrorCode As CommunicationErrorCodes
-        m_objCommunication = New CommunicationManager(Protocols.VelvonoNetProtocol, TransportersType.Internet, 3000,
-            Sub(Result) Return, Nothing, Sub(Result) Return, m_objEventManager, m_strFolder & Path.DirectorySeparatorChar,
-            "", "", "", eErrorCode, Nothing, 255, 90000, "COM1", 9600, Handshake.None, "", 1024, "", "", "")
-        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", m_objStandIn.Port)
+        m_objCommunication = ConnectedToStandIn(m_objStandIn, m_objEventManager, m_strFolder)
     End Sub
 
     Private Function Preferences() As TablesPreferencesInitiator
