@@ -163,7 +163,6 @@ Public Enum TypeOfIO As Byte
     NONE
     AirOutput
     ALL_TYPES_OF_IO
-    AllIO
     Analog
     AnalogInput
     BIN_VALUE
@@ -180,7 +179,6 @@ Public Enum TypeOfIO As Byte
     Read
     Regular
     RelativeControl
-    Relay
     Relay_card
     Relays
     Relays_Power
@@ -197,6 +195,8 @@ Public Enum TypeOfIO As Byte
     Outputs = Output
     OutputDevices = Output
     NotAssigned = NONE
+    AllIO = Analog
+    Relay = Output
 End Enum
 
 ''' <summary>
