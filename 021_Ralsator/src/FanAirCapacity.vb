@@ -27,6 +27,18 @@ Public Class FanAirCapacity
             Return CType(fan_capacity(relay_number - 65), Integer)
         End Get
     End Property
+    ''' <summary>
+    ''' The capacity of each of the 30 fan slots, with its relay number (65 to 94) as DeviceID.
+    ''' </summary>
+    Public ReadOnly Property CapacityData As List(Of ControllerFanAirCapacityData)
+        Get
+            Dim result As New List(Of ControllerFanAirCapacityData)
+            For idx As Integer = 0 To fan_capacity.Length - 1
+                result.Add(New ControllerFanAirCapacityData With {.DeviceID = idx + 65, .AirCapacity = fan_capacity(idx)})
+            Next
+            Return result
+        End Get
+    End Property
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
 
         ' Below version 5 nothing is copied, and PrepareGridForDisplay returns False.

@@ -34,6 +34,14 @@ Public Enum TableCommandType
 End Enum
 
 ''' <summary>
+''' Table command numbers FarmNet's 2.23 controller gives the empty table it hands on: the bird
+''' inventory is 117, as its "Bird Inventory" menu sets it.
+''' </summary>
+Public Enum Commands
+    BirdInventory = 117
+End Enum
+
+''' <summary>
 ''' History table numbers, as NewHistoryMortality reads mortality (88).
 ''' </summary>
 Public Enum Table_Number_List

@@ -137,6 +137,12 @@ Public Module modConsts
         HEAT_DIMMER_3
         RETURN_VENT_1
         RETURN_VENT_2
+        ' Outputs FarmNet's 2.23 controller asks for that this table gives no code for.
+        HEATER_PERCENTAGE_VENT
+        EZ_TUNNEL_STAGE_A_A_O
+        Lamp_1_stepper_motor
+        Lamp_1_relay_2
+        Lamp_2_relay_3
         EMPTY = NONE
     End Enum
 
@@ -534,6 +540,97 @@ Public Module modConsts
         FAIL_SAFE
         AS_RELAY_1
         AS_RELAY_80 = 220
+
+        ' Relay codes as the 2.23 main screen counts them (R1 is code 1 ... R168 is code 168).
+        R1 = 1
+        R8 = 8
+        R16 = 16
+        R17 = 17
+        R18 = 18
+        R38 = 38
+        R39 = 39
+        R62 = 62
+        R63 = 63
+        R65 = 65
+        R84 = 84
+        R85 = 85
+        R94 = 94
+        R95 = 95
+        R109 = 109
+        R110 = 110
+        R113 = 113
+        R114 = 114
+        R117 = 117
+        R118 = 118
+        R121 = 121
+        R130 = 130
+        R131 = 131
+        R132 = 132
+        R133 = 133
+        R140 = 140
+        R141 = 141
+        R142 = 142
+        R143 = 143
+        R144 = 144
+        R147 = 147
+        R148 = 148
+        R149 = 149
+        R157 = 157
+        R158 = 158
+        R159 = 159
+        R168 = 168
+
+        ' Other names of the members above that FarmNet's 2.23 controller uses.
+        Heaters1 = HEAT1
+        Heaters8 = HEAT8
+        Heaters16 = HEAT16
+        MIN_VENT_ZONE_1 = INLET_OP
+        MIN_VENT_ZONE_2 = INLET_OP_2
+        CURTAIN_NATURAL_UP_1 = CURT1_Op
+        CURTAIN_NATURAL_DOWN_1 = CURT1_Cl
+        CURTAIN_NATURAL_UP_2 = CURT2_Op
+        CURTAIN_NATURAL_DOWN_2 = CURT2_Cl
+        CURTAIN_TUNNEL_UP_1 = TUNNEL_OP
+
+        ''' <summary>
+        ''' Relays FarmNet's 2.23 controller asks for that this table gives no code for. They
+        ''' follow every code a byte can hold (256 up), so none of them is found in a relay layout.
+        ''' Each range the controller walks (Start To End) keeps its order and count.
+        ''' </summary>
+        FAN_1_HI = 256
+        FAN_1_LO
+        FAN_2_HI
+        FAN_2_LO
+        FAN_3_HI
+        FAN_3_LO
+        FAN_DIRECTIONAL_Start
+        FAN_DIRECTIONAL_End
+        GENERIC_1
+        GENERIC_16 = GENERIC_1 + 15
+        MIN_VENT_ZONE_3
+        ''' <summary>
+        ''' Codes below it count as temperature related: every layout code is.
+        ''' </summary>
+        MIXING_DAMPER
+        Fan_1_inlet_1
+        CO2
+        Venti_1_off_change_over
+        Primer_terminal_2
+        Cooling_1
+        Cooling_10 = Cooling_1 + 9
+        Solenoid_3
+        Neutralization_terminal_2
+        Board_3_input_1
+        Board_3_input_8 = Board_3_input_1 + 7
+        Board_7_output_5
+        Board_7_output_8 = Board_7_output_5 + 3
+        Lamp_1_relay_1
+        Lamp_1_relay_2
+        Lamp_2_relay_1
+        Lamp_2_relay_2
+        Lamp_3_relay_1
+        Lamp_3_relay_2
+        Lamp_3_relay_4 = Lamp_3_relay_1 + 3
 
     End Enum
 
