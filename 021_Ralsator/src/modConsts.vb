@@ -104,6 +104,8 @@ Public Module modConsts
         Alarm
         Extention
         AnalogInput = Analog_Input_1
+        ' The relay extension card on the I-bus, as 4.03 asks for it.
+        Relay_Card = Extention
     End Enum
     Public Enum CARD_STATUS
         NOT_EXIST = 0
@@ -351,6 +353,28 @@ Public Module modConsts
         HK_AirStatus = 7
         HK_FeedBin = 8
         HK_StirFan = 9
+    End Enum
+
+    ''' <summary>
+    ''' The Platinum Pro hot key numbers: the 2.23 ones above, and the keys it adds after them.
+    ''' </summary>
+    Public Enum HotKey_E
+        TemperatrueAndHumidity = 0
+        CurveStatus = 1
+        Curtains = 2
+        BirdScale = 3
+        Light = 4
+        AnalogOutput = 5
+        WaterAndFeed = 6
+        AirStatus = 7
+        FeedBin = 8
+        StirFan = 9
+        ZoneInlet = 10
+        FeedScale = 11
+        Natural = 12
+        EggRoom = 13
+        EggCounter = 14
+        WaterMeter = 15
     End Enum
 
     Public Const SWITCHED_CARDS As Int16 = 16
