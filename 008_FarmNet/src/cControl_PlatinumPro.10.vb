@@ -206,6 +206,25 @@ Partial Public Class cControl_PlatinumPro
 
     End Function
 
+    ''' <summary>
+    ''' The reminder of memory version 15 and up: CheckReminderNew has read the reminder's day and
+    ''' current target (TempReminderNew), and the window shows them as ShowReminder does.
+    ''' </summary>
+    Private Sub ShowReminderNew()
+        Try
+            If ReminderWindowIsActive() = False Then
+                m_frmTeperatureReminder = New frmTempReminder()
+            End If
+            If m_frmTeperatureReminder.Visible = True Then Exit Sub
+            m_frmTeperatureReminder.last_day = m_intLastReminderDay
+            m_frmTeperatureReminder.CurrentTemperature = CInt(m_intControllerCurrentTemperature * 100)
+            m_frmTeperatureReminder.barn = m_intControllerNumber
+            m_frmTeperatureReminder.Show()
+        Catch ex As Exception
+            WriteErrorToFile("cController", "ShowReminderNew", m_intControllerNumber, 0, ex.ToString, 0, False, "", False)
+        End Try
+    End Sub
+
     Public Overrides Sub ShowReminder()
 
         ' Memory version 15 and up uses the new reminder layout instead of this one.

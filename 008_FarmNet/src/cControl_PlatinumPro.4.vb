@@ -469,7 +469,7 @@ Partial Public Class cControl_PlatinumPro
                 End If
                 Return m_boolLoadConfigProcessSucceded
             Catch ex As Exception
-                WriteErrorToFile(Me.m_strControlName, "ReadProgramConfigFromController", m_intControllerNumber, Nothing, ex.ToString)
+                WriteErrorToFile("PlatinumPro", "ReadProgramConfigFromController", m_intControllerNumber, Nothing, ex.ToString)
                 ' Clearing the field makes the caller skip saving the signature and copying flags
                 ' when the read throws.
                 m_boolLoadConfigProcessSucceded = False
@@ -489,7 +489,7 @@ Partial Public Class cControl_PlatinumPro
 
         End Sub
         Private Sub ReadControllerDate()
-            Dim objWeekOfFlock As New WeekOfFlock
+            Dim objWeekOfFlock As New PlatinumPro.WeekOfFlock
             objWeekOfFlock.InitializeTable(m_objTablesConfigurator)
             If objWeekOfFlock.ReadData(m_intControllerNumber, 0) = True Then
                 objWeekOfFlock.CopyData(DataDirection.TableToClass)

@@ -37,10 +37,10 @@ Partial Public Class cControl_PlatinumPro
             DalnoMex.Utilities.WriteLoggerFile("cController", "GetControllerSignature", m_intControllerNumber, 0, "Get Controller " & m_intControllerNumber & " Signature Data.", 0, config_set.DebugSet.LogScanProcess)
 
             If FirstLoad Then
-                g_frmMainForm.DisplayUserMessage(Language("COMMON_MSG_ReceiveControllerData") & " Loading House: " & m_intControllerNumber)
+                g_frmMainForm.DisplayUserMessage(Language("COMMON_MSG_ReceiveControllerData") & " Loading House: " & m_intControllerNumber, 0, True, True, True)
                 ' On first load the cache table is read before the signature, so later signature
                 ' comparisons have cache data.
-                ReadCachTable()
+                ReadCachTable(True)
             End If
             If objTable.ReadData(m_intControllerNumber) Then
                 objTable.CopyData(DalnoMex.DataDirection.ReceiveCopy)
@@ -89,7 +89,7 @@ Partial Public Class cControl_PlatinumPro
         m_objTablesConfigurator.TableContainerAssemblyName() = TablesAssemblyName()
         m_objTablesConfigurator.FuncCreateReferenceToTableObject() = m_objFuncCreateReferenceToTableObject
         ' The configurator must be a TablesPreferencesInitiator here; the cast throws otherwise.
-        CType(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).GetTableSizeAndVersion = AddressOf GetTableSizeAndMemoryVersion
+        CType(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).GetTableSizeAndVersion = AddressOf GetTableSizeAndVersion
 
     End Sub
 

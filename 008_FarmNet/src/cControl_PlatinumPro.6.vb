@@ -18,7 +18,7 @@ Partial Public Class cControl_PlatinumPro
     ''' </summary>
     Private Sub SetSystemParametersRelaytedTableForPRE()
 
-        _TableRelatedObjectList.AddRange(New Object() {New ActiveSilo, New FeedQuantityUpdate, New Sys_TemperatureCurve, New Sys_RadiantHeaters, New Sys_VentilationLevels, New Sys_StirFan, New Sys_StaticPressure, New Sys_CoolPad, New Sys_Foggers, New Sys_Humidity, New Sys_SoftMinMaxLevel, New Sys_ByWeightMinMaxLevel, New Sys_Light, New Sys_EmergencySet, New Sys_Alarm_Setting, New Sys_MinimumVentTimer, New Sys_CO2, New Sys_WaterAndFeed, New Sys_VariabletHeaters})
+        _TableRelatedObjectList.AddRange(New Object() {New ActiveSilo, New FeedQuantityUpdate, New Sys_TemperatureCurve, New Sys_RadiantHeaters, New Sys_VentilationLevels, New Sys_StirFan, New Sys_StaticPressure, New Sys_CoolPad, New Sys_Foggers, New Sys_Humidity, New Sys_SoftMinMaxLevel, New Sys_ByWeightMinMaxLevel, New Sys_Light, New Sys_EmergencySet, New Sys_Alarm_Setting, New Sys_MinimumVentAndRampingTimer, New Sys_CO2, New Sys_WaterAndFeed, New Sys_VariabletHeaters})
 
         Select Case m_intControllerMemoryVersion
 
@@ -78,7 +78,7 @@ Partial Public Class cControl_PlatinumPro
         If m_intControllerMemoryVersion >= 18 Then
 
             _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer5)
-            _TableRelatedObjectList.Add(New Sys_Ammonia_Pre(m_intControllerMemoryVersion))
+            _TableRelatedObjectList.Add(New Sys_Ammonia_Pre())
 
             If m_enumControllerType = ControllerType.Platinum9602 Or m_enumControllerType = ControllerType.Platinum9610 Then
                 If m_intControllerMemoryVersion >= 23 Then
@@ -138,8 +138,8 @@ Partial Public Class cControl_PlatinumPro
                         _TableRelatedObjectList.Add(New Sys_WaterAndFeed_Breeder)
                     End If
                 End If
-                _TableRelatedObjectList.Add(New Sys_CO2_STD(m_intControllerMemoryVersion))
-                _TableRelatedObjectList.Add(New Sys_Ammonia_STD(m_intControllerMemoryVersion))
+                _TableRelatedObjectList.Add(New Sys_CO2_STD())
+                _TableRelatedObjectList.Add(New Sys_Ammonia_STD())
         End Select
 
 

@@ -25,7 +25,7 @@ Partial Public Class cControl_PlatinumPro
         Select Case RequestedTableKey
             Case "Bird Curve"
                 RequestedTableKey = ""
-                Dim objWeightTable As New PlatinumPro.ReferenceWeight()
+                Dim objWeightTable As New PlatinumPro.ReferenceWeight(m_intControllerMemoryVersion)
                 _TableRelatedObjectList.Add(objWeightTable)
                 _TableRelatedObjectList.Add(New PlatinumPro.GlobalSetting)
                 _TableRelatedObjectList.Add(New PlatinumPro.Time)
@@ -33,7 +33,7 @@ Partial Public Class cControl_PlatinumPro
 
             Case "Bird Scale Setting"
                 RequestedTableKey = ""
-                Dim objWeightTable As New PlatinumPro.ReferenceWeight()
+                Dim objWeightTable As New PlatinumPro.ReferenceWeight(m_intControllerMemoryVersion)
                 _TableRelatedObjectList.Add(objWeightTable)
 
             Case "Scale Layout", "Scale Test", "Scale Calibration"

@@ -52,7 +52,7 @@ Partial Public Class cControl_PlatinumPro
             RequestedTableKey = ""
             ' m_objMain_Screen is typed Object, so PressureToView is resolved at run time and
             ' fails only when the convertor is first called.
-            CType(_TableObj, PlatinumPro.HistoryView).PressureConvertFunction = New modConsts.ValueConvertor(Function(value) m_objMain_Screen.PressureToView(value))
+            CType(_TableObj, PlatinumPro.HistoryView).PressureConvertFunction = New PlatinumPro.modConsts.ValueConvertor(Function(value) m_objMain_Screen.PressureToView(value))
         End If
 
         ' RequestedTableKey is ByRef, so clearing it here tells the caller that the request has

@@ -21,7 +21,7 @@ Partial Public Class cControl_PlatinumPro
     Private Sub InitRelaysTestLayout()
 
         Utilities.DisposeObject(m_ObjRelayTestLayoutManager)
-        m_ObjRelayTestLayoutManager = New clsRelayTestLayoutManager(modConsts.SettingFolder, m_objConfigurator.InstalledRelaysCard, m_objConfigurator.InstalledRelaysCardSlots,
+        m_ObjRelayTestLayoutManager = New clsRelayTestLayoutManager(DalnoMex.modConsts.SettingFolder, m_objConfigurator.InstalledRelaysCard, m_objConfigurator.InstalledRelaysCardSlots,
                                                                         m_objConfigurator.TotalChannelsPerRelayCard, m_objConfigurator.FirstAbsChannelsPerRelayCard,
                                                                         g_frmMainForm.ImgListRelay, g_frmMainForm.ImgListLight, m_intControllerNumber, m_objConfigurator,
                                                                         m_intControllerMemoryVersion)
@@ -37,7 +37,7 @@ Partial Public Class cControl_PlatinumPro
             ' are not List(Of String) are dropped. Any exception is caught without logging, and by
             ' then the device list has already been emptied.
             m_listObjDevicesMultiLanguageNames = CType(m_objLanguageControl, Global.DalnoMex.MyCol).TheCollection.Where(Function(x) x.key.ToString.Contains("DeviceGroup_")).Select(Function(x) x.value.KeyLanguagesStr).OfType(Of List(Of String)).ToList
-            m_objDevicesGroupsManager.SelectedLanguageForDisplay = g_config_set.global_set.languageIndex
+            m_objDevicesGroupsManager.SelectedLanguageForDisplay = config_set.global_set.languageIndex
 
             'Set Selected Language All Zones MultiString Name from Memory Language Structure  ----
             m_objDevicesGroupsManager.SetZoneMultiLanguageNames(CType(m_objLanguageControl, Global.DalnoMex.MyCol).TheCollection.Where(Function(x) x.key.ToString.Contains("TemperatureZone_")).Select(Function(x) x.value.KeyLanguagesStr).OfType(Of List(Of String)).ToList)
@@ -62,7 +62,7 @@ Partial Public Class cControl_PlatinumPro
         End If
 
         Try
-            m_objDevicesGroupsManager.SelectedLanguageForDisplay = g_config_set.global_set.languageIndex
+            m_objDevicesGroupsManager.SelectedLanguageForDisplay = config_set.global_set.languageIndex
 
             'Set Selected Language All Zones MultiString Name from Memory Language Structure  ----
             m_objDevicesGroupsManager.SetZoneMultiLanguageNames(ZonesList)

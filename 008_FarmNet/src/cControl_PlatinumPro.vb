@@ -9,6 +9,20 @@ Partial Public Class cControl_PlatinumPro
     Dim m_intCurrentMainScreenBlockIndex As Byte
     Dim m_arrayByteMainScreenData() As Byte
 
+    Public Sub New(ByVal _objCommincationMessageAssembly As Object)
+        MyBase.New(_objCommincationMessageAssembly)
+    End Sub
+
+    ''' <summary>
+    ''' True when a signature handed to the configurator differs from the saved configuration's
+    ''' (cController.CheckControllerSignatureAfterTransmitTable then reloads the configuration).
+    ''' </summary>
+    Public ReadOnly Property ControllerSignatureChanged As Boolean
+        Get
+            Return m_objConfigurator.SignatureHasChanged()
+        End Get
+    End Property
+
     Public Overrides Sub InitMainScreenTableData()
         m_objMain_Screen.InitializeTable(m_objTablesConfigurator)
         ' When the size cannot be read, the block list, block index and buffer keep their previous

@@ -76,6 +76,46 @@ Public Module modEnums
         Light = 4
         Analog_Output = 5
     End Enum
+    ''' <summary>
+    ''' The Platinum Pro's hot keys, numbered as cControl_PlatinumPro.CreateRequestedHotKey gives them.
+    ''' </summary>
+    Public Enum HotKey_E
+        TemperatrueAndHumidity = 0
+        CurveStatus = 1
+        Curtains = 2
+        BirdScale = 3
+        Light = 4
+        AnalogOutput = 5
+        WaterAndFeed = 6
+        AirStatus = 7
+        FeedBin = 8
+        StirFan = 9
+        ZoneInlet = 10
+        FeedScale = 11
+        Natural = 12
+        EggRoom = 13
+        EggCounter = 14
+        WaterMeter = 15
+    End Enum
+    ''' <summary>
+    ''' The main screen's alarm status, compared with PlatinumPro.ActiveAlarm's Alarm_Status answers
+    ''' and shown through the language keys COMMON_Alarm_Status0 to 2.
+    ''' </summary>
+    Public Enum MainScreenAlarm As Byte
+        ALARM_NORMAL = Alarm_Status.OFF
+        ALARM_RESET = Alarm_Status.RESET
+        ALARM_ON = Alarm_Status._ON
+    End Enum
+    ''' <summary>
+    ''' Device types of the ping (clsSite.PingToReconnect): a Platinum family house is pinged as
+    ''' PLATINUM; a device that answers VISIONARY keeps the house's own controller type; UNDEFINED is
+    ''' no answer. PLATINUM and VISIONARY are numbered here, at the top of the ping's one-byte type.
+    ''' </summary>
+    Public Enum DeviceTypes
+        UNDEFINED = 0
+        PLATINUM = 254
+        VISIONARY = 255
+    End Enum
 
 End Module
 

@@ -11,6 +11,10 @@ Public Class ConfigurationData
         Output
         Input
         GroupDefinition
+        SystemConfigurationType = [System]
+        OutputDevicesType = Output
+        InputDevicesType = Input
+        OutputDevicesGroupType = GroupDefinition
     End Enum
 
     ''' <summary>Holds the number of elements in the Input, Output or Group Defintion table

@@ -27,6 +27,15 @@ Public Class FanAirCapacity
             Return CType(fan_capacity(relay_number - 65), Integer)
         End Get
     End Property
+    ''' <summary>
+    ''' Each fan's air capacity by its relay (65 to 94), as the controller's program configuration
+    ''' keeps it (cProgramConfigData.FansCapacity).
+    ''' </summary>
+    Public ReadOnly Property CapacityData As List(Of ControllerFanAirCapacityData)
+        Get
+            Return fan_capacity.Select(Function(cap, i) New ControllerFanAirCapacityData With {.DeviceID = 65 + i, .AirCapacity = cap}).ToList()
+        End Get
+    End Property
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
 
         ' Below version 5 nothing is copied, and PrepareGridForDisplay returns False.

@@ -26,11 +26,3 @@ Public Class HistoryEventsIndex
 
 End Class
 
-Public Class DayHistoryTablesIndex
-    Inherits HistoryTableIndex
-
-    Public Sub New()
-        m_intTableCommandID = 11
-    End Sub
-
-End Class

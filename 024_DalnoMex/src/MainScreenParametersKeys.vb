@@ -725,4 +725,8 @@ Public Enum MainScreenParametersKeys As Integer
     WindSpeed
     Yellow_Tank
     ZoneInlet1OpenStatus
+    VENTCURRONDAY
+    VENT_VALUE
+    EXHAUSTFANS_VALUE
+    TOTAL_INPUT_CO2
 End Enum

@@ -70,6 +70,20 @@ Public Class HistoryTableIndex
 End Class
 
 ''' <summary>
+''' Index of the day history tables (temperature, humidity, feed, water, mortality, heaters), which
+''' keep one record a growth day: the index is the growth day, the first Short of the growth day
+''' table (11).
+''' </summary>
+Public Class DayHistoryTablesIndex
+    Inherits HistoryTableIndex
+
+    Public Sub New()
+        m_intTableCommandID = 11
+    End Sub
+
+End Class
+
+''' <summary>
 ''' Index of the history view table. ResetControllerIndex writes 0 to it, so the controller starts
 ''' a new history view after its items were changed.
 ''' </summary>
