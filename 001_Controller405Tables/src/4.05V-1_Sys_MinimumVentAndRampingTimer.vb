@@ -28,9 +28,9 @@ Public Class Sys_MinimumVentAndRampingTimer
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' NONE goes first, so a stored Fan of 0 shows the no-fan entry.
         m_listStrFans.Add(Me.GetRelayLanguageString(Relays.NONE))
-        For Each _fan As Relays In [Enum].GetValues(GetType(Relays))
+        For Each _fan As Relays In [Enum].GetValues(GetType(Relays)).Cast(Of Relays).Distinct()
             ' This range depends on the Relays enum keeping the fans between TUN_FAN1 and
-            ' EXH_FAN10.
+            ' EXH_FAN10; Distinct lists a code once, whatever aliases it has.
             If _fan >= Relays.TUN_FAN1 And _fan <= Relays.EXH_FAN10 Then
                 m_listStrFans.Add(Me.GetRelayLanguageString(_fan))
             End If

@@ -16,6 +16,7 @@ Public Class Controller405Tests
     Private Const STD_FOGGERS As Integer = 159
     Private Const STD_FOGGERS_SIZE As Integer = 21 * 12
     Private Const SETUP As Integer = 49
+    Private Const MIN_VENT_TIMER As Integer = 157
     ' Columns of the STD foggers grid.
     Private Const COL_FROM As Integer = 1
     Private Const COL_HUM As Integer = 3
@@ -34,6 +35,7 @@ Public Class Controller405Tests
                 <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
                     <Table Command="159" Size="252"/>
                     <Table Command="49" Size="12"/>
+                    <Table Command="157" Size="8"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -171,6 +173,21 @@ Public Class Controller405Tests
         dg_table(row, 1) = "3"
         Validate(table, row, 1, dg_table)
         Assert.Equal("3", dg_table(row, 1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' The stored fan is a position in the fan list: 0 no fan, 1 to 20 the tunnel fans, 21 to 30
+    ''' the exhaust fans (relay codes 85 to 94).
+    ''' </summary>
+    <Fact>
+    Public Sub MinimumVentTimerShowsTheStoredFan()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(MIN_VENT_TIMER).Bytes = New Byte() {21, 0, 5, 0, 0, 0, 0, 0}
+        Dim table As New Controller_405_Tables.Sys_MinimumVentAndRampingTimer()
+        Dim prefs As TablesPreferencesInitiator = Preferences(MIN_VENT_TIMER, 8, 1)
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim dg_table As datagridTable = OpenTable(table, prefs)
+
+        Assert.Equal("Relay 85", dg_table(0, 1).ToString)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
