@@ -5,6 +5,7 @@ Public Module modConsts
     '**********************************************************************************************************
 
     Public Const MAX_CONTROLLERS As Byte = 63
+    Public Const NULL_STRING As String = ""
     Public Const MAX_SECONDERY3_CONTROLLERS As Byte = 4
     '----------------------------------------------------------------------------
     'Some things in env.
