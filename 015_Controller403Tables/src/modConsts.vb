@@ -426,6 +426,14 @@ Public Module modConsts
     End Enum
 
     ''' <summary>
+    ''' The command the empty table hands BirdInventory to send under: 117, as FarmNet's 2.23
+    ''' controller gives it for the same table.
+    ''' </summary>
+    Public Enum Commands
+        BirdInventoryData = 117
+    End Enum
+
+    ''' <summary>
     ''' It takes and returns Object, so callers must cast the result themselves.
     ''' </summary>
     Public Delegate Function ValueConvertor(ValToConvert As Object) As Object
