@@ -28,15 +28,12 @@ Public Class FanAirCapacity
         End Get
     End Property
     ''' <summary>
-    ''' The capacity of each of the 30 fan slots, with its relay number (65 to 94) as DeviceID.
+    ''' Each fan's air capacity by its relay (65 to 94), as the controller's program configuration
+    ''' keeps it (cProgramConfigData.FansCapacity).
     ''' </summary>
     Public ReadOnly Property CapacityData As List(Of ControllerFanAirCapacityData)
         Get
-            Dim result As New List(Of ControllerFanAirCapacityData)
-            For idx As Integer = 0 To fan_capacity.Length - 1
-                result.Add(New ControllerFanAirCapacityData With {.DeviceID = idx + 65, .AirCapacity = fan_capacity(idx)})
-            Next
-            Return result
+            Return fan_capacity.Select(Function(cap, i) New ControllerFanAirCapacityData With {.DeviceID = 65 + i, .AirCapacity = cap}).ToList()
         End Get
     End Property
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)

@@ -355,28 +355,6 @@ Public Module modConsts
         HK_StirFan = 9
     End Enum
 
-    ''' <summary>
-    ''' The Platinum Pro hot key numbers: the 2.23 ones above, and the keys it adds after them.
-    ''' </summary>
-    Public Enum HotKey_E
-        TemperatrueAndHumidity = 0
-        CurveStatus = 1
-        Curtains = 2
-        BirdScale = 3
-        Light = 4
-        AnalogOutput = 5
-        WaterAndFeed = 6
-        AirStatus = 7
-        FeedBin = 8
-        StirFan = 9
-        ZoneInlet = 10
-        FeedScale = 11
-        Natural = 12
-        EggRoom = 13
-        EggCounter = 14
-        WaterMeter = 15
-    End Enum
-
     Public Const SWITCHED_CARDS As Int16 = 16
     Public Const NOF_RELAYS As Int16 = 81
 
