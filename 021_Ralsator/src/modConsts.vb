@@ -145,7 +145,15 @@ Public Module modConsts
         Lamp_1_stepper_motor
         Lamp_1_relay_2
         Lamp_2_relay_3
+        ' 4.03's names: its vent and curtain controller outputs (no code for them here) and
+        ' its light dimmers.
+        Vent_Controller_AO
+        Curtains_Controller_AO
         EMPTY = NONE
+        light1 = LIGHT_DIMMER_1
+        light2 = LIGHT_DIMMER_2
+        light3 = LIGHT_DIMMER_3
+        light4 = LIGHT_DIMMER_4
     End Enum
 
     Public Enum Installed_Scales
@@ -593,6 +601,9 @@ Public Module modConsts
         CURTAIN_NATURAL_UP_2 = CURT2_Op
         CURTAIN_NATURAL_DOWN_2 = CURT2_Cl
         CURTAIN_TUNNEL_UP_1 = TUNNEL_OP
+        ' The first of 4.03's active fans, where its vision range starts (code 1, as the 2.23's
+        ' heater range starts at Heaters1).
+        Culing_Fans = HEAT1
 
         ''' <summary>
         ''' Relays FarmNet's 2.23 controller asks for that this table gives no code for. They
