@@ -297,6 +297,14 @@ Public Enum VarHeatMode As Byte
 End Enum
 
 ''' <summary>
+''' A relay item's status on the vision: on is 1, as the 2.23 controller class writes it.
+''' </summary>
+Public Enum VisionRelayStatusCode
+    off = 0
+    [on] = 1
+End Enum
+
+''' <summary>
 ''' Numbered from 0 by position, e.g. ExsFan1 = 20, Heat1 = 41, Flush = 105; inserting a member
 ''' shifts every later value.
 ''' </summary>
