@@ -10,4 +10,8 @@ Public Enum SensorsTemperatureLimits
     ''' Range of 0 to 50
     ''' </summary>
     ST_LIMIT_0_TO_50
+    ''' <summary>
+    ''' The limit flag set (non-zero): the full 0 to 50 range; the tables narrow their ranges only at 0.
+    ''' </summary>
+    ENABLED = ST_LIMIT_0_TO_50
 End Enum
