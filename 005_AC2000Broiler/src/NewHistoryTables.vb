@@ -146,18 +146,6 @@ Public Class HistoryLast24Index
 End Class
 
 ''' <summary>
-''' Index of the day history tables (one record a growth day): the controller's current index is
-''' its growth day, the first Short of the growth day table (ACGrowthDay, 16).
-''' </summary>
-Public Class DayHistoryTablesIndex
-    Inherits SolnoLio.HistoryTableIndex
-    Public Sub New()
-        MyBase.New()
-        m_intTableCommandID = Tablesi.ManagementGrowthDay
-    End Sub
-End Class
-
-''' <summary>
 ''' A history of one or more values a growth day. Values lists each value's column and its type
 ''' (Short pulses, Single kilograms or Short minutes); with DayInRecord the record starts with its
 ''' growth day, else the day is the record's place in the buffer. Water columns are multiplied by

@@ -297,6 +297,36 @@ Public Enum VarHeatMode As Byte
 End Enum
 
 ''' <summary>
+''' The AC2000 vision's items. The loops fix each range's size: 15 fans from FREE_COOL_FAN, 14
+''' heaters (6 heaters and 8 radiant) from HEATER_GAS1 to NOTUSED_51_46, 4 curtains from
+''' RIGHT_CURTAIN_CLOSE_LEFT_CLOSE_FRONT_OPEN_REAR_CLOSE; the other numbers are placed around them.
+''' </summary>
+Public Enum AC_VISION_ITEMS As Integer
+    OUTSIDE_TEMP = 0
+    OUTSIDE_HUM = 1
+    STATIC_PRESSURE = 2
+    DIFF_PRESSURE = 3
+    CO2 = 4
+    INSIDE_HUM = 5
+    INSIDE_TEMP = 6
+    WIND_CHILL = 7
+    EXTRA_SYSTEM_ON = 8
+    FREE_COOL_FAN = 23
+    FLOOR_FAN_2 = 37
+    HEATER_GAS1 = 38
+    HEATER_ELC1 = 43
+    NOTUSED_51_46 = 51
+    RIGHT_CURTAIN_CLOSE_LEFT_CLOSE_FRONT_OPEN_REAR_CLOSE = 52
+    CURTAIN_FRONT_REAR = 55
+    CURTAIN_LEFT_FRONT = 56
+    CURTAIN_RIGHT_FRONT = 57
+    LIGHT_BULB_STATUS = 58
+    SILO_INVENTORY = 59
+    SPEED = 60
+    ALARM_STATUS = 61
+End Enum
+
+''' <summary>
 ''' A relay item's status on the vision: on is 1, as the 2.23 controller class writes it.
 ''' </summary>
 Public Enum VisionRelayStatusCode

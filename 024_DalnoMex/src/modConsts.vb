@@ -21,6 +21,11 @@ Public Module modConsts
     Public OfflineFolder As String = ApplicationDataFolder & "Offline\"
     Public SkinFolder As String = ApplicationDataFolder & "Skins\"
     Public VisionFolder As String = ApplicationDataFolder & "Vision\"
+    ''' <summary>
+    ''' Places of the right and left curtains in the AC2000 vision's curtains (right, left, front, rear).
+    ''' </summary>
+    Public Const POS_RIGHT_F As Short = 0
+    Public Const POS_LEFT_F As Short = 1
     Public ManualsFolder As String = ApplicationDataFolder & "Manuals\"
     Public UpdateFolder As String = ApplicationDataFolder & "Update\"
 
