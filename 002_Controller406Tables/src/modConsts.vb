@@ -260,6 +260,49 @@ Public Module modConsts
         HEATER6
         LP
         EXTRACTION_OP
+
+        ' FarmNet's cControl_406 names these codes. The feeder, drinker and selector pairs are the
+        ' pairs FeederAndDrinkers looks for, the vent setpoints the devices VentAndCurtainLevels
+        ' lists for each vent mode, the twelve water and feed relays the ones WaterAndFeed lists,
+        ' the light range the four lights, the fan range the fans and the vent range the stir fans.
+        RELAY_AS_RELAY_1 = AS_RELAY_1
+        RELAY_AS_RELAY_80 = AS_RELAY_80
+        FEEDER_STOP = FEED_LINE_UP
+        FEEDER_START = FEED_LINE_DN
+        DRINKER_STOP = DRINK_LINE_UP
+        DRINKER_START = DRINK_LINE_DN
+        F_E_SELECTOR_START = FEEDER_WIN_OP
+        F_E_SELECTOR_STOP = FEEDER_WIN_CL
+        INLET_14_VENT_SETPOINT = INLET_OP
+        INLET_13_VENT_SETPOINT = INLET_OP_2
+        INLET_12_VENT_SETPOINT = ATTIC_OP
+        INLET_1_VENT_SETPOINT = CURT1_Op
+        INLET_2_VENT_SETPOINT = CURT2_Op
+        INLET_3_VENT_SETPOINT = CURT3_Op
+        INLET_4_VENT_SETPOINT = CURT4_OP
+        INLET_OPEN_TUNNEL_VENT_SETPOINT = TUNNEL_OP
+        LINE_1 = WATER1
+        LINE_2 = WATER2
+        LINE_3 = WATER3
+        LINE_4 = WATER4
+        WATER_MIX_RELAY = FEED1
+        Water_Method = FEED2
+        FEED_STOP_ALL_MIX1_2_2 = FEED3
+        FOGGER_DEFROST = FEED4
+        DRI_STOP_AL_MIX1_2_2 = AUGER1
+        DRI_STOP_ALL_MIX1_2_1B = AUGER2
+        FOG_RAC_CLOSE = AUGER3
+        RELAY_155 = AUGER4
+        LIGHT_UP1 = LIGHT1
+        LIGHT_DOWN2 = LIGHT2
+        LIGHT_5OFF = LIGHT4
+        FAN_UP1 = TUN_FAN1
+        FAN_8OFF = Watering_Fan
+        HALF_SPD_IN_F2 = STIRFAN1
+        FULL_SPD_IN_F2 = LAST_STIRFAN
+        ' The vision items from 41 are Heat1 to Heat16, then Fogger1 to Fogger4 up to item 60.
+        DBL_X = HEAT16
+        Alarm_Relay_Override = 20
     End Enum
 
     ''' <summary>
@@ -283,6 +326,64 @@ Public Module modConsts
         VARIABLE_STIR_FAN7_BATCH
         FAN_VENT_28_AO
         JET_AO
+        ' The light dimmer outputs of FarmNet's cControl_406, in its order.
+        LIGHT_UP
+        LIGHT_DOWN
+        LIGHT_BREEDING
+        Lignt5
+    End Enum
+
+    ''' <summary>
+    ''' The hot keys FarmNet's cControl_406 names, the numbers of Ralsator's HotKeys.
+    ''' </summary>
+    Public Enum HotKeysValues
+        Light = Ralsator.modConsts.HotKeys.HK_Light
+        Analog_Output = Ralsator.modConsts.HotKeys.HK_AnalogOutput
+        StirFans = Ralsator.modConsts.HotKeys.HK_StirFan
+    End Enum
+
+    ''' <summary>
+    ''' The main screen items FarmNet's cControl_406 updates: each is the DalnoMex key its value is
+    ''' shown under. The relay counts from LightStoryRelays on have no DalnoMex key yet; their
+    ''' numbers lie above every key, so UpdateItemValueByKey finds no item for them.
+    ''' </summary>
+    Public Enum MainScreenParameters
+        TargetPressure = MainScreenParametersKeys.Target_Pressure
+        TunnelTemp = MainScreenParametersKeys.Tunnel_Temperature
+        StaticPressure = MainScreenParametersKeys.Static_Pressure
+        CircuitBreaker = MainScreenParametersKeys.Circuit_Breaker_Temp
+        humidity1 = MainScreenParametersKeys.Humidity_1
+        humidity2 = MainScreenParametersKeys.Humidity_2
+        humidity_avg = MainScreenParametersKeys.Inside_Humidity
+        humidity_out = MainScreenParametersKeys.Outside_Humidity
+        CurtainState = MainScreenParametersKeys.Curtain_1_Position
+        Curtain2State = MainScreenParametersKeys.Curtain_2_Position
+        Curtain3State = MainScreenParametersKeys.Curtain_3_Position
+        Curtain4State = MainScreenParametersKeys.Curtain_4_Position
+        Curtain5State = MainScreenParametersKeys.Curtain_5_Position
+        Curtain6State = MainScreenParametersKeys.Curtain_6_Position
+        Curtain7State = MainScreenParametersKeys.Curtain_7_Position
+        Curtain8State = MainScreenParametersKeys.Curtain_8_Position
+        LightStoryRelays = 10001
+        LightSideRelays
+        LightTunnelRelays
+        FanStoryRelays
+        FanSideRelays
+        FanTunnelRelays
+        OpenerStoryRelays
+        OpenerSideRelays
+        OpenerTunnelRelays
+        Boiler1Relays
+        Boiler2Relays
+        Boiler3Relays
+        Boiler4Relays
+        FoggingPumpRelays1
+        FoggingPumpRelays2
+        FoggingPumpRelays3
+        CoolingPad1Relays
+        CoolingPad2Relays
+        CoolingPadPadFanRelays
+        CoolingPadSideFansRelays
     End Enum
 
     Public Enum AnalogSensorsCodes
