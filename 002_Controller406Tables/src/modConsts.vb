@@ -331,6 +331,11 @@ Public Module modConsts
         LIGHT_DOWN
         LIGHT_BREEDING
         Lignt5
+        ' cControl_408 pairs these with the same four lights.
+        Light_1 = LIGHT_UP
+        Light_2 = LIGHT_DOWN
+        Light_3 = LIGHT_BREEDING
+        Light_4 = Lignt5
     End Enum
 
     ''' <summary>
