@@ -369,26 +369,26 @@ Public Module modConsts
         Curtain6State = MainScreenParametersKeys.Curtain_6_Position
         Curtain7State = MainScreenParametersKeys.Curtain_7_Position
         Curtain8State = MainScreenParametersKeys.Curtain_8_Position
-        LightStoryRelays = 10001
-        LightSideRelays
-        LightTunnelRelays
-        FanStoryRelays
-        FanSideRelays
-        FanTunnelRelays
-        OpenerStoryRelays
-        OpenerSideRelays
-        OpenerTunnelRelays
-        Boiler1Relays
-        Boiler2Relays
-        Boiler3Relays
-        Boiler4Relays
-        FoggingPumpRelays1
-        FoggingPumpRelays2
-        FoggingPumpRelays3
-        CoolingPad1Relays
-        CoolingPad2Relays
-        CoolingPadPadFanRelays
-        CoolingPadSideFansRelays
+        LightStoryRelays = MainScreenParametersKeys.LightStoryRelays
+        LightSideRelays = MainScreenParametersKeys.LightSideRelays
+        LightTunnelRelays = MainScreenParametersKeys.LightTunnelRelays
+        FanStoryRelays = MainScreenParametersKeys.FanStoryRelays
+        FanSideRelays = MainScreenParametersKeys.FanSideRelays
+        FanTunnelRelays = MainScreenParametersKeys.FanTunnelRelays
+        OpenerStoryRelays = MainScreenParametersKeys.OpenerStoryRelays
+        OpenerSideRelays = MainScreenParametersKeys.OpenerSideRelays
+        OpenerTunnelRelays = MainScreenParametersKeys.OpenerTunnelRelays
+        Boiler1Relays = MainScreenParametersKeys.Boiler1Relays
+        Boiler2Relays = MainScreenParametersKeys.Boiler2Relays
+        Boiler3Relays = MainScreenParametersKeys.Boiler3Relays
+        Boiler4Relays = MainScreenParametersKeys.Boiler4Relays
+        FoggingPumpRelays1 = MainScreenParametersKeys.FoggingPumpRelays1
+        FoggingPumpRelays2 = MainScreenParametersKeys.FoggingPumpRelays2
+        FoggingPumpRelays3 = MainScreenParametersKeys.FoggingPumpRelays3
+        CoolingPad1Relays = MainScreenParametersKeys.CoolingPad1Relays
+        CoolingPad2Relays = MainScreenParametersKeys.CoolingPad2Relays
+        CoolingPadPadFanRelays = MainScreenParametersKeys.CoolingPadPadFanRelays
+        CoolingPadSideFansRelays = MainScreenParametersKeys.CoolingPadSideFansRelays
     End Enum
 
     Public Enum AnalogSensorsCodes

@@ -729,4 +729,24 @@ Public Enum MainScreenParametersKeys As Integer
     VENT_VALUE
     EXHAUSTFANS_VALUE
     TOTAL_INPUT_CO2
+    LightStoryRelays
+    LightSideRelays
+    LightTunnelRelays
+    FanStoryRelays
+    FanSideRelays
+    FanTunnelRelays
+    OpenerStoryRelays
+    OpenerSideRelays
+    OpenerTunnelRelays
+    Boiler1Relays
+    Boiler2Relays
+    Boiler3Relays
+    Boiler4Relays
+    FoggingPumpRelays1
+    FoggingPumpRelays2
+    FoggingPumpRelays3
+    CoolingPad1Relays
+    CoolingPad2Relays
+    CoolingPadPadFanRelays
+    CoolingPadSideFansRelays
 End Enum
