@@ -46,6 +46,10 @@ Public Module modEnums
         Info = 0
     End Enum
 
+    Public Enum LoggerSeverity As Byte
+        Info = 0
+    End Enum
+
     Public Enum ERROR_CODE As Byte
         COLLECT_CONTROLLER_TABLE_HISTORY_FAILED = 1
     End Enum

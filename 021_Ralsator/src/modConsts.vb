@@ -149,11 +149,19 @@ Public Module modConsts
         ' its light dimmers.
         Vent_Controller_AO
         Curtains_Controller_AO
+        ' 4.06's feed motor belt and drinkers sump motor outputs (no code for them here).
+        FEED_MOTOR_BELT
+        DRINKERS_SUMP_MOTOR
         EMPTY = NONE
         light1 = LIGHT_DIMMER_1
         light2 = LIGHT_DIMMER_2
         light3 = LIGHT_DIMMER_3
         light4 = LIGHT_DIMMER_4
+        ' 4.05's names of the four light dimmers.
+        Light_A = LIGHT_DIMMER_1
+        Light_B = LIGHT_DIMMER_2
+        Light_S = LIGHT_DIMMER_3
+        Light_D = LIGHT_DIMMER_4
     End Enum
 
     Public Enum Installed_Scales
