@@ -106,6 +106,8 @@ Public Module modConsts
         AnalogInput = Analog_Input_1
         ' The relay extension card on the I-bus, as 4.03 asks for it.
         Relay_Card = Extention
+        RelayExtetention = Extention
+        cRelayExtension = Extention
     End Enum
     Public Enum CARD_STATUS
         NOT_EXIST = 0
