@@ -128,7 +128,7 @@ Public Class AlarmSetting
 
         ' Before version 9 nothing is copied. The parameters keep whatever they last held (all
         ' zero after InitializeTable), and the alarm mode is left unchanged.
-        If (current_version >= 9) Then
+        If (Table_Version >= 9) Then
             Try
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Alarm_Reminder, data_direction, pos)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Alarm_test_day, data_direction, pos)

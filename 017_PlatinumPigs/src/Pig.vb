@@ -240,7 +240,7 @@ Public Class BirdInventory
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         MyBase.ConvertDataFromStructureToDataTable(dg_table)
         For i As Int16 = 0 To 8
-            dg_table(i, 0) = DirectCast(Me, SolnoLio.cTable).Language("PP_ANIMAL_INVENTORY" & i.ToString)
+            dg_table(i, 0) = DirectCast(Me, SolnoLio.cTable).LangCollection("PP_ANIMAL_INVENTORY" & i.ToString)
         Next
     End Sub
 End Class

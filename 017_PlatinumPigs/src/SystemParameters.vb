@@ -120,7 +120,7 @@ Partial Public Class SystemParameters
             row = combo_rows.Item(i)
             dg_display.CellPresentation(row.grid_row, 1) = New DataGridViewComboBoxCell
         Next
-        Dim enRelay As modConsts.Relays
+        Dim enRelay As Controller_406_Tables.modConsts.Relays
 
         For i = 0 To combo_rows.Count - 1
             row = combo_rows.Item(i)

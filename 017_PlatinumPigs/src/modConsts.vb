@@ -18,3 +18,36 @@ Public Enum LevelControl
     CM_NONE
 End Enum
 End Class
+
+''' <summary>
+''' GrowthDay's grid: a label column and a value column; rows day, flock number and new flock.
+''' The *Col names are the same rows as the *Row names, as GrowthDay indexes the grid (row, col).
+''' </summary>
+Public Enum GrowthDayDgv
+    HeaderCol = 0
+    ValueCol = 1
+    GridColumnCount = 2
+    DayRow = 0
+    FlockRow = 1
+    FlockNewRow = 2
+    GridRowCount = 3
+    DayCol = DayRow
+    FlockCol = FlockRow
+    FlockNewCol = FlockNewRow
+End Enum
+
+''' <summary>
+''' The new flock combo: choice 0 (PP_CONTROL_MODE14 / PP_Flock_Combo0) starts no new flock.
+''' </summary>
+Public Enum enumFlockNewCombo
+    NothingSelected = 0
+End Enum
+
+''' <summary>
+''' ScaleLayout's grid: the channel number column and the bin choice column.
+''' </summary>
+Public Enum IntruderScaleLayoutDgv
+    HeaderCol = 0
+    ValueCol = 1
+    GridColumnCount = 2
+End Enum

@@ -200,11 +200,11 @@ Public Class GrowthDay
                 m_objFlockNum.FlockNumber = CInt(dg_table.Item(1, 1, -1))
                 ' The option index is at most 4, so bit 7 stays free for the delete flag; for
                 ' example, option 3 with delete gives 3 Or 128 = 131.
-                m_objNewFlock.w = CByte(dg_display.Item(2, 1))
+                m_objNewFlock.NewFlock = CByte(dg_display.Item(2, 1))
                 ' For a new flock, any growth day typed in the grid is discarded.
                 dg_table.Item(0, 1, -1) = m_intGrowthDay
 
-                If m_boolDeleteAlarmHistory Then m_objNewFlock.w = m_objNewFlock.w Or 128       'In case the user wants to delet alarm history from the controller
+                If m_boolDeleteAlarmHistory Then m_objNewFlock.NewFlock = m_objNewFlock.NewFlock Or 128       'In case the user wants to delet alarm history from the controller
 
                 ' Maps options 1 to 4 onto start codes 1, 0, -1 and -2, all inside row 0's lower
                 ' limit of -2.

@@ -65,7 +65,7 @@ Public Class NewFlock
         m_intTableCommandID = 94
         _ShowColumnsHeader = True
     End Sub
-    Public Property w() As Byte
+    Public Property NewFlock() As Byte
 
         Get
             Return new_flock
@@ -73,6 +73,11 @@ Public Class NewFlock
         Set(ByVal value As Byte)
             new_flock = value
         End Set
+    End Property
+    Public ReadOnly Property TableVersion() As TableVersion
+        Get
+            Return CType(Table_Version, TableVersion)
+        End Get
     End Property
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         If Table_Version = 5 Then
