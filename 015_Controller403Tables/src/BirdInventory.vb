@@ -71,7 +71,7 @@ Public Class BirdInventory
         Dim data_size As Integer = 1
 
         Try
-            If data_direction = DataDirection.ToStruct Then
+            If data_direction = DataDirection.DATA_TO_CONTROLLER Then
                 ' The command ID, version and size come from cEmptyTable before packing, so the
                 ' outgoing data carries that table's header values.
                 m_intTableCommandID = cEmptyTable.TableCmd
