@@ -51,3 +51,11 @@ Public Enum IntruderScaleLayoutDgv
     ValueCol = 1
     GridColumnCount = 2
 End Enum
+
+''' <summary>
+''' The pig controller's hot key numbers, as cControl_PlatinumPigs asks them: its temperature and
+''' humidity hot key is the 2.23/4.0x one (0).
+''' </summary>
+Public Enum eControllerHotKeys
+    HK_TempAndHumid = Ralsator.modConsts.HotKeys.HK_TempAndHumidity
+End Enum
