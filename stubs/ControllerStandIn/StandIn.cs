@@ -217,7 +217,9 @@ namespace ControllerStandIn
         void Serve(TcpClient Client)
         {
             using (Client)
-                Serve(Client.GetStream());
+                try { Serve(Client.GetStream()); }
+                catch (ObjectDisposedException) { }  // stopped before this client's thread began
+                catch (InvalidOperationException) { }
         }
 
         static bool ReadExactly(Stream Link, byte[] Buffer, int Offset, int Count)
