@@ -147,7 +147,7 @@ Public Class cControl_PlatinumPigs
         If Menu_Res Then SetAvailableTablesForCollect()
         Return Menu_Res
     End Function
-    Protected Overrides Sub Collect_CreateTablesObjects(ByRef ListCollectTables As List(Of Object), Optional ByVal clearRelayted As Boolean = False)
+    Protected Overrides Sub Collect_CreateTablesObjects(ByRef ListCollectTables As List(Of Object), ByVal clearRelayted As Boolean)
         ' The base fills the list first, so the removal below has something to search.
         MyBase.Collect_CreateTablesObjects(ListCollectTables, clearRelayted)
         ' FindItemInArray compares against this shared value, so it must be set right before

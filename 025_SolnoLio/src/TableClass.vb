@@ -374,6 +374,72 @@ Public Class TablesPreferencesInitiator : Implements IDisposable
     Public LengthUnit As Object
     Public PressureUnit As Object
     Public RainUnit As Object
+    ''' <summary>
+    ''' The controllers' settings that the tables take by name (SetPreferencesValues): each controller
+    ''' class sets those its tables read. FeedInventory starts with the two feed bins every controller
+    ''' has; the controllers with more add theirs.
+    ''' </summary>
+    Public FeedInventory As New List(Of Single)(New Single() {0, 0})
+    Public ACType As Object
+    Public AdvanceFeed As Object
+    Public AllowNatural As Object
+    Public ArmControllerType As Object
+    Public ByWeightCurvePoint As Object
+    Public CalibSensor1 As Object
+    Public CalibSensor2 As Object
+    Public CalibSensor3 As Object
+    Public CalibSensor4 As Object
+    Public CalibSensor5 As Object
+    Public Configurator As Object
+    Public ControllerType As Object
+    Public ControllerVersionMajor As Object
+    Public ControllerVersionMinor As Object
+    Public ControllerVersionRevision As Object
+    Public CurveSelector As Object
+    Public DevicesGroupsManager As Object
+    Public EmptyHouse As Object
+    Public EnableChill As Object
+    Public FeedArea As Object
+    Public FeedCycleInCycle As Object
+    Public FeedScale As Object
+    Public FeedScaleFlag As Object
+    Public FirstTunnelLevel As Object
+    Public GrowingZone As Object
+    Public HeatMode As Object
+    Public HistoryViewItems As Object
+    Public IsHumEnable As Object
+    Public IsTriac As Object
+    Public LevelControl As Object
+    Public Lines_Qty As Object
+    Public ListRelaySwitchCardType As Object
+    Public MemoryVersion As Object
+    Public MinMaxMode As Object
+    Public MinimumVentilation As Object
+    Public NOFRelayForType As Object
+    Public NaturalVentilation As Object
+    Public NofAnalogInputCards As Object
+    Public NumberOfSilos As Object
+    Public PlatinumVersion301AndUp As Object
+    Public PressureCardFailed As Object
+    Public ProductionType As Object
+    Public RFS6Type As Object
+    Public RSW2Feed_By_Qty As Object
+    Public RSW2Feed_Cycle As Object
+    Public RSW2Type As Object
+    Public RelaysCardInfo As Object
+    Public SensorTemperatureLimit As Object
+    Public SiloSelected As Object
+    Public SmartCurve As Object
+    Public SmartType As Object
+    Public SmartTypeOriginal As Object
+    Public TemperatureSensor3Function As Object
+    Public TunnelLevel As Object
+    Public TunnelVentilation As Object
+    Public VarFanBy As Object
+    Public VentLevel As Object
+    Public WodReduce As Object
+    Public ZoneInletOpMode As Object
+    Public platinumtype As Object
     Private m_listRelatedTables As List(Of Object)
     ''' <summary>
     ''' Returns the live list, as EmergencyCardSlotLocation does.
