@@ -171,7 +171,7 @@ Public Class Sys_WaterAndFeed
                 m_structWaterAndFeed.Fan = m_listVentModeParameterValue(1)
             End If
         End If
-        If m_enumCycleMode <> FeedCycleModes.CYCLE_NONE Then
+        If m_enumCycleMode <> FeedCycleModes.DAILY Then
             m_structWaterAndFeed.FeedDays = m_intSelectedFeedDays(1)
             m_structWaterAndFeed.FeedWeek = m_intSelectedFeedDays(0)
             ' Water windows are taken from row 1 of the first extra grid, in the column order
@@ -251,9 +251,9 @@ Public Class Sys_WaterAndFeed
         ' Index 0 and a missing match (-1) both mean no feed cycle. Index 6 is weekly and
         ' every other index is an interval.
         If validator > 0 Then
-            m_enumCycleMode = FeedCycleModes.CYCLE_INTERVAL
+            m_enumCycleMode = FeedCycleModes.DAY_CYCLE
             If validator = 6 Then
-                m_enumCycleMode = FeedCycleModes.CYCLE_WEEKLY
+                m_enumCycleMode = FeedCycleModes.WEEK_CYCLE
             End If
             ' The day list is rebuilt only when the number of cycle days changes. Picking the
             ' same option again keeps the user's current day selection.
@@ -274,7 +274,7 @@ Public Class Sys_WaterAndFeed
 
             End If
         Else
-            m_enumCycleMode = FeedCycleModes.CYCLE_NONE
+            m_enumCycleMode = FeedCycleModes.DAILY
 
         End If
 

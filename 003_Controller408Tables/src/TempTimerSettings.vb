@@ -29,14 +29,14 @@ Public Class TempTimerSettings
 		For r = 0 To m_intTableTotalRows - 1
 			Select Case P_Set(r).Stage
 				' The set temperature row only allows its on value to be edited.
-				Case Controller_405_Tables.modConsts.Relays.SET_TEMPERATURE ' 277
+				Case modConsts.Relays.SET_TEMPERATURE ' 277
 					dg_display.TheDataGrid.Rows(r).Cells(1).ReadOnly = True
 					dg_display.TheDataGrid.Rows(r).Cells(2).ReadOnly = True
 					dg_display.TheDataGrid.Rows(r).Cells(3).ReadOnly = True
 					dg_display.TheDataGrid.Rows(r).Cells(2).Style.BackColor = Drawing.Color.LightGray
 					dg_display.TheDataGrid.Rows(r).Cells(3).Style.BackColor = Drawing.Color.LightGray
 
-				Case Controller_405_Tables.modConsts.Relays.NATURAL, Controller_405_Tables.modConsts.Relays.TUNNEL, _
+				Case modConsts.Relays.NATURAL, modConsts.Relays.TUNNEL, _
 					 1 To 16, 17 To 63, 118 To 121
 					dg_display.TheDataGrid.Rows(r).Cells(3).ReadOnly = True
 					dg_display.TheDataGrid.Rows(r).Cells(3).Style.BackColor = Drawing.Color.LightGray
@@ -162,16 +162,16 @@ Public Class TempTimerSettings
 			End If
 
 			Select Case P_Set(r).Stage
-				Case Controller_405_Tables.modConsts.Relays.SET_TEMPERATURE ' hash temp
+				Case modConsts.Relays.SET_TEMPERATURE ' hash temp
 					' Keeps the set temperature in view units for later comparisons.
 					m_intSetTemperature = CSng(dg_table(r, 1))
 					dg_table.AddData("", r, 2)
 					dg_table.AddData("", r, 3)
-				Case Controller_405_Tables.modConsts.Relays.NATURAL ' natural 
+				Case modConsts.Relays.NATURAL ' natural 
 					dg_table(r, 0) += " " & Language("Setting").ToString.ToUpper
 					dg_table.AddData(TempToView(P_Set(r).Off, False), r, 2)
 					dg_table.AddData("", r, 3)
-				Case Controller_405_Tables.modConsts.Relays.TUNNEL
+				Case modConsts.Relays.TUNNEL
 					dg_table(r, 0) += " " & Language("Setting").ToString.ToUpper
 					dg_table.AddData(TempToView(P_Set(r).Off, False), r, 2)
 					dg_table.AddData("", r, 3)
@@ -210,7 +210,7 @@ Public Class TempTimerSettings
 		' Edits go into pom_STD and reach _STD.STDData only after every row converts; a failing
 		' row rethrows before that assignment.
 		pom_STD = _STD.STDData
-		curr_stage = CShort(Controller_405_Tables.modConsts.Relays.SET_TEMPERATURE)
+		curr_stage = CShort(modConsts.Relays.SET_TEMPERATURE)
 		' The set temperature row is read first because every other row is sent as an offset from
 		' it; without that row the offset base stays 0.
 		For r = 0 To m_intTableTotalRows - 1
@@ -224,18 +224,18 @@ Public Class TempTimerSettings
 			Try
 				Select Case Stage(r)
 
-					Case Controller_405_Tables.modConsts.Relays.NATURAL
+					Case modConsts.Relays.NATURAL
 
 						' Example: on 23.5 with set 20.0 sends an offset of 3.5.
 						pom_STD.Natural_On = DiffToTransmit(CSng(dg_table(r, 1)) - tmp_var)
 						pom_STD.Natural_Off = DiffToTransmit(CSng(dg_table(r, 2)) - tmp_var)
 
-					Case Controller_405_Tables.modConsts.Relays.TUNNEL
+					Case modConsts.Relays.TUNNEL
 
 						pom_STD.Tunnel_On = DiffToTransmit(CSng(dg_table(r, 1)) - tmp_var)
 						pom_STD.Tunnel_Off = DiffToTransmit(CSng(dg_table(r, 2)) - tmp_var)
 
-					Case Controller_405_Tables.modConsts.Relays.SET_TEMPERATURE
+					Case modConsts.Relays.SET_TEMPERATURE
 
 						pom_STD.Set_Temperature = DiffToTransmit(CSng(dg_table(r, 1)))
 
