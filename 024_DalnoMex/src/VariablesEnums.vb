@@ -163,7 +163,6 @@ Public Enum TypeOfIO As Byte
     NONE
     AirOutput
     ALL_TYPES_OF_IO
-    AllIO
     Analog
     AnalogInput
     BIN_VALUE
@@ -180,7 +179,6 @@ Public Enum TypeOfIO As Byte
     Read
     Regular
     RelativeControl
-    Relay
     Relay_card
     Relays
     Relays_Power
@@ -197,6 +195,8 @@ Public Enum TypeOfIO As Byte
     Outputs = Output
     OutputDevices = Output
     NotAssigned = NONE
+    AllIO = Analog
+    Relay = Output
 End Enum
 
 ''' <summary>
@@ -294,6 +294,14 @@ Public Enum VarHeatMode As Byte
     Speed
     Temperature_Diif
     Variable = PROPORTIONAL
+End Enum
+
+''' <summary>
+''' A relay item's status on the vision: on is 1, as the 2.23 controller class writes it.
+''' </summary>
+Public Enum VisionRelayStatusCode
+    off = 0
+    [on] = 1
 End Enum
 
 ''' <summary>
