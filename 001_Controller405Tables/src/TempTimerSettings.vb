@@ -43,7 +43,7 @@ Public Class TempTimerSettings
 
 
     Protected _STD As STD
-    Protected _Setup As Setup
+    Protected _Setup As Controller_403_Tables.Setup
 
     Public Sub New()
         MyBase.New()

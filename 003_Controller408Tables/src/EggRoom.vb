@@ -43,16 +43,17 @@ Public Class EggRoom
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         ' The calls follow the field order of the structure.
-        Utilities.ElementConverterA(conv_buf, m_objStruct.HeaterOn, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.HeaterOff, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan1On, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan1Off, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan2On, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan2Off, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.CoolingOn, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.CoolingOff, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.HumidifierOn, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.HumidifierOff, data_direction, 1)
+        Dim index As Integer = 1
+        Utilities.ElementConverterA(conv_buf, m_objStruct.HeaterOn, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.HeaterOff, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan1On, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan1Off, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan2On, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.Fan2Off, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.CoolingOn, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.CoolingOff, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.HumidifierOn, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.HumidifierOff, data_direction, index)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

@@ -26,11 +26,12 @@ Public Class EggRoomSetPoint
 	Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
 
 		' The calls follow the field order of the structure; keep them in step with it.
-		ElementConverterA(conv_buf, m_objStruct.LowTemperatureAlarm, data_direction, 1)
-		ElementConverterA(conv_buf, m_objStruct.HighTemperatureAlarm, data_direction, 1)
-		ElementConverterA(conv_buf, m_objStruct.LowHumidityAlarm, data_direction, 1)
-		ElementConverterA(conv_buf, m_objStruct.HighHumidityAlarm, data_direction, 1)
-		ElementConverterA(conv_buf, m_objStruct.AlarmDelay, data_direction, 1)
+		Dim index As Integer = 1
+		ElementConverterA(conv_buf, m_objStruct.LowTemperatureAlarm, data_direction, index)
+		ElementConverterA(conv_buf, m_objStruct.HighTemperatureAlarm, data_direction, index)
+		ElementConverterA(conv_buf, m_objStruct.LowHumidityAlarm, data_direction, index)
+		ElementConverterA(conv_buf, m_objStruct.HighHumidityAlarm, data_direction, index)
+		ElementConverterA(conv_buf, m_objStruct.AlarmDelay, data_direction, index)
 	End Sub
 	Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
 		' Only the two temperature rows show one decimal.

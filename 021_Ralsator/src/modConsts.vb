@@ -53,9 +53,9 @@ Public Module modConsts
         Public Sub init(ByVal PCIVersion As DalnoMex.TableVersion)
             LBus.init()
             IBus = New I_BUS
-            ' This compares the enum's underlying values, so every version from Ver300 upward gets
-            ' the extended class.
-            If PCIVersion >= DalnoMex.TableVersion.Ver300 Then
+            ' Versions from Ver300 upward, and the 4.03 (CURRENT) and 4.08 (V6) setup layouts whose
+            ' ReceiveOnce reads the two emergency bytes, get the extended class.
+            If PCIVersion >= DalnoMex.TableVersion.Ver300 OrElse PCIVersion = DalnoMex.TableVersion.CURRENT OrElse PCIVersion = DalnoMex.TableVersion.V6 Then
                 IBus = New I_BUS_JUNYOR
             End If
             ' Runs after the class is chosen, so the instance that is kept is the one that gets

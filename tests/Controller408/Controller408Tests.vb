@@ -1,0 +1,292 @@
+Imports System.IO
+Imports Communication
+Imports DalnoMex
+Imports SolnoLio
+Imports Xunit
+
+''' <summary>
+''' The 4.08 tables read from and send to the controller stand-in through CommunicationManager's
+''' MessageAssembly, handed over in the preferences set as cController hands it.
+''' </summary>
+Public Class Controller408Tests
+    Implements IDisposable
+
+    Private Const CONTROLLER_ID As Byte = 7
+    Private Const TEMP_TIMER_SETTINGS As Integer = 27
+    Private Const TEMP_TIMER_SETTINGS_SIZE As Integer = 139 * 12
+    Private Const STD_TABLE As Integer = 28
+    Private Const SETUP As Integer = 49
+    Private Const RECEIVE_ONCE As Integer = 144
+    ' Units and modes (10), relays (81), analog outputs (8), five bytes, the PCI (27), level
+    ' control and thermostat (2 Shorts), zero pressure and reminder (2 Singles).
+    Private Const RECEIVE_ONCE_SIZE As Integer = 10 + 81 + 8 + 5 + 27 + 4 + 8
+    Private Const HK_EGG_ROOM As Integer = 168
+    Private Const EGG_ROOM As Integer = 170
+    Private Const EGG_ROOM_SET_POINT As Integer = 98
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "c408_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+    Private ReadOnly m_listForms As New List(Of Form)
+
+    Public Sub New()
+        Directory.CreateDirectory(m_strFolder)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
+                    <Table Command="27" Size=<%= TEMP_TIMER_SETTINGS_SIZE %>/>
+                    <Table Command="28" Size="20"/>
+                    <Table Command="49" Size="12"/>
+                    <Table Command="144" Size=<%= RECEIVE_ONCE_SIZE %>/>
+                    <Table Command="168" Size="34"/>
+                    <Table Command="170" Size="36"/>
+                    <Table Command="98" Size="14"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        m_objCommunication = ConnectedToStandIn(m_objStandIn, m_objEventManager, m_strFolder)
+    End Sub
+
+    Private Function Preferences(command As Integer, size As Integer, version As Integer) As TablesPreferencesInitiator
+        Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
+        prefs.EventManager = m_objEventManager
+        prefs.LangCollection = New LanguageCollection(Lang.ENGLISH)
+        prefs.TemperatureUnit = TempUnits.Celsius
+        prefs.m_objControllerCommandsSet = <Commands><%= New XElement("Command_" & command, <Size><%= size %></Size>, <Version><%= version %></Version>) %></Commands>
+        ' The controller class hands its relay names in.
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Return prefs
+    End Function
+
+    Private Sub ReadTable(table As cTable, prefs As TablesPreferencesInitiator, Optional related As List(Of Object) = Nothing)
+        table.InitializeTable(prefs, related)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+    End Sub
+
+    Private Function OpenTable(table As cTable, prefs As TablesPreferencesInitiator, Optional related As List(Of Object) = Nothing) As datagridTable
+        ReadTable(table, prefs, related)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Return dg_table
+    End Function
+
+    Private Function ShowGrid(dg_table As datagridTable) As datagridDisplay
+        Dim form As New Form
+        Dim grid As New DataGridView
+        form.Controls.Add(grid)
+        form.Show()
+        m_listForms.Add(form)
+        grid.AllowUserToAddRows = False
+        grid.DataSource = dg_table.GetDataTable
+        Dim dgFormat As New datagridFormat
+        dgFormat.Initialize(dg_table.GetDataTable)
+        Return New datagridDisplay(grid, New Label, dgFormat)
+    End Function
+
+    ''' <summary>
+    ''' Runs an edit's validation, closing the range message it may show (as the user would).
+    ''' </summary>
+    Private Sub Validate(table As cTable, row As Integer, col As Integer, dg_table As datagridTable)
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If shown.Modal AndAlso Not m_listForms.Contains(shown) Then shown.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            table.ValueValidation(row, col, dg_table)
+        Finally
+            closer.Stop()
+            closer.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' cControl_408's setup read: the relay layout in 4.08 codes, read past the PCI part with its
+    ''' emergency card slots.
+    ''' </summary>
+    <Fact>
+    Public Sub ReceiveOnceGivesTheRelayLayoutInItsCodes()
+        Dim bytes(RECEIVE_ONCE_SIZE - 1) As Byte
+        bytes(10 + 1) = CByte(Controller_408_Tables.modConsts.Relays.LIGHT1)
+        bytes(10 + 2) = CByte(Controller_408_Tables.modConsts.Relays.HUMIDIFIER)
+        ' Emergency_1 after the units, relays, analog outputs, five bytes, the L bus (8), the relay
+        ' cards (16) and the extension card.
+        bytes(10 + 81 + 8 + 5 + 8 + 16 + 1) = 6
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(RECEIVE_ONCE).Bytes = bytes
+        Dim table As New Controller_408_Tables.ReceiveOnce()
+        ReadTable(table, Preferences(RECEIVE_ONCE, RECEIVE_ONCE_SIZE, 13))
+
+        Assert.Equal(CInt(Controller_408_Tables.modConsts.Relays.LIGHT1), CInt(table.Relay(1)))
+        Assert.Equal(CInt(Controller_408_Tables.modConsts.Relays.HUMIDIFIER), CInt(table.Relay(2)))
+    End Sub
+
+    ''' <summary>
+    ''' Temp And Timer Settings as cControl_408 opens it (with the 4.05 STD and the 4.03 Setup):
+    ''' the set temperature row (4.08 code 277) shows no off or timer, and an edit of it goes out
+    ''' in STD while the relay rows are sent as offsets from it.
+    ''' </summary>
+    <Fact>
+    Public Sub TempTimerSettingsSendTheSetTemperatureInStdAndTheRelaysAsOffsets()
+        Dim stdBytes As New List(Of Byte)
+        For Each value As Single In {20.0F, 0.0F, 0.0F, 0.0F, 0.0F}
+            stdBytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes = stdBytes.ToArray()
+        Dim timerBytes(TEMP_TIMER_SETTINGS_SIZE - 1) As Byte
+        ' Relay 1 (heat 1) in use, on 1 below and off at the set temperature.
+        BitConverter.GetBytes(CShort(1)).CopyTo(timerBytes, 12)
+        BitConverter.GetBytes(-1.0F).CopyTo(timerBytes, 16)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_TIMER_SETTINGS).Bytes = timerBytes
+
+        Dim setupTable As New Controller_403_Tables.Setup()
+        ReadTable(setupTable, Preferences(SETUP, 12, 1))
+        Dim stdTable As New Controller_405_Tables.STD()
+        ReadTable(stdTable, Preferences(STD_TABLE, 20, 2))
+        Dim table As New Controller_408_Tables.TempTimerSettings()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(TEMP_TIMER_SETTINGS, TEMP_TIMER_SETTINGS_SIZE, 3), New List(Of Object) From {stdTable, setupTable})
+
+        Assert.Equal(2, dg_table.GetDataTable.Rows.Count)
+        Assert.Equal("Relay 277", dg_table(0, 0).ToString)
+        Assert.Equal("", dg_table(0, 2).ToString)
+        Assert.Equal("Relay 1", dg_table(1, 0).ToString)
+        Assert.Equal(19.0, CDbl(dg_table(1, 1)), 1)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        dg_table(0, 1) = "22"
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Assert.Equal(22.0F, BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes, 0), 3)
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_TIMER_SETTINGS).Bytes
+        Assert.Equal(-3.0F, BitConverter.ToSingle(sent, 16), 3)
+        Assert.Equal(-2.0F, BitConverter.ToSingle(sent, 20), 3)
+    End Sub
+
+    Private Function EggRoomBytes() As Byte()
+        Dim bytes As New List(Of Byte)
+        For Each value As Single In {20.0F, 22.0F, 25.0F, 24.0F, 27.0F, 26.0F, 30.0F, 28.0F}
+            bytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        bytes.AddRange(BitConverter.GetBytes(CShort(60)))
+        bytes.AddRange(BitConverter.GetBytes(CShort(70)))
+        Return bytes.ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The egg room points: raising the heater's on point pushes its off point up to keep the gap,
+    ''' and both go back to the controller.
+    ''' </summary>
+    <Fact>
+    Public Sub EggRoomKeepsTheHeatersGapAndSendsTheEditBack()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(EGG_ROOM).Bytes = EggRoomBytes()
+        Dim table As New Controller_408_Tables.EggRoom()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(EGG_ROOM, 36, 1))
+        Assert.Equal(25.0, CDbl(dg_table(1, 1)), 1)
+        Assert.Equal("70", dg_table(4, 2).ToString)
+
+        dg_table(0, 1) = "23"
+        Validate(table, 0, 1, dg_table)
+        Assert.Equal(23.2, CDbl(dg_table(0, 2)), 1)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(EGG_ROOM).Bytes
+        Assert.Equal(23.0F, BitConverter.ToSingle(sent, 0), 3)
+        Assert.Equal(23.2F, BitConverter.ToSingle(sent, 4), 3)
+        Assert.Equal(CShort(70), BitConverter.ToInt16(sent, 34))
+    End Sub
+
+    ''' <summary>
+    ''' A point outside its range (temperatures 0.2 to 50, humidity 0 to 100) or not a number
+    ''' goes back to the last accepted one.
+    ''' </summary>
+    <Theory>
+    <InlineData(0, 1, "51", "20.0")>
+    <InlineData(4, 2, "101", "70")>
+    <InlineData(3, 2, "abc", "28.0")>
+    Public Sub EggRoomKeepsTheLastAcceptedPoint(row As Integer, col As Integer, entry As String, kept As String)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(EGG_ROOM).Bytes = EggRoomBytes()
+        Dim table As New Controller_408_Tables.EggRoom()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(EGG_ROOM, 36, 1))
+        dg_table(row, col) = entry
+        Validate(table, row, col, dg_table)
+        Assert.Equal(CDbl(kept), CDbl(dg_table(row, col)), 1)
+    End Sub
+
+    ''' <summary>
+    ''' The egg room alarms (set point of Egg Room): each field read from its own place, and a low
+    ''' temperature set above the high one drags the high one up before both go back.
+    ''' </summary>
+    <Fact>
+    Public Sub EggRoomSetPointDragsTheHighAlarmAboveTheLowOne()
+        Dim bytes As New List(Of Byte)
+        bytes.AddRange(BitConverter.GetBytes(18.0F))
+        bytes.AddRange(BitConverter.GetBytes(26.0F))
+        For Each value As Short In {CShort(40), CShort(70), CShort(5)}
+            bytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(EGG_ROOM_SET_POINT).Bytes = bytes.ToArray()
+        Dim table As New Controller_408_Tables.EggRoomSetPoint()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(EGG_ROOM_SET_POINT, 14, 1))
+        Assert.Equal(26.0, CDbl(dg_table(1, 1)), 1)
+        Assert.Equal("70", dg_table(3, 1).ToString)
+        Assert.Equal("5", dg_table(4, 1).ToString)
+
+        dg_table(0, 1) = "30"
+        Validate(table, 0, 1, dg_table)
+        Assert.Equal(30.0, CDbl(dg_table(1, 1)), 1)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(EGG_ROOM_SET_POINT).Bytes
+        Assert.Equal(30.0F, BitConverter.ToSingle(sent, 4), 3)
+        Assert.Equal(CShort(5), BitConverter.ToInt16(sent, 12))
+    End Sub
+
+    ''' <summary>
+    ''' Hot key 10: the egg room reading in hundredths of a degree, 10000 when the sensor is missing.
+    ''' </summary>
+    <Theory>
+    <InlineData(2350, "23.5")>
+    <InlineData(10000, "- - -")>
+    Public Sub HotKeyEggRoomShowsTheRoomTemperature(temperature As Short, shown As String)
+        Dim bytes(33) As Byte
+        BitConverter.GetBytes(temperature).CopyTo(bytes, 0)
+        BitConverter.GetBytes(CShort(55)).CopyTo(bytes, 2)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(HK_EGG_ROOM).Bytes = bytes
+        Dim table As New Controller_408_Tables.HK_EggRoom()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(HK_EGG_ROOM, 34, 1))
+        If shown = "- - -" Then
+            Assert.Equal(shown, dg_table(0, 0).ToString)
+        Else
+            Assert.Equal(CDbl(shown), CDbl(dg_table(0, 0)), 1)
+        End If
+        Assert.Equal("55", dg_table(0, 1).ToString)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each form As Form In m_listForms
+            form.Dispose()
+        Next
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
