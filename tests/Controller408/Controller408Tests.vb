@@ -23,6 +23,8 @@ Public Class Controller408Tests
     Private Const HK_EGG_ROOM As Integer = 168
     Private Const EGG_ROOM As Integer = 170
     Private Const EGG_ROOM_SET_POINT As Integer = 98
+    Private Const MAIN_SCREEN As Integer = 121
+    Private Const MAIN_SCREEN_SIZE As Integer = 210
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "c408_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -42,6 +44,7 @@ Public Class Controller408Tests
                     <Table Command="168" Size="34"/>
                     <Table Command="170" Size="36"/>
                     <Table Command="98" Size="14"/>
+                    <Table Command="121" Size=<%= MAIN_SCREEN_SIZE %>/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -255,6 +258,33 @@ Public Class Controller408Tests
         Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(EGG_ROOM_SET_POINT).Bytes
         Assert.Equal(30.0F, BitConverter.ToSingle(sent, 4), 3)
         Assert.Equal(CShort(5), BitConverter.ToInt16(sent, 12))
+    End Sub
+
+    ''' <summary>
+    ''' The main screen's egg room reading, which cControl_408 shows: humidity in percent (255 when
+    ''' missing) and temperature in hundredths (10000 when missing).
+    ''' </summary>
+    <Theory>
+    <InlineData(65, 2350, "65", "23.5")>
+    <InlineData(255, 10000, "- - -", "- - -")>
+    Public Sub MainScreenShowsTheEggRoomReading(humidity As Byte, temperature As Short, humidityShown As String, temperatureShown As String)
+        Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
+        ' After the alarms (12), five status bytes, lights (4), curtains (8), outputs (81) and
+        ' four humidities.
+        bytes(114) = humidity
+        ' After the flock to circuit breaker fields (28), 18 sensors, 2 emergency, wind chill,
+        ' CO2, attic and the two pressures (all Short).
+        BitConverter.GetBytes(temperature).CopyTo(bytes, 194)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(MAIN_SCREEN).Bytes = bytes
+        Dim table As New Controller_408_Tables.MainScreen()
+        ReadTable(table, Preferences(MAIN_SCREEN, MAIN_SCREEN_SIZE, 1))
+
+        Assert.Equal(humidityShown, table.EggRoomHumidity)
+        If temperatureShown = "- - -" Then
+            Assert.Equal(temperatureShown, table.EggRoomTemperature)
+        Else
+            Assert.Equal(CDbl(temperatureShown), CDbl(table.EggRoomTemperature), 1)
+        End If
     End Sub
 
     ''' <summary>
