@@ -24,6 +24,8 @@ Public Class Controller408Tests
     Private Const EGG_ROOM As Integer = 170
     Private Const EGG_ROOM_SET_POINT As Integer = 98
     Private Const MAIN_SCREEN As Integer = 121
+    Private Const ANALOG_SENSORS As Integer = 51
+    Private Const ANALOG_SENSORS_SIZE As Integer = 12
     Private Const MAIN_SCREEN_SIZE As Integer = 210
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "c408_" & Guid.NewGuid().ToString("N"))
@@ -44,6 +46,7 @@ Public Class Controller408Tests
                     <Table Command="168" Size="34"/>
                     <Table Command="170" Size="36"/>
                     <Table Command="98" Size="14"/>
+                    <Table Command="51" Size="12"/>
                     <Table Command="121" Size=<%= MAIN_SCREEN_SIZE %>/>
                 </Controller>
             </ControllerStandIn>)
@@ -285,6 +288,38 @@ Public Class Controller408Tests
         Else
             Assert.Equal(CDbl(temperatureShown), CDbl(table.EggRoomTemperature), 1)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Analog Sensors (install menu): a stored code shows under its name, and the entry picked in
+    ''' a card's list goes back as its code (position 13 of card 1 is the egg room humidity).
+    ''' </summary>
+    <Fact>
+    Public Sub AnalogSensorsShowTheStoredCodeAndSendThePickedOne()
+        Dim bytes(ANALOG_SENSORS_SIZE - 1) As Byte
+        bytes(1) = CByte(Controller_408_Tables.modConsts.AnalogSensorsCodes.HumidityOut)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(ANALOG_SENSORS).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(ANALOG_SENSORS, ANALOG_SENSORS_SIZE, 1)
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        For Each code As String In [Enum].GetNames(GetType(Controller_408_Tables.modConsts.AnalogSensorsCodes))
+            Dim word As New ControllerLanguage(Lang.ENGLISH)
+            word.KeyLanguagesStr.AddRange({"New_AnalogSensor_" & code, "Sensor " & code, ""})
+            words.Add(word, "New_AnalogSensor_" & code)
+        Next
+        prefs.LangCollection = words
+        Dim table As New Controller_408_Tables.AnalogSensors()
+        Dim dg_table As datagridTable = OpenTable(table, prefs)
+        Assert.Equal("Sensor HumidityOut", dg_table(0, 1).ToString)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        dg_display(1, 1) = 13
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(ANALOG_SENSORS).Bytes
+        Assert.Equal(CByte(Controller_408_Tables.modConsts.AnalogSensorsCodes.HumidityOut), sent(1))
+        Assert.Equal(CByte(Controller_408_Tables.modConsts.AnalogSensorsCodes.EggRoomHumidity), sent(2))
     End Sub
 
     ''' <summary>
