@@ -25,6 +25,7 @@ Public Class Controller408Tests
     Private Const EGG_ROOM_SET_POINT As Integer = 98
     Private Const MAIN_SCREEN As Integer = 121
     Private Const ANALOG_SENSORS As Integer = 51
+    Private Const HISTORY_EGG_ROOM As Integer = 167
     Private Const ANALOG_SENSORS_SIZE As Integer = 12
     Private Const MAIN_SCREEN_SIZE As Integer = 210
 
@@ -47,6 +48,7 @@ Public Class Controller408Tests
                     <Table Command="170" Size="36"/>
                     <Table Command="98" Size="14"/>
                     <Table Command="51" Size="12"/>
+                    <Table Command="167" Size="160" RecordSize="16"/>
                     <Table Command="121" Size=<%= MAIN_SCREEN_SIZE %>/>
                 </Controller>
             </ControllerStandIn>)
@@ -320,6 +322,48 @@ Public Class Controller408Tests
         Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(ANALOG_SENSORS).Bytes
         Assert.Equal(CByte(Controller_408_Tables.modConsts.AnalogSensorsCodes.HumidityOut), sent(1))
         Assert.Equal(CByte(Controller_408_Tables.modConsts.AnalogSensorsCodes.EggRoomHumidity), sent(2))
+    End Sub
+
+    ''' <summary>
+    ''' Egg room history (collected for breeders): each day's record read in its controller order
+    ''' (average, minimum, maximum), temperatures in hundredths, humidity in tenths, and a missing
+    ''' reading (10000, 1000) shown as not available.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryEggRoomReadsTheDaysFromWhereThePCStopped()
+        Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(HISTORY_EGG_ROOM).Bytes
+        Dim days As Short()() = {New Short() {1, 1, 2300, 2100, 2500, 655, 600, 700},
+                                 New Short() {2, 2, 2300, 2200, 2400, 650, 640, 660},
+                                 New Short() {3, 3, 10000, 10000, 10000, 1000, 1000, 1000}}
+        For day As Integer = 0 To 2
+            For field As Integer = 0 To 7
+                BitConverter.GetBytes(days(day)(field)).CopyTo(history, day * 16 + field * 2)
+            Next
+        Next
+        Dim prefs As TablesPreferencesInitiator = Preferences(HISTORY_EGG_ROOM, 16, 1)
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        Dim word As New ControllerLanguage(Lang.ENGLISH)
+        word.KeyLanguagesStr.AddRange({"PP_na", "n/a", ""})
+        words.Add(word, "PP_na")
+        prefs.LangCollection = words
+        Dim table As New Controller_408_Tables.HistoryEggRoom()
+        table.PCTableIndex = 2
+        table.CurrentControllerTableIndex = 3
+        table.StartReadProcess()
+        table.InitializeTable(prefs)
+        Do
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.ProcessReceivedBlockOfData()
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        Dim rows As DataRow() = table.TableDB.AsEnumerable().ToArray()
+        Assert.Equal({2, 3}, rows.Select(Function(r) CInt(r("GrowthDay"))).ToArray())
+        Assert.Equal(22.0, CDbl(rows(0)("TemperateMinimum")), 1)
+        Assert.Equal(23.0, CDbl(rows(0)("TemperateAverage")), 1)
+        Assert.Equal(64.0, CDbl(rows(0)("HumidityMinimum")), 1)
+        Assert.Equal("n/a", CStr(rows(1)("TemperateMaximum")))
+        Assert.Equal("n/a", CStr(rows(1)("HumidityAverage")))
     End Sub
 
     ''' <summary>
