@@ -9,8 +9,9 @@ Public Class TempDefinition
         ' Rows are filled until the first Device of 0 or less, and the rest are left unset.
         For i As Integer = 0 To Me.m_intTableTotalRows - 1
             If Me.m_listStructTemperatureDefinition(i + 1).Device > 0 Then
-                ' bit_counter restarts at 1 for every device row.
+                ' bit_counter and the sensor number restart for every device row.
                 bit_counter = 1
+                sensor_num = ""
                 For j As Integer = 1 To Me.m_intTableTotalColumns - 1
 
                     temp = (Me.m_listStructTemperatureDefinition(i + 1).Sensors And bit_counter) / DalnoMex.Utilities.mul2(bit_counter)

@@ -26,6 +26,8 @@ Public Class Controller408Tests
     Private Const MAIN_SCREEN As Integer = 121
     Private Const ANALOG_SENSORS As Integer = 51
     Private Const HISTORY_EGG_ROOM As Integer = 167
+    Private Const TEMP_DEFINITION As Integer = 53
+    Private Const TEMP_DEFINITION_SIZE As Integer = 145 * 6
     Private Const ANALOG_SENSORS_SIZE As Integer = 12
     Private Const MAIN_SCREEN_SIZE As Integer = 210
 
@@ -48,6 +50,7 @@ Public Class Controller408Tests
                     <Table Command="170" Size="36"/>
                     <Table Command="98" Size="14"/>
                     <Table Command="51" Size="12"/>
+                    <Table Command="53" Size=<%= TEMP_DEFINITION_SIZE %>/>
                     <Table Command="167" Size="160" RecordSize="16"/>
                     <Table Command="121" Size=<%= MAIN_SCREEN_SIZE %>/>
                 </Controller>
@@ -364,6 +367,32 @@ Public Class Controller408Tests
         Assert.Equal(64.0, CDbl(rows(0)("HumidityMinimum")), 1)
         Assert.Equal("n/a", CStr(rows(1)("TemperateMaximum")))
         Assert.Equal("n/a", CStr(rows(1)("HumidityAverage")))
+    End Sub
+
+    ''' <summary>
+    ''' Temp Definition (install menu) names its devices by their 4.08 groups: a heater with its
+    ''' number, and the egg room and natural settings above the AS relays.
+    ''' </summary>
+    <Fact>
+    Public Sub TempDefinitionNamesTheEggRoomAndTheSettingsAboveTheAsRelays()
+        Dim bytes(TEMP_DEFINITION_SIZE - 1) As Byte
+        Dim devices As Short() = {CShort(Controller_408_Tables.modConsts.Relays.HEAT1), CShort(Controller_408_Tables.modConsts.Relays.EGG_ROOM), CShort(Controller_408_Tables.modConsts.Relays.NATURAL)}
+        For i As Integer = 0 To devices.Length - 1
+            ' Record 0 is not a device; each record is the device (Short) and its sensors (Integer).
+            BitConverter.GetBytes(devices(i)).CopyTo(bytes, (i + 1) * 6)
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_DEFINITION).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_DEFINITION, TEMP_DEFINITION_SIZE, 1)
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        For Each pair As String() In {New String() {"Temp_Def_Heaters", "Heater"}, New String() {"Temp_Def_EGG_ROOM", "Egg room"}, New String() {"Temp_Def_NATURAL", "Natural"}}
+            Dim word As New ControllerLanguage(Lang.ENGLISH)
+            word.KeyLanguagesStr.AddRange({pair(0), pair(1), ""})
+            words.Add(word, pair(0))
+        Next
+        prefs.LangCollection = words
+        Dim dg_table As datagridTable = OpenTable(New Controller_408_Tables.TempDefinition(), prefs)
+
+        Assert.Equal({"Heater 1", "Egg room", "Natural"}, Enumerable.Range(0, 3).Select(Function(r) dg_table(r, 0).ToString.Trim()).ToArray())
     End Sub
 
     ''' <summary>
