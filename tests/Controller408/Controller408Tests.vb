@@ -27,6 +27,8 @@ Public Class Controller408Tests
     Private Const ANALOG_SENSORS As Integer = 51
     Private Const HISTORY_EGG_ROOM As Integer = 167
     Private Const TEMP_DEFINITION As Integer = 53
+    Private Const SYS_WATER_AND_FEED As Integer = 135
+    Private Const SYS_WATER_AND_FEED_SIZE As Integer = 28
     Private Const TEMP_DEFINITION_SIZE As Integer = 145 * 6
     Private Const ANALOG_SENSORS_SIZE As Integer = 12
     Private Const MAIN_SCREEN_SIZE As Integer = 210
@@ -50,6 +52,7 @@ Public Class Controller408Tests
                     <Table Command="170" Size="36"/>
                     <Table Command="98" Size="14"/>
                     <Table Command="51" Size="12"/>
+                    <Table Command="135" Size="28"/>
                     <Table Command="53" Size=<%= TEMP_DEFINITION_SIZE %>/>
                     <Table Command="167" Size="160" RecordSize="16"/>
                     <Table Command="121" Size=<%= MAIN_SCREEN_SIZE %>/>
@@ -393,6 +396,47 @@ Public Class Controller408Tests
         Dim dg_table As datagridTable = OpenTable(New Controller_408_Tables.TempDefinition(), prefs)
 
         Assert.Equal({"Heater 1", "Egg room", "Natural"}, Enumerable.Range(0, 3).Select(Function(r) dg_table(r, 0).ToString.Trim()).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Water And Feed's set point on a live production house: the duration stays within 0 to 999,
+    ''' and the edit goes back with the level the controller holds.
+    ''' </summary>
+    <Fact>
+    Public Sub WaterAndFeedSetPointKeepsTheDurationInRangeAndSendsIt()
+        Dim bytes As New List(Of Byte) From {0, 0, 0, 5, 0, 0}
+        bytes.AddRange(BitConverter.GetBytes(CShort(30)))
+        For Each value As Single In {0.0F, 0.0F, 0.0F, 0.0F, 1.0F}
+            bytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SYS_WATER_AND_FEED).Bytes = bytes.ToArray()
+        Dim table As New Controller_408_Tables.Sys_WaterAndFeed()
+        ReadTable(table, Preferences(SYS_WATER_AND_FEED, SYS_WATER_AND_FEED_SIZE, 1))
+        table.ProductionType = PP_ProductionType.PP_Live_Production
+        ' The table window hands in how the lower grid (the feed days) is shown.
+        table.UpdateLowerGridMethod = Sub(grid) Return
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("5", dg_table(0, 1).ToString)
+        Assert.Equal("30", dg_table(1, 1).ToString)
+
+        dg_table(1, 1) = "1000"
+        Validate(table, 1, 1, dg_table)
+        Assert.Equal("30", dg_table(1, 1).ToString)
+        dg_table(1, 1) = "45"
+        Validate(table, 1, 1, dg_table)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(SYS_WATER_AND_FEED).Bytes
+        Assert.Equal(CByte(5), sent(3))
+        Assert.Equal(CShort(45), BitConverter.ToInt16(sent, 6))
     End Sub
 
     ''' <summary>
