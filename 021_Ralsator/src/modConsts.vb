@@ -104,6 +104,10 @@ Public Module modConsts
         Alarm
         Extention
         AnalogInput = Analog_Input_1
+        ' The relay extension card on the I-bus, as 4.03 asks for it.
+        Relay_Card = Extention
+        RelayExtetention = Extention
+        cRelayExtension = Extention
     End Enum
     Public Enum CARD_STATUS
         NOT_EXIST = 0
@@ -137,7 +141,29 @@ Public Module modConsts
         HEAT_DIMMER_3
         RETURN_VENT_1
         RETURN_VENT_2
+        ' Outputs FarmNet's 2.23 controller asks for that this table gives no code for.
+        HEATER_PERCENTAGE_VENT
+        EZ_TUNNEL_STAGE_A_A_O
+        Lamp_1_stepper_motor
+        Lamp_1_relay_2
+        Lamp_2_relay_3
+        ' 4.03's names: its vent and curtain controller outputs (no code for them here) and
+        ' its light dimmers.
+        Vent_Controller_AO
+        Curtains_Controller_AO
+        ' 4.06's feed motor belt and drinkers sump motor outputs (no code for them here).
+        FEED_MOTOR_BELT
+        DRINKERS_SUMP_MOTOR
         EMPTY = NONE
+        light1 = LIGHT_DIMMER_1
+        light2 = LIGHT_DIMMER_2
+        light3 = LIGHT_DIMMER_3
+        light4 = LIGHT_DIMMER_4
+        ' 4.05's names of the four light dimmers.
+        Light_A = LIGHT_DIMMER_1
+        Light_B = LIGHT_DIMMER_2
+        Light_S = LIGHT_DIMMER_3
+        Light_D = LIGHT_DIMMER_4
     End Enum
 
     Public Enum Installed_Scales
@@ -534,6 +560,100 @@ Public Module modConsts
         FAIL_SAFE
         AS_RELAY_1
         AS_RELAY_80 = 220
+
+        ' Relay codes as the 2.23 main screen counts them (R1 is code 1 ... R168 is code 168).
+        R1 = 1
+        R8 = 8
+        R16 = 16
+        R17 = 17
+        R18 = 18
+        R38 = 38
+        R39 = 39
+        R62 = 62
+        R63 = 63
+        R65 = 65
+        R84 = 84
+        R85 = 85
+        R94 = 94
+        R95 = 95
+        R109 = 109
+        R110 = 110
+        R113 = 113
+        R114 = 114
+        R117 = 117
+        R118 = 118
+        R121 = 121
+        R130 = 130
+        R131 = 131
+        R132 = 132
+        R133 = 133
+        R140 = 140
+        R141 = 141
+        R142 = 142
+        R143 = 143
+        R144 = 144
+        R147 = 147
+        R148 = 148
+        R149 = 149
+        R157 = 157
+        R158 = 158
+        R159 = 159
+        R168 = 168
+
+        ' Other names of the members above that FarmNet's 2.23 controller uses.
+        Heaters1 = HEAT1
+        Heaters8 = HEAT8
+        Heaters16 = HEAT16
+        MIN_VENT_ZONE_1 = INLET_OP
+        MIN_VENT_ZONE_2 = INLET_OP_2
+        CURTAIN_NATURAL_UP_1 = CURT1_Op
+        CURTAIN_NATURAL_DOWN_1 = CURT1_Cl
+        CURTAIN_NATURAL_UP_2 = CURT2_Op
+        CURTAIN_NATURAL_DOWN_2 = CURT2_Cl
+        CURTAIN_TUNNEL_UP_1 = TUNNEL_OP
+        ' The first of 4.03's active fans, where its vision range starts (code 1, as the 2.23's
+        ' heater range starts at Heaters1).
+        Culing_Fans = HEAT1
+
+        ''' <summary>
+        ''' Relays FarmNet's 2.23 controller asks for that this table gives no code for. They
+        ''' follow every code a byte can hold (256 up), so none of them is found in a relay layout.
+        ''' Each range the controller walks (Start To End) keeps its order and count.
+        ''' </summary>
+        FAN_1_HI = 256
+        FAN_1_LO
+        FAN_2_HI
+        FAN_2_LO
+        FAN_3_HI
+        FAN_3_LO
+        FAN_DIRECTIONAL_Start
+        FAN_DIRECTIONAL_End
+        GENERIC_1
+        GENERIC_16 = GENERIC_1 + 15
+        MIN_VENT_ZONE_3
+        ''' <summary>
+        ''' Codes below it count as temperature related: every layout code is.
+        ''' </summary>
+        MIXING_DAMPER
+        Fan_1_inlet_1
+        CO2
+        Venti_1_off_change_over
+        Primer_terminal_2
+        Cooling_1
+        Cooling_10 = Cooling_1 + 9
+        Solenoid_3
+        Neutralization_terminal_2
+        Board_3_input_1
+        Board_3_input_8 = Board_3_input_1 + 7
+        Board_7_output_5
+        Board_7_output_8 = Board_7_output_5 + 3
+        Lamp_1_relay_1
+        Lamp_1_relay_2
+        Lamp_2_relay_1
+        Lamp_2_relay_2
+        Lamp_3_relay_1
+        Lamp_3_relay_2
+        Lamp_3_relay_4 = Lamp_3_relay_1 + 3
 
     End Enum
 
