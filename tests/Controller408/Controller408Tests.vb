@@ -25,6 +25,11 @@ Public Class Controller408Tests
     Private Const EGG_ROOM_SET_POINT As Integer = 98
     Private Const MAIN_SCREEN As Integer = 121
     Private Const ANALOG_SENSORS As Integer = 51
+    Private Const HISTORY_EGG_ROOM As Integer = 167
+    Private Const TEMP_DEFINITION As Integer = 53
+    Private Const SYS_WATER_AND_FEED As Integer = 135
+    Private Const SYS_WATER_AND_FEED_SIZE As Integer = 28
+    Private Const TEMP_DEFINITION_SIZE As Integer = 145 * 6
     Private Const ANALOG_SENSORS_SIZE As Integer = 12
     Private Const MAIN_SCREEN_SIZE As Integer = 210
 
@@ -47,6 +52,9 @@ Public Class Controller408Tests
                     <Table Command="170" Size="36"/>
                     <Table Command="98" Size="14"/>
                     <Table Command="51" Size="12"/>
+                    <Table Command="135" Size="28"/>
+                    <Table Command="53" Size=<%= TEMP_DEFINITION_SIZE %>/>
+                    <Table Command="167" Size="160" RecordSize="16"/>
                     <Table Command="121" Size=<%= MAIN_SCREEN_SIZE %>/>
                 </Controller>
             </ControllerStandIn>)
@@ -320,6 +328,115 @@ Public Class Controller408Tests
         Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(ANALOG_SENSORS).Bytes
         Assert.Equal(CByte(Controller_408_Tables.modConsts.AnalogSensorsCodes.HumidityOut), sent(1))
         Assert.Equal(CByte(Controller_408_Tables.modConsts.AnalogSensorsCodes.EggRoomHumidity), sent(2))
+    End Sub
+
+    ''' <summary>
+    ''' Egg room history (collected for breeders): each day's record read in its controller order
+    ''' (average, minimum, maximum), temperatures in hundredths, humidity in tenths, and a missing
+    ''' reading (10000, 1000) shown as not available.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryEggRoomReadsTheDaysFromWhereThePCStopped()
+        Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(HISTORY_EGG_ROOM).Bytes
+        Dim days As Short()() = {New Short() {1, 1, 2300, 2100, 2500, 655, 600, 700},
+                                 New Short() {2, 2, 2300, 2200, 2400, 650, 640, 660},
+                                 New Short() {3, 3, 10000, 10000, 10000, 1000, 1000, 1000}}
+        For day As Integer = 0 To 2
+            For field As Integer = 0 To 7
+                BitConverter.GetBytes(days(day)(field)).CopyTo(history, day * 16 + field * 2)
+            Next
+        Next
+        Dim prefs As TablesPreferencesInitiator = Preferences(HISTORY_EGG_ROOM, 16, 1)
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        Dim word As New ControllerLanguage(Lang.ENGLISH)
+        word.KeyLanguagesStr.AddRange({"PP_na", "n/a", ""})
+        words.Add(word, "PP_na")
+        prefs.LangCollection = words
+        Dim table As New Controller_408_Tables.HistoryEggRoom()
+        table.PCTableIndex = 2
+        table.CurrentControllerTableIndex = 3
+        table.StartReadProcess()
+        table.InitializeTable(prefs)
+        Do
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.ProcessReceivedBlockOfData()
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        Dim rows As DataRow() = table.TableDB.AsEnumerable().ToArray()
+        Assert.Equal({2, 3}, rows.Select(Function(r) CInt(r("GrowthDay"))).ToArray())
+        Assert.Equal(22.0, CDbl(rows(0)("TemperateMinimum")), 1)
+        Assert.Equal(23.0, CDbl(rows(0)("TemperateAverage")), 1)
+        Assert.Equal(64.0, CDbl(rows(0)("HumidityMinimum")), 1)
+        Assert.Equal("n/a", CStr(rows(1)("TemperateMaximum")))
+        Assert.Equal("n/a", CStr(rows(1)("HumidityAverage")))
+    End Sub
+
+    ''' <summary>
+    ''' Temp Definition (install menu) names its devices by their 4.08 groups: a heater with its
+    ''' number, and the egg room and natural settings above the AS relays.
+    ''' </summary>
+    <Fact>
+    Public Sub TempDefinitionNamesTheEggRoomAndTheSettingsAboveTheAsRelays()
+        Dim bytes(TEMP_DEFINITION_SIZE - 1) As Byte
+        Dim devices As Short() = {CShort(Controller_408_Tables.modConsts.Relays.HEAT1), CShort(Controller_408_Tables.modConsts.Relays.EGG_ROOM), CShort(Controller_408_Tables.modConsts.Relays.NATURAL)}
+        For i As Integer = 0 To devices.Length - 1
+            ' Record 0 is not a device; each record is the device (Short) and its sensors (Integer).
+            BitConverter.GetBytes(devices(i)).CopyTo(bytes, (i + 1) * 6)
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_DEFINITION).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_DEFINITION, TEMP_DEFINITION_SIZE, 1)
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        For Each pair As String() In {New String() {"Temp_Def_Heaters", "Heater"}, New String() {"Temp_Def_EGG_ROOM", "Egg room"}, New String() {"Temp_Def_NATURAL", "Natural"}}
+            Dim word As New ControllerLanguage(Lang.ENGLISH)
+            word.KeyLanguagesStr.AddRange({pair(0), pair(1), ""})
+            words.Add(word, pair(0))
+        Next
+        prefs.LangCollection = words
+        Dim dg_table As datagridTable = OpenTable(New Controller_408_Tables.TempDefinition(), prefs)
+
+        Assert.Equal({"Heater 1", "Egg room", "Natural"}, Enumerable.Range(0, 3).Select(Function(r) dg_table(r, 0).ToString.Trim()).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Water And Feed's set point on a live production house: the duration stays within 0 to 999,
+    ''' and the edit goes back with the level the controller holds.
+    ''' </summary>
+    <Fact>
+    Public Sub WaterAndFeedSetPointKeepsTheDurationInRangeAndSendsIt()
+        Dim bytes As New List(Of Byte) From {0, 0, 0, 5, 0, 0}
+        bytes.AddRange(BitConverter.GetBytes(CShort(30)))
+        For Each value As Single In {0.0F, 0.0F, 0.0F, 0.0F, 1.0F}
+            bytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SYS_WATER_AND_FEED).Bytes = bytes.ToArray()
+        Dim table As New Controller_408_Tables.Sys_WaterAndFeed()
+        ReadTable(table, Preferences(SYS_WATER_AND_FEED, SYS_WATER_AND_FEED_SIZE, 1))
+        table.ProductionType = PP_ProductionType.PP_Live_Production
+        ' The table window hands in how the lower grid (the feed days) is shown.
+        table.UpdateLowerGridMethod = Sub(grid) Return
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("5", dg_table(0, 1).ToString)
+        Assert.Equal("30", dg_table(1, 1).ToString)
+
+        dg_table(1, 1) = "1000"
+        Validate(table, 1, 1, dg_table)
+        Assert.Equal("30", dg_table(1, 1).ToString)
+        dg_table(1, 1) = "45"
+        Validate(table, 1, 1, dg_table)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(SYS_WATER_AND_FEED).Bytes
+        Assert.Equal(CByte(5), sent(3))
+        Assert.Equal(CShort(45), BitConverter.ToInt16(sent, 6))
     End Sub
 
     ''' <summary>
