@@ -53,9 +53,9 @@ Public Module modConsts
         Public Sub init(ByVal PCIVersion As DalnoMex.TableVersion)
             LBus.init()
             IBus = New I_BUS
-            ' Versions from Ver300 upward, and the 4.03 (CURRENT) and 4.08 (V6) setup layouts whose
+            ' Versions from Ver300 upward, and the 4.03 (CURRENT), 4.08 (V6) and 4.09 (V3) setup layouts whose
             ' ReceiveOnce reads the two emergency bytes, get the extended class.
-            If PCIVersion >= DalnoMex.TableVersion.Ver300 OrElse PCIVersion = DalnoMex.TableVersion.CURRENT OrElse PCIVersion = DalnoMex.TableVersion.V6 Then
+            If PCIVersion >= DalnoMex.TableVersion.Ver300 OrElse PCIVersion = DalnoMex.TableVersion.CURRENT OrElse PCIVersion = DalnoMex.TableVersion.V6 OrElse PCIVersion = DalnoMex.TableVersion.V3 Then
                 IBus = New I_BUS_JUNYOR
             End If
             ' Runs after the class is chosen, so the instance that is kept is the one that gets

@@ -105,7 +105,7 @@ Public Class Controller409Tests
     ''' ReceiveOnce_Lite: the relay functions and, after the production type, the feed scale byte
     ''' that 4.09 adds.
     ''' </summary>
-    <Fact(Skip:="Waits for Ralsator PCI.init to give V3 (the 4.09 setup layout) the I_BUS_JUNYOR whose Emergency_1 CopyData reads, as it gives CURRENT and V6")>
+    <Fact>
     Public Sub ReceiveOnceGivesTheRelaysAndTheFeedScale()
         Dim data(RECEIVE_ONCE_SIZE - 1) As Byte
         data(10 + 1) = CByte(Relays.LIGHT1)     ' relay functions start after ten setup bytes

@@ -25,7 +25,7 @@ Public Class MainFormStartTests
         modConsts.SpecialSkinFolder = modConsts.SkinFolder & "Skin"
         Directory.CreateDirectory(modConsts.DBFolder)
         Directory.CreateDirectory(modConsts.SettingFolder)
-        Dim strProgram As String = Path.GetDirectoryName(GetType(FarmNet.modGlobals).Assembly.Location)
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
         For Each strDir As String In {"LanguageFiles", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
             Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
             For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
