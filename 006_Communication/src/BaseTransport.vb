@@ -33,7 +33,7 @@ Partial Public MustInherit Class BaseTransport
     Public Enum Port_Status
         PORT_OPEN
         PORT_CLOSE
-        Is_Close = PORT_CLOSE
+        Is_Close
     End Enum
 
     Public Enum Connection_Status

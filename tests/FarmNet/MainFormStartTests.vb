@@ -12,16 +12,16 @@ Imports Xunit
 Public Class MainFormStartTests
     Implements IDisposable
 
-    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "farmnet_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "farmnet_" & Guid.NewGuid().ToString("N")) & "\"
 
     Public Sub New()
-        modConsts.LanguageFolder = m_strFolder & "LanguageFiles" & Path.DirectorySeparatorChar
-        modConsts.SettingFolder = m_strFolder & "Setting" & Path.DirectorySeparatorChar
-        modConsts.DBFolder = m_strFolder & "DB" & Path.DirectorySeparatorChar
-        modConsts.HistoryFolder = m_strFolder & "History" & Path.DirectorySeparatorChar
-        modConsts.LogsFolder = m_strFolder & "Logs" & Path.DirectorySeparatorChar
-        modConsts.OfflineFolder = m_strFolder & "Offline" & Path.DirectorySeparatorChar
-        modConsts.SkinFolder = m_strFolder & "Skins" & Path.DirectorySeparatorChar
+        modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
+        modConsts.SettingFolder = m_strFolder & "Setting\"
+        modConsts.DBFolder = m_strFolder & "DB\"
+        modConsts.HistoryFolder = m_strFolder & "History\"
+        modConsts.LogsFolder = m_strFolder & "Logs\"
+        modConsts.OfflineFolder = m_strFolder & "Offline\"
+        modConsts.SkinFolder = m_strFolder & "Skins\"
         modConsts.SpecialSkinFolder = modConsts.SkinFolder & "Skin"
         Directory.CreateDirectory(modConsts.DBFolder)
         Directory.CreateDirectory(modConsts.SettingFolder)
