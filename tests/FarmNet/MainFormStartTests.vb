@@ -33,7 +33,7 @@ Public Class MainFormStartTests
             Next
         Next
         File.WriteAllText(modConsts.SettingFolder & "Config.xml",
-            "<?xml version=""1.0""?><Config><comm_set><InternetDeviceDelayTime>4321</InternetDeviceDelayTime></comm_set></Config>")
+            "<?xml version=""1.0""?><Config><global_set><languageIndex>ENGLISH</languageIndex></global_set><comm_set><InternetDeviceDelayTime>4321</InternetDeviceDelayTime></comm_set></Config>")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
