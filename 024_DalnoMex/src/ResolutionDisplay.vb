@@ -4,6 +4,6 @@
 Public Enum ResolutionDisplay As Integer
     Low = 0
     High
-    _1280_768
+    _1280_768 = High
     LowRes = Low
 End Enum
