@@ -11,6 +11,40 @@ Partial Public Class cControl_PlatinumPro
 
     Public Sub New(ByVal _objCommincationMessageAssembly As Object)
         MyBase.New(_objCommincationMessageAssembly)
+        m_boolSupportSignatureBL = True
+        Utilities.DisposeObject(m_objTablesConfigurator)
+        m_objTablesConfigurator = New PP_ProTablesPreferencesInitiatorObj(_objCommincationMessageAssembly)
+        m_listObjDataBlocksAttribute = New List(Of CommunicationBlockAttribute)
+        m_listObjDevicesMultiLanguageNames = New List(Of List(Of String))
+        m_listStrHistoryTablesName = New List(Of String)
+        m_listByteCach = New List(Of Int16)
+        m_listenumCardsTypeMenus = New Dictionary(Of String, CARD_KIND) From {{"Scale Layout", CARD_KIND.SCALE_CARD}, {"Scale Test", CARD_KIND.SCALE_CARD}, {"Scale Calibration", CARD_KIND.SCALE_CARD}, {"Silo/Auger Layout", CARD_KIND.SCALE_CARD},
+            {"Analog Sensors", CARD_KIND.ANALOG_IN_CARD}, {"Digital Sensors", CARD_KIND.DIGITAL_IN_CARD}, {"Analog Output", CARD_KIND.ANALOG_OUT_CARD}, {"Relay Layout", CARD_KIND.RELAY_CARD}}
+    End Sub
+
+    Public Overrides Sub CreateMainScreenObject()
+        m_objMain_Screen = New PlatinumPro.MainScreen
+    End Sub
+
+    ''' <summary>
+    ''' The configuration is loaded (system config, groups, IO map, install data) for this controller.
+    ''' </summary>
+    Public Overrides Function StartConfigurationLoadProcess() As Boolean
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The first signature read: the configurator loads the configurations saved under these
+    ''' signatures, and the devices groups of this hardware signature.
+    ''' </summary>
+    Public Overrides Sub SetControllerSignatures(ByVal SystemSignature As String, ByVal ProgramSignature As String, ByVal IOMapSignature As String)
+        Dim strFarmName As String = config_set.global_set.FarmName(config_set.comm_set.conn_type)
+        m_objConfigurator = New ControllerConfiguration.clsControllerConfiguratorManager(DalnoMex.modConsts.SettingFolder, strFarmName, ControllerInfo, New List(Of String) From {SystemSignature, ProgramSignature, IOMapSignature})
+        m_objDevicesGroupsManager = New DevicesGroupsManager.cDevicesGroupsManager(IO.Path.Combine(DalnoMex.modConsts.SettingFolder, strFarmName, "DevicesGroups_" & SystemSignature))
+    End Sub
+
+    Public Overrides Sub UpdateAllSignatures(ByVal SystemSignature As String, ByVal ProgramSignature As String, ByVal IOMapSignature As String)
+        m_objConfigurator.CheckAndUpdateAllSignatures(New List(Of String) From {SystemSignature, ProgramSignature, IOMapSignature})
     End Sub
 
     ''' <summary>
@@ -40,6 +74,30 @@ Partial Public Class cControl_PlatinumPro
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Reads the main screen table and shows its status, temperature and silo values.
+    ''' </summary>
+    Public Overrides Function ReadAndDisplayMainScreenData() As MainScreenTableReadProcessStates
+        Try
+            If Not m_objMain_Screen.ReadData(m_intControllerNumber) Then Return MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_FAILED
+            m_objMain_Screen.CopyData(DataDirection.FromDevice)
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("cControl_PlatinumPro", "ReadAndDisplayMainScreenData", m_intControllerNumber, 0, ex.ToString)
+            Return MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_FAILED
+        End Try
+        Try
+            m_objMainScreenParametersManager.ResetAllParametersValues(m_intControllerNumber)
+            ShowStatusParametersValuesInMainScreen()
+            UpdateTemperatureSensorsValue()
+            UpdateFeedersValue()
+            LoadMainScreenParametersToGrid()
+            Return MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("cControl_PlatinumPro", "ReadAndDisplayMainScreenData", m_intControllerNumber, 0, ex.ToString)
+            Return MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_DISPLAY_FAILED
+        End Try
+    End Function
 
     Protected Sub ShowStatusParametersValuesInMainScreen()
         ' An exception skips all later updates, while earlier ones stay applied.
