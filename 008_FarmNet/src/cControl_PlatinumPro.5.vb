@@ -93,6 +93,11 @@ Partial Public Class cControl_PlatinumPro
 
     End Sub
 
+    Public Overrides Sub InitiateTablePreferences()
+        SetTableUnitsSetting()
+        SetTableInstallSetting()
+    End Sub
+
     ''' <summary>
     ''' An exception in the first block skips its remaining assignments and is logged. The password,
     ''' growth day and later settings are still attempted.

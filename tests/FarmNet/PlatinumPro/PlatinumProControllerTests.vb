@@ -1,0 +1,114 @@
+Imports System.IO
+Imports Communication
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' The Platinum Pro controller as clsSite creates it (cControl_PlatinumPro on the communication's
+''' MessageAssembly), against the controller stand-in set to a Platinum Pro controller.
+''' </summary>
+<Collection("WinForms")>
+Public Class PlatinumProControllerTests
+    Implements IDisposable
+
+    Private Const CONTROLLER_ID As Byte = 7
+    Private Const MEMORY_VERSION As Integer = 26
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ppro_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Private m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+    Private m_frmMain As Form
+
+    Public Sub New()
+        modConsts.SettingFolder = m_strFolder & "Setting" & Path.DirectorySeparatorChar
+        modConsts.LogsFolder = m_strFolder & "Logs" & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(modConsts.SettingFolder)
+        FarmNet.modGlobals.config_set.initialize()
+        FarmNet.modGlobals.EventManagerObj = m_objEventManager
+        ' The main window the controller's forms and image lists come from (the program's g_frmMainForm).
+        Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
+        m_frmMain = CType(Activator.CreateInstance(typeMainForm), Form)
+        GetType(FarmNet.modGlobals).GetField("g_frmMainForm", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, m_frmMain)
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="20" ProtocolVersion="515" SubType="0" BigEndian="false">
+                    <Table Command="4" Size="12"/>
+                    <Table Command="14" Size="22"/>
+                    <Table Command="33" Size="10"/>
+                    <Table Command="35" Size="5"/>
+                    <Table Command="28" Size="44"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+        m_objCommunication = ConnectedToStandIn(m_objStandIn, m_objEventManager, m_strFolder)
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
+        ' Two relay cards of 8 channels: first channel, kind, number, box, slot, channels, sub type, error.
+        tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.NORMALY_OPEN, 0,
+                            9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
+        ' Output groups 3 (10 relays) and 4 (2 relays or analog outputs); input group 0 (6 analog inputs).
+        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
+        tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN}
+        ' Devices 1 and 2 of group 3 on relays 8 and 9.
+        Dim bytes As New List(Of Byte)
+        For Each device As Byte In {0, 1}
+            bytes.AddRange({3, device, 0, DeviceIOType.Relay})
+            bytes.AddRange(BitConverter.GetBytes(CShort(8 + device)))
+            bytes.AddRange(BitConverter.GetBytes(CShort(device)))
+            bytes.AddRange(BitConverter.GetBytes(1S))
+            bytes.AddRange(BitConverter.GetBytes(0S))
+            bytes.AddRange({RelayCardType.NORMALY_OPEN, CARD_KIND.RELAY_CARD})
+            bytes.AddRange(BitConverter.GetBytes(0.0F))
+            bytes.AddRange(BitConverter.GetBytes(0.0F))
+        Next
+        tables(28).Bytes = bytes.ToArray()
+    End Sub
+
+    Private Function Controller() As FarmNet.cControl_PlatinumPro
+        Dim control As New FarmNet.cControl_PlatinumPro(m_objCommunication.MessageAssembly)
+        control.ControlType = ControllerType.PLATINUM_PRO
+        control.CtrlMemoryVersion = MEMORY_VERSION
+        control.ControlNumber = CONTROLLER_ID
+        control.InitTablePreferencesBasicData()
+        Return control
+    End Function
+
+    ''' <summary>
+    ''' clsSite's load: the signature, then the cards (system config), the device groups and the IO
+    ''' map, each saved under its signature; a controller with the same signatures reads none again.
+    ''' </summary>
+    <Fact>
+    Public Sub TheConfigurationDownloadIsSavedUnderTheSignatures()
+        Dim control As FarmNet.cControl_PlatinumPro = Controller()
+        Assert.True(control.StartConfigurationLoadProcess())
+        Assert.True(control.GetControllerSignature())
+        Assert.True(control.ControllerSignatureChanged)
+        Assert.True(control.LoadControllerHardwareMap())
+        Assert.True(control.LoadDevicesGroupDefinition())
+        Assert.True(control.LoadIOMap())
+
+        Dim configurator As ControllerConfiguration.clsControllerConfiguratorManager = control.TablesPreferencesInitiatorObj.Configurator
+        Assert.Equal(16, configurator.TotalRelays)
+        Assert.Equal(RelayCardType.NORMALY_CLOSE, configurator.RelayCardTypebyRelayNumber(12))
+        Assert.Equal(2, CType(configurator.GetConfiguration(ConfigurationType.IOMap), IOMap).OutputDevicesMap.Count)
+
+        ' The same signatures: the saved hardware map, groups and IO map are taken as they are.
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(28).Bytes = New Byte(43) {}
+        Dim second As FarmNet.cControl_PlatinumPro = Controller()
+        Assert.True(second.GetControllerSignature())
+        Assert.True(second.LoadDevicesGroupDefinition())
+        Assert.False(second.LoadIOMap())
+        Assert.Equal(16, CType(second.TablesPreferencesInitiatorObj.Configurator, ControllerConfiguration.clsControllerConfiguratorManager).TotalRelays)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_frmMain.Dispose()
+        m_objCommunication.Disconnect()
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch
+        End Try
+    End Sub
+End Class
