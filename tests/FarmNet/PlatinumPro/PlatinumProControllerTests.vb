@@ -24,6 +24,9 @@ Public Class PlatinumProControllerTests
         modConsts.SettingFolder = m_strFolder & "Setting" & Path.DirectorySeparatorChar
         modConsts.LogsFolder = m_strFolder & "Logs" & Path.DirectorySeparatorChar
         Directory.CreateDirectory(modConsts.SettingFolder)
+        ' The relay test layout as the user set it (frmRelayTestLayoutConfig): the high resolution.
+        File.WriteAllText(modConsts.SettingFolder & "RelaysTestLayoutConfig.config",
+            "<RelaysTestLayoutConfig><FormLayout><ResolutionDisplay>High</ResolutionDisplay></FormLayout></RelaysTestLayoutConfig>")
         FarmNet.modGlobals.config_set.initialize()
         FarmNet.modGlobals.EventManagerObj = m_objEventManager
         ' The main window the controller's forms and image lists come from (the program's g_frmMainForm).
@@ -38,14 +41,16 @@ Public Class PlatinumProControllerTests
                     <Table Command="33" Size="10"/>
                     <Table Command="35" Size="5"/>
                     <Table Command="28" Size="44"/>
+                    <Table Command="72" Size="1024"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
         m_objCommunication = ConnectedToStandIn(m_objStandIn, m_objEventManager, m_strFolder)
         Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
         tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
-        ' Two relay cards of 8 channels: first channel, kind, number, box, slot, channels, sub type, error.
-        tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.NORMALY_OPEN, 0,
+        ' Two relay cards of 8 channels (a multi-relay and a normally closed one): first channel,
+        ' kind, number, box, slot, channels, sub type, error.
+        tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.MULTI_RELAY, 0,
                             9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
         ' Output groups 3 (10 relays) and 4 (2 relays or analog outputs); input group 0 (6 analog inputs).
         tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
@@ -100,6 +105,47 @@ Public Class PlatinumProControllerTests
         Assert.True(second.LoadDevicesGroupDefinition())
         Assert.False(second.LoadIOMap())
         Assert.Equal(16, CType(second.TablesPreferencesInitiatorObj.Configurator, ControllerConfiguration.clsControllerConfiguratorManager).TotalRelays)
+    End Sub
+
+    Private Function DownloadedController() As FarmNet.cControl_PlatinumPro
+        Dim control As FarmNet.cControl_PlatinumPro = Controller()
+        Assert.True(control.GetControllerSignature())
+        Assert.True(control.LoadControllerHardwareMap())
+        Assert.True(control.LoadDevicesGroupDefinition())
+        Assert.True(control.LoadIOMap())
+        Return control
+    End Function
+
+    ''' <summary>
+    ''' Test / Switches And Relays: the relay test window lays out one container a relay of the
+    ''' installed relay cards, and the relays table read from the controller fills them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheRelayTestShowsEachRelayOfTheCardsWithTheControllersValues()
+        Dim control As FarmNet.cControl_PlatinumPro = DownloadedController()
+        FarmNet.modGlobals.ApplicationTimersClassObj = New FarmNet.clsTimers
+        FarmNet.modGlobals.g_objRelaysTest = Nothing
+
+        control.LoadRelayTest(False, False)
+
+        Dim relays As Object = FarmNet.modGlobals.g_objRelaysTest
+        Dim frm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType.Name = "frmRelaysLayout")
+        If frm Is Nothing Then frm = CType(GetType(FarmNet.cController).GetField("m_frmRelaysTestLayout", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(control), Form)
+        Dim panel As Control = frm.Controls("House_7_RelayTestPanel")
+        ' The relays of the multi-relay card (the layout draws the card kinds it knows).
+        Assert.Equal(8, panel.Controls.Cast(Of Control).Count(Function(c) c.Name.StartsWith("RelayContainer")))
+
+        ' Relay 3 draws 2.5 A (its record's current value, after the device ID).
+        Dim intRecordSize As Integer = CInt(relays.TableSize) \ 16
+        Dim bytes(1023) As Byte
+        BitConverter.GetBytes(2.5F).CopyTo(bytes, 2 * intRecordSize + 4)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(72).Bytes = bytes
+        Assert.True(relays.ReadData(CONTROLLER_ID, 0US))
+        relays.CopyData(DataDirection.FromDevice)
+        control.UpdateRelays()
+        Dim labels = panel.Controls("RelayContainer3").Controls.Cast(Of Control).Select(Function(c) c.Text)
+        Assert.Contains(2.5F.ToString, labels)
+        frm.Close()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
