@@ -59,8 +59,8 @@ Public Class cControl_405
             ' Two entries are appended. ShowSensorsParametersValuesInMainScreen writes
             ' FeedInventory(2) and FeedInventory(3), so those indices must exist before the main
             ' screen refreshes.
-            m_objTablesConfigurator.FeedInventory.add(aryStrings:=New String() {ClsUtilities.GetGlobalCaption(11)})
-            m_objTablesConfigurator.FeedInventory.add(aryStrings:=New String() {ClsUtilities.GetGlobalCaption(11)})
+            m_objTablesConfigurator.FeedInventory.Add(0)
+            m_objTablesConfigurator.FeedInventory.Add(0)
 
             ' Throws if the configurator is not a TablesPreferencesInitiator; the cast is inside
             ' the Try, so the error is logged and the rest of the setup is skipped.
