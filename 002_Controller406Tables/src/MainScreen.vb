@@ -118,7 +118,7 @@ Public Class MainScreen
         End Get
     End Property
 
-    Public Overridable ReadOnly Property HumiditySensorStatus() As EXIST_STATUS()
+    Public Overrides ReadOnly Property HumiditySensorStatus() As EXIST_STATUS()
         Get
             ' There are three slots: sensor 1, sensor 2 and outside, and the average has no slot.
             ' A slot whose reading is 255 keeps the enum's default value.

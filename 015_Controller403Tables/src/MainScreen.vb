@@ -247,6 +247,19 @@ Public Class MainScreen
             Return String.Format("{0:0.0}", m_structMainScreen.Hum_Sensors(SensorIndex) / 100)
         End Get
     End Property
+    ''' <summary>
+    ''' One slot a humidity sensor; a reading of -100 marks a missing sensor (as HumiditySensorsValue
+    ''' shows it), and its slot keeps the enum's default value.
+    ''' </summary>
+    Public Overridable ReadOnly Property HumiditySensorStatus() As EXIST_STATUS()
+        Get
+            Dim sens(1) As EXIST_STATUS
+            For i As Integer = 0 To 1
+                If m_structMainScreen.Hum_Sensors(i) <> -100 Then sens(i) = EXIST_STATUS.EXIST
+            Next
+            Return sens
+        End Get
+    End Property
     Public ReadOnly Property DailyWater() As String
         Get
 

@@ -37,6 +37,7 @@ Public Class Controller403Tests
                     <Table Command="27" Size="1360"/>
                     <Table Command="28" Size="20"/>
                     <Table Command="49" Size="12"/>
+                    <Table Command="121" Size="300"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -193,6 +194,33 @@ Public Class Controller403Tests
 
         Assert.Equal(rows, dg_table.GetDataTable.Rows.Count)
         Assert.Equal(20.0 + 2.0 * tunnel, CDbl(dg_table(0, 1)), 1)
+    End Sub
+
+    ''' <summary>
+    ''' FarmNet's main screen read of the 4.03 table: 0 (PROTOCOL_OK) and the day after the alarms,
+    ''' flags, lights, curtains and 81 relays; a humidity of -100 is a missing sensor. A controller
+    ''' that refuses the table gives a protocol error instead.
+    ''' </summary>
+    <Fact>
+    Public Sub MainScreenReadGivesTheDayAndTheHumiditySensorsThatExist()
+        Dim bytes(299) As Byte
+        BitConverter.GetBytes(CShort(23)).CopyTo(bytes, 112)
+        BitConverter.GetBytes(CShort(6550)).CopyTo(bytes, 176)
+        BitConverter.GetBytes(CShort(-100)).CopyTo(bytes, 178)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(121).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(121, 300, 1)
+        prefs.NumberOfSilos = CByte(2)
+        Dim table As New Controller_403_Tables.MainScreen()
+        table.InitializeTable(prefs)
+
+        Assert.Equal(0, table.ReadMainScreen(CONTROLLER_ID, False))
+        table.CopyData(DataDirection.READ_DATA)
+        Assert.Equal("23", table.Day)
+        Assert.Equal("65.5", table.HumiditySensorsValue(0))
+        Assert.Equal(New EXIST_STATUS() {EXIST_STATUS.EXIST, CType(0, EXIST_STATUS)}, table.HumiditySensorStatus)
+
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables.Remove(121)
+        Assert.NotEqual(0, table.ReadMainScreen(CONTROLLER_ID, False))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
