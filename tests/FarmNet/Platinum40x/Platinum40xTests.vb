@@ -175,7 +175,7 @@ Public Class Platinum40xTests
         m_frmMain.Hide()
         m_frmMain.Dispose()
         Try
-            If Environment.GetEnvironmentVariable("P40X_KEEP") Is Nothing Then Directory.Delete(m_strFolder, True)
+            Directory.Delete(m_strFolder, True)
         Catch ex As Exception
         End Try
     End Sub
