@@ -247,6 +247,19 @@ Public Class MainScreen
             Return String.Format("{0:0.0}", m_structMainScreen.Hum_Sensors(SensorIndex) / 100)
         End Get
     End Property
+    ''' <summary>
+    ''' One slot a humidity sensor; a reading of -100 marks a missing sensor (as HumiditySensorsValue
+    ''' shows it), and its slot keeps the enum's default value.
+    ''' </summary>
+    Public Overridable ReadOnly Property HumiditySensorStatus() As EXIST_STATUS()
+        Get
+            Dim sens(1) As EXIST_STATUS
+            For i As Integer = 0 To 1
+                If m_structMainScreen.Hum_Sensors(i) <> -100 Then sens(i) = EXIST_STATUS.EXIST
+            Next
+            Return sens
+        End Get
+    End Property
     Public ReadOnly Property DailyWater() As String
         Get
 
@@ -428,6 +441,14 @@ Public Class MainScreen
             Return m_structMainScreen.Light(LightIndex)
         End Get
     End Property
+    ''' <summary>
+    ''' FarmNet's main screen read: reads the whole table and answers in Communication.ProtocolError
+    ''' values, 0 when the read succeeded, else the message assembly's last Nack.
+    ''' </summary>
+    Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
+        If ReadData(Primary, 0US) Then Return 0
+        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
+    End Function
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
 
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
