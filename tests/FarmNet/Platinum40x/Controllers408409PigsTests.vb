@@ -1,0 +1,357 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Communication
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' The program's own controller classes for the 4.08, 4.09 and pig controllers against the
+''' controller stand-in: the main form runs, and the house is made as clsSite makes it (a
+''' cControl2_23 on the communication's MessageAssembly, its version read, the Platinum class the
+''' site picks for it, the commands data, ReceiveOnce and the rest of LoadControllerSucceded). The
+''' jobs then run as the main form asks for them: the main screen read, a settings table opened
+''' from its menu, edited in the grid and sent, a history table shown and charted.
+''' </summary>
+Public MustInherit Class PlatinumHouseRun
+    Implements IDisposable
+
+    Protected Const CONTROLLER_ID As Byte = 7
+    ''' <summary>
+    ''' Until FarmNet and the shared tables give what the house's load reads (see the report of
+    ''' branch p40b): cController's hot key, analog output and main screen lists made with the
+    ''' class; MainScreen.ReadMainScreen; the Platinum language and menu file; the 4.0x commands
+    ''' data (table sizes); the history manager each controller keeps.
+    ''' </summary>
+    Friend Const WAITS_FOR_LOAD As String = "the Platinum house load waits for FarmNet's gaps (p40b report)"
+    Protected Const MAIN_SCREEN As Integer = 121
+    Protected Const MAIN_SCREEN_SIZE As Integer = 210
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "p40x_" & Guid.NewGuid().ToString("N")) & "\"
+    Private ReadOnly m_objEventManager As New clsEventsManager
+    Protected m_objStandIn As ControllerStandIn.StandIn
+    Private m_objCommunication As CommunicationManager
+    Private m_frmMain As Form
+    Protected Control As FarmNet.cController
+
+    ''' <summary>
+    ''' Tables as {command, size, version}; each is held by the stand-in and named in the commands
+    ''' data, as the program's DB gives them for the controller's version.
+    ''' </summary>
+    Protected Sub New(controllerType As ControllerType, version As Integer(), tables As Integer(,))
+        modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
+        modConsts.SettingFolder = m_strFolder & "Setting\"
+        modConsts.DBFolder = m_strFolder & "DB\"
+        modConsts.HistoryFolder = m_strFolder & "History\"
+        modConsts.LogsFolder = m_strFolder & "Logs\"
+        modConsts.OfflineFolder = m_strFolder & "Offline\"
+        modConsts.SkinFolder = m_strFolder & "Skins\"
+        modConsts.SpecialSkinFolder = modConsts.SkinFolder & "Skin"
+        For Each strDir As String In {modConsts.DBFolder, modConsts.SettingFolder, modConsts.HistoryFolder, modConsts.LogsFolder}
+            Directory.CreateDirectory(strDir)
+        Next
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        For Each strDir As String In {"LanguageFiles", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
+            Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
+            For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
+                File.Copy(strFile, Path.Combine(m_strFolder, strDir, Path.GetFileName(strFile)))
+            Next
+        Next
+        File.WriteAllText(modConsts.SettingFolder & "Config.xml",
+            "<?xml version=""1.0""?><Config><global_set><languageIndex>ENGLISH</languageIndex></global_set></Config>")
+        m_frmMain = CType(Activator.CreateInstance(GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")), Form)
+        m_frmMain.Show()
+        Application.DoEvents()
+
+        ' Version table (1): the communication version, then the software version (major, minor,
+        ' revision in its upper bytes).
+        Dim versionBytes As Byte() = {0, 0, CByte(version(2)), CByte(version(1)), CByte(version(0)), 0}
+        Dim standIn As XElement = <Controller ID=<%= CONTROLLER_ID %> Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
+                                      <Table Command="1" Size="6" Data=<%= BitConverter.ToString(versionBytes).Replace("-", "") %>/>
+                                  </Controller>
+        Dim commands As New XElement("CommandsSet")
+        For i As Integer = 0 To tables.GetLength(0) - 1
+            standIn.Add(<Table Command=<%= tables(i, 0) %> Size=<%= tables(i, 1) %>/>)
+            commands.Add(New XElement("Command_" & tables(i, 0), <Size><%= tables(i, 1) %></Size>, <Version><%= tables(i, 2) %></Version>))
+        Next
+        m_objStandIn = New ControllerStandIn.StandIn(<ControllerStandIn Address="127.0.0.1" Port="0"><%= standIn %></ControllerStandIn>)
+        m_objStandIn.Start()
+        m_objCommunication = ConnectedToStandIn(m_objStandIn, m_objEventManager, m_strFolder)
+
+        ' clsSite.CreateControllerObject
+        Control = New FarmNet.cControl2_23(m_objCommunication.MessageAssembly)
+        If controllerType = ControllerType.Platinum3_23_AC2000Pigs Then Control = New FarmNet.cControl_PlatinumPigs(Control)
+        Control.ControlNumber = CONTROLLER_ID
+        Control.ControlType = controllerType
+        Control.IsBigEndian = False
+        ' clsSite.SetControllerVersion
+        Assert.True(Control.SetControllerVersion(False))
+        Control.InitTablePreferencesBasicData()
+        ' clsSite.InitController
+        Dim args As Object() = {Control}
+        Site.GetType().GetMethod("SetPlatinumSupportObject", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Site, args)
+        Control = CType(args(0), FarmNet.cController)
+        Control.CommandsData = commands
+        Control.CreateMainScreenObject()
+        Control.DefaultMainScreen(New clsMainScreenParametersManager(modConsts.LanguageFolder & "LanguageMainScreen.CSV", Lang.ENGLISH))
+        ' LoadControllerData, then LoadControllerSucceded
+        Control.CheckPassword()
+        Control.ReceiveOnce()
+        Control.LoadControlLanguageFromCSV()
+        Control.InitiateTablePreferences()
+        Control.ReadControllerExtraConfigurationData()
+        Control.InitControlerSpecailMembers()
+        Control.InitMainScreenTableData()
+        Control.BuildMenu()
+        Site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(Control)
+    End Sub
+
+    Protected Shared ReadOnly Property Site As Object
+        Get
+            Return GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        End Get
+    End Property
+
+    ''' <summary>The grid's table of the main form's settings tab (mfrmMain.dt_tables).</summary>
+    Protected ReadOnly Property ShownTable As DataTable
+        Get
+            Return CType(m_frmMain.GetType().GetField("dt_tables", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(m_frmMain), DataTable)
+        End Get
+    End Property
+
+    Protected Function Bytes(command As Integer) As Byte()
+        Return m_objStandIn.Controllers(CONTROLLER_ID).Tables(command).Bytes
+    End Function
+
+    Protected Sub SetBytes(command As Integer, data As Byte())
+        Dim bytesNow As Byte() = Bytes(command)
+        data.CopyTo(bytesNow, 0)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(command).Bytes = bytesNow
+    End Sub
+
+    ''' <summary>Lets the main form's timers run until the condition holds.</summary>
+    Protected Shared Function RunUntil(condition As Func(Of Boolean)) As Boolean
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+            If condition() Then Return True
+            Threading.Thread.Sleep(20)
+        Loop While watch.ElapsedMilliseconds < 15000
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The menu click (clsSite.ShowControllerTable): the table read and shown in the settings tab.
+    ''' </summary>
+    Protected Sub OpenTable(menu As String, key As String)
+        Control.SetReferenceToRequestedControllerTable(menu, key, key, New List(Of TableGridEventsHandlerDefinition))
+        Assert.True(RunUntil(Function() ShownTable.Rows.Count > 0), "the table is shown")
+    End Sub
+
+    ''' <summary>A cell edited in the grid, checked, then the table's Send button.</summary>
+    Protected Sub EditAndSend(row As Integer, col As Integer, value As String, command As Integer)
+        Dim before As Byte() = CType(Bytes(command).Clone(), Byte())
+        ShownTable.Rows(row)(col) = value
+        Control.CheckValAll(row, col)
+        Control.TransmitAll()
+        Assert.True(RunUntil(Function() Not Bytes(command).SequenceEqual(before)), "the edit is sent")
+    End Sub
+
+    ''' <summary>
+    ''' The history menu: the site's history manager reads the table, keeps it and shows it; the
+    ''' Graph button charts it.
+    ''' </summary>
+    Protected Function OpenHistoryAndChart(key As String) As Form
+        Dim fieldManager As FieldInfo = GetType(FarmNet.cController).GetField("m_objHistoryDBManager", BindingFlags.Instance Or BindingFlags.NonPublic)
+        If fieldManager.GetValue(Control) Is Nothing Then
+            fieldManager.SetValue(Control, New FarmNet.clsHistoryTableReadManager(Control, False))
+        End If
+        Control.SetReferenceToRequestedControllerTable("HISTORY", key, key, New List(Of TableGridEventsHandlerDefinition))
+        Assert.True(RunUntil(Function() ShownTable.Rows.Count > 0), "the history is shown")
+        Dim formsBefore As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Control.LoadChart()
+        Application.DoEvents()
+        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not formsBefore.Contains(f))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Site.m_objHouseInFocus = Nothing
+            m_frmMain.Close()
+            m_frmMain.Dispose()
+            m_objCommunication.Disconnect()
+        Catch ex As Exception
+        End Try
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+End Class
+
+<Collection("WinForms")>
+Public Class Controller408HouseTests
+    Inherits PlatinumHouseRun
+
+    Private Const EGG_ROOM As Integer = 170
+    Private Const HISTORY_EGG_ROOM As Integer = 167
+
+    Public Sub New()
+        MyBase.New(ControllerType.Classic_Platinum_23, {4, 8, 1},
+                   {{144, 143, 13}, {56, 4, 1}, {MAIN_SCREEN, MAIN_SCREEN_SIZE, 1}, {EGG_ROOM, 36, 1}, {98, 14, 1}, {HISTORY_EGG_ROOM, 160, 1}})
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub TheSiteMakesA408AndItsMainScreenShowsTheEggRoom()
+        Assert.IsType(Of FarmNet.cControl_408)(Control)
+        Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
+        bytes(114) = 65
+        BitConverter.GetBytes(2350S).CopyTo(bytes, 194)
+        SetBytes(MAIN_SCREEN, bytes)
+
+        Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, Control.ReadAndDisplayMainScreenData())
+        Assert.Equal("65", Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.EggRoom_Humidity))
+        Assert.Equal(23.5, CDbl(Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.EggRoom_Temperature)), 1)
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub EggRoomOpensFromTheControlMenuAndSendsTheEdit()
+        Dim points As New List(Of Byte)
+        For Each value As Single In {20.0F, 22.0F, 25.0F, 24.0F, 27.0F, 26.0F, 30.0F, 28.0F}
+            points.AddRange(BitConverter.GetBytes(value))
+        Next
+        SetBytes(EGG_ROOM, points.ToArray())
+        OpenTable("CONTROL", "Egg Room")
+        Assert.Equal(25.0, CDbl(ShownTable.Rows(1)(1)), 1)
+
+        EditAndSend(0, 1, "23", EGG_ROOM)
+        Assert.Equal(23.0F, BitConverter.ToSingle(Bytes(EGG_ROOM), 0), 3)
+        ' The heater's off point keeps its gap above the on point.
+        Assert.Equal(23.2F, BitConverter.ToSingle(Bytes(EGG_ROOM), 4), 3)
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub EggRoomHistoryIsShownAndCharted()
+        For day As Integer = 0 To 1
+            SetBytes(HISTORY_EGG_ROOM, New Byte(day * 16 - 1) {}.Concat(
+                {CShort(day + 1), CShort(day + 1), 2300S, 2100S, 2500S, 655S, 600S, 700S}.SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray())
+        Next
+        Dim chart As Form = OpenHistoryAndChart("Egg Room")
+        Assert.Equal(2, ShownTable.Rows.Count)
+        Assert.NotNull(chart)
+        chart.Close()
+    End Sub
+End Class
+
+<Collection("WinForms")>
+Public Class Controller409HouseTests
+    Inherits PlatinumHouseRun
+
+    Private Const FEEDING_PLAN As Integer = 173
+    Private Const HISTORY_EGG_ROOM As Integer = 167
+
+    Public Sub New()
+        MyBase.New(ControllerType.Classic_Platinum_23, {4, 9, 2},
+                   {{144, 160, 6}, {MAIN_SCREEN, MAIN_SCREEN_SIZE, 1}, {FEEDING_PLAN, 180, 1}, {171, 28, 2}, {56, 4, 1}, {HISTORY_EGG_ROOM, 160, 1}})
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub TheSiteMakesA409AndItsMainScreenShowsTheEggRoom()
+        Assert.IsType(Of FarmNet.cControl_409)(Control)
+        Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
+        bytes(114) = 58
+        BitConverter.GetBytes(2150S).CopyTo(bytes, 194)
+        SetBytes(MAIN_SCREEN, bytes)
+
+        Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, Control.ReadAndDisplayMainScreenData())
+        Assert.Equal("58", Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.pp_egg_room_humidity))
+        Assert.Equal(21.5, CDbl(Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.pp_egg_room_temp)), 1)
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub FeedingPlanOpensFromTheDeviceMenuAndSendsTheEdit()
+        Dim data As New List(Of Byte)
+        data.AddRange(BitConverter.GetBytes(7S))
+        data.AddRange(BitConverter.GetBytes(0.125F))
+        data.AddRange({CByte(60), CByte(40), CByte(0)})
+        SetBytes(FEEDING_PLAN, data.ToArray())
+        OpenTable("DEVICE", "Feeding Plan")
+        Assert.Equal("60", ShownTable.Rows(0)(2).ToString)
+
+        EditAndSend(0, 3, "30", FEEDING_PLAN)
+        Assert.Equal(CByte(30), Bytes(FEEDING_PLAN)(7))
+        Assert.Equal(0.125F, BitConverter.ToSingle(Bytes(FEEDING_PLAN), 2))
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub EggRoomHistoryIsShownAndCharted()
+        SetBytes(HISTORY_EGG_ROOM, {1S, 1S, 2300S, 2100S, 2500S, 655S, 600S, 700S}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
+        Dim chart As Form = OpenHistoryAndChart("Egg Room")
+        Assert.Equal(1, ShownTable.Rows.Count)
+        Assert.NotNull(chart)
+        chart.Close()
+    End Sub
+End Class
+
+<Collection("WinForms")>
+Public Class PlatinumPigsHouseTests
+    Inherits PlatinumHouseRun
+
+    Private Const GROWTH_DAY As Integer = 11
+    Private Const FLOCK_NUMBER As Integer = 13
+    Private Const HISTORY_TEMPERATURE As Integer = 83
+
+    Public Sub New()
+        MyBase.New(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1},
+                   {{144, 400, 1}, {MAIN_SCREEN, 400, 1}, {GROWTH_DAY, 2, 1}, {FLOCK_NUMBER, 4, 1}, {94, 1, 5}, {HISTORY_TEMPERATURE, 400, 1}})
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub TheSiteKeepsThePigsClassAndItsMainScreenShowsTheDay()
+        Assert.IsType(Of FarmNet.cControl_PlatinumPigs)(Control)
+        Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
+        BitConverter.GetBytes(33S).CopyTo(bytes, 116)
+        SetBytes(MAIN_SCREEN, bytes)
+
+        Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, Control.ReadAndDisplayMainScreenData())
+        Assert.Equal("33", Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.GROWTH_DAY))
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub GrowthDayAndGroupOpenFromTheManagementMenuAndSendTheEdit()
+        SetBytes(GROWTH_DAY, BitConverter.GetBytes(12S))
+        SetBytes(FLOCK_NUMBER, BitConverter.GetBytes(41))
+        OpenTable("MANAGEMENT", "Growth Day And Group")
+        Assert.Equal("12", ShownTable.Rows(0)(1).ToString)
+
+        EditAndSend(0, 1, "20", GROWTH_DAY)
+        Assert.Equal(20S, BitConverter.ToInt16(Bytes(GROWTH_DAY), 0))
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_LOAD)>
+    Public Sub TemperatureHistoryIsShownAndCharted()
+        Dim chart As Form = OpenHistoryAndChart("Temperature")
+        Assert.NotNull(chart)
+        chart.Close()
+    End Sub
+End Class
+
+''' <summary>
+''' The pig controller's menu file (PP_PIGS_MENU.CSV, which cControl_PlatinumPigs.BuildMenu loads):
+''' its main menus hold the keys that the class opens tables by, for the pig controller type.
+''' </summary>
+Public Class PigsMenuFileTests
+    <Fact>
+    Public Sub TheMenuFileGivesThePigsTablesUnderTheirMenus()
+        Dim strFile As String = Path.Combine(Path.GetDirectoryName(New Uri(GetType(PigsMenuFileTests).Assembly.CodeBase).LocalPath),
+                                             "..", "..", "..", "017_PlatinumPigs", "LanguageFiles", "PP_PIGS_MENU.CSV")
+        Dim menu As New SolnoLio.clsControllerMenu(strFile)
+
+        Assert.True(menu.BuildMenu(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1}, CType(0, VentMode).ToString))
+        Assert.Equal("CONTROL", menu.MainMenuFirstItemKey)
+        Assert.Equal(3, CInt(menu.NumberOfMenuItems("MANAGEMENT")))
+        Assert.Equal("Growth Day And Group", menu.MenuItemKey("MANAGEMENT", 2))
+        Assert.Equal("Temperature", menu.MenuItemKey("HISTORY", 0))
+    End Sub
+End Class
