@@ -552,7 +552,6 @@ Public Enum ControllerType As Integer
     Sera_PRO
     SetPoint
     SFControl
-    SmartFamily
     [Step]
     Super_PRO
     Suprima
@@ -571,8 +570,6 @@ Public Enum ControllerType As Integer
     ValidController222
     ValidController23
     ValidController32
-    ValidControllerRFS6
-    ValidControllerRSW2
     VENUS_HC_VM
     W
     WaterX
@@ -655,6 +652,9 @@ Public Enum ControllerType As Integer
     PlatinumProFirst = VIRTUAL_PLATINUM_CONTROLS_START
     PLATINUM_ALONE_2_1121 = VIRTUAL_PLATINUM_CONTROLS_END
     PlatinumProLast = VIRTUAL_PLATINUM_CONTROLS_END
+    SmartFamily = SMART
+    ValidControllerRFS6 = RFS6
+    ValidControllerRSW2 = RSW2
 End Enum
 ''' <summary>
 ''' No member is 0, so the default value of this type names no point.
