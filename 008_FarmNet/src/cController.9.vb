@@ -498,6 +498,8 @@ Partial Public MustInherit Class cController
         ' The previous collection is disposed before reloading, so nothing should hold on to it
         ' after this call.
         Utilities.DisposeObject(m_objLanguageControl)
+        ' A controller whose language file is missing keeps an empty collection: its texts read "".
+        m_objLanguageControl = New LanguageCollection(config_set.global_set.languageIndex)
         ' The file name is appended with no separator, so LanguageFolder must end with one.
         m_strControlTypeLanguageFile = LanguageFolder
 

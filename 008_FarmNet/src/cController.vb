@@ -29,7 +29,7 @@ Partial Public MustInherit Class cController
 	Protected m_objLanguageControl As DalnoMex.LanguageCollection
 	Protected m_frmTeperatureReminder As frmTempReminder
 	Private m_boolTeperatureReminderHasBeingConfirmed As Boolean
-	Protected m_objListSettingTablesList As List(Of SolnoLio.cTable)
+	Protected m_objListSettingTablesList As New List(Of SolnoLio.cTable)
 	Protected m_objGridDesiner As clsGridDesiner
 	Protected m_boolTablesAreReadOnly As Boolean
 	Protected m_objMainScreen As Object
@@ -54,7 +54,7 @@ Partial Public MustInherit Class cController
 	Protected m_frmRelaysTestLayout As Object
 	Protected m_boolIsProcessOn As Boolean
 	Protected m_boolAskUserForPWD As Boolean
-	Protected m_listStrHotHeysCaptionKeys As SortedList(Of Integer, String)
+	Protected m_listStrHotHeysCaptionKeys As New SortedList(Of Integer, String)
 	Protected m_intControllerNumber As Byte
 	Protected m_enumControllerType As ControllerType
 	Protected m_intFlockNumber As Integer
@@ -113,7 +113,7 @@ Partial Public MustInherit Class cController
 	Protected exceptions_file As String
 
 	Protected _CollectStatus As CollectStatus
-	Protected m_objListCollectTables As List(Of SolnoLio.cTable)
+	Protected m_objListCollectTables As New List(Of SolnoLio.cTable)
 	Protected m_listStrAvailableTablesForCollect As Dictionary(Of String, String)
 	Protected m_listHistoryViewItems As List(Of HistoryViewItem)
 	Protected m_listRelaytedTablesForCollectedTable As SortedList(Of String, List(Of Object))
@@ -693,7 +693,7 @@ Partial Public MustInherit Class cController
 	Public m_structActiveAlarm As PlatinumPro.ActiveAlarm
 	Public m_lstLastSentAlarms As List(Of AlarmData)
 
-	Protected m_listAlarmsNew As List(Of String)
+	Protected m_listAlarmsNew As New List(Of String)
 
 #End Region 'Data Members
 
@@ -726,15 +726,15 @@ Partial Public MustInherit Class cController
 	Private m_strControllerSensorsSignature As String
 	Protected m_objSensorsDBManager As clsSensorDBManager
 	Protected m_boolCollectMainScreenSensor As Boolean
-	Private m_listObjMainScreenSensorSampleData As List(Of structMainScreenSensorSampleData)
-	Private m_listObjMainScreenSensorColumns As List(Of DataColumn)
+	Private m_listObjMainScreenSensorSampleData As New List(Of structMainScreenSensorSampleData)
+	Private m_listObjMainScreenSensorColumns As New List(Of DataColumn)
 	Private m_objDateLastMainScreenUploadTime As Date
 	Private m_boolAddTimeColumn As Boolean
 	Private m_boolAddDateColumn As Boolean
 	Private m_boolAddGrowthDayColumn As Boolean
 	Private m_boolForUpload As Boolean
 	Private m_dtAlarmsForUpload As DataTable
-	Private m_listAlarms As SortedList(Of String, AlarmSensorData)
+	Private m_listAlarms As New SortedList(Of String, AlarmSensorData)
 	Private m_objAlarmSensor As AlarmSensorData
 
 #End Region 'Data Members

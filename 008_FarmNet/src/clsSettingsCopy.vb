@@ -9,7 +9,7 @@ Partial Public Structure main_screen_settings
     Public Sub copy_exist_set(ByVal exist_set As main_screen_settings)
         Try
             Initialize()
-            CollectResolution = exist_set.CollectResolution
+            If Utilities.has_valid_value(exist_set.CollectResolution, , CollectResolution) Then CollectResolution = exist_set.CollectResolution
             If Utilities.has_valid_value(exist_set.CollectDir, Nothing, modConsts.HistoryFolder) Then CollectDir = exist_set.CollectDir
             DoCollect = exist_set.DoCollect
             CollectWithTitle = exist_set.CollectWithTitle
@@ -36,7 +36,7 @@ Partial Public Structure AutoCollectSetting
     Public Sub copy_exist_set(ByVal exist_set As AutoCollectSetting)
         initialize()
         If Utilities.has_valid_value(exist_set.CollectTime, Nothing, "00:00") Then CollectTime = exist_set.CollectTime
-        TimeIntervals = exist_set.TimeIntervals
+        If Utilities.has_valid_value(exist_set.TimeIntervals, , TimeIntervals) Then TimeIntervals = exist_set.TimeIntervals
         AutoCollectActive = exist_set.AutoCollectActive
         If Utilities.has_valid_value(exist_set.CollectWatchdogTimeInMinutes, 0, 60) Then CollectWatchdogTimeInMinutes = exist_set.CollectWatchdogTimeInMinutes
     End Sub

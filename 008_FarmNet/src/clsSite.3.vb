@@ -131,6 +131,9 @@ Partial Friend Class clsSite
         ' Lets the splash form paint before the search loop starts.
         Application.DoEvents()
 
+        ' The search form now takes the ping events: the ping starts with the first house.
+        m_enumPingProcessState = PingControllersStates.SET_NEXT_CONTROLLER_ID_NUMBER_STATE
+
     End Sub
 
 #End Region

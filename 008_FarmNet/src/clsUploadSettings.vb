@@ -10,7 +10,7 @@ Imports DalnoMex
     Public AccountName As String
     Public ServerIP As String
     Public ServerPortNumber As Short
-    Public WCFVersion As String
+    Public WCFVersion As Integer
     Public ServerCultureName As String
     Public ServerDatePattern As String
     Public ServerDateSeperator As String
@@ -41,7 +41,7 @@ Imports DalnoMex
         AccountName = ""
         ServerIP = ""
         ServerPortNumber = 0
-        WCFVersion = ""
+        WCFVersion = 0
         ServerCultureName = ""
         ServerDatePattern = ""
         ServerDateSeperator = ""
@@ -64,7 +64,7 @@ Imports DalnoMex
         If exist_set.AccountName IsNot Nothing Then AccountName = exist_set.AccountName
         If exist_set.ServerIP IsNot Nothing Then ServerIP = exist_set.ServerIP
         ServerPortNumber = exist_set.ServerPortNumber
-        If exist_set.WCFVersion IsNot Nothing Then WCFVersion = exist_set.WCFVersion
+        WCFVersion = exist_set.WCFVersion
         If exist_set.ServerCultureName IsNot Nothing Then ServerCultureName = exist_set.ServerCultureName
         If exist_set.ServerDatePattern IsNot Nothing Then ServerDatePattern = exist_set.ServerDatePattern
         If exist_set.ServerDateSeperator IsNot Nothing Then ServerDateSeperator = exist_set.ServerDateSeperator

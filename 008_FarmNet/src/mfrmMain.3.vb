@@ -57,7 +57,7 @@ Partial Friend Class mfrmMain
         Utilities.WriteLoggerFile("", "", Nothing, 0, "*********************************** Handle_ThreadException: " + sender.ToString() + ControlChars.CrLf + e.ToString() + vbCrLf + e.Exception.ToString(), 0, True, True, "", False, False)
         Utilities.WriteLoggerFile("", "", Nothing, 0, "***********************************", 0, True, True, "", False, False)
         ' Unlike Handle_UnhandledException, this also writes to the error file.
-        Utilities.WriteErrorToFile("Handle_ThreadException", sender.ToString(), Nothing, 0, e.ToString(), 0, False, "", False)
+        Utilities.WriteErrorToFile("Handle_ThreadException", Convert.ToString(sender), Nothing, 0, e.ToString(), 0, False, "", False)
     End Sub
 
 
