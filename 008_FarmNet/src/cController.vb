@@ -20,11 +20,11 @@ Partial Public MustInherit Class cController
 	Protected _TableRelatedObjectList As List(Of Object)
 	Private m_objControllerCommandsData As XElement
 	Protected m_arrayEnumHumiditySensorsStatus() As EXIST_STATUS
-	Protected m_listIntTemperatureSensorsRead As List(Of Short)
+	Protected m_listIntTemperatureSensorsRead As New List(Of Short)
 	Protected _DisplayTableSetParameters As Boolean
 	Protected _TableRelatedObjectListForSaveSetting As MyCol
 	Protected m_objMainScreenParametersManager As clsMainScreenParametersManager
-	Protected m_listMainScreenParametersNames As List(Of String)
+	Protected m_listMainScreenParametersNames As New List(Of String)
 	Protected m_strControlTypeLanguageFile As String
 	Protected m_objLanguageControl As DalnoMex.LanguageCollection
 	Protected m_frmTeperatureReminder As frmTempReminder
@@ -86,7 +86,7 @@ Partial Public MustInherit Class cController
 	Protected m_intArrayEmergencyCardSlotLocation As List(Of Integer)
 	Protected _RelaysLayout() As Object
 	Protected _RelaysStatus As RelayStatus()
-	Protected m_arrayObjAnalogOutput As List(Of Object)
+	Protected m_arrayObjAnalogOutput As New List(Of Object)
 	Protected _RelayExtensionExist As Boolean
 	Protected _NOFWeatherStation As Byte
 	Protected _NumberOfAnalogInputCards As Byte

@@ -54,7 +54,7 @@ Partial Friend Class mfrmMain
     End Sub
     Private Sub Handle_ThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
         Utilities.WriteLoggerFile("", "", Nothing, 0, "***********************************", 0, True, True, "", False, False)
-        Utilities.WriteLoggerFile("", "", Nothing, 0, "*********************************** Handle_ThreadException: " + sender.ToString() + ControlChars.CrLf + e.ToString() + vbCrLf + e.Exception.ToString(), 0, True, True, "", False, False)
+        Utilities.WriteLoggerFile("", "", Nothing, 0, "*********************************** Handle_ThreadException: " + Convert.ToString(sender) + ControlChars.CrLf + e.ToString() + vbCrLf + e.Exception.ToString(), 0, True, True, "", False, False)
         Utilities.WriteLoggerFile("", "", Nothing, 0, "***********************************", 0, True, True, "", False, False)
         ' Unlike Handle_UnhandledException, this also writes to the error file.
         Utilities.WriteErrorToFile("Handle_ThreadException", Convert.ToString(sender), Nothing, 0, e.ToString(), 0, False, "", False)

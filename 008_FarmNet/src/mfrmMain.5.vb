@@ -111,6 +111,9 @@ Partial Friend Class mfrmMain
             ' retaken after every rebind.
             If grdMainShow.DataSource Is Nothing Then dt_main_screen = m_dtMainScreen.Copy
 
+            ' Mono binds the grid again when its window is made (then in FullColumnSelect, which its new
+            ' columns refuse), so the window is made before the grid is bound.
+            Dim hGridWindow As IntPtr = grdMainShow.Handle
             If grdMainShow.DataSource Is Nothing Then
                 grdMainShow.DataSource = m_dtMainScreen
             Else
