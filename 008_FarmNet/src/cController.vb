@@ -94,7 +94,7 @@ Partial Public MustInherit Class cController
 	Protected m_structDeviceGroupInfo As DeviceManager.structDeviceGroupAttribute
 	Protected m_ByteFeedByQuantity As YES_NO
 	Protected m_boolLoadConfigProcessSucceded As Boolean
-	Protected m_objMainScreenDGTable As DalnoMex.datagridTable
+	Protected m_objMainScreenDGTable As New DalnoMex.datagridTable
 	Protected _TimeOfMainScreenFirstFailor As Date
 	Private _MainScreenFailorsCounter As Long
 	Protected m_objTimeOfMainScreenReadError As Date
