@@ -1,0 +1,119 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' The program reaches a 2.23 house through an internet farm, as a user does: Config.xml names the
+''' internet connection (direct IP, the stand-in's protocol), FarmList.DB holds the farm at
+''' 127.0.0.1 and the stand-in's port; mfrmMain starts, opens the internet farm list, its Connect
+''' button dials, the site pings, creates the house's controller and shows its main screen.
+''' </summary>
+<Collection("WinForms")>
+Public Class InternetFarmMainScreenTests
+    Implements IDisposable
+
+    Private Const GROWTH_DAY As Byte = 21
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "farmnet_net_" & Guid.NewGuid().ToString("N")) & "\"
+    Private ReadOnly m_objStandIn As ControllerStandIn.StandIn
+
+    Public Sub New()
+        modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
+        modConsts.SettingFolder = m_strFolder & "Setting\"
+        modConsts.DBFolder = m_strFolder & "DB\"
+        modConsts.HistoryFolder = m_strFolder & "History\"
+        modConsts.LogsFolder = m_strFolder & "Logs\"
+        modConsts.OfflineFolder = m_strFolder & "Offline\"
+        modConsts.SkinFolder = m_strFolder & "Skins\"
+        modConsts.SpecialSkinFolder = modConsts.SkinFolder & "Skin"
+        Directory.CreateDirectory(modConsts.SettingFolder)
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        For Each strDir As String In {"DB", "LanguageFiles", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
+            Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
+            For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
+                File.Copy(strFile, Path.Combine(m_strFolder, strDir, Path.GetFileName(strFile)))
+            Next
+        Next
+
+        ' Main screen (121, layout 8): the growth day follows the alarms, the states, lights,
+        ' curtains, outputs and the flock number.
+        Dim mainScreen(209) As Byte
+        mainScreen(112) = GROWTH_DAY
+        m_objStandIn = New ControllerStandIn.StandIn(
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="1" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
+                    <Table Command="1" Size="6" Data="000001170300"/>
+                    <Table Command="49" Size="12"/>
+                    <Table Command="56" Size="4"/>
+                    <Table Command="121" Size="210" Data=<%= BitConverter.ToString(mainScreen).Replace("-", "") %>/>
+                    <Table Command="144" Size="134"/>
+                </Controller>
+            </ControllerStandIn>)
+        m_objStandIn.Start()
+
+        File.WriteAllText(modConsts.SettingFolder & "Config.xml",
+            <Config>
+                <comm_set><conn_type>Internet</conn_type><SelectedProtocol>VelvonoNetProtocol</SelectedProtocol></comm_set>
+                <main_screen_set><CollectResolution>RESULOTION_1_HOUR</CollectResolution></main_screen_set>
+                <global_set><languageIndex>ENGLISH</languageIndex></global_set>
+                <Preferences_set><comm_set><internet_comm_params>
+                    <DirectInternetConnection>true</DirectInternetConnection>
+                    <DirectInternetConnectionActive>true</DirectInternetConnectionActive>
+                </internet_comm_params></comm_set></Preferences_set>
+            </Config>.ToString())
+        Dim farm As New XElement("DirectInternetList")
+        For Each field As String() In {({"RecordID", "1"}), ({"Farm_Name", "StandIn"}), ({"DirectIP", "127.0.0.1"}),
+                                       ({"DirectPort", CStr(m_objStandIn.Port)}), ({"NumberOfControllersInSite", "1"}),
+                                       ({"PRIMARY_controllers_names", String.Join("@", Enumerable.Range(1, 64).Select(Function(i) i & "-" & i))}),
+                                       ({"NewRowIndicator", "False"})}
+            farm.Add(New XElement(field(0), field(1)))
+        Next
+        For Each strField As String In {"Account_Name", "Account_Pwd", "iChip_SN", "Baute_Rate", "Controller_Type", "Farm_Phone", "SiteControllersIDImage",
+                                        "SiteControllersIDImageAttribute", "RecordDate", "AccountID", "SensorDBServerIP", "SensorDBAccountName", "SensorDBAccountPWD"}
+            farm.Add(New XElement(strField, ""))
+        Next
+        File.WriteAllText(modConsts.DBFolder & "FarmList.DB", New XElement("NewDataSet", farm).ToString())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_objStandIn.Stop()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Shared Function WaitFor(Of T As Class)(find As Func(Of T), seconds As Integer) As T
+        Dim stopAt As DateTime = DateTime.Now.AddSeconds(seconds)
+        Dim found As T = Nothing
+        Do While found Is Nothing AndAlso DateTime.Now < stopAt
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+            found = find()
+        Loop
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub ConnectingTheInternetFarmShowsTheHousesMainScreenValues()
+        Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
+        Using frm As Form = CType(Activator.CreateInstance(typeMainForm), Form)
+            frm.Show()
+            Dim farmList As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet"), 30)
+            Assert.NotNull(farmList)
+            Dim dial As ToolStripItem = farmList.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnDial")
+            dial.PerformClick()
+
+            Dim grid As DataGridView = CType(typeMainForm.GetProperty("grdMainShow", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), DataGridView)
+            Dim growthDay As String = WaitFor(Function() grid.Rows.Cast(Of DataGridViewRow)().
+                                                  Where(Function(r) r.Cells.Count > 1 AndAlso CStr(r.Cells(0).Value & "") = "Growth Day" AndAlso CStr(r.Cells(1).Value & "") <> "").
+                                                  Select(Function(r) CStr(r.Cells(1).Value)).FirstOrDefault(), 90)
+            Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+            site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
+            Assert.Equal(CStr(GROWTH_DAY), growthDay)
+            frm.Hide()
+        End Using
+    End Sub
+
+End Class
