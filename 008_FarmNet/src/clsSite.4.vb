@@ -201,7 +201,7 @@ Partial Friend Class clsSite
                                         New List(Of Object) From {m_intPingTargetControllerID.Value - 1, m_structSiteHousesImage.ImageExist})
             ' When the unanswered house is ID 64 the search is marked done here. Once the ping
             ' list ends, DonePing takes its early exit, so the loop stops without moving to
-            ' GetNextController and without raising PingControllerProcessCompleted.
+            ' LOAD_CONTROLLERS_CONFIGURATION and without raising PingControllerProcessCompleted.
             If m_intPingTargetControllerID.Value = 64 Then
                 m_enumSreachProcessState = SearchProcessStates.DONE_SEARCH_PROCESS
             End If
@@ -228,7 +228,7 @@ Partial Friend Class clsSite
             If m_boolStopSearchProcess Then
                 ' On stop the search is marked done first. If live controllers were found, the
                 ' code falls through and the assignment below moves the search on to
-                ' GetNextController, so a stopped scan still loads the configuration
+                ' LOAD_CONTROLLERS_CONFIGURATION, so a stopped scan still loads the configuration
                 ' of what it found.
                 WriteLoggerFile("", "", Nothing, Nothing, "SEARCH PROCESS      A B O R T E D!!", 0,
                                 True, True, "", False, True)
@@ -251,13 +251,13 @@ Partial Friend Class clsSite
                 m_structSiteHousesImage.SaveImage = True
             End If
             m_enumPingProcessState = PingControllersStates.NoPingProcess
-            m_enumSreachProcessState = SearchProcessStates.GetNextController
+            m_enumSreachProcessState = SearchProcessStates.LOAD_CONTROLLERS_CONFIGURATION
             EventManagerObj.Raise_Event(clsEventsManager.Events.PingControllerProcessCompleted, Nothing)
         Catch ex As Exception
             ' Even on an error the ping state is cleared so the loop ends, and the search still
             ' moves to configuration loading.
             m_enumPingProcessState = PingControllersStates.NoPingProcess
-            m_enumSreachProcessState = SearchProcessStates.GetNextController
+            m_enumSreachProcessState = SearchProcessStates.LOAD_CONTROLLERS_CONFIGURATION
             WriteErrorToFile("clsSite", "DonePing", Nothing, Nothing, ex.ToString, 0, False, "", False)
         End Try
     End Sub
@@ -430,7 +430,7 @@ Partial Friend Class clsSite
         ' The handler class depends on m_structDeviceProtocolInfo.DeviceType, so that field must
         ' already hold this house's type, either from the ping or from the saved image.
         Select Case m_structDeviceProtocolInfo.DeviceType
-            Case ControllerType.PLATINUM_PLUS
+            Case ControllerType.Classic_Platinum_23
                 control = New cControl2_23(m_objCommunication.MessageAssembly)
             Case ControllerType.HighLayerPlatinum4_03
                 control = New cControl_PlatinumPro(m_objCommunication.MessageAssembly)

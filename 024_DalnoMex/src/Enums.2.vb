@@ -273,7 +273,6 @@ Public Enum ControllerType As Integer
     c283
     CATERPILLAR
     Classic
-    Classic_Platinum_23
     Control32
     Control32R2
     Control32R2Wifi
@@ -331,8 +330,6 @@ Public Enum ControllerType As Integer
     G4_TABLET
     G5COMMBOX
     Gen2
-    HighLayerPlatinum
-    HighLayerPlatinum4_03
     HTS2fans
     IcePro
     ID_2002
@@ -376,8 +373,6 @@ Public Enum ControllerType As Integer
     PIGS_PRO_ENVIROLOGGER
     PIGS_PRO_FULL
     Platinum
-    Platinum3_082_AC2000CO2
-    Platinum3_23_AC2000Pigs
     Platinum960
     Platinum9602
     Platinum9606
@@ -655,6 +650,11 @@ Public Enum ControllerType As Integer
     SmartFamily = SMART
     ValidControllerRFS6 = RFS6
     ValidControllerRSW2 = RSW2
+    Classic_Platinum_23 = PLATINUM_PLUS
+    HighLayerPlatinum = PLATINUM_PRO
+    HighLayerPlatinum4_03 = PLATINUM_PRO
+    Platinum3_23_AC2000Pigs = PLATINUM_PIGS
+    Platinum3_082_AC2000CO2 = PLATINUM_2_82
 End Enum
 ''' <summary>
 ''' No member is 0, so the default value of this type names no point.
