@@ -198,6 +198,40 @@ Public Class AC2000ControllerTests
         Assert.Equal(20.0F, BitConverter.ToSingle(Bytes(AC2000_Broiler.Tablesi.Control_Feeding), 4))
     End Sub
 
+    ''' <summary>
+    ''' The relay test: the relays' layout names each relay by its code, and the relays' status shows
+    ''' which is on (the first relay is the top bit of the 28).
+    ''' </summary>
+    <Fact(Skip:="RelayTestStaus.timerRelayTestTick_in_process is IDLE, so the relays' timer never reads, see the report")>
+    Public Sub BroilerRelayTest()
+        StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
+        Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
+        Bytes(AC2000_Broiler.Tablesi.InstRelayLayout)(0) = 1                     ' relay 1: Heat 1 Low
+        Bytes(AC2000_Broiler.Tablesi.InstRelayLayout)(2) = 2                     ' relay 2: Cool Pad
+        BitConverter.GetBytes(CUInt(1 << 27)).CopyTo(Bytes(AC2000_Broiler.Tablesi.RelaysStatus), 0)
+
+        For Each strIcon As String In {"Relay On.ico", "Relay Off.ico"}            ' the skin's relay icons
+            File.Copy(Path.Combine(m_strFolder, "Skins", "CommonIcons", "NetworkIcon0.ico"), Path.Combine(m_strFolder, "Skins", "CommonIcons", strIcon))
+        Next
+        control.LoadRelayTest(False, False)
+        Dim test As AC2000_Broiler.RelaysTest = Nothing
+        ' The timer's ticks (a second apart): read the layout, then show the form and the relays.
+        Dim until As Date = Now.AddSeconds(3.5)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop Until Now > until
+        test = CType(FarmNet.modGlobals.g_objRelaysTest, AC2000_Broiler.RelaysTest)
+        FarmNet.modGlobals.ApplicationTimersClassObj.relaysTableTimer.Stop()
+        Assert.Equal("Heat 1 Low", test.RelayName(1))
+        Assert.Equal("Cool Pad", test.RelayName(2))
+        Assert.Equal(CByte(1), test.RelayLight(1))
+        Assert.Equal(CByte(0), test.RelayLight(2))
+        control.CloseRelayTestForm()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             m_frmMain.Hide()
