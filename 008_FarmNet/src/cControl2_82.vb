@@ -1327,9 +1327,11 @@ Public Class cControl2_82
                 _TableObj = New Belrirel.HistoryEventIndex
             Case "History View"
                 _TableObj = New HistoryViewIndex
-            ' Any other key falls back to the day history index.
+            ' Any other key falls back to the day history index, on this controller's growth day table
+            ' (13; its 11 is the run time).
             Case Else
                 _TableObj = New DayHistoryTablesIndex
+                _TableObj.TableCmd = 13
         End Select
         _TableObj.InitializeTable(m_objTablesConfigurator, Nothing)
     End Sub

@@ -55,6 +55,8 @@ Public Class Control282Tests
                 <Controller ID="9" Type=<%= CInt(ControllerType.Platinum3_082_AC2000CO2) %> ProtocolVersion="515" SubType="0" BigEndian="false">
                     <Table Command="126" Size=<%= MAIN_SCREEN_SIZE %>/>
                     <Table Command="30" Size=<%= CURVE_SIZE %>/>
+                    <Table Command="11" Size="2"/>
+                    <Table Command="13" Size="2"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -161,6 +163,23 @@ Public Class Control282Tests
         dt_tables.Rows(0)(2) = "28"
         control.TransmitAll()
         Assert.True(Pumped(Function() BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMPERATURE_CURVE).Bytes, CURVE_RECORD + 2 + 4) = 28.0F), "state " & control.ReadingTableProcessState().ToString)
+    End Sub
+
+    ''' <summary>
+    ''' The index of a day history (temperature, humidity...) is the controller's growth day: on the
+    ''' 2.82 that is table 13, while its table 11 holds the run time.
+    ''' </summary>
+    <Fact(Skip:=NEEDS_CCONTROLLER)>
+    Public Sub DayHistoryIndexIsTheGrowthDay()
+        BitConverter.GetBytes(35S).CopyTo(m_objStandIn.Controllers(CONTROLLER_ID).Tables(13).Bytes, 0)
+        BitConverter.GetBytes(400S).CopyTo(m_objStandIn.Controllers(CONTROLLER_ID).Tables(11).Bytes, 0)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        Dim index As SolnoLio.cTable = Nothing
+
+        control.SetReferenceToHistoryDBPropertyCommand(index, "Temperature")
+        Assert.True(index.ReadData(CONTROLLER_ID))
+        index.CopyData(DataDirection.FromController)
+        Assert.Equal(35UI, CType(index, SolnoLio.HistoryPropertyBaseTable).CurrentControllerTableIndex)
     End Sub
 
 End Class
