@@ -78,6 +78,7 @@ Partial Public Class cControl2_23
 
         'Ver 4.03
         m_objTablesConfigurator.ProductionType = PP_ProductionType.PRODUCTION_BROILER
+        CreateMainScreenObject()
     End Sub
 
     Protected Overrides Sub SetLanguageForDevices()
