@@ -18,6 +18,7 @@ Partial Public MustInherit Class cController
     Public Sub New(ByVal _objCommincationMessageAssembly As Object)
         Me.New()
         m_objCommincationMessageAssembly = _objCommincationMessageAssembly
+        m_objHistoryDBManager = New clsHistoryTableReadManager(Me, m_boolLogReadHistory)
     End Sub
 
     Public Sub SetCollectManagerObject(ByVal CollectManager As clsHistoryCollectManager)

@@ -177,6 +177,7 @@ Partial Public MustInherit Class cController
         ' starts empty for the new table.
         m_dtObjTableData = New DalnoMex.datagridTable
         m_dtObjTableData.Initialize(modGlobals.g_frmMainForm.dt_tables)
+        m_oblDataGridDisplay = New DalnoMex.datagridDisplay(modGlobals.g_frmMainForm.dogGrid, modGlobals.g_frmMainForm.lblSettingGridHeader, modGlobals.dogFormat1)
         m_dtObjTableData.GetDataTable.Rows.Clear()
         m_dtObjTableData.GetDataTable.Columns.Clear()
     End Sub
@@ -354,6 +355,9 @@ Partial Public MustInherit Class cController
             If Not ForNewHistory Or SpecialHistoryTable() Then
                 WriteLoggerFile("cController", "ConvertTableRawDataToGridView", 0, 0, "Add Rows And Columns To Datatable", 0, modGlobals.config_set.DebugSet.LogStandardTableRead, True, "", False, False)
                 modGlobals.TableObj.AddRowsAndColumnsToDatatable(m_dtObjTableData)
+                ' Mono's grid makes no columns for those a bound table gains later: bind it again.
+                modGlobals.g_frmMainForm.dogGrid.DataSource = Nothing
+                modGlobals.g_frmMainForm.dogGrid.DataSource = modGlobals.g_frmMainForm.dt_tables
             End If
 
             Try

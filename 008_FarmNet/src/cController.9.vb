@@ -508,12 +508,12 @@ Partial Public MustInherit Class cController
 
             ' For a controller type not listed below, m_strControlTypeLanguageFile stays just the
             ' folder path.
-            Case ControllerType.AC2000, ControllerType.FL2000, _
+            Case ControllerType.AC2000, ControllerType.AC2000Breeder, ControllerType.FL2000, _
              ControllerType.N4, ControllerType.AC30, ControllerType.PH, ControllerType.Step, _
              ControllerType.AC3000, ControllerType.Polltry, ControllerType.Pro5
                 m_strControlTypeLanguageFile += "LANGUAGE_AC.CSV"
 
-            Case ControllerType.TC2000HG2H, ControllerType.TC2000, _
+            Case ControllerType.Classic_Platinum_23, ControllerType.TC2000HG2H, ControllerType.TC2000, _
              ControllerType.TC2000HG4, ControllerType.TC2000HGAH, _
              ControllerType.T500, ControllerType.TC2000InlineHG, _
              ControllerType.NovaS, _
@@ -521,7 +521,7 @@ Partial Public MustInherit Class cController
              ControllerType.TC3000, ControllerType.T300, ControllerType.SFControl
                 m_strControlTypeLanguageFile += "Language223.CSV"
 
-            Case ControllerType.RFS6
+            Case ControllerType.RFS6, ControllerType.Platinum3_082_AC2000CO2
                 m_strControlTypeLanguageFile += "Language282.CSV"
 
             Case ControllerType.SmartFamily

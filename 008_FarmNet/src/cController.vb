@@ -30,7 +30,7 @@ Partial Public MustInherit Class cController
 	Protected m_frmTeperatureReminder As frmTempReminder
 	Private m_boolTeperatureReminderHasBeingConfirmed As Boolean
 	Protected m_objListSettingTablesList As New List(Of SolnoLio.cTable)
-	Protected m_objGridDesiner As clsGridDesiner
+	Protected m_objGridDesiner As New clsGridDesiner
 	Protected m_boolTablesAreReadOnly As Boolean
 	Protected m_objMainScreen As Object
 	Protected m_listStrDevicesGroupString As SortedDictionary(Of Byte, String)

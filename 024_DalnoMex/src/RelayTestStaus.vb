@@ -11,8 +11,8 @@ Public Enum RelayTestStaus As Integer
     Cancel
     Idel = IDLE
     InProcces = IDLE
-    WaitForReply = IDLE
-    timerRelayTestTick_in_process = IDLE
+    WaitForReply = READ_TABLE
+    timerRelayTestTick_in_process = READ_TABLE
     relay_test_idle = IDLE
     Is_Off = FINISH
     Off = FINISH
