@@ -138,7 +138,7 @@ Public Class AC2000ControllerTests
     ''' A breeder before 8.11 reads the main screen its own way: the weights are male, female and
     ''' mixed, and the growth day goes to its own key.
     ''' </summary>
-    <Fact(Skip:="the breeder reads no LANGUAGE_AC.CSV (cController.9 LoadControlLanguageFromCSV), see the report")>
+    <Fact(Skip:="the breeder's MainScreen_* keys have no main-screen rows (issue 10)")>
     Public Sub BreederMainScreen()
         StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
         Dim control = Connected(New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly), ControllerType.AC2000Breeder)
@@ -174,7 +174,7 @@ Public Class AC2000ControllerTests
         Application.DoEvents()
     End Sub
 
-    <Fact(Skip:="cController's grid display is never made, and the main window's grid gets no columns under Mono, see the report")>
+    <Fact(Skip:="the feeding table reaches the main window's grid with no rows (issue 10)")>
     Public Sub BroilerFeedingTableOpensEditsAndSends()
         StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
         Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
@@ -202,7 +202,7 @@ Public Class AC2000ControllerTests
     ''' The relay test: the relays' layout names each relay by its code, and the relays' status shows
     ''' which is on (the first relay is the top bit of the 28).
     ''' </summary>
-    <Fact(Skip:="RelayTestStaus.timerRelayTestTick_in_process is IDLE, so the relays' timer never reads, see the report")>
+    <Fact>
     Public Sub BroilerRelayTest()
         StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
         Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)

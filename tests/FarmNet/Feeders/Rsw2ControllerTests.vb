@@ -24,12 +24,7 @@ Public Class Rsw2ControllerTests
             </ControllerStandIn>
     End Function
 
-    ' Waits on FarmNet's cController: m_objMainScreenDGTable (cController.vb:97) and
-    ' m_objGridDesiner (:33) are never created, nor m_oblDataGridDisplay (cController.8
-    ' PrepareToShowTable), and Mono's grid makes no columns for a DataTable bound before its
-    ' columns are added (ConvertTableRawDataToGridView); the sensors manager is Nothing when the
-    ' program starts with no sensors settings.
-    <Fact(Skip:="needs the cController changes named above")>
+    <Fact(Skip:="the main screen's values do not reach the grid yet (issue 11)")>
     Public Sub ShowsTheMainScreenAndSendsAnEditedFeedTime()
         Using program As New ProgramController(StandIn())
             Dim control As New cControl_Rsw2(program.Communication.MessageAssembly)

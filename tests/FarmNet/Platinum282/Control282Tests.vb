@@ -20,8 +20,7 @@ Public Class Control282Tests
     Private Const CURVE_SIZE As Integer = 242
     Private Const CURVE_RECORD As Integer = 22
 
-    Private Const NEEDS_CCONTROLLER As String = "cController.vb creates none of m_listStrHotHeysCaptionKeys, m_arrayObjAnalogOutput, m_objMainScreenDGTable, m_listObjMainScreenSensorSampleData/Columns, m_listAlarms; cController.9.vb names no language file for Platinum3_082_AC2000CO2"
-    Private Const NEEDS_TABLE_WINDOW As String = NEEDS_CCONTROLLER & "; cController.8.vb creates no m_oblDataGridDisplay; Mono's DataGridView makes no columns for a bound DataTable's later columns; SetGUILayout asks for the house tab the site adds"
+    Private Const NEEDS_TABLE_WINDOW As String = "the table window's layout (SetGUILayout) asks for the house tab the site adds when a house goes into setting mode"
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "c282_" & Guid.NewGuid().ToString("N")) & "\"
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -124,7 +123,7 @@ Public Class Control282Tests
         Return New MainScreenParameterExtendDefinition With {.Key = key, .Name = key.ToString, .DisplayStatus = True, .ReleventInfo = "[ALL],[xx]"}
     End Function
 
-    <Fact(Skip:=NEEDS_CCONTROLLER)>
+    <Fact>
     Public Sub MainScreenShowsTheControllersGrowthDay()
         Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(MAIN_SCREEN).Bytes
         BitConverter.GetBytes(21S).CopyTo(bytes, 74)
@@ -169,7 +168,7 @@ Public Class Control282Tests
     ''' The index of a day history (temperature, humidity...) is the controller's growth day: on the
     ''' 2.82 that is table 13, while its table 11 holds the run time.
     ''' </summary>
-    <Fact(Skip:=NEEDS_CCONTROLLER)>
+    <Fact>
     Public Sub DayHistoryIndexIsTheGrowthDay()
         BitConverter.GetBytes(35S).CopyTo(m_objStandIn.Controllers(CONTROLLER_ID).Tables(13).Bytes, 0)
         BitConverter.GetBytes(400S).CopyTo(m_objStandIn.Controllers(CONTROLLER_ID).Tables(11).Bytes, 0)

@@ -24,8 +24,7 @@ Public Class Platinum40xTests
     Private Const SETUP As Integer = 49
     ' The program's controller classes need these FarmNet changes (cController.vb, cController.9.vb,
     ' the Platinum language file), reported to the lead; the skips go when they land.
-    Private Const NEEDS_CCONTROLLER As String = "cController.vb: m_listStrHotHeysCaptionKeys, m_arrayObjAnalogOutput, m_objMainScreenDGTable, m_listObjMainScreenSensorSampleData/Columns and m_listAlarms are never created"
-    Private Const NEEDS_LANGUAGE As String = NEEDS_CCONTROLLER & "; a Platinum has no language file (LoadControlLanguageFromCSV), so m_objLanguageControl stays Nothing, and the main grid's datagridDisplay is never made"
+    Private Const NEEDS_LANGUAGE As String = "a Platinum has no language file (Language223.CSV is not shipped), so m_objLanguageControl holds no table texts"
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "p40a_fn_" & Guid.NewGuid().ToString("N")) & "\"
     Private m_objStandIn As ControllerStandIn.StandIn
@@ -115,7 +114,7 @@ Public Class Platinum40xTests
     ''' The main screen read shows the growth day the controller sends (after the alarms, flags,
     ''' lights, curtains and 81 relays; the 4.06 puts four humidity bytes before flock and day).
     ''' </summary>
-    <Theory(Skip:=NEEDS_CCONTROLLER)>
+    <Theory>
     <InlineData(3, "cControl_403", 112)>
     <InlineData(5, "cControl_405", 112)>
     <InlineData(6, "cControl_406", 116)>
