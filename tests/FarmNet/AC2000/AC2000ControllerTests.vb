@@ -74,6 +74,7 @@ Public Class AC2000ControllerTests
         control.InitTablePreferencesBasicData()
         control.CommandsData = CommandsSet
         control.CreateMainScreenObject()
+        control.SetReferenceOFSensorsDBManager(FarmNet.modGlobals.g_objSensorsDBManager)
         control.ReceiveOnce()
         Assert.True(control.LoadConfigProcessSucceded)
         control.LoadControlLanguageFromCSV()
@@ -174,7 +175,7 @@ Public Class AC2000ControllerTests
         Application.DoEvents()
     End Sub
 
-    <Fact(Skip:="the feeding table reaches the main window's grid with no rows (issue 10)")>
+    <Fact>
     Public Sub BroilerFeedingTableOpensEditsAndSends()
         StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
         Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
