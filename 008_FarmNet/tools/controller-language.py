@@ -11,14 +11,30 @@ ATTRS = ["menuid", "parentmenuid", "menulevel", "menuorder", "orderforversion", 
 WIDTH = 37
 
 def english(k):
-    m = re.match(r'.*_(OFF_ON|NO_YES)(\d+)$', k)
+    m = re.match(r'.*_(OFF_ON|NO_YES|ON_OFF|YES_NO)(\d+)$', k, re.I)
     if m:
         i = int(m.group(2)); words = m.group(1).split('_')
         return words[i].capitalize() if i < 2 else ''
+    if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
+    k = k.split('.')[-1]
     s = re.sub(r'^[A-Z0-9]+_', '', k).replace('_', ' ')
     return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', s).strip()
 
-def write(out, menus, sources):
+def enum_names(f, name):
+    t = open(f, encoding='utf-8-sig', errors='replace').read()
+    body = re.search(r'Enum\s+' + name + r'\b.*?\n(.*?)\n\s*End Enum', t, re.S).group(1)
+    return [m for m in re.findall(r"^\s*(\w+)", re.sub(r"'.*", '', body), re.M)]
+
+def case_keys(f, sub):
+    # the table keys a menu method selects by (its Case "..." labels), in order
+    t = open(f, encoding='utf-8-sig', errors='replace').read()
+    body = re.search(r'Sub ' + sub + r'\(.*?\n(.*?)\n\s*End Sub', t, re.S).group(1)
+    keys = []
+    for line in re.findall(r'^\s*Case\s+(".*)$', body, re.M):
+        keys += [k for k in re.findall(r'"([^"]+)"', line) if k not in keys]
+    return keys
+
+def write(out, menus, sources, extra=()):
     rows = []
     head = ['key'] + LANGS + [''] * (26 - 1 - len(LANGS)) + ATTRS
     rows.append(head)
@@ -35,10 +51,12 @@ def write(out, menus, sources):
     keys = {}
     for f in sources:
         t = open(f, encoding='utf-8-sig', errors='replace').read()
-        for k in re.findall(r'\bLanguage(?:\.Item)?\(\s*"([A-Za-z0-9_ ]+)"\s*\)', t): keys[k] = None
-        for k in re.findall(r'\bLanguage(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*&', t):
+        for k in re.findall(r'\b(?:Language|LangCollection)(?:\.Item)?\(\s*"([A-Za-z0-9_. ]+)"\s*\)', t): keys[k] = None
+        for k in re.findall(r'\b(?:Language|LangCollection)(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*&', t):
             if not k.startswith('Alarm_List_'):
                 for i in range(16): keys[k + str(i)] = None
+        for k in re.findall(r'"(HK_[A-Za-z0-9_]+)"', t): keys[k] = None
+    for k in extra: keys[k] = None
     for k in sorted(keys):
         rows.append([k] + [english(k)] * 19)
     open(out, 'w', encoding='utf-8').write('\n'.join('\t'.join(r) for r in rows) + '\n')
@@ -56,3 +74,27 @@ if __name__ == '__main__':
         ('Calibration', ['Feed-1 Per Pulse', 'Feed-2 Per Pulse', 'Water Per Pulse']),
         ('Configuration', ['Relay Function', 'Silo Layout']),
     ], sorted(glob.glob(os.path.join(root, '013_RSW2Tables', 'src', '*.vb'))))
+
+    # Language223.CSV: the Platinum 2.23 family (and the 4.0x/Pigs classes built on cControl2_23):
+    # the menus and table keys cControl2_23 opens, the texts of 021 and of the 2.23 classes, the
+    # hot key captions and a RelayCode_ name for each Ralsator.modConsts.Relays member.
+    src = os.path.join(root, '008_FarmNet', 'src')
+    ral = os.path.join(root, '021_Ralsator', 'src')
+    c3, c4 = os.path.join(src, 'cControl2_23.3.vb'), os.path.join(src, 'cControl2_23.4.vb')
+    relays = enum_names(os.path.join(ral, 'modConsts.vb'), 'Relays')
+    extra = ['RelayCode_' + r for r in relays] + ['RelayCode_AS_RELAY_%d' % i for i in range(1, 49)]
+    extra += ['RelayCode_NATURAL', 'RelayCode_TUNNEL', 'RelayCode_SET_TEMPERATURE']
+    extra += ['AnalogSensor_' + n for n in enum_names(os.path.join(ral, 'modConsts.vb'), 'AnalogSensorsCodes')]
+    extra += ['DigitalSensorsCodes_' + n for n in enum_names(os.path.join(ral, 'modConsts.vb'), 'DigitalSensorsCodes')]
+    extra += ['HouseDimention_' + n for n in enum_names(os.path.join(root, '024_DalnoMex', 'src', 'Generic_Types.vb'), 'HouseDimention')]
+    write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language223.CSV'), [
+        ('Control', case_keys(c3, 'ControlMenuTables')),
+        ('Device', case_keys(c3, 'DeviceMenuTables')),
+        ('Management', case_keys(c3, 'ManageMenuTables')),
+        ('Scale', case_keys(c3, 'ScaleMenuTables')),
+        ('History', case_keys(c4, 'SetReferenceToHistoryCommand')),
+        ('Test', case_keys(c4, 'TestMenuTables')),
+        ('Service', case_keys(c4, 'ServiceMenuTables')),
+        ('Installation', case_keys(c4, 'InstallMenuTables')),
+    ], sorted(glob.glob(os.path.join(ral, '*.vb'))) + sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb'))) +
+       [os.path.join(src, '2.23_Control.vb')], extra)
