@@ -75,8 +75,8 @@ if __name__ == '__main__':
         ('Configuration', ['Relay Function', 'Silo Layout']),
     ], sorted(glob.glob(os.path.join(root, '013_RSW2Tables', 'src', '*.vb'))))
 
-    # Language223.CSV: the Platinum 2.23 family (and the 4.0x/Pigs classes built on cControl2_23):
-    # the menus and table keys cControl2_23 opens, the texts of 021 and of the 2.23 classes, the
+    # Language223.CSV: the Platinum 2.23 family (and the 4.0x/4.09/Pigs classes built on cControl2_23):
+    # the menus and table keys cControl2_23 opens, the texts of their tables and classes, the
     # hot key captions and a RelayCode_ name for each Ralsator.modConsts.Relays member.
     src = os.path.join(root, '008_FarmNet', 'src')
     ral = os.path.join(root, '021_Ralsator', 'src')
@@ -96,5 +96,11 @@ if __name__ == '__main__':
         ('Test', case_keys(c4, 'TestMenuTables')),
         ('Service', case_keys(c4, 'ServiceMenuTables')),
         ('Installation', case_keys(c4, 'InstallMenuTables')),
-    ], sorted(glob.glob(os.path.join(ral, '*.vb'))) + sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb'))) +
-       [os.path.join(src, '2.23_Control.vb')], extra)
+    ], sorted(glob.glob(os.path.join(ral, '*.vb'))) +
+       # the table parts and classes of the 4.0x, 4.09 and Pigs controllers built on cControl2_23
+       sorted(f for p in ('001_Controller405Tables', '002_Controller406Tables', '003_Controller408Tables',
+                          '004_Controller409Tables', '015_Controller403Tables', '017_PlatinumPigs')
+              for f in glob.glob(os.path.join(root, p, 'src', '**', '*.vb'), recursive=True)) +
+       sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
+       sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb')) + glob.glob(os.path.join(src, 'cControl_40*.vb'))) +
+       [os.path.join(src, f) for f in ('2.23_Control.vb', 'Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.12.vb')], extra)
