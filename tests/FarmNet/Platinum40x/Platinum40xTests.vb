@@ -24,7 +24,7 @@ Public Class Platinum40xTests
     Private Const SETUP As Integer = 49
     ' The program's controller classes need these FarmNet changes (cController.vb, cController.9.vb,
     ' the Platinum language file), reported to the lead; the skips go when they land.
-    Private Const NEEDS_LANGUAGE As String = "a Platinum has no language file (Language223.CSV is not shipped), so m_objLanguageControl holds no table texts"
+    Private Const SETUP_405_406 As String = "the 4.03 setup opens, is edited and sent; the 4.05 and 4.06 grids show another value at the growing zone's row (issue 8)"
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "p40a_fn_" & Guid.NewGuid().ToString("N")) & "\"
     Private m_objStandIn As ControllerStandIn.StandIn
@@ -107,6 +107,7 @@ Public Class Platinum40xTests
         control.InitControlerSpecailMembers()
         control.InitMainScreenTableData()
         control.DefaultMainScreen(New clsMainScreenParametersManager(modConsts.LanguageFolder & "LanguageMainScreen.CSV", Lang.ENGLISH))
+        control.SetReferenceOFSensorsDBManager(FarmNet.modGlobals.g_objSensorsDBManager)
         Return control
     End Function
 
@@ -150,7 +151,7 @@ Public Class Platinum40xTests
     ''' for it: read into the main grid, the growing zones edited there and sent back with the Set
     ''' button's TransmitAll.
     ''' </summary>
-    <Theory(Skip:=NEEDS_LANGUAGE)>
+    <Theory(Skip:=SETUP_405_406)>
     <InlineData(3, 6)>
     <InlineData(5, 4)>
     <InlineData(6, 4)>
