@@ -26,4 +26,29 @@ Public Class ControllersCommandsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The section is found under the type's name as the site holds it (Platinum3_082_AC2000CO2 is PLATINUM_2_82,
+    ''' Classic_Platinum_23 is PlatinumPlus), and a firmware takes the newest version not above it.
+    ''' </summary>
+    <Fact>
+    Public Sub ShippedFileGivesThe282Ac2000And40xTheirTables()
+        Dim strOldFolder As String = modConsts.DBFolder
+        modConsts.DBFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB") & Path.DirectorySeparatorChar
+        Try
+            Dim version As Byte, size As Short
+            For Each found In {New Object() {ControllerType.Platinum3_082_AC2000CO2, 2, 82, 5, 126, 164S, 6S},
+                               New Object() {ControllerType.AC2000Breeder, 8, 10, 0, 18, 31S, 4S},
+                               New Object() {ControllerType.Classic_Platinum_23, 4, 7, 1, 121, 220S, 11S},
+                               New Object() {ControllerType.Classic_Platinum_23, 4, 5, 3, 105, 17S, 5S}}
+                Dim root As New XElement("CommandsSet")
+                Utilities.GetControllerCommandsData(root, CType(found(0), ControllerType), CShort(found(1)), CShort(found(2)), CShort(found(3)), -1)
+                size = 0
+                Utilities.GetCommandData(CByte(found(4)), version, size, root)
+                Assert.Equal({CShort(found(5)), CShort(found(6))}, {size, CShort(version)})
+            Next
+        Finally
+            modConsts.DBFolder = strOldFolder
+        End Try
+    End Sub
+
 End Class
