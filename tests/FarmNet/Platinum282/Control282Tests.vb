@@ -63,7 +63,7 @@ Public Class Control282Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        m_frmMain.Close()
+        m_frmMain.Hide()
         m_frmMain.Dispose()
         m_objCommunication.Disconnect()
         m_objStandIn.Stop()

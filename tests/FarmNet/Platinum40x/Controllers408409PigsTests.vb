@@ -177,7 +177,7 @@ Public MustInherit Class PlatinumHouseRun
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Site.m_objHouseInFocus = Nothing
-            m_frmMain.Close()
+            m_frmMain.Hide()
             m_frmMain.Dispose()
             m_objCommunication.Disconnect()
         Catch ex As Exception
