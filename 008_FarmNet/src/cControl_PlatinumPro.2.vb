@@ -148,9 +148,9 @@ Partial Public Class cControl_PlatinumPro
         Hum_Treatment = m_objMain_Screen.HumidityTreatment
         ' Displayed as "treatment / average". For example, treatment "70" and average "65" show as
         ' "70 / 65".
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.humidity, Hum_Treatment & " / " & Hum_Avg, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.coolPadFlush, m_objMain_Screen.CoolPadFlush, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.NippleFlush, m_objMain_Screen.NippleFlush, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Humidity_Treatment, Hum_Treatment & " / " & Hum_Avg, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Cool_Pad_Flush, m_objMain_Screen.CoolPadFlush, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Nipple_Flush, m_objMain_Screen.NippleFlush, m_intControllerNumber)
 
         intListIndex = 1
         ' Only the first CO2 device is read. An empty value becomes "- - -" before it is combined
@@ -160,7 +160,7 @@ Partial Public Class cControl_PlatinumPro
 
         CO2_Treatment = m_objMain_Screen.CO2Treatment
         ' Displayed as "treatment / level", for example "3000 / - - -" when no CO2 reading exists.
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.co2, CO2_Treatment & " / " & CO2Level, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CO2_Treatment, CO2_Treatment & " / " & CO2Level, m_intControllerNumber)
 
     End Sub
 

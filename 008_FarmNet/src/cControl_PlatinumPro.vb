@@ -103,14 +103,14 @@ Partial Public Class cControl_PlatinumPro
         ' An exception skips all later updates, while earlier ones stay applied.
         Try
 
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Day, m_objMain_Screen.Day, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Growth_Day, m_objMain_Screen.Day, m_intControllerNumber)
             m_intGrowthDay = CShort(m_objMain_Screen.Day)
             m_objTablesConfigurator.growthday = m_intGrowthDay
             Dim intCurrentTime As Object = m_objMain_Screen.Time
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Time, intCurrentTime, m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CurrentTemperatureCurveName, m_objMain_Screen.TemperatureCurve, m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HouseMode, m_objMain_Screen.HouseMode, m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentMode, m_objMain_Screen.Vent_Mode, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Temperature_Curve, m_objMain_Screen.TemperatureCurve, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.House_Mode, m_objMain_Screen.HouseMode, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Vent_Mode, m_objMain_Screen.Vent_Mode, m_intControllerNumber)
 
             Dim strPrecisionLevel As Object = ""
             ' Outside Sealed vent mode the precision level is sent as an empty string, and a level
@@ -140,16 +140,16 @@ Partial Public Class cControl_PlatinumPro
 
             ' While feeding, a setpoint of 24 is shown as "24 / " followed by the localized
             ' feeding text.
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CurrentTemperatureSetPoint, m_objMain_Screen.Set_Temperature & strExtraStage, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Set_Temperature, m_objMain_Screen.Set_Temperature & strExtraStage, m_intControllerNumber)
 
             ' The reminder setpoint is kept apart from the displayed text; CShort rounds half to
             ' even, so 22.5 becomes 22.
             m_objTablesConfigurator.SetTemperature = m_objMain_Screen.Set_Temperature_ForReminder
             m_intControllerCurrentSetTemperature = CShort(m_objMain_Screen.Set_Temperature_ForReminder)
 
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.OffsetTemperature, m_objMain_Screen.OffsetTemperature, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TemperatureOffset, m_objMain_Screen.OffsetTemperature, m_intControllerNumber)
             m_floatTargetPressure = CSng(m_objMain_Screen.Target_Pressure)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TargetPressure, m_objMain_Screen.Target_Pressure, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Target_Pressure, m_objMain_Screen.Target_Pressure, m_intControllerNumber)
             ParseMainScreenStatusFlags()
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Cycle, m_objMain_Screen.Cycle, m_intControllerNumber)
             m_intFlockNumber = CInt(m_objMain_Screen.Flock)

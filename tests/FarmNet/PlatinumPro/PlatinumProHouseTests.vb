@@ -1,0 +1,96 @@
+Imports System.Reflection
+Imports DalnoMex
+Imports FarmNet
+Imports Xunit
+
+''' <summary>
+''' A Platinum Pro house as the site loads it (CreateMainScreenObject, the signature, the
+''' configuration download, ReceiveOnce, LoadControllerSucceded) through the program's own
+''' cControl_PlatinumPro, with the main window up, against the controller stand-in set to a
+''' Platinum Pro controller (type 20). Every table is given 1024 bytes and layout version 1.
+''' </summary>
+<Collection("WinForms")>
+Public Class PlatinumProHouseTests
+    Implements IDisposable
+
+    Private Const ID As Byte = ProgramController.CONTROLLER_ID
+    Private Const MAIN_SCREEN As Integer = 121
+    Private Const NIPPLE_FLUSH As Integer = 139
+
+    Private ReadOnly m_objProgram As ProgramController
+    Private ReadOnly m_objControl As cControl_PlatinumPro
+    Private ReadOnly m_objMainScreen As clsMainScreenParametersManager
+
+    Public Sub New()
+        ' The cards (14), output and input groups (33, 35) and the output map (28) of the
+        ' configuration download test; the rest 1024 bytes.
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}}
+        Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
+        Dim commands As New XElement("CommandsSet")
+        For intCommand As Integer = 2 To 300
+            Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
+            controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %>/>)
+            commands.Add(New XElement("Command_" & intCommand, <Size><%= intSize %></Size>, <Version>1</Version>))
+        Next
+        m_objProgram = New ProgramController(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
+        tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.MULTI_RELAY, 0,
+                            9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
+        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
+        tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN}
+
+        ' clsSite: CreateControllerObject, the version, InitController.
+        m_objControl = New cControl_PlatinumPro(m_objProgram.Communication.MessageAssembly)
+        m_objControl.ControlNumber = ID
+        m_objControl.ControlType = ControllerType.PLATINUM_PRO
+        m_objControl.IsBigEndian = False
+        m_objControl.CtrlMemoryVersion = 26
+        m_objControl.InitTablePreferencesBasicData()
+        m_objControl.CommandsData = commands
+        m_objControl.CreateMainScreenObject()
+        m_objMainScreen = New clsMainScreenParametersManager(modConsts.LanguageFolder & "LanguageMainScreen.CSV", Lang.ENGLISH)
+        m_objControl.DefaultMainScreen(m_objMainScreen)
+        m_objControl.SetReferenceOFSensorsDBManager(modGlobals.g_objSensorsDBManager)
+        ' GetControllerSignature, then LoadControllerConfigurationProcess and LoadControllerSucceded.
+        Assert.True(m_objControl.StartConfigurationLoadProcess(), "StartConfigurationLoadProcess()" & Errors())
+        Assert.True(m_objControl.GetControllerSignature(False, True), "GetControllerSignature(False, True)" & Errors())
+        Assert.True(m_objControl.LoadControllerHardwareMap(), "LoadControllerHardwareMap()" & Errors())
+        Assert.True(m_objControl.LoadDevicesGroupDefinition(), "LoadDevicesGroupDefinition()" & Errors())
+        m_objControl.LoadIOMap()
+        m_objControl.ReceiveOnce()
+        Assert.True(m_objControl.LoadConfigProcessSucceded, "LoadConfigProcessSucceded" & Errors())
+        m_objControl.LoadControlLanguageFromCSV()
+        m_objControl.InitiateTablePreferences()
+        m_objControl.ReadControllerExtraConfigurationData()
+        m_objControl.InitControlerSpecailMembers()
+        m_objControl.InitMainScreenTableData()
+        m_objControl.BuildMenu()
+    End Sub
+
+    <Fact>
+    Public Sub TheMainScreenShowsTheHousesGrowthDay()
+        ' Version 1: alarms (12 bytes), daily feed, water and weight, pressure, target, flock, day.
+        Dim bytes(1023) As Byte
+        BitConverter.GetBytes(CShort(23)).CopyTo(bytes, 30)
+        m_objProgram.StandIn.Controllers(ID).Tables(MAIN_SCREEN).Bytes = bytes
+
+        Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, m_objControl.ReadAndDisplayMainScreenData())
+        Assert.Equal("23", CStr(m_objMainScreen.GetItemValueByKey(MainScreenParametersKeys.Growth_Day, ID)))
+    End Sub
+
+    Private Shared Function Errors() As String
+        Dim text As String = ""
+        If IO.Directory.Exists(modConsts.LogsFolder) Then
+            For Each f As String In IO.Directory.GetFiles(modConsts.LogsFolder, "*", IO.SearchOption.AllDirectories)
+                text &= String.Join(vbLf, IO.File.ReadAllLines(f).Take(40)) & vbLf
+            Next
+        End If
+        Return text
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_objProgram.Dispose()
+    End Sub
+
+End Class
