@@ -79,6 +79,38 @@ Public Class PlatinumProHouseTests
         Assert.Equal("23", CStr(m_objMainScreen.GetItemValueByKey(MainScreenParametersKeys.Growth_Day, ID)))
     End Sub
 
+    ''' <summary>
+    ''' Service / Nipple Flushing as the main form opens it: read into the settings grid, a cell
+    ''' edited and the table sent back.
+    ''' </summary>
+    <Fact>
+    Public Sub ASettingsTableIsReadEditedAndSent()
+        ' Row 1 starts 06:30 for 5 minutes, Auto (20 start times, 20 on-times, 20 statuses).
+        Dim bytes(79) As Byte
+        BitConverter.GetBytes(CShort(390)).CopyTo(bytes, 2)
+        bytes(41) = 5
+        bytes(61) = 1
+        m_objProgram.StandIn.Controllers(ID).Tables(NIPPLE_FLUSH).Bytes = bytes
+        FocusOnTheHouse()
+
+        Dim table As DataTable = m_objProgram.OpenTable(m_objControl, "SERVICE", "Nipple Flushing")
+        Assert.Equal("06:30", table.Rows(1)(0).ToString)
+        Assert.Equal("5", table.Rows(1)(1).ToString)
+        table.Rows(1)(1) = "12"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(CByte(12), m_objProgram.StoredBytes(NIPPLE_FLUSH)(41))
+        Assert.Equal(CShort(390), BitConverter.ToInt16(m_objProgram.StoredBytes(NIPPLE_FLUSH), 2))
+    End Sub
+
+    ''' <summary>
+    ''' The site's house in focus, as clsSite sets it once the house is loaded.
+    ''' </summary>
+    Private Sub FocusOnTheHouse()
+        Dim site As Object = GetType(modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        Dim houses As LinkedList(Of cController) = CType(site.GetType.GetField("controllers_list").GetValue(site), LinkedList(Of cController))
+        site.GetType.GetField("m_objHouseInFocus").SetValue(site, houses.AddFirst(m_objControl))
+    End Sub
+
     Private Shared Function Errors() As String
         Dim text As String = ""
         If IO.Directory.Exists(modConsts.LogsFolder) Then
