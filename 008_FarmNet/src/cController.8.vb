@@ -367,6 +367,11 @@ Partial Public MustInherit Class cController
                 WriteErrorToFile("cController", "ConvertTableRawDataToGridView", ControlNumber, modGlobals.TableObj.TableCmd, "Failed to convert data from structure to data table: " & ex.ToString(), 0, False, "", False)
                 Return False
             End Try
+            ' A history table's columns were merged into the bound table: the grid binds it again to take them.
+            If ForNewHistory Then
+                modGlobals.g_frmMainForm.dogGrid.DataSource = Nothing
+                modGlobals.g_frmMainForm.dogGrid.DataSource = modGlobals.g_frmMainForm.dt_tables
+            End If
 
             Try
                 modGlobals.dogFormat1.Initialize(modGlobals.g_frmMainForm.dt_tables)
