@@ -16,6 +16,8 @@ Public Class PlatinumProHouseTests
     Private Const ID As Byte = ProgramController.CONTROLLER_ID
     Private Const MAIN_SCREEN As Integer = 121
     Private Const NIPPLE_FLUSH As Integer = 139
+    Private Const HISTORY_PROPERTY As Integer = 170
+    Private Const TEMPERATURE_HISTORY As Integer = 83
 
     Private ReadOnly m_objProgram As ProgramController
     Private ReadOnly m_objControl As cControl_PlatinumPro
@@ -24,13 +26,13 @@ Public Class PlatinumProHouseTests
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
         ' configuration download test; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
         Dim commands As New XElement("CommandsSet")
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
-            controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %>/>)
-            commands.Add(New XElement("Command_" & intCommand, <Size><%= intSize %></Size>, <Version>1</Version>))
+            controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %> RecordSize=<%= If(intCommand = TEMPERATURE_HISTORY, 16, 1) %>/>)
+            commands.Add(New XElement("Command_" & intCommand, <Size><%= intSize %></Size>, <Version><%= If(intCommand = TEMPERATURE_HISTORY, 2, 1) %></Version>))
         Next
         m_objProgram = New ProgramController(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
@@ -103,6 +105,46 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' History / Temperature: the history manager reads the table and shows it in the grid; the
+    ''' Graph button charts it.
+    ''' </summary>
+    <Fact>
+    Public Sub AHistoryTableIsShownAndCharted()
+        ' The history's property (master and table signatures, the current record index), then
+        ' three 16-byte day records (day, index, average, minimum, maximum, 0, time).
+        Dim properties As New List(Of Byte)
+        properties.AddRange(BitConverter.GetBytes(&H1111I))
+        properties.AddRange(BitConverter.GetBytes(&H2222I))
+        properties.AddRange(BitConverter.GetBytes(3I))
+        m_objProgram.StandIn.Controllers(ID).Tables(HISTORY_PROPERTY).Bytes = properties.ToArray()
+        Dim records(1023) As Byte
+        For day As Integer = 1 To 3
+            Dim values As Short() = {CShort(day), CShort(day), 2500S, 2000S, 3000S}
+            For i As Integer = 0 To values.Length - 1
+                BitConverter.GetBytes(values(i)).CopyTo(records, (day - 1) * 16 + i * 2)
+            Next
+        Next
+        m_objProgram.StandIn.Controllers(ID).Tables(TEMPERATURE_HISTORY).Bytes = records
+        FocusOnTheHouse()
+        ' The History button: the table screen in place of the main screen.
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("HISTORY", "Temperature", "Temperature", New List(Of TableGridEventsHandlerDefinition))
+        Dim table As DataTable = Nothing
+        ProgramController.WaitFor(Function()
+                                      table = m_objProgram.FormMember(Of DataTable)("dt_tables")
+                                      Return table IsNot Nothing AndAlso table.Rows.Count > 0
+                                  End Function)
+        Assert.Equal(3, table.Rows.Count)
+        Assert.Equal("3", table.Rows(2)(0).ToString)
+        Dim formsBefore As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+        m_objControl.LoadChart()
+        Application.DoEvents()
+        Dim chart As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not formsBefore.Contains(f))
+        Assert.NotNull(chart)
+        chart.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' The site's house in focus, as clsSite sets it once the house is loaded.
     ''' </summary>
     Private Sub FocusOnTheHouse()
@@ -115,7 +157,7 @@ Public Class PlatinumProHouseTests
         Dim text As String = ""
         If IO.Directory.Exists(modConsts.LogsFolder) Then
             For Each f As String In IO.Directory.GetFiles(modConsts.LogsFolder, "*", IO.SearchOption.AllDirectories)
-                text &= String.Join(vbLf, IO.File.ReadAllLines(f).Take(40)) & vbLf
+                text &= String.Join(vbLf, IO.File.ReadAllLines(f).Where(Function(l) l.Contains("ERROR") OrElse l.Contains(" at ")).Take(40)) & vbLf
             Next
         End If
         Return text
