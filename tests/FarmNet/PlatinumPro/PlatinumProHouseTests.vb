@@ -1,0 +1,170 @@
+Imports System.Reflection
+Imports DalnoMex
+Imports FarmNet
+Imports Xunit
+
+''' <summary>
+''' A Platinum Pro house as the site loads it (CreateMainScreenObject, the signature, the
+''' configuration download, ReceiveOnce, LoadControllerSucceded) through the program's own
+''' cControl_PlatinumPro, with the main window up, against the controller stand-in set to a
+''' Platinum Pro controller (type 20). Every table is given 1024 bytes and layout version 1.
+''' </summary>
+<Collection("WinForms")>
+Public Class PlatinumProHouseTests
+    Implements IDisposable
+
+    Private Const ID As Byte = ProgramController.CONTROLLER_ID
+    Private Const MAIN_SCREEN As Integer = 121
+    Private Const NIPPLE_FLUSH As Integer = 139
+    Private Const HISTORY_PROPERTY As Integer = 170
+    Private Const TEMPERATURE_HISTORY As Integer = 83
+
+    Private ReadOnly m_objProgram As ProgramController
+    Private ReadOnly m_objControl As cControl_PlatinumPro
+    Private ReadOnly m_objMainScreen As clsMainScreenParametersManager
+
+    Public Sub New()
+        ' The cards (14), output and input groups (33, 35) and the output map (28) of the
+        ' configuration download test; the rest 1024 bytes.
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
+        Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
+        Dim commands As New XElement("CommandsSet")
+        For intCommand As Integer = 2 To 300
+            Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
+            controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %> RecordSize=<%= If(intCommand = TEMPERATURE_HISTORY, 16, 1) %>/>)
+            commands.Add(New XElement("Command_" & intCommand, <Size><%= intSize %></Size>, <Version><%= If(intCommand = TEMPERATURE_HISTORY, 2, 1) %></Version>))
+        Next
+        m_objProgram = New ProgramController(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
+        tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.MULTI_RELAY, 0,
+                            9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
+        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
+        tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN}
+
+        ' clsSite: CreateControllerObject, the version, InitController.
+        m_objControl = New cControl_PlatinumPro(m_objProgram.Communication.MessageAssembly)
+        m_objControl.ControlNumber = ID
+        m_objControl.ControlType = ControllerType.PLATINUM_PRO
+        m_objControl.IsBigEndian = False
+        m_objControl.CtrlMemoryVersion = 26
+        m_objControl.InitTablePreferencesBasicData()
+        m_objControl.CommandsData = commands
+        m_objControl.CreateMainScreenObject()
+        m_objMainScreen = New clsMainScreenParametersManager(modConsts.LanguageFolder & "LanguageMainScreen.CSV", Lang.ENGLISH)
+        m_objControl.DefaultMainScreen(m_objMainScreen)
+        m_objControl.SetReferenceOFSensorsDBManager(modGlobals.g_objSensorsDBManager)
+        ' GetControllerSignature, then LoadControllerConfigurationProcess and LoadControllerSucceded.
+        Assert.True(m_objControl.StartConfigurationLoadProcess(), "StartConfigurationLoadProcess()" & Errors())
+        Assert.True(m_objControl.GetControllerSignature(False, True), "GetControllerSignature(False, True)" & Errors())
+        Assert.True(m_objControl.LoadControllerHardwareMap(), "LoadControllerHardwareMap()" & Errors())
+        Assert.True(m_objControl.LoadDevicesGroupDefinition(), "LoadDevicesGroupDefinition()" & Errors())
+        m_objControl.LoadIOMap()
+        m_objControl.ReceiveOnce()
+        Assert.True(m_objControl.LoadConfigProcessSucceded, "LoadConfigProcessSucceded" & Errors())
+        m_objControl.LoadControlLanguageFromCSV()
+        m_objControl.InitiateTablePreferences()
+        m_objControl.ReadControllerExtraConfigurationData()
+        m_objControl.InitControlerSpecailMembers()
+        m_objControl.InitMainScreenTableData()
+        m_objControl.BuildMenu()
+    End Sub
+
+    <Fact>
+    Public Sub TheMainScreenShowsTheHousesGrowthDay()
+        ' Version 1: alarms (12 bytes), daily feed, water and weight, pressure, target, flock, day.
+        Dim bytes(1023) As Byte
+        BitConverter.GetBytes(CShort(23)).CopyTo(bytes, 30)
+        m_objProgram.StandIn.Controllers(ID).Tables(MAIN_SCREEN).Bytes = bytes
+
+        Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, m_objControl.ReadAndDisplayMainScreenData())
+        Assert.Equal("23", CStr(m_objMainScreen.GetItemValueByKey(MainScreenParametersKeys.Growth_Day, ID)))
+    End Sub
+
+    ''' <summary>
+    ''' Service / Nipple Flushing as the main form opens it: read into the settings grid, a cell
+    ''' edited and the table sent back.
+    ''' </summary>
+    <Fact>
+    Public Sub ASettingsTableIsReadEditedAndSent()
+        ' Row 1 starts 06:30 for 5 minutes, Auto (20 start times, 20 on-times, 20 statuses).
+        Dim bytes(79) As Byte
+        BitConverter.GetBytes(CShort(390)).CopyTo(bytes, 2)
+        bytes(41) = 5
+        bytes(61) = 1
+        m_objProgram.StandIn.Controllers(ID).Tables(NIPPLE_FLUSH).Bytes = bytes
+        FocusOnTheHouse()
+
+        Dim table As DataTable = m_objProgram.OpenTable(m_objControl, "SERVICE", "Nipple Flushing")
+        Assert.Equal("06:30", table.Rows(1)(0).ToString)
+        Assert.Equal("5", table.Rows(1)(1).ToString)
+        table.Rows(1)(1) = "12"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(CByte(12), m_objProgram.StoredBytes(NIPPLE_FLUSH)(41))
+        Assert.Equal(CShort(390), BitConverter.ToInt16(m_objProgram.StoredBytes(NIPPLE_FLUSH), 2))
+    End Sub
+
+    ''' <summary>
+    ''' History / Temperature: the history manager reads the table and shows it in the grid; the
+    ''' Graph button charts it.
+    ''' </summary>
+    <Fact>
+    Public Sub AHistoryTableIsShownAndCharted()
+        ' The history's property (master and table signatures, the current record index), then
+        ' three 16-byte day records (day, index, average, minimum, maximum, 0, time).
+        Dim properties As New List(Of Byte)
+        properties.AddRange(BitConverter.GetBytes(&H1111I))
+        properties.AddRange(BitConverter.GetBytes(&H2222I))
+        properties.AddRange(BitConverter.GetBytes(3I))
+        m_objProgram.StandIn.Controllers(ID).Tables(HISTORY_PROPERTY).Bytes = properties.ToArray()
+        Dim records(1023) As Byte
+        For day As Integer = 1 To 3
+            Dim values As Short() = {CShort(day), CShort(day), 2500S, 2000S, 3000S}
+            For i As Integer = 0 To values.Length - 1
+                BitConverter.GetBytes(values(i)).CopyTo(records, (day - 1) * 16 + i * 2)
+            Next
+        Next
+        m_objProgram.StandIn.Controllers(ID).Tables(TEMPERATURE_HISTORY).Bytes = records
+        FocusOnTheHouse()
+        ' The History button: the table screen in place of the main screen.
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("HISTORY", "Temperature", "Temperature", New List(Of TableGridEventsHandlerDefinition))
+        Dim table As DataTable = Nothing
+        ProgramController.WaitFor(Function()
+                                      table = m_objProgram.FormMember(Of DataTable)("dt_tables")
+                                      Return table IsNot Nothing AndAlso table.Rows.Count > 0
+                                  End Function)
+        Assert.Equal(3, table.Rows.Count)
+        Assert.Equal("3", table.Rows(2)(0).ToString)
+        Dim formsBefore As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+        m_objControl.LoadChart()
+        Application.DoEvents()
+        Dim chart As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not formsBefore.Contains(f))
+        Assert.NotNull(chart)
+        chart.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The site's house in focus, as clsSite sets it once the house is loaded.
+    ''' </summary>
+    Private Sub FocusOnTheHouse()
+        Dim site As Object = GetType(modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        Dim houses As LinkedList(Of cController) = CType(site.GetType.GetField("controllers_list").GetValue(site), LinkedList(Of cController))
+        site.GetType.GetField("m_objHouseInFocus").SetValue(site, houses.AddFirst(m_objControl))
+    End Sub
+
+    Private Shared Function Errors() As String
+        Dim text As String = ""
+        If IO.Directory.Exists(modConsts.LogsFolder) Then
+            For Each f As String In IO.Directory.GetFiles(modConsts.LogsFolder, "*", IO.SearchOption.AllDirectories)
+                text &= String.Join(vbLf, IO.File.ReadAllLines(f).Where(Function(l) l.Contains("ERROR") OrElse l.Contains(" at ")).Take(40)) & vbLf
+            Next
+        End If
+        Return text
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_objProgram.Dispose()
+    End Sub
+
+End Class
