@@ -29,6 +29,9 @@ for f in files:
             name = re.sub(r'ToolStripMenuItem\d*$', '', name)
             value = re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', name).replace('_', ' ').strip()
         texts[key] = value.replace('&&', '&').replace('&', '')
+# The sensors server's answers: Language("COMMON_WCF_" & error code name) (frmSensorsDBServiceRegister).
+codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsSensorDBManager.8.vb'), encoding='utf-8-sig').read()
+keys['Language'].update('COMMON_WCF_' + c for c in re.findall(r'^\s*(Err_\w+) = -', codes, re.M))
 def english(key):
     if key in texts:
         return texts[key]
