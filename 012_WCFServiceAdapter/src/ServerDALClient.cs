@@ -22,14 +22,29 @@ namespace WCFServiceAdapter {
         public ServerDALClient(System.ServiceModel.Channels.Binding binding, System.ServiceModel.EndpointAddress remoteAddress) : base(binding, remoteAddress) { m_dsResponse = new System.Data.DataSet(); }
 
 
+        /// <summary>
+        /// Runs a blocking call without the calling thread's SynchronizationContext. Under Mono a call
+        /// made on the WinForms UI thread hands the release of its HTTP connection to that thread,
+        /// which is blocked in the next call, so that call waits for a free connection until it times out.
+        /// </summary>
+        private static T WithoutContext<T>(Func<T> call) {
+            System.Threading.SynchronizationContext objContext = System.Threading.SynchronizationContext.Current;
+            System.Threading.SynchronizationContext.SetSynchronizationContext(null);
+            try { return call(); } finally { System.Threading.SynchronizationContext.SetSynchronizationContext(objContext); }
+        }
+
+        private static void WithoutContext(Action call) {
+            WithoutContext(() => { call(); return true; });
+        }
+
         public string GetData(int value) {
-            return Channel.GetData(value);
+            return WithoutContext(() => Channel.GetData(value));
         }
 
 
         public System.Data.DataSet SetTags(System.Data.DataSet prmDS, int callerid) {
             try {
-                return Channel.SetTags(prmDS, callerid);
+                return WithoutContext(() => Channel.SetTags(prmDS, callerid));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "SetTags");
             }
@@ -38,7 +53,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataSet GetLastRecords(long FarmID, int HouseID) {
             try {
-                return Channel.GetLastRecords(FarmID, HouseID);
+                return WithoutContext(() => Channel.GetLastRecords(FarmID, HouseID));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetLastRecords");
             }
@@ -47,7 +62,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataSet GetAccountID(string accountname, string password) {
             try {
-                return Channel.GetAccountID(accountname, password);
+                return WithoutContext(() => Channel.GetAccountID(accountname, password));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetAccountID");
             }
@@ -55,7 +70,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataSet GetClientSystemConfiguration(int AccountID) {
             try {
-                return Channel.GetClientSystemConfiguration(AccountID);
+                return WithoutContext(() => Channel.GetClientSystemConfiguration(AccountID));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetClientSystemConfiguration");
             }
@@ -67,13 +82,13 @@ namespace WCFServiceAdapter {
         /// becoming an error table.
         /// </summary>
         public void SetClientHousesConfiguration(System.Data.DataSet prmDS, int AccountID) {
-            Channel.SetClientHousesConfiguration(prmDS, AccountID);
+            WithoutContext(() => Channel.SetClientHousesConfiguration(prmDS, AccountID));
         }
 
 
         public System.Data.DataSet GetHouseRealTimeData(int FarmID, int HouseID) {
             try {
-                return Channel.GetHouseRealTimeData(FarmID, HouseID);
+                return WithoutContext(() => Channel.GetHouseRealTimeData(FarmID, HouseID));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetHouseRealTimeData");
             }
@@ -81,7 +96,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataSet GetHouseRealTimeAlarms(int FarmID, int HouseID) {
             try {
-                return Channel.GetHouseRealTimeAlarms(FarmID, HouseID);
+                return WithoutContext(() => Channel.GetHouseRealTimeAlarms(FarmID, HouseID));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetHouseRealTimeAlarms");
             }
@@ -93,17 +108,17 @@ namespace WCFServiceAdapter {
         /// Like the other void calls, failures propagate as exceptions.
         /// </summary>
         public void InsertRealTimeData(System.Data.DataSet prmDS, int AccountID) {
-            Channel.InsertRealTimeData(prmDS, AccountID);
+            WithoutContext(() => Channel.InsertRealTimeData(prmDS, AccountID));
         }
 
         public void InsertRealTimeAlarmsData(System.Data.DataTable AlarmsData) {
-            Channel.InsertRealTimeAlarmsData(AlarmsData);
+            WithoutContext(() => Channel.InsertRealTimeAlarmsData(AlarmsData));
         }
         
         
         public System.Data.DataTable GetHouseTagsData(int FarmID, int ControllerID, int FlockID, int HouseID) {
             try {
-                return Channel.GetHouseTagsData(FarmID, ControllerID, FlockID, HouseID);
+                return WithoutContext(() => Channel.GetHouseTagsData(FarmID, ControllerID, FlockID, HouseID));
             } catch (Exception ex) {
                 // The caller receives the ErrorData table itself, so it sees ErrorCode and
                 // ErrorMessage columns instead of tag columns.
@@ -114,7 +129,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataTable VelvonoNetLogToFile(bool IsError, string LogMessage) {
             try {
-                return Channel.VelvonoNetLogToFile(IsError, LogMessage);
+                return WithoutContext(() => Channel.VelvonoNetLogToFile(IsError, LogMessage));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "VelvonoNetLogToFile").Tables[0];
             }
@@ -123,7 +138,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataTable GetVersions() {
             try {
-                return Channel.GetVersions();
+                return WithoutContext(() => Channel.GetVersions());
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetVersions").Tables[0];
             }
@@ -131,7 +146,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataTable GetServerDateFormat() {
             try {
-                return Channel.GetServerDateFormat();
+                return WithoutContext(() => Channel.GetServerDateFormat());
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetServerDateFormat").Tables[0];
             }
@@ -156,7 +171,7 @@ namespace WCFServiceAdapter {
 
         public System.Data.DataTable UploadMainScreenMetaData(System.Data.DataTable MainScreenMetaData, int FarmID, int ControllerID, int FlockID, int HouseID) {
             try {
-                return Channel.UploadMainScreenMetaData(MainScreenMetaData, FarmID, ControllerID, FlockID, HouseID);
+                return WithoutContext(() => Channel.UploadMainScreenMetaData(MainScreenMetaData, FarmID, ControllerID, FlockID, HouseID));
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "UploadMainScreenMetaData").Tables[0];
             }
@@ -165,7 +180,7 @@ namespace WCFServiceAdapter {
         
         public System.Data.DataSet GetTablesTemplates() {
             try {
-                return Channel.GetTablesTemplates();
+                return WithoutContext(() => Channel.GetTablesTemplates());
             } catch (Exception ex) {
                 return SetErrorResponse(ex, "GetTablesTemplates");
             }
