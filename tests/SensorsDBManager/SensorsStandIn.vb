@@ -20,10 +20,19 @@ Public Class SensorsStandIn
     Public Sub New(Optional ByVal ServicePath As String = SensorsServerHost.DEFAULT_PATH)
         Folder = Path.Combine(Path.GetTempPath(), "sensorsdb_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(Folder)
-        Dim objFreePort As New TcpListener(IPAddress.Loopback, 0)
-        objFreePort.Start()
-        Port = CType(objFreePort.LocalEndpoint, IPEndPoint).Port
-        objFreePort.Stop()
+        ' A free port below 32768: the program keeps the server's port as a Short.
+        Dim objRandom As New Random()
+        Do
+            Dim objFreePort As New TcpListener(IPAddress.Loopback, objRandom.Next(20000, 32767))
+            Try
+                objFreePort.Start()
+            Catch ex As SocketException
+                Continue Do
+            End Try
+            Port = CType(objFreePort.LocalEndpoint, IPEndPoint).Port
+            objFreePort.Stop()
+            Exit Do
+        Loop
         Store = New ServerStore(Folder & "server")
         m_objHost = New SensorsServerHost(Store, Port, ServicePath)
         m_objHost.Start()
