@@ -151,7 +151,7 @@ Partial Public MustInherit Class cController
         End If
 
 
-        Dim intTimeDiffAfterRegister As Integer
+        Dim intTimeDiffAfterRegister As Long
         intTimeDiffAfterRegister = DateDiff(DateInterval.Second, m_objDateLastMainScreenUploadTime, Now)
         If intTimeDiffAfterRegister >= m_objSensorsDBManager.WaitTimeBetweenMainScreenUpload Then
             ' The timestamp advances only when the wait has elapsed, so calls in between do
