@@ -92,6 +92,8 @@ Public Class ProgramSensorsUploadTests
                                                                    Assert.Equal(1, CInt(r("HouseID")))
                                                                    Assert.Equal(intAccount, CInt(r("FarmID")))
                                                                End Sub)
+                ' The main screen's sensors are described to the server the first time.
+                Assert.True(WaitFor(Function() objServer.Store.Table("TagsMetaData").Rows.Count > 0))
                 ' The next read after the interval goes up again.
                 Dim intFirst As Integer = dtRealTime.Rows.Count
                 Assert.True(WaitFor(Function() dtRealTime.Rows.Count > intFirst))
