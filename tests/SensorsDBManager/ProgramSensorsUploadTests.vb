@@ -99,6 +99,14 @@ Public Class ProgramSensorsUploadTests
                 Assert.True(WaitFor(Function() dtRealTime.Rows.Count > intFirst))
                 Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
                 site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
+                ' The last upload ends before the server stops (Mono's service host fails a reply it
+                ' is still writing when it closes).
+                Dim intRows As Integer = -1
+                For intTry As Integer = 1 To 15
+                    If intRows = dtRealTime.Rows.Count Then Exit For
+                    intRows = dtRealTime.Rows.Count
+                    WaitFor(Function() False, 2)
+                Next
             Finally
                 frm.Hide()
                 frm.Dispose()
@@ -107,8 +115,8 @@ Public Class ProgramSensorsUploadTests
         End Using
     End Sub
 
-    Private Shared Function WaitFor(ByVal Condition As Func(Of Boolean)) As Boolean
-        Dim objEnd As DateTime = Now.AddSeconds(90)
+    Private Shared Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 90) As Boolean
+        Dim objEnd As DateTime = Now.AddSeconds(Seconds)
         Do Until Condition()
             If Now > objEnd Then Return False
             Application.DoEvents()
