@@ -11,7 +11,7 @@ Public Class cFilesUploaderTests
     Private Const PWD As String = "secret"
 
     Private Shared ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "filesuploader_" & Guid.NewGuid().ToString("N"))
-    Private Shared ReadOnly m_objCertificate As System.Security.Cryptography.X509Certificates.X509Certificate2 = Program.LoadOrCreateCertificate(m_strFolder)
+    Friend Shared ReadOnly m_objCertificate As System.Security.Cryptography.X509Certificates.X509Certificate2 = Program.LoadOrCreateCertificate(m_strFolder)
 
     Shared Sub New()
         ' The mail stand-in's self-signed certificate is trusted here as the program's machine
