@@ -61,8 +61,8 @@ Public Class cControl_RFS6
             ShowAlarmStatusInMainScreen()
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Mode, m_objMainScreen.Mode, m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Stage, m_objMainScreen.Stage, m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.SiloQuantity, m_objMainScreen.Silo_Qty, m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Feed_Supply, m_objMainScreen.Feed_Supply, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Silo_1, m_objMainScreen.Silo_Qty, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Feed_Supplied, m_objMainScreen.Feed_Supply, m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Target_Feed, m_objMainScreen.Target_Feed, m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Feed_Weight, m_objMainScreen.Feed_Weight, m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Hopper_Sensor, m_objMainScreen.Hopper_Sensor, m_intControllerNumber)
@@ -372,7 +372,7 @@ Public Class cControl_RFS6
     Protected Sub ShowAlarmStatusInMainScreen()
 
         ' The text key is built from the status value, e.g. status 2 gives "COMMON_Alarm_Status2".
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.AlarmDescription, (Language.Item("COMMON_Alarm_Status" & m_objMainScreen.Net_Alarm.Global_Alarm_Status)), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarm, (Language.Item("COMMON_Alarm_Status" & m_objMainScreen.Net_Alarm.Global_Alarm_Status)), m_intControllerNumber)
         CheckAlarm(m_objMainScreen.Net_Alarm)
     End Sub
 

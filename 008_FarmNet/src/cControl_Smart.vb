@@ -165,36 +165,36 @@ Public Class cControl_Smart
 
     Private Sub ShowStatusParametersValuesInMainScreen()
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.GROWTH_DAY, m_objMainScreen.Growth_Day, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CLOCK, m_objMainScreen.Time, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Time, m_objMainScreen.Time, m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MODE, m_objMainScreen.VentMode, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HUM_TREATMENT, m_objMainScreen.HumidityTreatment, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Humidity_Treatment, m_objMainScreen.HumidityTreatment, m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CYCLE, m_objMainScreen.Cycle, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CYCLE_ON, m_objMainScreen.CycleOn, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CYCLE_OFF, m_objMainScreen.CycleOff, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Cycle_On_Time, m_objMainScreen.CycleOn, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Cycle_Off_Time, m_objMainScreen.CycleOff, m_intControllerNumber)
     End Sub
     Private Sub ShowSensorsParametersValuesInMainScreen()
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.AVERAGE_TEMP, m_objMainScreen.AverageTemperature, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TARGET_TEMP, m_objMainScreen.TargetTemperature, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Average_Temperature, m_objMainScreen.AverageTemperature, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Set_Temperature, m_objMainScreen.TargetTemperature, m_intControllerNumber)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_1, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor1), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Temperature_Sensor_1, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor1), m_intControllerNumber)
         ' The calibration fields take the live readings on every refresh, so the Calibration
         ' table starts from the latest values.
         m_objTablesConfigurator.CalibSensor1 = m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor1)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_2, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Temperature_Sensor_2, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor2), m_intControllerNumber)
         m_objTablesConfigurator.CalibSensor2 = m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor2)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TEMP_SNSR_3, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor3), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Temperature_Sensor_3, m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor3), m_intControllerNumber)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.OUT_TEMP, m_objMainScreen.OutsideTemperatureRead, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Outside_Temperature, m_objMainScreen.OutsideTemperatureRead, m_intControllerNumber)
         ' Sensor 3 is read again with the extra flag for calibration. The displayed OUT_TEMP
         ' comes from OutsideTemperatureRead instead.
         m_objTablesConfigurator.CalibSensor3 = m_objMainScreen.TemperatureSensor(TemeratureSensors.TemeratureSensor3, True)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURRENT_HUM, m_objMainScreen.Humidity, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inside_Humidity, m_objMainScreen.Humidity, m_intControllerNumber)
         m_objTablesConfigurator.CalibSensor4 = m_objMainScreen.Humidity
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TARGET_HUM, m_objMainScreen.Target_Humidity, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Target_Humidity, m_objMainScreen.Target_Humidity, m_intControllerNumber)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.WIND_DIR, m_objMainScreen.WindDirection, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Wind_Direction, m_objMainScreen.WindDirection, m_intControllerNumber)
         ' WindDirection is stored in an Integer field, so it must convert to a whole number.
         m_objTablesConfigurator.CalibSensor5 = m_objMainScreen.WindDirection
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Wind_Speed, m_objMainScreen.WindSpeed, m_intControllerNumber)
@@ -204,36 +204,36 @@ Public Class cControl_Smart
 
     End Sub
     Private Sub ShowRelaysParametersValuesInMainScreen()
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VARI_HEAT, m_objMainScreen.VariableHeat, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Variable_Heat, m_objMainScreen.VariableHeat, m_intControllerNumber)
         ' With a triac, the TRIAC slot shows the triac and VARI_FAN_1 shows fan 1. Without
         ' one, the TRIAC slot shows fan 1. From minor version 6 on, VARI_FAN_1 then shows fan
         ' 2. Only the minor number is compared, whatever the major is.
         If m_objTablesConfigurator.IsTriac = True Then
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TRIAC, m_objMainScreen.Triac, m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VARI_FAN_1, m_objMainScreen.VariableFan1, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Variable_Fan1, m_objMainScreen.VariableFan1, m_intControllerNumber)
         Else
             If m_intControllerVerMinor < 6 Then
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TRIAC, m_objMainScreen.VariableFan1, m_intControllerNumber)
             Else
                 m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TRIAC, m_objMainScreen.VariableFan1, m_intControllerNumber)
-                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VARI_FAN_1, m_objMainScreen.VariableFan2, m_intControllerNumber)
+                m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Variable_Fan1, m_objMainScreen.VariableFan2, m_intControllerNumber)
             End If
         End If
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.INLET, m_objMainScreen.Inlet, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet_Position, m_objMainScreen.Inlet, m_intControllerNumber)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Pos1, m_objMainScreen.Curtain_Pos1, m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Pos2, m_objMainScreen.Curtain_Pos2, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_1_Position, m_objMainScreen.Curtain_Pos1, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_2_Position, m_objMainScreen.Curtain_Pos2, m_intControllerNumber)
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HEAT, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.FLOOR_HEAT), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HEAT2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.ROOM_HEAT), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.COOL, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.COOL), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Floor_Heater, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.FLOOR_HEAT), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Room_Heater, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.ROOM_HEAT), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Cooling, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.COOL), m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FAN2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.VAR_SPEED_FAN), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FAN, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.ON_OFF_FAN), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURTAIN, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN_OPEN), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CURTAIN2, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN_CLOSE), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.EXTRA_TIME, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.TIMER), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.LIGHT, m_objMainScreen.Light, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ON_OFF_Fan, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.ON_OFF_FAN), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Open, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN_OPEN), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Close, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.CURTAIN_CLOSE), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Timers, m_objDeviceManager.NumberOFActiveDevicesString(DevicesGroups.TIMER), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Light_1, m_objMainScreen.Light, m_intControllerNumber)
     End Sub
 
     Public Overrides Sub ReceiveOnce()
@@ -581,11 +581,11 @@ Public Class cControl_Smart
     Protected Sub ShowAlarmStatusInMainScreen()
         ' An empty house replaces the alarm text on screen.
         If m_enumEmptyHouse = YES_NO.Yes Then
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ALARM_STATUS, language("COMMON_Empty_House"), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarm, language("COMMON_Empty_House"), m_intControllerNumber)
         Else
             ' The text key is built by appending the status number. For example, a status of 2
             ' looks up "COMMON_Alarm_Status2".
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ALARM_STATUS, language("COMMON_Alarm_Status" & m_objMainScreen.Global_Alarm_Status), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarm, language("COMMON_Alarm_Status" & m_objMainScreen.Global_Alarm_Status), m_intControllerNumber)
         End If
         ' CheckAlarm runs in both cases, so the network alarm is still checked when the house
         ' is empty.

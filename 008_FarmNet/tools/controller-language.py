@@ -34,7 +34,7 @@ def case_keys(f, sub):
         keys += [k for k in re.findall(r'"([^"]+)"', line) if k not in keys]
     return keys
 
-def write(out, menus, sources, extra=()):
+def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCollection)'):
     rows = []
     head = ['key'] + LANGS + [''] * (26 - 1 - len(LANGS)) + ATTRS
     rows.append(head)
@@ -42,17 +42,17 @@ def write(out, menus, sources, extra=()):
     for order, (menu, items) in enumerate(menus, 1):
         menuid += 1; parent = menuid
         rows.append(['Menu_Item_%d' % parent] + [menu] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
-                    [str(parent), '0', '0', str(order), '0', '0', 'ALL', 'ALL', '0', '', 'ALL'])
+                    [str(parent), '0', '0', str(order), '0', '0', 'ALL', 'ALL', '0', '', ctype])
         for sub, item in enumerate(items, 1):
             menuid += 1
             rows.append(['Menu_Item_%d' % menuid] + [item] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
-                        [str(menuid), str(parent), '1', str(sub), '0', '0', 'ALL', 'ALL', '0', '', 'ALL'])
+                        [str(menuid), str(parent), '1', str(sub), '0', '0', 'ALL', 'ALL', '0', '', ctype])
     rows.append(['END_OF_MENU_ITEMS'])
     keys = {}
     for f in sources:
         t = open(f, encoding='utf-8-sig', errors='replace').read()
-        for k in re.findall(r'\b(?:Language|LangCollection)(?:\.Item)?\(\s*"([A-Za-z0-9_. ]+)"\s*\)', t): keys[k] = None
-        for k in re.findall(r'\b(?:Language|LangCollection)(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*&', t):
+        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_. ]+)"\s*\)', t): keys[k] = None
+        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*&', t):
             if not k.startswith('Alarm_List_'):
                 for i in range(16): keys[k + str(i)] = None
         for k in re.findall(r'"(HK_[A-Za-z0-9_]+)"', t): keys[k] = None
@@ -73,7 +73,31 @@ if __name__ == '__main__':
         ('Test', ['Relays', 'Silo 1', 'Silo 2', 'Version']),
         ('Calibration', ['Feed-1 Per Pulse', 'Feed-2 Per Pulse', 'Water Per Pulse']),
         ('Configuration', ['Relay Function', 'Silo Layout']),
-    ], sorted(glob.glob(os.path.join(root, '013_RSW2Tables', 'src', '*.vb'))))
+    ], sorted(glob.glob(os.path.join(root, '013_RSW2Tables', 'src', '*.vb'))) +
+       [os.path.join(root, '008_FarmNet', 'src', 'cControl_Rsw2.vb')])
+
+    # LANGUAGE_SMART_FAMILY.CSV: the menus and table keys cControl_Smart selects by, the texts of 027
+    # and of cControl_Smart (its device group names, on/off words, alarm status).
+    fn = os.path.join(root, '008_FarmNet', 'src')
+    smart = os.path.join(fn, 'cControl_Smart.vb')
+    anywords = r'(?i:language|LangCollection|m_objLanguageControl|m_objLanguage)'
+    write(os.path.join(here, '..', 'src', 'LanguageFiles', 'LANGUAGE_SMART_FAMILY.CSV'), [
+        ('Main', case_keys(smart, 'ControlMenuTables')),
+        ('Test', case_keys(smart, 'TestMenuTables')),
+        ('History', case_keys(smart, 'SetReferenceToHistoryCommand')),
+    ], sorted(glob.glob(os.path.join(root, '027_Smart', 'src', '*.vb'))) + [smart], words=anywords)
+
+    # Language282.CSV, as cController.LoadControlLanguageFromCSV gives it to the RFS6: the RFS6 menus
+    # (controller type 5, RFS6Controller, so the 2.82's rows can stand beside them) and the texts of
+    # 019 and cControl_RFS6.
+    rfs6 = os.path.join(fn, 'cControl_RFS6.vb')
+    write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language282.CSV'), [
+        ('Control', case_keys(rfs6, 'ControlMenuTables')),
+        ('Management', case_keys(rfs6, 'ManagmentMenuTables')),
+        ('History', case_keys(rfs6, 'SetReferenceToHistoryCommand')),
+        ('Test', case_keys(rfs6, 'TestMenuTables')),
+        ('Calibration', case_keys(rfs6, 'CalibrationMenuTables')),
+    ], sorted(glob.glob(os.path.join(root, '019_RFS6Tables', 'src', '*.vb'))) + [rfs6], ctype='5', words=anywords)
 
     # Language223.CSV: the Platinum 2.23 family (and the 4.0x/4.09/Pigs classes built on cControl2_23):
     # the menus and table keys cControl2_23 opens, the texts of their tables and classes, the

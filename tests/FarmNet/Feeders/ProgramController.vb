@@ -88,8 +88,8 @@ Public Class ProgramController
         ' The Setting button: the table screen in place of the main screen.
         FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         control.SetReferenceToRequestedControllerTable(menu, key, key, New List(Of TableGridEventsHandlerDefinition))
-        WaitFor(Function() control.ReadingTableProcessState() <> ReadWriteTablesStates.READING_DATA AndAlso
-                           control.ReadingTableProcessState() <> ReadWriteTablesStates.NO_READ_PROCESS)
+        WaitFor(Function() control.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE OrElse
+                           control.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_FAILED)
         Assert.Equal(ReadWriteTablesStates.READING_DATA_DONE, control.ReadingTableProcessState())
         control.ReadDataDone()
         Return FormMember(Of DataTable)("dt_tables")

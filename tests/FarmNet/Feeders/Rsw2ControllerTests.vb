@@ -24,7 +24,7 @@ Public Class Rsw2ControllerTests
             </ControllerStandIn>
     End Function
 
-    <Fact(Skip:="the main screen's values do not reach the grid yet (issue 11)")>
+    <Fact>
     Public Sub ShowsTheMainScreenAndSendsAnEditedFeedTime()
         Using program As New ProgramController(StandIn())
             Dim control As New cControl_Rsw2(program.Communication.MessageAssembly)

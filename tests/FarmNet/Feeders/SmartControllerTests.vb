@@ -1,0 +1,55 @@
+Imports DalnoMex
+Imports FarmNet
+Imports Xunit
+
+''' <summary>
+''' A Smart (1.6) house through cControl_Smart as the site loads it, against the controller stand-in.
+''' </summary>
+<Collection("WinForms")>
+Public Class SmartControllerTests
+
+    ' Receive once (version 2): relay 1 drives cooler 1 (group 9, device 0), the other relays
+    ' none; one cooler; a Smart Cool, Celsius. Main screen: relay 1 on, growth day 21. Settings: cooling
+    ' to humidity 70 (byte 178).
+    Private Shared Function StandIn() As XElement
+        Dim none As String = "00FFFF00"
+        Dim receiveOnce As String = "09000000" & String.Concat(Enumerable.Repeat(none, 9)) &
+            String.Concat(Enumerable.Range(0, 12).Select(Function(i) If(i = 9, "01000000", "00000000"))) &
+            "0000000000000000" & "020000000000000000"
+        Dim mainScreen As String = New String("0"c, 24) & "0900000001000000" & String.Concat(Enumerable.Repeat(none & "00000000", 9)) &
+            New String("0"c, 52) & "1500"
+        Dim settings As String = New String("0"c, 356) & "4600"
+        Return _
+            <ControllerStandIn Address="127.0.0.1" Port="0">
+                <Controller ID="7" Type="61" ProtocolVersion="515" SubType="0" BigEndian="false">
+                    <Table Command="1" Size="6" Data="000000060100"/>
+                    <Table Command="12" Size="105" Data=<%= receiveOnce %>/>
+                    <Table Command="11" Size="153" Data=<%= mainScreen %>/>
+                    <Table Command="26" Size="432" Data=<%= settings %>/>
+                </Controller>
+            </ControllerStandIn>
+    End Function
+
+    <Fact>
+    Public Sub ShowsTheMainScreenAndSendsEditedSettings()
+        Using program As New ProgramController(StandIn())
+            Dim control As New cControl_Smart(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.SMART)
+
+            Assert.Equal(MainScreenTableReadProcessStates.READ_TABLE_SUCCEEDED, control.ReadAndDisplayMainScreenData())
+            Dim manager As clsMainScreenParametersManager = program.MainScreenParameters
+            Assert.Equal("21", CStr(manager.GetItemValueByKey(MainScreenParametersKeys.Growth_Day, ProgramController.CONTROLLER_ID)))
+            ' One cooler, on: the active relay count of its group.
+            Assert.Equal("1", CStr(manager.GetItemValueByKey(MainScreenParametersKeys.Cooling, ProgramController.CONTROLLER_ID)))
+
+            ' The settings rows: text, value, key.
+            Dim table As DataTable = program.OpenTable(control, "MAIN", "Settings")
+            Dim toHumidity As DataRow = table.Rows.Cast(Of DataRow)().First(Function(row) row(2).ToString() = "CoolingSetting.To_Hum")
+            Assert.Equal("70", CStr(toHumidity(1)))
+            toHumidity(1) = 80
+            program.SendTable(control)
+            Assert.Equal(New Byte() {80, 0}, program.StoredBytes(26).Skip(178).Take(2).ToArray())
+        End Using
+    End Sub
+
+End Class
