@@ -8,9 +8,13 @@ Imports Xunit
 <Collection("WinForms")>
 Public Class RFS6ControllerTests
 
-    ' Receive once: kg, a single line. Main screen: the alarm part, mode 2 (feeding), silo 2500
+    ' Receive once: kg, a single line. Feed consumption history: its property table (signatures 7
+    ' and 9, the controller at record 3) and three records (date, index, daily, hoppers, total). Main screen: the alarm part, mode 2 (feeding), silo 2500
     ' (a Single at byte 26). Feed time line 1: 06:00 to 07:00, hopper 1 50.
     Private Shared Function StandIn() As XElement
+        Dim history As String = String.Concat(Enumerable.Range(1, 3).Select(Function(r) BitConverter.ToString(
+            BitConverter.GetBytes(CUShort(22629 + r)).Concat(BitConverter.GetBytes(CUShort(r))).Concat(BitConverter.GetBytes(CShort(100 * r))).
+            Concat(New Byte(7) {}).Concat(BitConverter.GetBytes(CUInt(1000 * r))).ToArray()).Replace("-", "")))
         Dim mainScreen As String = New String("0"c, 24) & "02" & New String("0"c, 26) & "00401C45"
         Return _
             <ControllerStandIn Address="127.0.0.1" Port="0">
@@ -19,6 +23,8 @@ Public Class RFS6ControllerTests
                     <Table Command="33" Size="4" Data="00010001"/>
                     <Table Command="21" Size="42" Data=<%= mainScreen %>/>
                     <Table Command="9" Size="120" Data="6801A4013200"/>
+                    <Table Command="30" Size="12" Data="070000000900000003000000"/>
+                    <Table Command="24" Size="180" RecordSize="18" Data=<%= history %>/>
                 </Controller>
             </ControllerStandIn>
     End Function
@@ -39,6 +45,28 @@ Public Class RFS6ControllerTests
             table.Rows(0)(1) = "09:30"
             program.SendTable(control)
             Assert.Equal(New Byte() {&H3A, 2, &HA4, 1, 50, 0}, program.StoredBytes(9).Take(6).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShowsTheFeedConsumptionHistoryAndItsChart()
+        Using program As New ProgramController(StandIn())
+            Dim control As New cControl_RFS6(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.RFS6)
+
+            control.SetReferenceToRequestedControllerTable("HISTORY", "Feed Consumption", "Feed Consumption", New List(Of TableGridEventsHandlerDefinition))
+            ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
+            Dim table As DataTable = program.FormMember(Of DataTable)("dt_tables")
+            Assert.Equal({"100", "200", "300"}, table.AsEnumerable().Select(Function(row) CStr(row("Daily"))).ToArray())
+
+            control.LoadChart()
+            Dim chart As Form = Application.OpenForms.OfType(Of Form)().Single(Function(f) f.GetType().Name = "frmChart")
+            Try
+                Dim series As Dundas.Charting.WinControl.Series = chart.Controls.Find("Chart", True).OfType(Of Dundas.Charting.WinControl.Chart)().Single().Series(0)
+                Assert.Equal({100.0, 200.0, 300.0}, series.Points.Take(3).Select(Function(point) point.YValues(0)).ToArray())
+            Finally
+                chart.Dispose()
+            End Try
         End Using
     End Sub
 
