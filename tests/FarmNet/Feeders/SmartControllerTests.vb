@@ -10,7 +10,8 @@ Public Class SmartControllerTests
 
     ' Receive once (version 2): relay 1 drives cooler 1 (group 9, device 0), the other relays
     ' none; one cooler; a Smart Cool, Celsius. Main screen: relay 1 on, growth day 21. Settings: cooling
-    ' to humidity 70 (byte 178).
+    ' to humidity 70 (byte 178). History: its property table (signatures 7 and 9, the controller at
+    ' record 3) and three hourly records (hour, day, humidity, temperatures, water, feed, index).
     Private Shared Function StandIn() As XElement
         Dim none As String = "00FFFF00"
         Dim receiveOnce As String = "09000000" & String.Concat(Enumerable.Repeat(none, 9)) &
@@ -18,6 +19,9 @@ Public Class SmartControllerTests
             "0000000000000000" & "020000000000000000"
         Dim mainScreen As String = New String("0"c, 24) & "0900000001000000" & String.Concat(Enumerable.Repeat(none & "00000000", 9)) &
             New String("0"c, 52) & "1500"
+        Dim history As String = String.Concat(Enumerable.Range(1, 3).Select(Function(r) BitConverter.ToString(
+            New Short() {7, 21, 653, 2500, 2400, 2600, 2300, 2500, 2500, 2500, 1500, CShort(10 * r), 20, CShort(r)}.
+            SelectMany(Function(value) BitConverter.GetBytes(value)).ToArray()).Replace("-", "")))
         Dim settings As String = New String("0"c, 356) & "4600"
         Return _
             <ControllerStandIn Address="127.0.0.1" Port="0">
@@ -26,6 +30,8 @@ Public Class SmartControllerTests
                     <Table Command="12" Size="105" Data=<%= receiveOnce %>/>
                     <Table Command="11" Size="153" Data=<%= mainScreen %>/>
                     <Table Command="26" Size="432" Data=<%= settings %>/>
+                    <Table Command="14" Size="12" Data="070000000900000003000000"/>
+                    <Table Command="15" Size="280" RecordSize="28" Data=<%= history %>/>
                 </Controller>
             </ControllerStandIn>
     End Function
@@ -49,6 +55,27 @@ Public Class SmartControllerTests
             toHumidity(1) = 80
             program.SendTable(control)
             Assert.Equal(New Byte() {80, 0}, program.StoredBytes(26).Skip(178).Take(2).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShowsTheHistoryAndItsChart()
+        Using program As New ProgramController(StandIn())
+            Dim control As New cControl_Smart(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.SMART)
+
+            control.SetReferenceToRequestedControllerTable("HISTORY", "History", "History", New List(Of TableGridEventsHandlerDefinition))
+            ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
+            Dim table As DataTable = program.FormMember(Of DataTable)("dt_tables")
+            Assert.Equal({"10", "20", "30"}, table.AsEnumerable().Select(Function(row) CStr(row("Water"))).ToArray())
+
+            control.LoadChart()
+            Dim chart As Form = Application.OpenForms.OfType(Of Form)().Single(Function(f) f.GetType().Name = "frmChart")
+            Try
+                Assert.NotEmpty(chart.Controls.Find("Chart", True).OfType(Of Dundas.Charting.WinControl.Chart)().Single().Series(0).Points)
+            Finally
+                chart.Dispose()
+            End Try
         End Using
     End Sub
 
