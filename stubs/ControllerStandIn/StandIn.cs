@@ -220,6 +220,7 @@ namespace ControllerStandIn
                 try { Serve(Client.GetStream()); }
                 catch (ObjectDisposedException) { }  // stopped before this client's thread began
                 catch (InvalidOperationException) { }
+                catch (IOException) { }  // the client had gone before its thread took the link
         }
 
         static bool ReadExactly(Stream Link, byte[] Buffer, int Offset, int Count)
