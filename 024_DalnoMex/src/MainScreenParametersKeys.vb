@@ -518,29 +518,29 @@ Public Enum MainScreenParametersKeys As Integer
     LowRadiantStatus
     m_intAverageTemperature
     MainFanStatus
-    MainScreen_CoolTEmpSetPoint
-    MainScreen_FanState
-    MainScreen_FeedDailyConsumption
-    MainScreen_FemaleAvgWeight
-    MainScreen_Fogger_CoolingRetStatus
-    MainScreen_GrowthDay
-    MainScreen_Heaters_CoolingValveRetStatus
-    MainScreen_Heaters_Ret_Status
-    MainScreen_HeatTempSetPoint
-    MainScreen_InsideRelativeHumidity
-    MainScreen_InsideTemprature
-    MainScreen_MaleAvgWeight
-    MainScreen_MixAvgWeight
-    MainScreen_OutRelativeHumidity
-    MainScreen_OutTemprature
-    MainScreen_RelativeHumiditySetPoint
-    MainScreen_StaticPressure
-    MainScreen_StaticPressureSetPoint
-    MainScreen_SystemTime
-    MainScreen_TunnelTemperatureSetPoint
-    MainScreen_VentilationLevel
-    MainScreen_WaterDailyConsumption
-    MAX_TEMP_ALARM
+    MainScreen_CoolTEmpSetPoint = TEMP_MAXIMUM_SET_POINT
+    MainScreen_FanState = Vent_Mode
+    MainScreen_FeedDailyConsumption = Daily_Feed
+    MainScreen_FemaleAvgWeight = Female_Weight
+    MainScreen_Fogger_CoolingRetStatus = RELAY_STATUS_135
+    MainScreen_GrowthDay = Growth_Day
+    MainScreen_Heaters_CoolingValveRetStatus = RELAY_STATUS_133
+    MainScreen_Heaters_Ret_Status = RELAY_STATUS_126
+    MainScreen_HeatTempSetPoint = TEMP_MINIMUM_SET_POINT
+    MainScreen_InsideRelativeHumidity = INSIDE_RH
+    MainScreen_InsideTemprature = INSIDE_TEMP
+    MainScreen_MaleAvgWeight = Male_Weight
+    MainScreen_MixAvgWeight = Average_Weight
+    MainScreen_OutRelativeHumidity = OUTSIDE_RH
+    MainScreen_OutTemprature = OUT_SIDE_TEMP
+    MainScreen_RelativeHumiditySetPoint = HUMIDITY_SET_POINT
+    MainScreen_StaticPressure = Pressure
+    MainScreen_StaticPressureSetPoint = PRESSURE_SET_POINT
+    MainScreen_SystemTime = CONTROLLER_TIME
+    MainScreen_TunnelTemperatureSetPoint = TEMP_SET_POINT
+    MainScreen_VentilationLevel = Vent_Level
+    MainScreen_WaterDailyConsumption = Daily_Water
+    MAX_TEMP_ALARM = MainFanStatus + 23
     MaxPosition
     MaxPositionSetPoint
     Medication_Control
