@@ -17,7 +17,7 @@ def english(k):
         return words[i].capitalize() if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
     k = k.split('.')[-1]
-    s = re.sub(r'^[A-Z0-9]+_', '', k).replace('_', ' ')
+    s = re.sub(r'^(?:[A-Z0-9]+|Ac2m?)_', '', k).replace('_', ' ')
     return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', s).strip()
 
 def enum_names(f, name):
@@ -34,7 +34,7 @@ def case_keys(f, sub):
         keys += [k for k in re.findall(r'"([^"]+)"', line) if k not in keys]
     return keys
 
-def write(out, menus, sources, extra=()):
+def write(out, menus, sources, extra=(), devices=()):
     rows = []
     head = ['key'] + LANGS + [''] * (26 - 1 - len(LANGS)) + ATTRS
     rows.append(head)
@@ -45,9 +45,14 @@ def write(out, menus, sources, extra=()):
                     [str(parent), '0', '0', str(order), '0', '0', 'ALL', 'ALL', '0', '', 'ALL'])
         for sub, item in enumerate(items, 1):
             menuid += 1
+            # an item given as (name, type) is offered to that controller type only
+            item, ctype = item if isinstance(item, tuple) else (item, 'ALL')
             rows.append(['Menu_Item_%d' % menuid] + [item] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
-                        [str(menuid), str(parent), '1', str(sub), '0', '0', 'ALL', 'ALL', '0', '', 'ALL'])
+                        [str(menuid), str(parent), '1', str(sub), '0', '0', 'ALL', 'ALL', '0', '', ctype])
     rows.append(['END_OF_MENU_ITEMS'])
+    # the AC family's device names (relay functions by code) stand between these marks
+    if devices:
+        rows += [['START_OF_DEVICE_GROUP']] + [[k] + [english(k)] * 19 for k in devices] + [['END_OF_DEVICE_GROUP']]
     keys = {}
     for f in sources:
         t = open(f, encoding='utf-8-sig', errors='replace').read()
@@ -104,3 +109,19 @@ if __name__ == '__main__':
        sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
        sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb')) + glob.glob(os.path.join(src, 'cControl_40*.vb'))) +
        [os.path.join(src, f) for f in ('2.23_Control.vb', 'Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.12.vb')], extra)
+
+    # LANGUAGE_AC.CSV: the AC2000 broiler and breeder (cControl_AC2000Broiler/Breeder): the menus and
+    # table keys they select by (breeder-only items for type 3), the texts of 005 and 010, the On/Off
+    # words of the main screen and a name for each relay function code the relay layout lists (0-59).
+    bro, bre = os.path.join(src, 'cControl_AC2000Broiler.vb'), os.path.join(src, 'cControl_AC2000Breeder.vb')
+    only = lambda f, sub, skip=(): [(k, '3') for k in case_keys(f, sub) if k not in skip and not k.startswith('Management ')]
+    broiler = lambda sub: [k for k in case_keys(bro, sub) if 'Herd' not in k and 'Animal' not in k and not k.startswith('Management ')]
+    write(os.path.join(here, '..', 'src', 'LanguageFiles', 'LANGUAGE_AC.CSV'), [
+        ('Control', broiler('ControlMenuTables') + only(bre, 'ControlMenuTables')),
+        ('Management', broiler('ManagmentMenuTables') + ['Poultry Count', ('Egg Inventory', '3')]),
+        ('History', broiler('SetReferenceToHistoryCommand') + ['Last 100 Weight'] + only(bre, 'SetReferenceToHistoryCommand', ('Mortality',))),
+        ('Test', broiler('TestMenuTables')),
+        ('Calibration', broiler('CalibrationMenuTables')),
+        ('Installation', broiler('InstallMenuTables')),
+    ], sorted(glob.glob(os.path.join(root, '005_AC2000Broiler', 'src', '*.vb')) + glob.glob(os.path.join(root, '010_AC2000Breeder', 'src', '**', '*.vb'), recursive=True)) +
+       [bro, bre], ['Ac2_On', 'Ac2_Off'], ['AC_RelayCode%d' % i for i in range(60)])
