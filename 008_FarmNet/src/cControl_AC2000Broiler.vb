@@ -733,6 +733,8 @@ Public Class cControl_AC2000Broiler
             _TableObj = New AC2000_Broiler.HistoryLast24Index
         Else
             _TableObj = New DayHistoryTablesIndex()
+            ' The day index is the growth day, the first Short of this controller's growth day table.
+            _TableObj.TableCmd = AC2000_Broiler.Tablesi.ManagementGrowthDay
         End If
         _TableObj.InitializeTable(m_objTablesConfigurator)
     End Sub
