@@ -280,7 +280,7 @@ Partial Public MustInherit Class cController
 
             If modGlobals.TableObj Is Nothing Then m_enumReadingTableProcessState = DalnoMex.ReadWriteTablesStates.READING_DATA_FAILED
 
-            If Not modGlobals.TableObj.ReadData(m_intControllerNumber, 0) Then
+            If Not modGlobals.TableObj.ReadData(m_intControllerNumber, 0) OrElse Not modGlobals.TableObj.ReadRelatedTables() Then
                 m_enumReadingTableProcessState = DalnoMex.ReadWriteTablesStates.READING_DATA_FAILED
                 WriteLoggerFile("cController", "ReadDataFromController", ControlNumber, modGlobals.TableObj.TableCmd, "READING_DATA_FAILED", 0, False, False, "", False, False)
             Else
