@@ -15,6 +15,8 @@ Public Class AC2000ControllerTests
     Implements IDisposable
 
     Private Const HOUSE As Byte = 1
+    Private Const WAITS_FOR_HISTORY As String = "the program's history read of an AC2000 day table (index 3 read from table 16, table 68/77 read) ends idle with nothing shown: waits for clsHistoryTableReadManager on the AC2000 day tables (issue 10)"
+    Private Const EGGS As Integer = 77, FEED_CYCLE As Integer = &H51, SKIP As Integer = &H52
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ac2000c_" & Guid.NewGuid().ToString("N")) & "\"
     Private m_objStandIn As ControllerStandIn.StandIn
     Private m_objCommunication As CommunicationManager
@@ -43,12 +45,11 @@ Public Class AC2000ControllerTests
         m_frmMain = CType(Activator.CreateInstance(typeMainForm), Form)
         m_frmMain.Show()
         Application.DoEvents()
-        WriteLanguageFile()
     End Sub
 
     Private Sub StartStandIn(type As Integer, major As Integer, minor As Integer)
         Dim controller = <Controller ID="1" Type=<%= type %> ProtocolVersion="1" SubType="0" BigEndian="false"/>
-        For Each command As Integer In [Enum].GetValues(GetType(AC2000_Broiler.Tablesi))
+        For Each command As Integer In [Enum].GetValues(GetType(AC2000_Broiler.Tablesi)).Cast(Of AC2000_Broiler.Tablesi).Select(Function(c) CInt(c)).Concat({EGGS, FEED_CYCLE, SKIP})
             controller.Add(<Table Command=<%= command %> Size="2048"/>)
         Next
         m_objStandIn = New ControllerStandIn.StandIn(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
@@ -78,6 +79,7 @@ Public Class AC2000ControllerTests
         control.ReceiveOnce()
         Assert.True(control.LoadConfigProcessSucceded)
         control.LoadControlLanguageFromCSV()
+        Assert.True(control.BuildMenu())
         control.InitiateTablePreferences()
         control.InitControlerSpecailMembers()
         control.InitMainScreenTableData()
@@ -102,23 +104,11 @@ Public Class AC2000ControllerTests
                        <Command_50><Size>60</Size><Version>5</Version></Command_50>
                        <Command_52><Size>2</Size><Version>2</Version></Command_52>
                        <Command_56><Size>4</Size><Version>1</Version></Command_56>
+                       <Command_81><Size>1</Size><Version>1</Version></Command_81>
+                       <Command_82><Size>7</Size><Version>1</Version></Command_82>
                    </Version_08.13>
         End Get
     End Property
-
-    ''' <summary>
-    ''' The AC2000 language file the program reads from its language folder (LANGUAGE_AC.CSV, not in
-    ''' the repository yet): relay names by code between the device group marks, then the words.
-    ''' </summary>
-    Private Sub WriteLanguageFile()
-        Dim columns As Integer = [Enum].GetValues(GetType(Lang)).Length + 2
-        Dim row = Function(key As String, english As String) String.Join(vbTab, {key}.Concat(Enumerable.Repeat(english, columns)))
-        File.WriteAllLines(modConsts.LanguageFolder & "LANGUAGE_AC.CSV", {
-            "START_OF_DEVICE_GROUP",
-            row("AC_RelayCode0", "None"), row("AC_RelayCode1", "Heat 1 Low"), row("AC_RelayCode2", "Cool Pad"),
-            "END_OF_DEVICE_GROUP",
-            row("Ac2_On", "On"), row("Ac2_Off", "Off")})
-    End Sub
 
     <Fact>
     Public Sub BroilerMainScreen()
@@ -139,7 +129,7 @@ Public Class AC2000ControllerTests
     ''' A breeder before 8.11 reads the main screen its own way: the weights are male, female and
     ''' mixed, and the growth day goes to its own key.
     ''' </summary>
-    <Fact(Skip:="the breeder's MainScreen_* keys have no main-screen rows (issue 10)")>
+    <Fact>
     Public Sub BreederMainScreen()
         StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
         Dim control = Connected(New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly), ControllerType.AC2000Breeder)
@@ -209,13 +199,10 @@ Public Class AC2000ControllerTests
         Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
         Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
         site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
-        Bytes(AC2000_Broiler.Tablesi.InstRelayLayout)(0) = 1                     ' relay 1: Heat 1 Low
-        Bytes(AC2000_Broiler.Tablesi.InstRelayLayout)(2) = 2                     ' relay 2: Cool Pad
+        Bytes(AC2000_Broiler.Tablesi.InstRelayLayout)(0) = 1                     ' relay 1: function 1
+        Bytes(AC2000_Broiler.Tablesi.InstRelayLayout)(2) = 2                     ' relay 2: function 2
         BitConverter.GetBytes(CUInt(1 << 27)).CopyTo(Bytes(AC2000_Broiler.Tablesi.RelaysStatus), 0)
 
-        For Each strIcon As String In {"Relay On.ico", "Relay Off.ico"}            ' the skin's relay icons
-            File.Copy(Path.Combine(m_strFolder, "Skins", "CommonIcons", "NetworkIcon0.ico"), Path.Combine(m_strFolder, "Skins", "CommonIcons", strIcon))
-        Next
         control.LoadRelayTest(False, False)
         Dim test As AC2000_Broiler.RelaysTest = Nothing
         ' The timer's ticks (a second apart): read the layout, then show the form and the relays.
@@ -226,11 +213,87 @@ Public Class AC2000ControllerTests
         Loop Until Now > until
         test = CType(FarmNet.modGlobals.g_objRelaysTest, AC2000_Broiler.RelaysTest)
         FarmNet.modGlobals.ApplicationTimersClassObj.relaysTableTimer.Stop()
-        Assert.Equal("Heat 1 Low", test.RelayName(1))
-        Assert.Equal("Cool Pad", test.RelayName(2))
+        Assert.Equal("Relay Code1", test.RelayName(1))
+        Assert.Equal("Relay Code2", test.RelayName(2))
         Assert.Equal(CByte(1), test.RelayLight(1))
         Assert.Equal(CByte(0), test.RelayLight(2))
         control.CloseRelayTestForm()
+    End Sub
+
+    Private Function ShownTable() As DataTable
+        Return CType(m_frmMain.GetType().GetField("dt_tables", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(m_frmMain), DataTable)
+    End Function
+
+    ''' <summary>
+    ''' The house in focus at growth day 3 (its main screen read): the history menu's table is read
+    ''' through the day index, shown, and the Graph button charts it.
+    ''' </summary>
+    Private Function HistoryChart(control As FarmNet.cController, key As String) As Form
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
+        BitConverter.GetBytes(3S).CopyTo(Bytes(AC2000_Broiler.Tablesi.MainScreen), 9)
+        BitConverter.GetBytes(3S).CopyTo(Bytes(AC2000_Broiler.Tablesi.ManagementGrowthDay), 0)
+        control.ReadAndDisplayMainScreenData()
+        ShowSettingsTab()
+        control.SetReferenceToRequestedControllerTable("HISTORY", key, key, Nothing)
+        Dim until As Date = Now.AddSeconds(15)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop Until Now > until OrElse ShownTable().Rows.Count > 0
+        Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+        control.LoadChart()
+        Application.DoEvents()
+        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not before.Contains(f))
+    End Function
+
+    <Fact(Skip:=WAITS_FOR_HISTORY)>
+    Public Sub BroilerMortalityHistoryIsShownAndCharted()
+        StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
+        Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
+        For day As Integer = 0 To 2                                             ' mortality, culled a day
+            BitConverter.GetBytes(CShort(5 + day)).CopyTo(Bytes(AC2000_Broiler.Tablesi.History_Mortality), day * 4)
+        Next
+        Dim chart As Form = HistoryChart(control, "Mortality")
+        Assert.Equal({"5", "6", "7"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(1))).ToArray())
+        Assert.NotNull(chart)
+        chart.Dispose()
+    End Sub
+
+    <Fact(Skip:=WAITS_FOR_HISTORY)>
+    Public Sub BreederEggsHistoryIsShownAndCharted()
+        StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
+        Dim control = Connected(New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly), ControllerType.AC2000Breeder)
+        For day As Integer = 0 To 2                                             ' eggs a day
+            BitConverter.GetBytes(CShort(100 + day)).CopyTo(Bytes(EGGS), day * 2)
+        Next
+        Dim chart As Form = HistoryChart(control, "Eggs")
+        Assert.Equal({"100", "101", "102"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(1))).ToArray())
+        Assert.NotNull(chart)
+        chart.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The breeder's Feed Cycle (control menu): the skip days with the cycle length as their related
+    ''' table; the length edited in the grid is sent to its own table.
+    ''' </summary>
+    <Fact>
+    Public Sub BreederFeedCycleOpensEditsAndSends()
+        StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
+        Dim control = Connected(New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly), ControllerType.AC2000Breeder)
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
+        Bytes(FEED_CYCLE)(0) = 3
+        ShowSettingsTab()
+        control.SetReferenceToRequestedControllerTable("CONTROL", "Feed Cycle", "Feed Cycle", Nothing)
+        WaitForTableJob(control)
+        Assert.Equal(3, CInt(ShownTable().Rows(0)(1)))
+
+        ShownTable().Rows(0)(1) = "2"
+        control.CheckValAll(0, 1)
+        control.TransmitAll()
+        WaitForTableJob(control)
+        Assert.Equal(CByte(2), Bytes(FEED_CYCLE)(0))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
