@@ -15,7 +15,6 @@ Public Class AC2000ControllerTests
     Implements IDisposable
 
     Private Const HOUSE As Byte = 1
-    Private Const WAITS_FOR_HISTORY As String = "the program's history read of an AC2000 day table (index 3 read from table 16, table 68/77 read) ends idle with nothing shown: waits for clsHistoryTableReadManager on the AC2000 day tables (issue 10)"
     Private Const EGGS As Integer = 77, FEED_CYCLE As Integer = &H51, SKIP As Integer = &H52
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ac2000c_" & Guid.NewGuid().ToString("N")) & "\"
     Private m_objStandIn As ControllerStandIn.StandIn
@@ -247,7 +246,7 @@ Public Class AC2000ControllerTests
         Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not before.Contains(f))
     End Function
 
-    <Fact(Skip:=WAITS_FOR_HISTORY)>
+    <Fact>
     Public Sub BroilerMortalityHistoryIsShownAndCharted()
         StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
         Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
@@ -260,7 +259,7 @@ Public Class AC2000ControllerTests
         chart.Dispose()
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_HISTORY)>
+    <Fact>
     Public Sub BreederEggsHistoryIsShownAndCharted()
         StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
         Dim control = Connected(New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly), ControllerType.AC2000Breeder)
