@@ -280,7 +280,7 @@ Partial Public MustInherit Class cController
 
             If modGlobals.TableObj Is Nothing Then m_enumReadingTableProcessState = DalnoMex.ReadWriteTablesStates.READING_DATA_FAILED
 
-            If Not modGlobals.TableObj.ReadData(m_intControllerNumber, 0) Then
+            If Not modGlobals.TableObj.ReadData(m_intControllerNumber, 0) OrElse Not modGlobals.TableObj.ReadRelatedTables() Then
                 m_enumReadingTableProcessState = DalnoMex.ReadWriteTablesStates.READING_DATA_FAILED
                 WriteLoggerFile("cController", "ReadDataFromController", ControlNumber, modGlobals.TableObj.TableCmd, "READING_DATA_FAILED", 0, False, False, "", False, False)
             Else
@@ -363,6 +363,8 @@ Partial Public MustInherit Class cController
             Try
                 WriteLoggerFile("cController", "ConvertTableRawDataToGridView", 0, 0, "Convert Data From Structure To Data Table", 0, modGlobals.config_set.DebugSet.LogStandardTableRead, True, "", False, False)
                 modGlobals.TableObj.ConvertDataFromStructureToDataTable(m_dtObjTableData)
+                ' A history merges its rows and columns into the bound table: bind it again (Mono, as above).
+                If ForNewHistory Then modGlobals.g_frmMainForm.dogGrid.DataSource = Nothing : modGlobals.g_frmMainForm.dogGrid.DataSource = modGlobals.g_frmMainForm.dt_tables
             Catch ex As Exception
                 WriteErrorToFile("cController", "ConvertTableRawDataToGridView", ControlNumber, modGlobals.TableObj.TableCmd, "Failed to convert data from structure to data table: " & ex.ToString(), 0, False, "", False)
                 Return False
