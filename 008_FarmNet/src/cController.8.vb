@@ -363,8 +363,6 @@ Partial Public MustInherit Class cController
             Try
                 WriteLoggerFile("cController", "ConvertTableRawDataToGridView", 0, 0, "Convert Data From Structure To Data Table", 0, modGlobals.config_set.DebugSet.LogStandardTableRead, True, "", False, False)
                 modGlobals.TableObj.ConvertDataFromStructureToDataTable(m_dtObjTableData)
-                ' A history merges its rows and columns into the bound table: bind it again (Mono, as above).
-                If ForNewHistory Then modGlobals.g_frmMainForm.dogGrid.DataSource = Nothing : modGlobals.g_frmMainForm.dogGrid.DataSource = modGlobals.g_frmMainForm.dt_tables
             Catch ex As Exception
                 WriteErrorToFile("cController", "ConvertTableRawDataToGridView", ControlNumber, modGlobals.TableObj.TableCmd, "Failed to convert data from structure to data table: " & ex.ToString(), 0, False, "", False)
                 Return False
