@@ -47,9 +47,9 @@ Public Class Sys_StaticPressure
         CopyDataVer5(data_direction)
     End Sub
     ''' <summary>
-    ''' Each field is one byte, and the call order is the buffer layout, so reordering, adding or
-    ''' removing a call shifts every later field in both directions. The 17 calls give a 17-byte
-    ''' block.
+    ''' Each field takes its own type's width (Element_size is the running offset, from 1), and the
+    ''' call order is the buffer layout, so reordering, adding or removing a call shifts every later
+    ''' field in both directions. The 17 calls give a 24-byte block.
     ''' </summary>
     Private Sub CopyDataVer5(ByVal data_direction As DalnoMex.DataDirection)
         Dim Element_size As Integer = 1

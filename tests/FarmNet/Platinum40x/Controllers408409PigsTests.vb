@@ -18,14 +18,13 @@ Public MustInherit Class PlatinumHouseRun
 
     Protected Const CONTROLLER_ID As Byte = 7
     ''' <summary>
-    ''' Until FarmNet and the shared tables give what the house's load reads (see the report of
-    ''' branch p40b): cController's hot key, analog output and main screen lists made with the
-    ''' class; MainScreen.ReadMainScreen; the Platinum language and menu file; the 4.0x commands
-    ''' data (table sizes); the history manager each controller keeps.
+    ''' The 4.0x history reads its property table first (cControl_403's DailyHistoryPropertyTable,
+    ''' built from PlatinumPro's file: command 170, which the 4.08 holds as its Egg Room table) and
+    ''' wants a controller index and signatures there; a read that aborts shows a MessageBox.
     ''' </summary>
-    Friend Const WAITS_FOR_LOAD As String = "the Platinum house load waits for FarmNet's gaps (p40b report)"
+    Friend Const WAITS_FOR_HISTORY As String = "the 4.0x history property table (command 170 from PlatinumPro's DailyHistoryPropertyTable; the 4.08 Egg Room is 170 too) (issue 8)"
     Protected Const MAIN_SCREEN As Integer = 121
-    Protected Const MAIN_SCREEN_SIZE As Integer = 210
+    Protected Const MAIN_SCREEN_SIZE As Integer = 224
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "p40x_" & Guid.NewGuid().ToString("N")) & "\"
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -35,8 +34,9 @@ Public MustInherit Class PlatinumHouseRun
     Protected Control As FarmNet.cController
 
     ''' <summary>
-    ''' Tables as {command, size, version}; each is held by the stand-in and named in the commands
-    ''' data, as the program's DB gives them for the controller's version.
+    ''' The stand-in holds the tables the program's DB (ControllersCommands.DB) gives the
+    ''' controller's version, with their sizes, and the extra tables {command, size} the DB leaves
+    ''' to the tables' own sizes.
     ''' </summary>
     Protected Sub New(controllerType As ControllerType, version As Integer(), tables As Integer(,))
         modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
@@ -47,11 +47,11 @@ Public MustInherit Class PlatinumHouseRun
         modConsts.OfflineFolder = m_strFolder & "Offline\"
         modConsts.SkinFolder = m_strFolder & "Skins\"
         modConsts.SpecialSkinFolder = modConsts.SkinFolder & "Skin"
-        For Each strDir As String In {modConsts.DBFolder, modConsts.SettingFolder, modConsts.HistoryFolder, modConsts.LogsFolder}
+        For Each strDir As String In {modConsts.SettingFolder, modConsts.HistoryFolder, modConsts.LogsFolder}
             Directory.CreateDirectory(strDir)
         Next
         Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
-        For Each strDir As String In {"LanguageFiles", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
+        For Each strDir As String In {"LanguageFiles", "DB", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
             Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
             For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
                 File.Copy(strFile, Path.Combine(m_strFolder, strDir, Path.GetFileName(strFile)))
@@ -70,9 +70,12 @@ Public MustInherit Class PlatinumHouseRun
                                       <Table Command="1" Size="6" Data=<%= BitConverter.ToString(versionBytes).Replace("-", "") %>/>
                                   </Controller>
         Dim commands As New XElement("CommandsSet")
+        Utilities.GetControllerCommandsData(commands, controllerType, CShort(version(0)), CShort(version(1)), CShort(version(2)), 0)
+        For Each command As XElement In commands.Elements()
+            standIn.Add(<Table Command=<%= command.Name.LocalName.Replace("Command_", "") %> Size=<%= command.<Size>.Value %>/>)
+        Next
         For i As Integer = 0 To tables.GetLength(0) - 1
             standIn.Add(<Table Command=<%= tables(i, 0) %> Size=<%= tables(i, 1) %>/>)
-            commands.Add(New XElement("Command_" & tables(i, 0), <Size><%= tables(i, 1) %></Size>, <Version><%= tables(i, 2) %></Version>))
         Next
         m_objStandIn = New ControllerStandIn.StandIn(<ControllerStandIn Address="127.0.0.1" Port="0"><%= standIn %></ControllerStandIn>)
         m_objStandIn.Start()
@@ -91,9 +94,15 @@ Public MustInherit Class PlatinumHouseRun
         Dim args As Object() = {Control}
         Site.GetType().GetMethod("SetPlatinumSupportObject", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Site, args)
         Control = CType(args(0), FarmNet.cController)
-        Control.CommandsData = commands
+        ' clsSite.LoadControllerCommandsData
+        Dim root As New XElement("CommandsSet")
+        With Control.ControllerInfo
+            Utilities.GetControllerCommandsData(root, .ControllerType, .ControllerVersionMajor, .ControllerVersionMinor, .ControllerVersionRevision, .ControllerMemoryVersion)
+        End With
+        Control.CommandsData = root
         Control.CreateMainScreenObject()
         Control.DefaultMainScreen(New clsMainScreenParametersManager(modConsts.LanguageFolder & "LanguageMainScreen.CSV", Lang.ENGLISH))
+        Control.SetReferenceOFSensorsDBManager(FarmNet.modGlobals.g_objSensorsDBManager)
         ' LoadControllerData, then LoadControllerSucceded
         Control.CheckPassword()
         Control.ReceiveOnce()
@@ -177,14 +186,14 @@ Public MustInherit Class PlatinumHouseRun
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Site.m_objHouseInFocus = Nothing
-            m_frmMain.Close()
+            m_frmMain.Hide()
             m_frmMain.Dispose()
             m_objCommunication.Disconnect()
         Catch ex As Exception
         End Try
         m_objStandIn.Stop()
         Try
-            Directory.Delete(m_strFolder, True)
+            If Environment.GetEnvironmentVariable("Q40X_KEEP") Is Nothing Then Directory.Delete(m_strFolder, True)
         Catch ex As Exception
         End Try
     End Sub
@@ -199,10 +208,10 @@ Public Class Controller408HouseTests
 
     Public Sub New()
         MyBase.New(ControllerType.Classic_Platinum_23, {4, 8, 1},
-                   {{144, 143, 13}, {56, 4, 1}, {MAIN_SCREEN, MAIN_SCREEN_SIZE, 1}, {EGG_ROOM, 36, 1}, {98, 14, 1}, {HISTORY_EGG_ROOM, 160, 1}})
+                   New Integer(-1, 1) {})
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact>
     Public Sub TheSiteMakesA408AndItsMainScreenShowsTheEggRoom()
         Assert.IsType(Of FarmNet.cControl_408)(Control)
         Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
@@ -215,7 +224,7 @@ Public Class Controller408HouseTests
         Assert.Equal(23.5, CDbl(Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.EggRoom_Temperature)), 1)
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact>
     Public Sub EggRoomOpensFromTheControlMenuAndSendsTheEdit()
         Dim points As New List(Of Byte)
         For Each value As Single In {20.0F, 22.0F, 25.0F, 24.0F, 27.0F, 26.0F, 30.0F, 28.0F}
@@ -231,7 +240,7 @@ Public Class Controller408HouseTests
         Assert.Equal(23.2F, BitConverter.ToSingle(Bytes(EGG_ROOM), 4), 3)
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact(Skip:=WAITS_FOR_HISTORY)>
     Public Sub EggRoomHistoryIsShownAndCharted()
         For day As Integer = 0 To 1
             SetBytes(HISTORY_EGG_ROOM, New Byte(day * 16 - 1) {}.Concat(
@@ -253,10 +262,10 @@ Public Class Controller409HouseTests
 
     Public Sub New()
         MyBase.New(ControllerType.Classic_Platinum_23, {4, 9, 2},
-                   {{144, 160, 6}, {MAIN_SCREEN, MAIN_SCREEN_SIZE, 1}, {FEEDING_PLAN, 180, 1}, {171, 28, 2}, {56, 4, 1}, {HISTORY_EGG_ROOM, 160, 1}})
+                   New Integer(-1, 1) {})
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact>
     Public Sub TheSiteMakesA409AndItsMainScreenShowsTheEggRoom()
         Assert.IsType(Of FarmNet.cControl_409)(Control)
         Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
@@ -269,7 +278,7 @@ Public Class Controller409HouseTests
         Assert.Equal(21.5, CDbl(Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.pp_egg_room_temp)), 1)
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact>
     Public Sub FeedingPlanOpensFromTheDeviceMenuAndSendsTheEdit()
         Dim data As New List(Of Byte)
         data.AddRange(BitConverter.GetBytes(7S))
@@ -284,7 +293,7 @@ Public Class Controller409HouseTests
         Assert.Equal(0.125F, BitConverter.ToSingle(Bytes(FEEDING_PLAN), 2))
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact(Skip:=WAITS_FOR_HISTORY)>
     Public Sub EggRoomHistoryIsShownAndCharted()
         SetBytes(HISTORY_EGG_ROOM, {1S, 1S, 2300S, 2100S, 2500S, 655S, 600S, 700S}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
         Dim chart As Form = OpenHistoryAndChart("Egg Room")
@@ -307,7 +316,7 @@ Public Class PlatinumPigsHouseTests
                    {{144, 400, 1}, {MAIN_SCREEN, 400, 1}, {GROWTH_DAY, 2, 1}, {FLOCK_NUMBER, 4, 1}, {94, 1, 5}, {HISTORY_TEMPERATURE, 400, 1}})
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact>
     Public Sub TheSiteKeepsThePigsClassAndItsMainScreenShowsTheDay()
         Assert.IsType(Of FarmNet.cControl_PlatinumPigs)(Control)
         Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
@@ -318,7 +327,7 @@ Public Class PlatinumPigsHouseTests
         Assert.Equal("33", Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.GROWTH_DAY))
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact>
     Public Sub GrowthDayAndGroupOpenFromTheManagementMenuAndSendTheEdit()
         SetBytes(GROWTH_DAY, BitConverter.GetBytes(12S))
         SetBytes(FLOCK_NUMBER, BitConverter.GetBytes(41))
@@ -329,7 +338,7 @@ Public Class PlatinumPigsHouseTests
         Assert.Equal(20S, BitConverter.ToInt16(Bytes(GROWTH_DAY), 0))
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_LOAD)>
+    <Fact(Skip:=WAITS_FOR_HISTORY)>
     Public Sub TemperatureHistoryIsShownAndCharted()
         Dim chart As Form = OpenHistoryAndChart("Temperature")
         Assert.NotNull(chart)

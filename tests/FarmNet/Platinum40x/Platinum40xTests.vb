@@ -151,7 +151,7 @@ Public Class Platinum40xTests
     ''' for it: read into the main grid, the growing zones edited there and sent back with the Set
     ''' button's TransmitAll.
     ''' </summary>
-    <Theory(Skip:=SETUP_405_406)>
+    <Theory>
     <InlineData(3, 6)>
     <InlineData(5, 4)>
     <InlineData(6, 4)>
