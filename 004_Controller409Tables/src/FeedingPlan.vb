@@ -44,11 +44,11 @@ Public Class FeedingPlan
         dg_display.TheDataGrid.Columns(2).HeaderText = CStr(Language.Item("m_structHK_FeedScale.Auger1"))
         dg_display.TheDataGrid.Columns(3).HeaderText = CStr(Language.Item("m_structHK_FeedScale.Auger2"))
         dg_display.TheDataGrid.Columns(4).HeaderText = CStr(Language.Item("m_structHK_FeedScale.Auger3"))
+        ' A column's format is applied to its cells' values, so the feed column gets only its own.
         For i As Integer = 0 To m_intTableTotalColumns - 1
             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
-            dg_display.ColumnFormat(i) = "{0:0}"
+            dg_display.ColumnFormat(i) = If(i = 1, "{0:0.000}", "{0:0}")
         Next
-        dg_display.ColumnFormat(1) = "{0:0.000}"
         Return True
     End Function
 
