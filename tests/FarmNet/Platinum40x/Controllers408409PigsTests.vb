@@ -35,10 +35,9 @@ Public MustInherit Class PlatinumHouseRun
 
     ''' <summary>
     ''' The stand-in holds the tables the program's DB (ControllersCommands.DB) gives the
-    ''' controller's version, with their sizes, and the extra tables {command, size} the DB leaves
-    ''' to the tables' own sizes.
+    ''' controller's version, with their sizes.
     ''' </summary>
-    Protected Sub New(controllerType As ControllerType, version As Integer(), tables As Integer(,))
+    Protected Sub New(controllerType As ControllerType, version As Integer())
         modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
         modConsts.SettingFolder = m_strFolder & "Setting\"
         modConsts.DBFolder = m_strFolder & "DB\"
@@ -73,9 +72,6 @@ Public MustInherit Class PlatinumHouseRun
         Utilities.GetControllerCommandsData(commands, controllerType, CShort(version(0)), CShort(version(1)), CShort(version(2)), 0)
         For Each command As XElement In commands.Elements()
             standIn.Add(<Table Command=<%= command.Name.LocalName.Replace("Command_", "") %> Size=<%= command.<Size>.Value %>/>)
-        Next
-        For i As Integer = 0 To tables.GetLength(0) - 1
-            standIn.Add(<Table Command=<%= tables(i, 0) %> Size=<%= tables(i, 1) %>/>)
         Next
         m_objStandIn = New ControllerStandIn.StandIn(<ControllerStandIn Address="127.0.0.1" Port="0"><%= standIn %></ControllerStandIn>)
         m_objStandIn.Start()
@@ -193,7 +189,7 @@ Public MustInherit Class PlatinumHouseRun
         End Try
         m_objStandIn.Stop()
         Try
-            If Environment.GetEnvironmentVariable("Q40X_KEEP") Is Nothing Then Directory.Delete(m_strFolder, True)
+            Directory.Delete(m_strFolder, True)
         Catch ex As Exception
         End Try
     End Sub
@@ -207,8 +203,7 @@ Public Class Controller408HouseTests
     Private Const HISTORY_EGG_ROOM As Integer = 167
 
     Public Sub New()
-        MyBase.New(ControllerType.Classic_Platinum_23, {4, 8, 1},
-                   New Integer(-1, 1) {})
+        MyBase.New(ControllerType.Classic_Platinum_23, {4, 8, 1})
     End Sub
 
     <Fact>
@@ -261,8 +256,7 @@ Public Class Controller409HouseTests
     Private Const HISTORY_EGG_ROOM As Integer = 167
 
     Public Sub New()
-        MyBase.New(ControllerType.Classic_Platinum_23, {4, 9, 2},
-                   New Integer(-1, 1) {})
+        MyBase.New(ControllerType.Classic_Platinum_23, {4, 9, 2})
     End Sub
 
     <Fact>
@@ -312,14 +306,13 @@ Public Class PlatinumPigsHouseTests
     Private Const HISTORY_TEMPERATURE As Integer = 83
 
     Public Sub New()
-        MyBase.New(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1},
-                   {{144, 400, 1}, {MAIN_SCREEN, 400, 1}, {GROWTH_DAY, 2, 1}, {FLOCK_NUMBER, 4, 1}, {94, 1, 5}, {HISTORY_TEMPERATURE, 400, 1}})
+        MyBase.New(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1})
     End Sub
 
     <Fact>
     Public Sub TheSiteKeepsThePigsClassAndItsMainScreenShowsTheDay()
         Assert.IsType(Of FarmNet.cControl_PlatinumPigs)(Control)
-        Dim bytes(MAIN_SCREEN_SIZE - 1) As Byte
+        Dim bytes(117) As Byte
         BitConverter.GetBytes(33S).CopyTo(bytes, 116)
         SetBytes(MAIN_SCREEN, bytes)
 

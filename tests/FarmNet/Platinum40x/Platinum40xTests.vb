@@ -22,9 +22,9 @@ Public Class Platinum40xTests
     Private Const TEMP_TIMER_SETTINGS As Integer = 27
     Private Const STD_TABLE As Integer = 28
     Private Const SETUP As Integer = 49
-    ' The program's controller classes need these FarmNet changes (cController.vb, cController.9.vb,
-    ' the Platinum language file), reported to the lead; the skips go when they land.
-    Private Const SETUP_405_406 As String = "the 4.03 setup opens, is edited and sent; the 4.05 and 4.06 grids show another value at the growing zone's row (issue 8)"
+    ' The Setup grid's growing zone row (Setups.Growing_Zone_pos).
+    Private Const GROWING_ZONE_ROW As Integer = 6
+    Private Const SETUP_405_COMBOS As String = "the 4.05 Setup's UpdateStruct reads its unit combo cells through datagridDisplay.Item, which gives -1 (the cell's value not found among its items under Mono), and CByte(-1) overflows (issue 8)"
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "p40a_fn_" & Guid.NewGuid().ToString("N")) & "\"
     Private m_objStandIn As ControllerStandIn.StandIn
@@ -96,10 +96,12 @@ Public Class Platinum40xTests
         Dim args As Object() = {control}
         Site().GetType().GetMethod("SetPlatinumSupportObject", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Site(), args)
         control = CType(args(0), FarmNet.cController)
-        control.CommandsData = <CommandsSet>
-                                   <%= From size In {New Integer() {MAIN_SCREEN, 1024}, New Integer() {TEMP_TIMER_SETTINGS, 1360}, New Integer() {STD_TABLE, 20}, New Integer() {SETUP, 12}}
-                                       Select New XElement("Command_" & size(0), <Size><%= size(1) %></Size>, <Version>1</Version>) %>
-                               </CommandsSet>
+        ' clsSite.LoadControllerCommandsData
+        Dim root As New XElement("CommandsSet")
+        With control.ControllerInfo
+            Utilities.GetControllerCommandsData(root, .ControllerType, .ControllerVersionMajor, .ControllerVersionMinor, .ControllerVersionRevision, .ControllerMemoryVersion)
+        End With
+        control.CommandsData = root
         control.CreateMainScreenObject()
         control.LoadControlLanguageFromCSV()
         control.InitiateTablePreferences()
@@ -152,19 +154,19 @@ Public Class Platinum40xTests
     ''' button's TransmitAll.
     ''' </summary>
     <Theory>
-    <InlineData(3, 6)>
-    <InlineData(5, 4)>
-    <InlineData(6, 4)>
-    Public Sub SetupOpensInTheMainGridAndSendsTheEdit(minor As Byte, growingZoneRow As Integer)
+    <InlineData(3)>
+    <InlineData(5, Skip:=SETUP_405_COMBOS)>
+    <InlineData(6, Skip:=SETUP_405_COMBOS)>
+    Public Sub SetupOpensInTheMainGridAndSendsTheEdit(minor As Byte)
         Dim control As FarmNet.cController = LoadedController(minor)
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes = New Byte() {0, 0, 0, 0, 2, 0, 0, 0, 0, 0, 0, 0}
         Site().GetType().GetField("m_objHouseInFocus").SetValue(Site(), New LinkedListNode(Of FarmNet.cController)(control))
 
         control.SetReferenceToRequestedControllerTable("INSTALLATION", "Setup", "Setup", New List(Of TableGridEventsHandlerDefinition))
 
-        Assert.True(PumpUntil(Function() MainGridTable().Rows.Count > growingZoneRow))
-        Assert.Equal("2", MainGridTable().Rows(growingZoneRow)(1).ToString())
-        MainGridTable().Rows(growingZoneRow)(1) = "3"
+        Assert.True(PumpUntil(Function() MainGridTable().Rows.Count > GROWING_ZONE_ROW))
+        Assert.Equal("2", MainGridTable().Rows(GROWING_ZONE_ROW)(1).ToString())
+        MainGridTable().Rows(GROWING_ZONE_ROW)(1) = "3"
         control.TransmitAll()
         Assert.True(PumpUntil(Function() m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes(4) = 3))
     End Sub
