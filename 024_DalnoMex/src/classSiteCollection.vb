@@ -376,7 +376,13 @@ Partial Public Class Utilities
 
         lpFileName = modConsts.SpecialSkinFolder & "\Cursors\" & "busyCursor.cur"
 
-        ptrCursor = LoadCursorFromFile(lpFileName)
+        Try
+            ptrCursor = LoadCursorFromFile(lpFileName)
+        Catch ex As Exception
+            ' No user32 here (Mono): the default cursor, as for a file that fails to load.
+            WriteErrorToFile("Functions", "SetBusyCursor", 0, 0, "Error loading cursor from file.", 0, False, "", False)
+            Return Cursors.Default
+        End Try
         ' A copy of the default cursor is kept in SavedCursor on every call, including when the
         ' file fails to load.
         SavedCursor = System.Drawing.Icon.FromHandle(Cursors.Default.CopyHandle())
