@@ -47,6 +47,8 @@ Public Class frmFarmName
         ' Blank or unchanged names are not saved; an unchanged name just closes.
         If Trim(txtFarmName.Text) <> "" And Trim(txtFarmName.Text) <> config_set.global_set(config_set.comm_set.conn_type) Then
             config_set.global_set(config_set.comm_set.conn_type) = Trim(txtFarmName.Text)
+            ' Saved now: the program's close keeps the farm name that Config.xml holds.
+            config_set.Save()
 
             g_frmMainForm.SetApplicationCaption(True)
             mySite.ChangeFarmName(old_farm_name)
