@@ -64,9 +64,10 @@ Public Class frmNewPreferences
     End Function
 
     ''' <summary>
-    ''' Sets one setting inside the boxed structure, storing each changed inner structure back.
+    ''' Sets one setting inside the boxed structure, storing each changed inner structure back. The boxes
+    ''' are held as ValueType: VB copies a structure boxed in an Object at each pass.
     ''' </summary>
-    Private Shared Sub SetValue(ByVal Owner As Object, ByVal Path() As FieldInfo, ByVal Index As Integer, ByVal Text As String)
+    Private Shared Sub SetValue(ByVal Owner As ValueType, ByVal Path() As FieldInfo, ByVal Index As Integer, ByVal Text As String)
         Dim field As FieldInfo = Path(Index)
         If Index = Path.Length - 1 Then
             Dim newValue As Object
@@ -77,14 +78,14 @@ Public Class frmNewPreferences
             End If
             field.SetValue(Owner, newValue)
         Else
-            Dim inner As Object = field.GetValue(Owner)
+            Dim inner As ValueType = CType(field.GetValue(Owner), ValueType)
             SetValue(inner, Path, Index + 1, Text)
             field.SetValue(Owner, inner)
         End If
     End Sub
 
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
-        Dim boxed As Object = config_set.Preferences_set
+        Dim boxed As ValueType = config_set.Preferences_set
         For i As Integer = 0 To m_listPaths.Count - 1
             Try
                 SetValue(boxed, m_listPaths(i), 0, CStr(grdSettings.Rows(i).Cells(1).Value))
