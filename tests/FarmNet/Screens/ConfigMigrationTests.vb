@@ -1,0 +1,42 @@
+Imports System.IO
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' The steps with which modMain.LoadApplicationConfig_Set brings a Config.xml of an older version
+''' up to date before reading it.
+''' </summary>
+<Collection("WinForms")>
+Public Class ConfigMigrationTests
+
+    <Fact>
+    Public Sub AnOlderConfigIsBroughtUpToDate()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "farmnet_cfg_" & Guid.NewGuid().ToString("N")) & "\"
+        modConsts.SettingFolder = folder
+        Directory.CreateDirectory(folder)
+        ' 4.04: control_set moves to the end; 4.09: the farm name; the old serial house mask (5:
+        ' houses 1 and 3); 4.15: the collect resolution as a number.
+        File.WriteAllText(folder & "Config.xml",
+            <Config>
+                <control_set><search_image_settings><controllers_image_settings>
+                    <comm_type_image_setting>Serial</comm_type_image_setting>
+                    <num_of_controllers>2</num_of_controllers><exist_controllers>5</exist_controllers>
+                </controllers_image_settings></search_image_settings></control_set>
+                <global_set><CurrentFarmName>Old Farm</CurrentFarmName><languageIndex>ENGLISH</languageIndex></global_set>
+                <main_screen_set><CollectResolution>3</CollectResolution></main_screen_set>
+            </Config>.ToString())
+
+        ProgramWindow.Restart()
+
+        Dim saved As XElement = XElement.Load(folder & "Config.xml")
+        Assert.Equal("control_set", saved.Elements().Last().Name.LocalName)
+        Assert.Equal("Ten_Minutes", saved.<main_screen_set>.<CollectResolution>.Value)
+        Assert.Equal(COLLECT_RESULOTION.Ten_Minutes, FarmNet.modGlobals.config_set.main_screen_set.CollectResolution)
+        Assert.Equal(New Byte() {1, 3}, FarmNet.modGlobals.config_set.SiteHousesImageForLocalConnection_Set.HousesIDs.ToArray())
+        ' The loaded file is kept as the archive copy, the one read when Config.xml does not parse.
+        File.WriteAllText(folder & "Config.xml", "<Config><global_set>")
+        Assert.Equal(COLLECT_RESULOTION.Ten_Minutes, ProgramWindow.Restart().main_screen_set.CollectResolution)
+        Directory.Delete(folder, True)
+    End Sub
+
+End Class

@@ -1,0 +1,84 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' The internet farm list (frmConnectInternet, frmAddListInternet) and the records clsFarmListDB
+''' keeps in DB\FarmList.DB.
+''' </summary>
+<Collection("WinForms")>
+Public Class FarmListTests
+
+    Private Const INTERNET_CONFIG As String = "<Config><global_set><languageIndex>ENGLISH</languageIndex></global_set><comm_set><conn_type>Internet</conn_type></comm_set>" &
+        "<Preferences_set><comm_set><internet_comm_params><DirectInternetConnection>true</DirectInternetConnection><DirectInternetConnectionActive>true</DirectInternetConnectionActive></internet_comm_params></comm_set></Preferences_set></Config>"
+
+    ''' <summary>
+    ''' Add on the farm list opens the record dialog modally; a farm without a name is refused
+    ''' (the message, nothing saved), one with a name is kept and read again at the next start.
+    ''' </summary>
+    <Fact>
+    Public Sub AnInternetFarmIsAddedOnlyWithAName()
+        Using program As New ProgramWindow(INTERNET_CONFIG)
+            program.Click("btnInternet")
+            Dim list As Form = ProgramWindow.OpenForm("frmConnectInternet")
+            Assert.NotNull(list)
+            Dim refused As Boolean = False
+            ProgramWindow.WhenShown("frmAddListInternet", Sub(add)
+                                                              ProgramWindow.Find(Of TextBox)(add, "txtDirectIP").Text = "127.0.0.1"
+                                                              ProgramWindow.Find(Of TextBox)(add, "txtDirectPort").Text = "5001"
+                                                              ProgramWindow.WhenShown("MessageBoxForm", Sub(box)
+                                                                                                            refused = True
+                                                                                                            box.Close()
+                                                                                                            ProgramWindow.WhenShown("frmAddListInternet", Sub(again)
+                                                                                                                                                              ProgramWindow.Find(Of TextBox)(again, "txtFarmName").Text = "North Farm"
+                                                                                                                                                              ProgramWindow.Find(Of Button)(again, "cmdOk").PerformClick()
+                                                                                                                                                          End Sub)
+                                                                                                        End Sub)
+                                                              ProgramWindow.Find(Of Button)(add, "cmdOk").PerformClick()
+                                                          End Sub)
+            list.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnAddRecord").PerformClick()
+            Assert.True(refused)
+
+            Dim farms As New FarmNet.clsFarmListDB
+            farms.LoadDB()
+            farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.DirectInternetList
+            Dim records As DataTable = farms.GetActiveListData(FarmNet.clsFarmListDB.enumFieldNames.FarmName, FarmNet.clsFarmListDB.enumFieldNames.DirectIP, FarmNet.clsFarmListDB.enumFieldNames.DirectPort)
+            Assert.Equal(1, records.Rows.Count)
+            Assert.Equal({"North Farm", "127.0.0.1", "5001"}, records.Rows(0).ItemArray.Select(Function(v) CStr(v)).ToArray())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A record begun and never saved is dropped when the list changes; a deleted record leaves the
+    ''' file.
+    ''' </summary>
+    <Fact>
+    Public Sub FarmListRecords()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "farmlist_" & Guid.NewGuid().ToString("N")) & "\"
+        Directory.CreateDirectory(folder)
+        modConsts.DBFolder = folder
+        File.WriteAllText(folder & "FarmList.DB", "<NewDataSet><ModemList><RecordID>1</RecordID><Farm_Name>Old</Farm_Name><Farm_Phone>123</Farm_Phone><NewRowIndicator>False</NewRowIndicator></ModemList></NewDataSet>")
+        Dim farms As New FarmNet.clsFarmListDB
+        farms.LoadDB()
+        farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.ModemList
+        Assert.Equal(1, farms.NofRecordsInActiveList)
+
+        farms.SetCurrentRecord(-1)
+        farms.FarmName = "Unsaved"
+        Assert.Equal(2, farms.NofRecordsInActiveList)
+        farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.DirectInternetList
+        farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.ModemList
+        Assert.Equal(1, farms.NofRecordsInActiveList)
+
+        farms.SetCurrentRecord(1)
+        Assert.Equal("123", farms.FarmPhone)
+        farms.DeleteRecord(1)
+        Dim again As New FarmNet.clsFarmListDB
+        again.LoadDB()
+        again.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.ModemList
+        Assert.Equal(0, again.NofRecordsInActiveList)
+        Directory.Delete(folder, True)
+    End Sub
+
+End Class

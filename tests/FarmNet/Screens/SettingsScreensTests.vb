@@ -1,0 +1,122 @@
+Imports System.Windows.Forms
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' The settings screens run as a user runs them from the main window's menus; each change is read
+''' back as the next start reads Setting\Config.xml.
+''' </summary>
+<Collection("WinForms")>
+Public Class SettingsScreensTests
+
+    Private Const LOCAL_CONFIG As String = "<Config><global_set><languageIndex>ENGLISH</languageIndex></global_set><comm_set><conn_type>LocalSerial</conn_type></comm_set></Config>"
+
+    <Fact>
+    Public Sub TheChosenLanguageIsKept()
+        Using program As New ProgramWindow
+            program.Click("LanguageToolStripMenuItem")
+            Dim frm As Form = ProgramWindow.OpenForm("frmLanguage")
+            frm.Controls.OfType(Of ComboBox)().First().SelectedItem = Lang.SPANISH
+            frm.Controls.OfType(Of Button)().First().PerformClick()
+            Assert.Equal(Lang.SPANISH, ProgramWindow.Restart().global_set.languageIndex)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheNetworkSetupIsKept()
+        Using program As New ProgramWindow(LOCAL_CONFIG)
+            program.Click("NetworkSetupToolStripMenuItem")
+            Dim frm As Form = ProgramWindow.OpenForm("frmNetworkSetup")
+            ProgramWindow.Find(Of ComboBox)(frm, "cmbConnection").SelectedIndex = 2
+            ProgramWindow.Find(Of Button)(frm, "btnOk").PerformClick()
+            Assert.Equal(Utilities.TransportDevices.Internet, CType(ProgramWindow.Restart().comm_set.conn_type, Utilities.TransportDevices))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheCustomizedMainScreenIsKept()
+        Using program As New ProgramWindow
+            ProgramWindow.WhenShown("frmScreenSetup", Sub(frm)
+                                                          frm.Controls.OfType(Of CheckBox)().First().Checked = True
+                                                          frm.Controls.OfType(Of Button)().First().BackColor = Color.Red
+                                                          frm.AcceptButton.PerformClick()
+                                                      End Sub)
+            program.Member(Of ToolStripItem)(program.Main, "CustomizeMainScreenToolStripMenuItem").Enabled = True
+            program.Click("CustomizeMainScreenToolStripMenuItem")
+            Dim config As FarmNet.Config = ProgramWindow.Restart()
+            Dim ct As Integer = config.comm_set.conn_type
+            Assert.True(config.main_screen_set.cust_main_screen(ct))
+            Assert.Equal(Color.Red.ToArgb, config.main_screen_set.FirstColor(ct))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' No menu item opens the preferences any more (the designer holds none for its handler); the
+    ''' form is made as mfrmMain.ShowPreferences makes it.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEditedPreferenceIsKeptAndAWrongValueRefused()
+        Using program As New ProgramWindow
+            Using frm As Form = CType(Activator.CreateInstance(ProgramWindow.ProgramType("frmNewPreferences")), Form)
+                frm.Show()
+                Dim grid As DataGridView = frm.Controls.OfType(Of DataGridView)().First()
+                Dim row As DataGridViewRow = grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value).EndsWith("DirectInternetConnectionActive"))
+                row.Cells(1).Value = "abc"
+                Dim refused As Boolean = False
+                ProgramWindow.WhenShown("MessageBoxForm", Sub(box)
+                                                              refused = True
+                                                              box.Close()
+                                                          End Sub)
+                frm.AcceptButton.PerformClick()
+                Assert.True(refused)
+                row.Cells(1).Value = "True"
+                Application.DoEvents()
+                frm.AcceptButton.PerformClick()
+            End Using
+            Assert.True(ProgramWindow.Restart().Preferences_set.comm_set.internet_comm_params.DirectInternetConnectionActive)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Set Block Size opens behind the technician password; the size is saved when the program
+    ''' closes (mfrmMain.DoApplicationCloseAction, as its shutdown countdown runs it).
+    ''' </summary>
+    <Fact>
+    Public Sub TheBlockSizeIsSetBehindTheTechnicianPassword()
+        Using program As New ProgramWindow
+            ProgramWindow.WhenShown("frmPassword", Sub(pwd)
+                                                       ProgramWindow.Find(Of TextBox)(pwd, "txtPassword").Text = "wrong"
+                                                       ProgramWindow.WhenShown("MessageBoxForm", Sub(box) box.Close())
+                                                       ProgramWindow.Find(Of Button)(pwd, "btnOK").PerformClick()
+                                                   End Sub)
+            program.Click("SetBlockSizeToolStripMenuItem")
+            Assert.Null(Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmBlockSize"))
+
+            ProgramWindow.WhenShown("frmPassword", Sub(pwd)
+                                                       ProgramWindow.Find(Of TextBox)(pwd, "txtPassword").Text = "farmnet1969"
+                                                       ProgramWindow.Find(Of Button)(pwd, "btnOK").PerformClick()
+                                                   End Sub)
+            program.Click("SetBlockSizeToolStripMenuItem")
+            Dim frm As Form = ProgramWindow.OpenForm("frmBlockSize")
+            ProgramWindow.Find(Of TextBox)(frm, "txtBlockSize").Text = "128"
+            ProgramWindow.Find(Of Button)(frm, "btnSave").PerformClick()
+            program.Main.GetType().GetMethod("DoApplicationCloseAction", ProgramWindow.FLAGS).Invoke(program.Main, Nothing)
+            Assert.Equal(128, CInt(ProgramWindow.Restart().comm_set.block_size))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheFarmNameIsKept()
+        Using program As New ProgramWindow(LOCAL_CONFIG)
+            program.Member(Of ToolStripItem)(program.Main, "FarmNameToolStripMenuItem").Enabled = True
+            program.Click("FarmNameToolStripMenuItem")
+            Dim frm As Form = ProgramWindow.OpenForm("frmFarmName")
+            ProgramWindow.Find(Of TextBox)(frm, "txtFarmName").Text = "North Farm"
+            ProgramWindow.Find(Of Button)(frm, "btnSave").PerformClick()
+            program.Main.GetType().GetMethod("DoApplicationCloseAction", ProgramWindow.FLAGS).Invoke(program.Main, Nothing)
+            Dim config As FarmNet.Config = ProgramWindow.Restart()
+            Assert.Equal("North Farm", CStr(config.global_set(CType(config.comm_set.conn_type, Utilities.TransportDevices))))
+        End Using
+    End Sub
+
+End Class
