@@ -14,13 +14,13 @@ Partial Public Class Utilities
         GPRS_CELLULAR
         MODEM_INTERNET_
         Platinum_Connection
-        RemoteSerial
         Zigbee3x
         SERIAL_PORT_ = Serial
         SerialPort = Serial
         LocalSerial = Serial
         Comm = Serial
         MODEM_ = Modem
+        RemoteSerial = Modem
         TCP_IP = Internet
         Ethernet = Internet
         DEMO_ = Demo
