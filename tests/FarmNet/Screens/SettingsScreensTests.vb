@@ -27,9 +27,11 @@ Public Class SettingsScreensTests
         Using program As New ProgramWindow(LOCAL_CONFIG)
             program.Click("NetworkSetupToolStripMenuItem")
             Dim frm As Form = ProgramWindow.OpenForm("frmNetworkSetup")
-            ProgramWindow.Find(Of ComboBox)(frm, "cmbConnection").SelectedIndex = 2
+            ProgramWindow.Find(Of ComboBox)(frm, "cmbConnection").SelectedIndex = 1
             ProgramWindow.Find(Of Button)(frm, "btnOk").PerformClick()
-            Assert.Equal(Utilities.TransportDevices.Internet, CType(ProgramWindow.Restart().comm_set.conn_type, Utilities.TransportDevices))
+            Dim config As FarmNet.Config = ProgramWindow.Restart()
+            Assert.Equal(Utilities.TransportDevices.Modem, CType(config.comm_set.conn_type, Utilities.TransportDevices))
+            Assert.Equal("", CStr(config.global_set(CType(config.comm_set.conn_type, Utilities.TransportDevices))))
         End Using
     End Sub
 
