@@ -100,6 +100,8 @@ Public Class clsHotKeysManager
                 Try
                     If entry.Table.ReadData(CByte(entry.HouseID), 0US) Then
                         entry.Table.CopyData(DataDirection.TransferFromRotem)
+                        ' As a table read: the rows and columns follow what was read.
+                        entry.Table.SetRowsAndColsNum()
                         boolReadOK = True
                     End If
                 Catch ex As Exception

@@ -111,6 +111,9 @@ Public Class MainWindowEventsTests
         Dim frm As Form = Shown("FrmHotKeys")
         Assert.NotNull(frm)
         Assert.Equal(CInt(item.Tag), m_objProgram.Program.Member(Of Integer)(frm, "HotKeyNumber"))
+        ' The house's reading is laid out in the window's grid.
+        Dim grid As DataGridView = ProgramWindow.Find(Of DataGridView)(frm, "datagrid")
+        Assert.NotNull(ProgramWindow.WaitFor(Function() If(grid.Rows.Count > 0 AndAlso grid.Columns.Count > 1, grid, Nothing), 15))
         frm.Close()
     End Sub
 
