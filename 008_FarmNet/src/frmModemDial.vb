@@ -29,7 +29,8 @@ Friend Class frmModemDial
         btnEditRecord.Text = Language("COMMON_Modem_ToolTip5")
         btnExit.Text = Language("COMMON_Modem_ToolTip6")
         Me.TopMost = True
-        EnableRecordButtons()
+        ' Bound again now that the form lays out its grid: the columns and the current row are there.
+        ReloadGrid()
     End Sub
 
     Private Sub ReloadGrid()
@@ -62,7 +63,7 @@ Friend Class frmModemDial
         btnHangUp.Enabled = mySite IsNot Nothing AndAlso mySite.CommunicationStatusIsConnect
     End Sub
 
-    Private Sub FarmListGrid_SelectionChanged(sender As Object, e As EventArgs) Handles FarmListGrid.SelectionChanged
+    Private Sub FarmListGrid_SelectionChanged(sender As Object, e As EventArgs) Handles FarmListGrid.SelectionChanged, FarmListGrid.CellClick
         SelectCurrentRow()
     End Sub
 
