@@ -355,9 +355,6 @@ Partial Public MustInherit Class cController
             If Not ForNewHistory Or SpecialHistoryTable() Then
                 WriteLoggerFile("cController", "ConvertTableRawDataToGridView", 0, 0, "Add Rows And Columns To Datatable", 0, modGlobals.config_set.DebugSet.LogStandardTableRead, True, "", False, False)
                 modGlobals.TableObj.AddRowsAndColumnsToDatatable(m_dtObjTableData)
-                ' Mono's grid makes no columns for those a bound table gains later: bind it again.
-                modGlobals.g_frmMainForm.dogGrid.DataSource = Nothing
-                modGlobals.g_frmMainForm.dogGrid.DataSource = modGlobals.g_frmMainForm.dt_tables
             End If
 
             Try
@@ -367,6 +364,10 @@ Partial Public MustInherit Class cController
                 WriteErrorToFile("cController", "ConvertTableRawDataToGridView", ControlNumber, modGlobals.TableObj.TableCmd, "Failed to convert data from structure to data table: " & ex.ToString(), 0, False, "", False)
                 Return False
             End Try
+            ' Mono's grid makes no columns for those a bound table gains later (the new columns, or a
+            ' history's copied in): bind it again.
+            modGlobals.g_frmMainForm.dogGrid.DataSource = Nothing
+            modGlobals.g_frmMainForm.dogGrid.DataSource = modGlobals.g_frmMainForm.dt_tables
 
             Try
                 modGlobals.dogFormat1.Initialize(modGlobals.g_frmMainForm.dt_tables)

@@ -265,8 +265,8 @@ Partial Friend Class clsSite
 			Dim TabName As String
 
 
-			' When no tabs exist, nothing is added or removed.
-			If g_frmMainForm.HousesSettingTablesTabs.TabPages.Count = 0 Then Exit Sub
+			' When no tabs exist, nothing is removed; the first house's tab is added below.
+			If g_frmMainForm.HousesSettingTablesTabs.TabPages.Count = 0 And AddRemoveTab = _AddRemoveSettingTab.RemoveTab Then Exit Sub
 
 
 			Try

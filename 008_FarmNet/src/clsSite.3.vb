@@ -370,6 +370,9 @@ Partial Friend Class clsSite
 
             m_objControllerInProcess.Value.BuildMenu()
 
+            ' The loaded house gets its setting tab, as a reconnected house does.
+            UpdateSettingTabs(m_objControllerInProcess.Value.ControlNumber, _AddRemoveSettingTab.AddTab)
+
             m_enumSreachProcessState = SearchProcessStates.GetNextController
 
         Catch ex As Exception

@@ -19,8 +19,7 @@ Public Class Control282Tests
     Private Const TEMPERATURE_CURVE As Integer = 30
     Private Const CURVE_SIZE As Integer = 242
     Private Const CURVE_RECORD As Integer = 22
-
-    Private Const NEEDS_TABLE_WINDOW As String = "the table window's layout (SetGUILayout) asks for the house tab the site adds when a house goes into setting mode"
+    Private Const HISTORY_TEMPERATURE As Integer = 83
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "c282_" & Guid.NewGuid().ToString("N")) & "\"
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -56,6 +55,7 @@ Public Class Control282Tests
                     <Table Command="30" Size=<%= CURVE_SIZE %>/>
                     <Table Command="11" Size="2"/>
                     <Table Command="13" Size="2"/>
+                    <Table Command="83" Size="960"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -63,7 +63,7 @@ Public Class Control282Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        m_frmMain.Close()
+        m_frmMain.Hide()
         m_frmMain.Dispose()
         m_objCommunication.Disconnect()
         m_objStandIn.Stop()
@@ -105,7 +105,11 @@ Public Class Control282Tests
     ''' </summary>
     Private Shared Sub FocusOn(control As FarmNet.cControl2_82)
         Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(Nothing)
+        control.ColumnIndexInMainScreenGrid = 1
         site.m_objHouseInFocus = site.controllers_list.AddLast(control)
+        ' The house's setting tab, as the site adds it once the house is loaded.
+        Dim addTab As MethodInfo = site.GetType().GetMethod("UpdateSettingTabs", BindingFlags.Instance Or BindingFlags.NonPublic)
+        addTab.Invoke(site, {CInt(CONTROLLER_ID), [Enum].ToObject(addTab.GetParameters()(1).ParameterType, 0)})
     End Sub
 
     ''' <summary>Pumps the window messages (the timer's ticks) until the condition holds.</summary>
@@ -140,7 +144,7 @@ Public Class Control282Tests
     ''' Control > Temperature Curve as the menu opens it: the curve read from the controller fills the
     ''' main window's table grid; an edit there goes back with Send.
     ''' </summary>
-    <Fact(Skip:=NEEDS_TABLE_WINDOW)>
+    <Fact>
     Public Sub TemperatureCurveOpensInTheTableGridAndSendsTheEdit()
         Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMPERATURE_CURVE).Bytes
         BitConverter.GetBytes(1S).CopyTo(bytes, CURVE_RECORD)
@@ -149,6 +153,8 @@ Public Class Control282Tests
         Next
         Dim control As FarmNet.cControl2_82 = Controller282()
         FocusOn(control)
+        ' The Setting button: the table screen in place of the main screen.
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
 
         control.SetReferenceToRequestedControllerTable("CONTROL", "Temperature Curve", "Temperature Curve", New List(Of TableGridEventsHandlerDefinition))
         Dim dt_tables As DataTable = CType(MainFormField("dt_tables"), DataTable)
@@ -156,12 +162,40 @@ Public Class Control282Tests
         Assert.IsType(Of Belrirel.TemperatureCurve)(FarmNet.modGlobals.TableObj)
         Assert.Equal(31.0, CDbl(dt_tables.Rows(0)(2)), 1)
         Dim dogGrid As DataGridView = CType(MainFormField("_dogGrid"), DataGridView)
-        Assert.True(Pumped(Function() control.ReadingTableProcessState() <> ReadWriteTablesStates.READING_NONE_HISTROY_DONE), "state " & control.ReadingTableProcessState().ToString)
-        Assert.True(dogGrid.Columns.Count = 6, "columns " & dogGrid.Columns.Count & " state " & control.ReadingTableProcessState().ToString)
+        Assert.True(Pumped(Function() dogGrid.Columns.Count = 6), "columns " & dogGrid.Columns.Count & " state " & control.ReadingTableProcessState().ToString)
+        ' Laid out in the house's tab: the grid is shown.
+        Assert.True(dogGrid.Visible, "state " & control.ReadingTableProcessState().ToString)
 
         dt_tables.Rows(0)(2) = "28"
         control.TransmitAll()
         Assert.True(Pumped(Function() BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMPERATURE_CURVE).Bytes, CURVE_RECORD + 2 + 4) = 28.0F), "state " & control.ReadingTableProcessState().ToString)
+        Assert.True(Pumped(Function() control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED), "state " & control.ReadingTableProcessState().ToString)
+    End Sub
+
+    ''' <summary>
+    ''' History > Temperature as the menu opens it: the site's history manager reads the days up to
+    ''' the growth day into the table grid; the Graph button charts them.
+    ''' </summary>
+    <Fact>
+    Public Sub TemperatureHistoryIsShownAndCharted()
+        BitConverter.GetBytes(2S).CopyTo(m_objStandIn.Controllers(CONTROLLER_ID).Tables(13).Bytes, 0)
+        Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(HISTORY_TEMPERATURE).Bytes
+        ' A day's record: minimum, average, maximum.
+        For i As Integer = 0 To 5
+            BitConverter.GetBytes(20.0F + i).CopyTo(history, 4 * i)
+        Next
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        FocusOn(control)
+
+        control.SetReferenceToRequestedControllerTable("HISTORY", "Temperature", "Temperature", New List(Of TableGridEventsHandlerDefinition))
+        Assert.True(Pumped(Function() CType(MainFormField("dt_tables"), DataTable).Rows.Count > 1))
+        Assert.Equal("24.0", CType(MainFormField("dt_tables"), DataTable).Rows(1)(2).ToString)
+        Dim formsBefore As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+        control.LoadChart()
+        Dim chart As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not formsBefore.Contains(f))
+        Assert.NotNull(chart)
+        chart.Close()
+        chart.Dispose()
     End Sub
 
     ''' <summary>
