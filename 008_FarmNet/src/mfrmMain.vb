@@ -51,7 +51,7 @@ Partial Friend Class mfrmMain
 
 
     'hide controllers that are abandoned
-    Private m_intChangedTab As Integer
+    Private m_intChangedTab As Integer = -1
     Private m_intPreviousTab As Integer
     Private m_objDataOfAbandonedContoller As DalnoMex.ControllerInfo
     Private m_objDataOfSelectedContoller As DalnoMex.ControllerInfo
