@@ -38,6 +38,7 @@ Partial Friend Class mfrmMain
             m_treeViewCtrlSubMenuItems.Dock = DockStyle.Fill
             m_treeViewCtrlSubMenuItems.ImageList = ImageListTablesMenu
             PanelTablesMenu.Controls.Add(m_treeViewCtrlSubMenuItems)
+            AddHandler m_treeViewCtrlSubMenuItems.AfterSelect, AddressOf TablesMenuAfterSelect
         End If
         If mySite Is Nothing OrElse mySite.m_objHouseInFocus Is Nothing Then Exit Sub
         Dim control As cController = mySite.m_objHouseInFocus.Value
@@ -73,6 +74,19 @@ Partial Friend Class mfrmMain
             PanelTablesMenu.Width = m_intMenuWidth
             m_boolResetMenuWidth = False
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A table chosen in the tables menu (a node under a main menu) is requested from the house in
+    ''' focus.
+    ''' </summary>
+    Private Sub TablesMenuAfterSelect(sender As Object, e As TreeViewEventArgs)
+        If e.Node Is Nothing OrElse e.Node.Parent Is Nothing Then Exit Sub
+        m_strLastMainMenuSelectedKey = e.Node.Parent.Name
+        m_strSelectedTableKey = e.Node.Name
+        m_strSelectedTableName = e.Node.Text
+        m_objListSettingTablesGridEventRequest.Clear()
+        mySite.SettingModeRequest(m_strLastMainMenuSelectedKey, m_strSelectedTableKey, m_strSelectedTableName, m_objListSettingTablesGridEventRequest)
     End Sub
 
     ''' <summary>
