@@ -533,6 +533,9 @@ Partial Public MustInherit Class cController
             Case ControllerType.RFS2
                 m_strControlTypeLanguageFile += "LANGUAGE_RFS6.CSV"
 
+            Case ControllerType.HighLayerPlatinum
+                m_strControlTypeLanguageFile += "LANGUAGE_PLATINUM_PRO.CSV"
+
         End Select
 
         Try
