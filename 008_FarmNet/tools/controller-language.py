@@ -104,3 +104,19 @@ if __name__ == '__main__':
        sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
        sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb')) + glob.glob(os.path.join(src, 'cControl_40*.vb'))) +
        [os.path.join(src, f) for f in ('2.23_Control.vb', 'Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.12.vb')], extra)
+
+    # LANGUAGE_PLATINUM_PRO.CSV: the Platinum Pro family (cControl_PlatinumPro): the menus and tables
+    # of PlatinumProTableFactory (the keys it registers a menu at a time, in its order), the texts of
+    # 018 and of the controller's FarmNet files.
+    pp = os.path.join(root, '018_PlatinumPro', 'src')
+    factory = open(os.path.join(pp, 'PlatinumProTableFactory.vb'), encoding='utf-8-sig').read()
+    def factory_keys(menu):
+        keys = []
+        for k in re.findall(r'Add\("\[' + menu.upper() + r'\]->([^"]+)"', factory):
+            if k not in keys: keys.append(k)
+        return keys
+    write(os.path.join(here, '..', 'src', 'LanguageFiles', 'LANGUAGE_PLATINUM_PRO.CSV'),
+          [(m, factory_keys(m)) for m in ('Control', 'Device', 'Management', 'Scale', 'History', 'Test', 'Service', 'Installation')],
+          sorted(f for f in glob.glob(os.path.join(pp, '**', '*'), recursive=True) if f.lower().endswith('.vb')) +
+          sorted(glob.glob(os.path.join(src, 'cControl_PlatinumPro*.vb')) + glob.glob(os.path.join(src, 'frmRelaysLayout*.vb'))) +
+          [os.path.join(src, f) for f in ('RelayTestFormLayout.vb', '_Cntrls_RelayTestContainer.vb')])
