@@ -28,7 +28,7 @@ Public Class ControllersCommandsTests
 
     ''' <summary>
     ''' The section is found under the type's name as the site holds it (Platinum3_082_AC2000CO2 is PLATINUM_2_82,
-    ''' Classic_Platinum_23 is PlatinumPlus), and a firmware takes the newest version not above it.
+    ''' Classic_Platinum_23 is PlatinumPlus, PLATINUM_PRO is HighLayerPlatinum), and a firmware takes the newest version not above it.
     ''' </summary>
     <Fact>
     Public Sub ShippedFileGivesThe282Ac2000And40xTheirTables()
@@ -39,7 +39,8 @@ Public Class ControllersCommandsTests
             For Each found In {New Object() {ControllerType.Platinum3_082_AC2000CO2, 2, 82, 5, 126, 164S, 6S},
                                New Object() {ControllerType.AC2000Breeder, 8, 10, 0, 18, 31S, 4S},
                                New Object() {ControllerType.Classic_Platinum_23, 4, 7, 1, 121, 220S, 11S},
-                               New Object() {ControllerType.Classic_Platinum_23, 4, 5, 3, 105, 17S, 5S}}
+                               New Object() {ControllerType.Classic_Platinum_23, 4, 5, 3, 105, 17S, 5S},
+                               New Object() {ControllerType.PLATINUM_PRO, 5, 10, 2, 121, 76S, 5S}}
                 Dim root As New XElement("CommandsSet")
                 Utilities.GetControllerCommandsData(root, CType(found(0), ControllerType), CShort(found(1)), CShort(found(2)), CShort(found(3)), -1)
                 size = 0

@@ -7,7 +7,8 @@ Imports Xunit
 ''' A Platinum Pro house as the site loads it (CreateMainScreenObject, the signature, the
 ''' configuration download, ReceiveOnce, LoadControllerSucceded) through the program's own
 ''' cControl_PlatinumPro, with the main window up, against the controller stand-in set to a
-''' Platinum Pro controller (type 20). Every table is given 1024 bytes and layout version 1.
+''' Platinum Pro controller (type 20), the tables' layout versions from the shipped
+''' DB\ControllersCommands.DB. Every table is given 1024 bytes.
 ''' </summary>
 <Collection("WinForms")>
 Public Class PlatinumProHouseTests
@@ -28,11 +29,9 @@ Public Class PlatinumProHouseTests
         ' configuration download test; the rest 1024 bytes.
         Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
-        Dim commands As New XElement("CommandsSet")
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
             controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %> RecordSize=<%= If(intCommand = TEMPERATURE_HISTORY, 16, 1) %>/>)
-            commands.Add(New XElement("Command_" & intCommand, <Size><%= intSize %></Size>, <Version><%= If(intCommand = TEMPERATURE_HISTORY, 2, 1) %></Version>))
         Next
         m_objProgram = New ProgramController(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
@@ -49,6 +48,11 @@ Public Class PlatinumProHouseTests
         m_objControl.IsBigEndian = False
         m_objControl.CtrlMemoryVersion = 26
         m_objControl.InitTablePreferencesBasicData()
+        ' LoadControllerCommandsData: the section of the shipped file for the type and version.
+        Dim commands As New XElement("CommandsSet")
+        With m_objControl.ControllerInfo
+            Utilities.GetControllerCommandsData(commands, .ControllerType, .ControllerVersionMajor, .ControllerVersionMinor, .ControllerVersionRevision, .ControllerMemoryVersion)
+        End With
         m_objControl.CommandsData = commands
         m_objControl.CreateMainScreenObject()
         m_objMainScreen = New clsMainScreenParametersManager(modConsts.LanguageFolder & "LanguageMainScreen.CSV", Lang.ENGLISH)
@@ -72,9 +76,10 @@ Public Class PlatinumProHouseTests
 
     <Fact>
     Public Sub TheMainScreenShowsTheHousesGrowthDay()
-        ' Version 1: alarms (12 bytes), daily feed, water and weight, pressure, target, flock, day.
+        ' Version 5: alarms (12 bytes), daily feed, water, weight, wind speed, WOD pressure (4 bytes
+        ' each), pressure, target, flock, day.
         Dim bytes(1023) As Byte
-        BitConverter.GetBytes(CShort(23)).CopyTo(bytes, 30)
+        BitConverter.GetBytes(CShort(23)).CopyTo(bytes, 38)
         m_objProgram.StandIn.Controllers(ID).Tables(MAIN_SCREEN).Bytes = bytes
 
         Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, m_objControl.ReadAndDisplayMainScreenData())
