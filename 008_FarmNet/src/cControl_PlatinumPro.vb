@@ -26,6 +26,12 @@ Partial Public Class cControl_PlatinumPro
         m_objMain_Screen = New PlatinumPro.MainScreen
     End Sub
 
+    Protected Overrides ReadOnly Property MainScreen As Object
+        Get
+            Return m_objMain_Screen
+        End Get
+    End Property
+
     ''' <summary>
     ''' The configuration is loaded (system config, groups, IO map, install data) for this controller.
     ''' </summary>
