@@ -115,8 +115,13 @@ if __name__ == '__main__':
         for k in re.findall(r'Add\("\[' + menu.upper() + r'\]->([^"]+)"', factory):
             if k not in keys: keys.append(k)
         return keys
+    # Its base class (BasePlatinumController, cController.12) and table base (cPlatinumTable) ask
+    # for texts too; the hot key captions are keys handed to m_listStrHotHeysCaptionKeys.
+    sources = (sorted(f for f in glob.glob(os.path.join(pp, '**', '*'), recursive=True) if f.lower().endswith('.vb')) +
+               sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
+               sorted(glob.glob(os.path.join(src, 'cControl_PlatinumPro*.vb')) + glob.glob(os.path.join(src, 'frmRelaysLayout*.vb'))) +
+               [os.path.join(src, f) for f in ('RelayTestFormLayout.vb', '_Cntrls_RelayTestContainer.vb', 'cController.12.vb')])
+    captions = [k for f in sources for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"(\w+)"\)', open(f, encoding='utf-8-sig', errors='replace').read())]
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'LANGUAGE_PLATINUM_PRO.CSV'),
           [(m, factory_keys(m)) for m in ('Control', 'Device', 'Management', 'Scale', 'History', 'Test', 'Service', 'Installation')],
-          sorted(f for f in glob.glob(os.path.join(pp, '**', '*'), recursive=True) if f.lower().endswith('.vb')) +
-          sorted(glob.glob(os.path.join(src, 'cControl_PlatinumPro*.vb')) + glob.glob(os.path.join(src, 'frmRelaysLayout*.vb'))) +
-          [os.path.join(src, f) for f in ('RelayTestFormLayout.vb', '_Cntrls_RelayTestContainer.vb')])
+          sources, captions)
