@@ -508,14 +508,14 @@ Public Class frmNewHistoryBrowser
             HouseNumber = 1
             Dim CollectDBText As String = "CollectDB"
 
-            For Each file As System.IO.FileInfo In New System.IO.DirectoryInfo(CollectResultFolder).GetFiles("*.rdb", System.IO.SearchOption.AllDirectories)
+            For Each file As System.IO.FileInfo In New System.IO.DirectoryInfo(CollectResultFolder).GetFiles("*.RDB", System.IO.SearchOption.AllDirectories)
                 ' Each file has its own Try, so one unreadable database shows its message and the
                 ' scan carries on with the next file.
                 Try
                     ' Any file whose folder path contains "\Archive" is skipped. This is a
                     ' case-sensitive substring test, so a folder such as "\Archive2" is skipped
                     ' too.
-                    If Not file.DirectoryName.Contains("\Archive") Then 'instad of Archive Folder
+                    If Not file.DirectoryName.Contains(System.IO.Path.DirectorySeparatorChar & "Archive") Then 'instad of Archive Folder
                         m_objSelectedCollectResultDB = New cVelvonoDB(file.DirectoryName, file.Name)
                         If m_objSelectedCollectResultDB.IsValidDB Then
                             HouseNumber = CShort(m_objSelectedCollectResultDB.GetOneColumnDataFromTable("HouseGeneralInfo", "HouseNumber", 0, 0, False, "").Item(0))

@@ -1,0 +1,111 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DocumentFormat.OpenXml.Packaging
+Imports DocumentFormat.OpenXml.Spreadsheet
+Imports Xunit
+
+''' <summary>
+''' Collect and history browser as a user runs them: the Collect button opens frmNewCollect, the
+''' houses and their history tables are checked, Start runs the site's collect of each house into
+''' the farm's collect folder (the .RDB collect DB, text files and the Excel file); the History
+''' Browser button opens that folder's collect files.
+''' </summary>
+<Collection("WinForms")>
+Public Class CollectTests
+
+    ' Temperature history (83): one record a growth day (three Singles, the average first);
+    ' the growth day (11) tells how many days the controller holds.
+    Private Shared Sub SetTemperatureHistory(farm As ProgramFarm, house As Byte, ParamArray averages As Single())
+        BitConverter.GetBytes(CShort(averages.Length)).CopyTo(farm.StandIn.Controllers(house).Tables(ProgramFarm.GROWTH_DAY).Bytes, 0)
+        Dim history As Byte() = farm.StandIn.Controllers(house).Tables(ProgramFarm.TEMPERATURE_HISTORY).Bytes
+        For day As Integer = 0 To averages.Length - 1
+            BitConverter.GetBytes(averages(day)).CopyTo(history, day * 12)
+            BitConverter.GetBytes(averages(day) - 1).CopyTo(history, day * 12 + 4)
+            BitConverter.GetBytes(averages(day) + 1).CopyTo(history, day * 12 + 8)
+        Next
+    End Sub
+
+    ''' <summary>Collect button, the houses' Temperature checked (or none), Start; waits for the end.</summary>
+    Private Shared Sub Collect(farm As ProgramFarm, chooseHouses As Boolean)
+        farm.ToolButton("btnCollect").PerformClick()
+        Dim form As Form = ProgramFarm.OpenForm("frmNewCollect")
+        For Each house As TreeNode In CType(form.Controls.Find("tvHouses", True)(0), TreeView).Nodes
+            house.Checked = chooseHouses
+            house.Nodes("Temperature").Checked = chooseHouses
+        Next
+        CType(form.Controls.Find("btnStart", True)(0), Button).PerformClick()
+        Assert.NotNull(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnCollect").Enabled, "", Nothing), 60))
+    End Sub
+
+    Private Shared Function WorkbookTexts(file As String) As List(Of String)
+        Using doc = SpreadsheetDocument.Open(file, False)
+            Dim texts = doc.WorkbookPart.SharedStringTablePart.SharedStringTable.Elements(Of SharedStringItem)().Select(Function(i) i.InnerText).ToList()
+            For Each part As WorksheetPart In doc.WorkbookPart.WorksheetParts
+                texts.AddRange(part.Worksheet.Descendants(Of CellValue)().Select(Function(v) v.Text))
+            Next
+            Return texts
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ACollectOfTwoHousesWritesTheirCollectAndExcelFilesAndTheBrowserShowsThem()
+        Using farm As New ProgramFarm()
+            SetTemperatureHistory(farm, 1, 21.5F, 22.5F)
+            SetTemperatureHistory(farm, 2, 25.5F, 26.0F, 27.0F)
+            farm.Connect()
+            Collect(farm, True)
+
+            Dim flock As String = Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0")
+            Dim excel1 As String = Path.Combine(flock, "House_1", "EXCEL_Files", "Flock1_0House_1.xlsx")
+            Dim excel2 As String = Path.Combine(flock, "House_2", "EXCEL_Files", "Flock1_0House_2.xlsx")
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(File.Exists(excel1) AndAlso File.Exists(excel2), "", Nothing), 30))
+            Assert.True(File.Exists(Path.Combine(flock, "House_1", "Flock1_0House_1.RDB")), farm.Logs())
+            Assert.Contains("22.5", WorkbookTexts(excel1))
+            Assert.Contains("25.5", WorkbookTexts(excel2))
+            Assert.Contains("27", File.ReadAllText(Path.Combine(flock, "House_2", "TEXT_Files", "Temperature.txt")))
+
+            ' The history browser opens the farm's collect folder: one tab a house, its tables listed.
+            farm.ToolButton("btnHistoryBrowse").PerformClick()
+            Dim browser As Form = ProgramFarm.OpenForm("frmNewHistoryBrowser")
+            Assert.NotNull(browser)
+            Dim tabs As TabControl = CType(browser.Controls.Find("tabBarns", True)(0), TabControl)
+            Assert.True(2 = tabs.TabCount, String.Join(vbLf, farm.Dialogs.Concat(farm.Messages)) & farm.Logs())
+            Dim tables As ListView = CType(browser.Controls.Find("lstTables", True)(0), ListView)
+            tables.Items(0).Selected = True
+            GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tables, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+            Dim grid As DataGridView = CType(browser.Controls.Find("grid", True)(0), DataGridView)
+            Dim cells As List(Of String) = grid.Rows.Cast(Of DataGridViewRow)().SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value & ""))).ToList()
+            Assert.Contains("22.5", cells)
+
+            Dim strip As ToolStrip = browser.Controls.OfType(Of ToolStrip)().First()
+            ' Chart: ZalviNo's chart form.
+            strip.Items("ToolStripbtnGraph").PerformClick()
+            Assert.NotNull(ProgramFarm.OpenForm("frmChart"))
+            ' Print, into a print preview: the page setup is accepted, the pages are drawn.
+            Dim document As System.Drawing.Printing.PrintDocument = CType(browser.GetType().GetField("_PrintDocument1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(browser), System.Drawing.Printing.PrintDocument)
+            Dim preview As New System.Drawing.Printing.PreviewPrintController()
+            document.PrintController = preview
+            strip.Items("ToolStripbtnPrint").PerformClick()
+            Assert.Contains("PageSetupDialog", farm.Dialogs)
+            Assert.NotEmpty(preview.GetPreviewPageInfo())
+            ' Export to CSV, into the folder chosen in the dialog.
+            farm.DialogFolder = farm.Folder.TrimEnd("\"c)
+            CType(strip.Items("ToolStripDropDownBtnExportTableToFile"), ToolStripDropDownItem).DropDownItems("CSVFileToolStripMenuItem").PerformClick()
+            Dim csv As String = Directory.GetFiles(farm.Folder, "HistoryBrowser_*.csv").Single()
+            Assert.Contains("22.5", File.ReadAllText(csv))
+            Assert.Empty(farm.Messages.Where(Function(m) Not m.Contains("Message3")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ACollectWithNoHouseChosenIsRefused()
+        Using farm As New ProgramFarm()
+            farm.Connect()
+            Collect(farm, False)
+
+            Assert.False(Directory.Exists(farm.CollectFolder))
+            Assert.Contains("NO HOUSES DEFINED FOR COLLECT!!", farm.LogText())
+        End Using
+    End Sub
+End Class
