@@ -376,7 +376,12 @@ Partial Public Class Utilities
 
         lpFileName = modConsts.SpecialSkinFolder & "\Cursors\" & "busyCursor.cur"
 
-        ptrCursor = LoadCursorFromFile(lpFileName)
+        ' Where user32 is not to be had (Mono), the default cursor, as for a file that fails to load.
+        Try
+            ptrCursor = LoadCursorFromFile(lpFileName)
+        Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+            Return Cursors.Default
+        End Try
         ' A copy of the default cursor is kept in SavedCursor on every call, including when the
         ' file fails to load.
         SavedCursor = System.Drawing.Icon.FromHandle(Cursors.Default.CopyHandle())
