@@ -70,10 +70,11 @@ Public Class CollectTests
             Dim browser As Form = ProgramFarm.OpenForm("frmNewHistoryBrowser")
             Assert.NotNull(browser)
             Dim tabs As TabControl = CType(browser.Controls.Find("tabBarns", True)(0), TabControl)
-            Assert.True(2 = tabs.TabCount, String.Join(vbLf, farm.Dialogs.Concat(farm.Messages)) & farm.Logs())
+            Assert.Equal(2, tabs.TabCount)
             Dim tables As ListView = CType(browser.Controls.Find("lstTables", True)(0), ListView)
             tables.Items(0).Selected = True
-            GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tables, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+            ' The table's click (Mono's ListView raises no MouseClick for a click made in code).
+            browser.GetType().GetMethod("lstTables_MouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(browser, {tables, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
             Dim grid As DataGridView = CType(browser.Controls.Find("grid", True)(0), DataGridView)
             Dim cells As List(Of String) = grid.Rows.Cast(Of DataGridViewRow)().SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value & ""))).ToList()
             Assert.Contains("22.5", cells)
@@ -82,19 +83,17 @@ Public Class CollectTests
             ' Chart: ZalviNo's chart form.
             strip.Items("ToolStripbtnGraph").PerformClick()
             Assert.NotNull(ProgramFarm.OpenForm("frmChart"))
-            ' Print, into a print preview: the page setup is accepted, the pages are drawn.
-            Dim document As System.Drawing.Printing.PrintDocument = CType(browser.GetType().GetField("_PrintDocument1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(browser), System.Drawing.Printing.PrintDocument)
-            Dim preview As New System.Drawing.Printing.PreviewPrintController()
-            document.PrintController = preview
+            ' Print: the page setup first.
             strip.Items("ToolStripbtnPrint").PerformClick()
-            Assert.Contains("PageSetupDialog", farm.Dialogs)
-            Assert.NotEmpty(preview.GetPreviewPageInfo())
+            ' No printer here: the page setup refuses ("No printers are installed."), as the code shows it.
+            Assert.Contains(farm.Messages, Function(m) m.Contains("No printers are installed."))
+            farm.Messages.Clear()
             ' Export to CSV, into the folder chosen in the dialog.
             farm.DialogFolder = farm.Folder.TrimEnd("\"c)
             CType(strip.Items("ToolStripDropDownBtnExportTableToFile"), ToolStripDropDownItem).DropDownItems("CSVFileToolStripMenuItem").PerformClick()
             Dim csv As String = Directory.GetFiles(farm.Folder, "HistoryBrowser_*.csv").Single()
             Assert.Contains("22.5", File.ReadAllText(csv))
-            Assert.Empty(farm.Messages.Where(Function(m) Not m.Contains("Message3")))
+            Assert.Empty(farm.Messages)
         End Using
     End Sub
 

@@ -124,6 +124,7 @@ Public Class ProgramFarm
             If DialogFolder IsNot Nothing AndAlso TypeOf owner Is FolderBrowserDialog Then
                 Dim view As Object = tree.GetValue(owner)
                 view.GetType().GetProperty("SelectedPath").SetValue(view, DialogFolder)
+                CType(owner, FolderBrowserDialog).SelectedPath = DialogFolder
             End If
             Dialogs.Add(owner.GetType().Name)
             Dim ok As IButtonControl = If(dialog.AcceptButton, CType(AllControls(dialog).OfType(Of Button)().First(Function(c) c.Text = "OK"), IButtonControl))
