@@ -11,6 +11,7 @@ Imports Xunit
 ''' houses and shows their main screen.
 ''' </summary>
 Public Class ProgramFarm
+    Inherits DialogCloser
     Implements IDisposable
 
     Public Const TEMPERATURE_HISTORY As Integer = 83
@@ -24,12 +25,6 @@ Public Class ProgramFarm
             Return Folder & "Collect"
         End Get
     End Property
-    ''' <summary>The texts of the message boxes the program showed (each is closed at once).</summary>
-    Public ReadOnly Messages As New List(Of String)
-    ''' <summary>The dialogs the program opened (each is accepted at once, in DialogFolder where one is set).</summary>
-    Public ReadOnly Dialogs As New List(Of String)
-    Public DialogFolder As String
-    Private WithEvents m_objMessageCloser As New Timer With {.Interval = 200}
 
     Public Sub New(ParamArray extraTables As Integer())
         modConsts.LanguageFolder = Folder & "LanguageFiles\"
@@ -103,7 +98,7 @@ Public Class ProgramFarm
     ''' Starts the program and connects the farm; returns once both houses are loaded.
     ''' </summary>
     Public Sub Connect()
-        m_objMessageCloser.Start()
+        CloseDialogs()
         MainForm = CType(Activator.CreateInstance(GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")), Form)
         MainForm.Show()
         Dim farmList As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet"), 30)
@@ -112,29 +107,7 @@ Public Class ProgramFarm
         Assert.NotNull(WaitFor(Function() If(Houses.Count = 2 AndAlso Houses.All(Function(h) h.LoadConfigProcessSucceded) AndAlso ToolButton("btnCollect").Enabled, "", Nothing), 90))
     End Sub
 
-    Private Sub CloseMessageBoxes(sender As Object, e As EventArgs) Handles m_objMessageCloser.Tick
-        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-            Messages.Add(box.Text & ": " & String.Join(" ", box.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(box)))))
-            box.Close()
-        Next
-        ' A file or folder dialog: the folder the test named (else the one the program offers), then OK.
-        For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "DialogForm" AndAlso f.Visible).ToList()
-            Dim tree As FieldInfo = GetType(FolderBrowserDialog).GetField("folderBrowserTreeView", BindingFlags.Instance Or BindingFlags.NonPublic)
-            Dim owner As Object = dialog.GetType().GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dialog)
-            If DialogFolder IsNot Nothing AndAlso TypeOf owner Is FolderBrowserDialog Then
-                Dim view As Object = tree.GetValue(owner)
-                view.GetType().GetProperty("SelectedPath").SetValue(view, DialogFolder)
-                CType(owner, FolderBrowserDialog).SelectedPath = DialogFolder
-            End If
-            Dialogs.Add(owner.GetType().Name)
-            Dim ok As IButtonControl = If(dialog.AcceptButton, CType(AllControls(dialog).OfType(Of Button)().First(Function(c) c.Text = "OK"), IButtonControl))
-            ok.PerformClick()
-        Next
-    End Sub
 
-    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
 
     Public ReadOnly Property Site As Object
         Get
@@ -180,7 +153,7 @@ Public Class ProgramFarm
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        m_objMessageCloser.Dispose()
+        StopClosing()
         Try
             Site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Site, Nothing)
         Catch ex As Exception
@@ -198,4 +171,53 @@ Public Class ProgramFarm
         Catch ex As Exception
         End Try
     End Sub
+End Class
+
+''' <summary>
+''' Plays the user at the program's modal boxes while a test runs: each message box is noted and
+''' closed; each file or folder dialog is accepted, in DialogFolder or with DialogFile where set.
+''' </summary>
+Public Class DialogCloser
+    ''' <summary>The texts of the message boxes the program showed (each is closed at once).</summary>
+    Public ReadOnly Messages As New List(Of String)
+    ''' <summary>The dialogs the program opened (each is accepted at once, in DialogFolder where one is set).</summary>
+    Public ReadOnly Dialogs As New List(Of String)
+    Public DialogFolder As String
+    Public DialogFile As String
+    Private WithEvents m_objMessageCloser As New Timer With {.Interval = 200}
+
+    Public Sub CloseDialogs()
+        m_objMessageCloser.Start()
+    End Sub
+
+    Public Sub StopClosing()
+        m_objMessageCloser.Dispose()
+    End Sub
+
+    Private Sub CloseMessageBoxes(sender As Object, e As EventArgs) Handles m_objMessageCloser.Tick
+        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+            Messages.Add(box.Text & ": " & String.Join(" ", box.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(box)))))
+            box.Close()
+        Next
+        ' A file or folder dialog: the folder the test named (else the one the program offers), then OK.
+        For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "DialogForm" AndAlso f.Visible).ToList()
+            Dim tree As FieldInfo = GetType(FolderBrowserDialog).GetField("folderBrowserTreeView", BindingFlags.Instance Or BindingFlags.NonPublic)
+            Dim owner As Object = dialog.GetType().GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dialog)
+            If DialogFolder IsNot Nothing AndAlso TypeOf owner Is FolderBrowserDialog Then
+                Dim view As Object = tree.GetValue(owner)
+                view.GetType().GetProperty("SelectedPath").SetValue(view, DialogFolder)
+                CType(owner, FolderBrowserDialog).SelectedPath = DialogFolder
+            End If
+            If DialogFile IsNot Nothing AndAlso TypeOf owner Is FileDialog Then
+                CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(owner), ComboBox).Text = DialogFile
+            End If
+            Dialogs.Add(owner.GetType().Name)
+            Dim ok As IButtonControl = If(dialog.AcceptButton, CType(AllControls(dialog).OfType(Of Button)().First(Function(c) c.Text = "OK"), IButtonControl))
+            ok.PerformClick()
+        Next
+    End Sub
+
+    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
 End Class

@@ -1,0 +1,131 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' Save and load settings as a user runs them: the main window's Download Settings saves a house's
+''' setting tables (those DB/SaveAndLoad.DB names for its family) to a .set file, Upload Settings
+''' loads that file's house into another house. Two AC2000 broiler houses (the family whose
+''' controller enables save and load) on the stand-in, loaded as clsSite loads them.
+''' </summary>
+<Collection("WinForms")>
+Public Class SaveAndLoadTests
+
+    Private Const FEEDING As Integer = 17
+
+    Private Shared ReadOnly Property CommandsSet As XElement
+        Get
+            Return <Version_08.13>
+                       <Command_2><Size>12</Size><Version>1</Version></Command_2>
+                       <Command_17><Size>80</Size><Version>1</Version></Command_17>
+                       <Command_18><Size>31</Size><Version>4</Version></Command_18>
+                       <Command_21><Size>56</Size><Version>1</Version></Command_21>
+                       <Command_23><Size>224</Size><Version>2</Version></Command_23>
+                       <Command_25><Size>1</Size><Version>1</Version></Command_25>
+                       <Command_50><Size>60</Size><Version>5</Version></Command_50>
+                       <Command_52><Size>2</Size><Version>2</Version></Command_52>
+                       <Command_56><Size>4</Size><Version>1</Version></Command_56>
+                   </Version_08.13>
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The AC2000 language file (LANGUAGE_AC.CSV, not in the repository yet) as the program reads
+    ''' it: the CONTROL menu with the tables the family saves, then the words.
+    ''' </summary>
+    Private Shared Sub WriteLanguageFile()
+        Dim words = Function(text As String) String.Join(vbTab, Enumerable.Repeat(text, 10)) & New String(CChar(vbTab), 16)
+        ' The menu columns as the program's language files lay them out (Language223.CSV's header).
+        Dim lines As New List(Of String) From {File.ReadLines(modConsts.LanguageFolder & "Language223.CSV").First()}
+        Dim items As String() = {"Control", "Temperature", "Min/Max Level", "Humidity", "Cooling", "Light", "Feeding", "Extra Systems", "Pressure", "Foggers"}
+        For i As Integer = 0 To items.Length - 1
+            lines.Add("Menu_Item_" & (i + 1) & vbTab & words(items(i)) & String.Join(vbTab, New Integer() {i + 1, If(i = 0, 0, 1), If(i = 0, 0, 1), Math.Max(i, 1), 0, 0}.Select(Function(n) CStr(n))) & vbTab & "ALL" & vbTab & "ALL" & vbTab & "0" & vbTab & vbTab & "ALL")
+        Next
+        ' A History menu, as every controller menu has (the collect lists its tables).
+        lines.Add("Menu_Item_11" & vbTab & words("History") & String.Join(vbTab, {"11", "0", "0", "2", "0", "0", "ALL", "ALL", "0", "", "ALL"}))
+        lines.Add("Menu_Item_12" & vbTab & words("Alarms") & String.Join(vbTab, {"12", "11", "1", "1", "0", "0", "ALL", "ALL", "0", "", "ALL"}))
+        lines.AddRange({"END_OF_MENU_ITEMS", "START_OF_DEVICE_GROUP", "AC_RelayCode0" & vbTab & words("None"), "END_OF_DEVICE_GROUP",
+                        "Ac2_On" & vbTab & words("On"), "Ac2_Off" & vbTab & words("Off")})
+        File.WriteAllLines(modConsts.LanguageFolder & "LANGUAGE_AC.CSV", lines)
+    End Sub
+
+    Private Shared Function Button(form As Form, name As String) As Button
+        Return CType(form.Controls.Find(name, True)(0), Button)
+    End Function
+
+    <Fact>
+    Public Sub SettingsOfOneHouseSavedToAFileAreLoadedIntoAnother()
+        Dim settings = <ControllerStandIn Address="127.0.0.1" Port="0"/>
+        For Each id As Integer In {1, 2}
+            Dim controller = <Controller ID=<%= id %> Type=<%= CInt(ControllerType.AC2000_BROILER) %> ProtocolVersion="1" SubType="0" BigEndian="false"/>
+            For Each command As Integer In [Enum].GetValues(GetType(AC2000_Broiler.Tablesi))
+                controller.Add(<Table Command=<%= command %> Size="2048"/>)
+            Next
+            settings.Add(controller)
+        Next
+        Dim closer As New DialogCloser
+        Using program As New ProgramController(settings)
+            closer.CloseDialogs()
+            WriteLanguageFile()
+            Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+            Dim houses = CType(site.GetType().GetField("controllers_list").GetValue(site), LinkedList(Of FarmNet.cController))
+            For Each id As Byte In {1, 2}
+                Dim version As Byte() = program.StandIn.Controllers(id).Tables(1).Bytes
+                BitConverter.GetBytes(CUShort(ControllerType.AC2000_BROILER << 8)).CopyTo(version, 0)
+                BitConverter.GetBytes(CUInt(8 << 16 Or 13 << 8)).CopyTo(version, 2)
+                ' clsSite's steps for a found house.
+                Dim control As New FarmNet.cControl_AC2000Broiler(program.Communication.MessageAssembly)
+                control.ControlNumber = id
+                control.ControlType = ControllerType.AC2000Broiler
+                Assert.True(control.SetControllerVersion(False))
+                control.InitTablePreferencesBasicData()
+                control.CommandsData = CommandsSet
+                control.CreateMainScreenObject()
+                control.ReceiveOnce()
+                control.LoadControlLanguageFromCSV()
+                control.InitiateTablePreferences()
+                Assert.True(control.BuildMenu())
+                houses.AddLast(control)
+            Next
+            ' Feeding (17): 80 bytes in the commands set the house has.
+            Dim saved As Byte() = program.StandIn.Controllers(1).Tables(FEEDING).Bytes
+            For i As Integer = 0 To 79
+                saved(i) = CByte(i + 1)
+            Next
+
+            ' Download: house 1 to "Saved.set" in the folder given.
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "farmnet_set_" & Guid.NewGuid().ToString("N"))
+            CType(program.FormMember(Of Object)("btnDownloadSettings"), ToolStripItem).PerformClick()
+            Dim save As Form = ProgramFarm.OpenForm("frmNewSaveSetting")
+            Dim houseList As CheckedListBox = CType(save.Controls.Find("clbHouses", True)(0), CheckedListBox)
+            Assert.Equal({1, 2}, houseList.Items.Cast(Of Integer)().ToArray())
+            houseList.SetItemChecked(1, False)
+            save.Controls.Find("txtFolder", True)(0).Text = folder
+            save.Controls.Find("txtFileName", True)(0).Text = "Saved"
+            Button(save, "btnStart").PerformClick()
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(save.Controls.Find("lblTableInProcess", True)(0).Text = "Done", "", Nothing), 60))
+            Dim file As String = Path.Combine(folder, "Saved.set")
+            Assert.Contains("<Table TableName=""Feeding"" TableCommand=""17""", IO.File.ReadAllText(file))
+            save.Close()
+
+            ' Upload: the file's house 1 into house 2.
+            CType(program.FormMember(Of Object)("btnUploadSettings"), ToolStripItem).PerformClick()
+            Dim load As Form = ProgramFarm.OpenForm("frmUploadSettingToController")
+            closer.DialogFile = file
+            Button(load, "btnBrowse").PerformClick()
+            Dim map As DataGridView = CType(load.Controls.Find("grdUploadMap", True)(0), DataGridView)
+            Dim row As DataGridViewRow = map.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value) = "2")
+            row.Cells(1).Value = "1"
+            map.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value) = "1").Cells(1).Value = "-"
+            Button(load, "btnStart").PerformClick()
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(load.Controls.Find("lblTableInProcess", True)(0).Text = "Done", "", Nothing), 60))
+            Dim loaded As Byte() = program.StandIn.Controllers(2).Tables(FEEDING).Bytes
+            Assert.Equal(saved.Take(80), loaded.Take(80))
+            load.Close()
+            closer.StopClosing()
+            Directory.Delete(folder, True)
+        End Using
+    End Sub
+End Class
