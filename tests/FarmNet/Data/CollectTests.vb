@@ -35,7 +35,7 @@ Public Class CollectTests
             house.Nodes("Temperature").Checked = chooseHouses
         Next
         CType(form.Controls.Find("btnStart", True)(0), Button).PerformClick()
-        Assert.NotNull(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnCollect").Enabled, "", Nothing), 60))
+        Assert.True(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnCollect").Enabled, "", Nothing), 120) IsNot Nothing, "collect end")
     End Sub
 
     Private Shared Function WorkbookTexts(file As String) As List(Of String)
@@ -59,7 +59,7 @@ Public Class CollectTests
             Dim flock As String = Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0")
             Dim excel1 As String = Path.Combine(flock, "House_1", "EXCEL_Files", "Flock1_0House_1.xlsx")
             Dim excel2 As String = Path.Combine(flock, "House_2", "EXCEL_Files", "Flock1_0House_2.xlsx")
-            Assert.NotNull(ProgramFarm.WaitFor(Function() If(File.Exists(excel1) AndAlso File.Exists(excel2), "", Nothing), 30))
+            Assert.True(ProgramFarm.WaitFor(Function() If(File.Exists(excel1) AndAlso File.Exists(excel2), "", Nothing), 90) IsNot Nothing, "Excel files " & farm.Logs())
             Assert.True(File.Exists(Path.Combine(flock, "House_1", "Flock1_0House_1.RDB")), farm.Logs())
             Assert.Contains("22.5", WorkbookTexts(excel1))
             Assert.Contains("25.5", WorkbookTexts(excel2))

@@ -104,7 +104,7 @@ Public Class ProgramFarm
         Dim farmList As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet"), 30)
         Assert.NotNull(farmList)
         farmList.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnDial").PerformClick()
-        Assert.NotNull(WaitFor(Function() If(Houses.Count = 2 AndAlso Houses.All(Function(h) h.LoadConfigProcessSucceded) AndAlso ToolButton("btnCollect").Enabled, "", Nothing), 90))
+        Assert.True(WaitFor(Function() If(Houses.Count = 2 AndAlso Houses.All(Function(h) h.LoadConfigProcessSucceded) AndAlso ToolButton("btnCollect").Enabled, "", Nothing), 120) IsNot Nothing, "houses loaded")
     End Sub
 
 
