@@ -19,10 +19,9 @@ Public MustInherit Class PlatinumHouseRun
     Protected Const CONTROLLER_ID As Byte = 7
     ''' <summary>
     ''' The 4.0x history reads its property table first (cControl_403's DailyHistoryPropertyTable,
-    ''' built from PlatinumPro's file: command 170, which the 4.08 holds as its Egg Room table) and
-    ''' wants a controller index and signatures there; a read that aborts shows a MessageBox.
+    ''' command 170: master and table signatures, the controller's current record index).
     ''' </summary>
-    Friend Const WAITS_FOR_HISTORY As String = "the 4.0x history property table (command 170 from PlatinumPro's DailyHistoryPropertyTable; the 4.08 Egg Room is 170 too) (issue 8)"
+    Protected Const HISTORY_PROPERTY As Integer = 170
     Protected Const MAIN_SCREEN As Integer = 121
     Protected Const MAIN_SCREEN_SIZE As Integer = 224
 
@@ -163,6 +162,17 @@ Public MustInherit Class PlatinumHouseRun
     End Sub
 
     ''' <summary>
+    ''' The controller's history: its property table (two signatures, the index of its last record)
+    ''' and the history's records, read a record a step.
+    ''' </summary>
+    Protected Sub SetHistory(command As Integer, recordSize As Integer, records As Byte())
+        Dim tables As Dictionary(Of Integer, ControllerStandIn.Table) = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        Dim properties As Byte() = {&H11, &H11, 0, 0, &H22, &H22, 0, 0, CByte(records.Length \ recordSize), 0, 0, 0}
+        tables(HISTORY_PROPERTY) = New ControllerStandIn.Table With {.Command = HISTORY_PROPERTY, .Bytes = properties}
+        tables(command) = New ControllerStandIn.Table With {.Command = command, .RecordSize = recordSize, .Bytes = records}
+    End Sub
+
+    ''' <summary>
     ''' The history menu: the site's history manager reads the table, keeps it and shows it; the
     ''' Graph button charts it.
     ''' </summary>
@@ -171,8 +181,18 @@ Public MustInherit Class PlatinumHouseRun
         If fieldManager.GetValue(Control) Is Nothing Then
             fieldManager.SetValue(Control, New FarmNet.clsHistoryTableReadManager(Control, False))
         End If
+        Dim boxes As New List(Of String)
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If f.GetType().Name.Contains("MessageBox") Then boxes.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f))) : f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
         Control.SetReferenceToRequestedControllerTable("HISTORY", key, key, New List(Of TableGridEventsHandlerDefinition))
-        Assert.True(RunUntil(Function() ShownTable.Rows.Count > 0), "the history is shown")
+        Dim shown As Boolean = RunUntil(Function() ShownTable.Rows.Count > 0 OrElse boxes.Count > 0)
+        closer.Stop()
+        Assert.True(shown AndAlso boxes.Count = 0, "the history is shown " & String.Join(";", boxes) & String.Join(vbLf, Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories).Select(Function(f2) File.ReadAllText(f2))))
         Dim formsBefore As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
         Control.LoadChart()
         Application.DoEvents()
@@ -200,7 +220,6 @@ Public Class Controller408HouseTests
     Inherits PlatinumHouseRun
 
     Private Const EGG_ROOM As Integer = 170
-    Private Const HISTORY_EGG_ROOM As Integer = 167
 
     Public Sub New()
         MyBase.New(ControllerType.Classic_Platinum_23, {4, 8, 1})
@@ -233,18 +252,6 @@ Public Class Controller408HouseTests
         Assert.Equal(23.0F, BitConverter.ToSingle(Bytes(EGG_ROOM), 0), 3)
         ' The heater's off point keeps its gap above the on point.
         Assert.Equal(23.2F, BitConverter.ToSingle(Bytes(EGG_ROOM), 4), 3)
-    End Sub
-
-    <Fact(Skip:=WAITS_FOR_HISTORY)>
-    Public Sub EggRoomHistoryIsShownAndCharted()
-        For day As Integer = 0 To 1
-            SetBytes(HISTORY_EGG_ROOM, New Byte(day * 16 - 1) {}.Concat(
-                {CShort(day + 1), CShort(day + 1), 2300S, 2100S, 2500S, 655S, 600S, 700S}.SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray())
-        Next
-        Dim chart As Form = OpenHistoryAndChart("Egg Room")
-        Assert.Equal(2, ShownTable.Rows.Count)
-        Assert.NotNull(chart)
-        chart.Close()
     End Sub
 End Class
 
@@ -287,13 +294,14 @@ Public Class Controller409HouseTests
         Assert.Equal(0.125F, BitConverter.ToSingle(Bytes(FEEDING_PLAN), 2))
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_HISTORY)>
+    ''' <summary>History / Egg Room (the 4.08 class's, which the 4.09 keeps): two days.</summary>
+    <Fact>
     Public Sub EggRoomHistoryIsShownAndCharted()
-        SetBytes(HISTORY_EGG_ROOM, {1S, 1S, 2300S, 2100S, 2500S, 655S, 600S, 700S}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
+        SetHistory(HISTORY_EGG_ROOM, 16, {1S, 1S, 2300S, 2100S, 2500S, 655S, 600S, 700S, 2S, 2S, 2400S, 2200S, 2600S, 600S, 550S, 650S}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
         Dim chart As Form = OpenHistoryAndChart("Egg Room")
-        Assert.Equal(1, ShownTable.Rows.Count)
+        Assert.Equal(2, ShownTable.Rows.Count)
         Assert.NotNull(chart)
-        chart.Close()
+        chart.Dispose()
     End Sub
 End Class
 
@@ -331,11 +339,14 @@ Public Class PlatinumPigsHouseTests
         Assert.Equal(20S, BitConverter.ToInt16(Bytes(GROWTH_DAY), 0))
     End Sub
 
-    <Fact(Skip:=WAITS_FOR_HISTORY)>
+    ''' <summary>History / Temperature (cControl_403's, as every 4.0x model): three days.</summary>
+    <Fact>
     Public Sub TemperatureHistoryIsShownAndCharted()
+        SetHistory(HISTORY_TEMPERATURE, 12, {20.0F, 21.0F, 22.0F, 21.0F, 22.5F, 23.0F, 22.0F, 23.5F, 25.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
         Dim chart As Form = OpenHistoryAndChart("Temperature")
+        Assert.Equal(3, ShownTable.Rows.Count)
         Assert.NotNull(chart)
-        chart.Close()
+        chart.Dispose()
     End Sub
 End Class
 
