@@ -35,7 +35,8 @@ Public Enum PressureUnits As Byte
     InchWg = INWC
     INH2O = INWC
     INWATER = INWC
-    InWCol = INWC
+    ' The 4.05 Setup's pressure list (InWCol To MmHG) starts at the controller's unit 0.
+    InWCol = MILIBAR
     in_WG = INWC
     Pa = PASCAL
     Cmh2o = CMWC
