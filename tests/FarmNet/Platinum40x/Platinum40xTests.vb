@@ -24,7 +24,9 @@ Public Class Platinum40xTests
     Private Const SETUP As Integer = 49
     ' The Setup grid's growing zone row (Setups.Growing_Zone_pos).
     Private Const GROWING_ZONE_ROW As Integer = 6
-    Private Const SETUP_405_COMBOS As String = "the 4.05 Setup's UpdateStruct reads its unit combo cells through datagridDisplay.Item, which gives -1 (the cell's value not found among its items under Mono), and CByte(-1) overflows (issue 8)"
+    ' The pressure unit (Setup's 4th byte): the 4.05 Setup's combo lists PressureUnits.InWCol to
+    ' MmHG and sends the entry's index, so the list starts at unit 0.
+    Private Const PRESSURE_UNIT As Byte = 2
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "p40a_fn_" & Guid.NewGuid().ToString("N")) & "\"
     Private m_objStandIn As ControllerStandIn.StandIn
@@ -155,11 +157,11 @@ Public Class Platinum40xTests
     ''' </summary>
     <Theory>
     <InlineData(3)>
-    <InlineData(5, Skip:=SETUP_405_COMBOS)>
-    <InlineData(6, Skip:=SETUP_405_COMBOS)>
+    <InlineData(5)>
+    <InlineData(6)>
     Public Sub SetupOpensInTheMainGridAndSendsTheEdit(minor As Byte)
         Dim control As FarmNet.cController = LoadedController(minor)
-        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes = New Byte() {0, 0, 0, 0, 2, 0, 0, 0, 0, 0, 0, 0}
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes = New Byte() {0, 0, 0, PRESSURE_UNIT, 2, 0, 0, 0, 0, 0, 0, 0}
         Site().GetType().GetField("m_objHouseInFocus").SetValue(Site(), New LinkedListNode(Of FarmNet.cController)(control))
 
         control.SetReferenceToRequestedControllerTable("INSTALLATION", "Setup", "Setup", New List(Of TableGridEventsHandlerDefinition))
@@ -169,6 +171,8 @@ Public Class Platinum40xTests
         MainGridTable().Rows(GROWING_ZONE_ROW)(1) = "3"
         control.TransmitAll()
         Assert.True(PumpUntil(Function() m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes(4) = 3))
+        ' (The 4.03 lists PressureUnits.PSI To IDEX_400: no entries in DalnoMex's enum, issue 8.)
+        If minor >= 5 Then Assert.Equal(PRESSURE_UNIT, m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes(3))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
