@@ -22,6 +22,8 @@ Public Class Platinum40xTests
     Private Const TEMP_TIMER_SETTINGS As Integer = 27
     Private Const STD_TABLE As Integer = 28
     Private Const SETUP As Integer = 49
+    ' The first curtain's position on the main screen (after the alarms, flags and lights).
+    Private Const CURTAIN_1 As Integer = 21
     ' The Setup grid's growing zone row (Setups.Growing_Zone_pos).
     Private Const GROWING_ZONE_ROW As Integer = 6
     ' The pressure unit (Setup's 4th byte): the 4.05 Setup's combo lists PressureUnits.InWCol to
@@ -128,10 +130,13 @@ Public Class Platinum40xTests
         Assert.Equal(className, control.GetType().Name)
         Dim bytes(1023) As Byte
         BitConverter.GetBytes(CShort(23)).CopyTo(bytes, dayOffset)
+        bytes(CURTAIN_1) = 40
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(MAIN_SCREEN).Bytes = bytes
 
         Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, control.ReadAndDisplayMainScreenData())
         Assert.Equal("23", control.GetMainScreenItemValueByKey(MainScreenParametersKeys.GROWTH_DAY))
+        ' The 4.03's curtain level (the 4.05/4.06 write Curtain_Position_* keys of their own).
+        If minor = 3 Then Assert.Equal("40", control.GetMainScreenItemValueByKey(MainScreenParametersKeys.Curtain1Level))
     End Sub
 
     ''' <summary>
