@@ -299,6 +299,10 @@ Public Class AC2000ControllerTests
         Try
             m_frmMain.Hide()
             m_frmMain.Dispose()
+            ' The forms the test's jobs opened (relay test, communication info, charts) go with it.
+            For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                frm.Dispose()
+            Next
             If m_objCommunication IsNot Nothing Then m_objCommunication.Disconnect()
         Catch ex As Exception
         End Try
