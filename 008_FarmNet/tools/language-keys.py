@@ -2,30 +2,161 @@
 """Writes LanguageFiles/Language.csv and Alarm.csv: every literal key the program's files ask of
 Language(...) / Language_Alarm(...), tab separated as Utilities.Load_International_Msg reads them
 (column 0 the key, then one column a language, all in plain English)."""
-import re, glob, os
+import re, glob, os, functools
 here = os.path.dirname(os.path.abspath(__file__))
 src = os.path.join(here, '..', 'src')
 keys = {'Language': set(), 'Language_Alarm': set()}
 designer = {}
 texts = {}
 files = glob.glob(os.path.join(src, '**', '*.vb'), recursive=True)
-for f in files:
-    text = open(f, encoding='utf-8-sig', errors='replace').read()
-    for coll, key in re.findall(r'\b(Language_Alarm|Language)(?:\.Item)?\(\s*"([^"]+)"', text):
-        keys[coll].add(key)
-    # The designers' own texts: Me.<control>.<Text|ToolTipText> = "..."
+read = lambda f: open(f, encoding='utf-8-sig', errors='replace').read()
+sources = {f: read(f) for f in files}
+# Every part's files, for the enums and declarations a built key's variable part comes from.
+parts = {f: read(f) for f in glob.glob(os.path.join(src, '..', '..', '0*', 'src', '**', '*.vb'), recursive=True)}
+
+def words(name):
+    # CE_CreatingModemDevice -> Creating Modem Device, PLATINUM_PRO -> Platinum Pro
+    name = re.sub(r'^[A-Z]{1,4}_(?=[A-Z][a-z])', '', name).strip('_')
+    name = ' '.join(w.capitalize() if w.isupper() and w.isalpha() and len(w) > 2 else w for w in name.split('_'))
+    return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', name).strip()
+
+enums = {}
+for t in parts.values():
+    for name, body in re.findall(r'\bEnum\s+(\w+)[^\n]*\n(.*?)\n\s*End Enum', t, re.S):
+        enums.setdefault(name, re.findall(r'^\s*(\w+)\s*(?:=\s*([\w.]+))?', re.sub(r"'.*", '', body), re.M))
+
+def members(name):
+    # [(member, value, alias)]: a member takes its given number, another member's, or the last one plus one
+    out, last = [], -1
+    for m, v in enums[name]:
+        v = v or None
+        alias = bool(v) and not re.match(r'^-?\d+$', v)
+        if alias:
+            e, _, n = v.rpartition('.')
+            v = next((x for y, x, _ in (members(e) if e in enums and e != name else out) if y == n), None)
+        last = int(v) if v is not None else last + 1
+        out.append((m, last, alias))
+    return out
+
+def split(expr, sep):
+    # splits at sep outside parentheses, braces and strings
+    parts_, depth, cur, q = [], 0, '', False
+    for c in expr:
+        q ^= c == '"'
+        if not q:
+            if c == sep and depth == 0:
+                parts_.append(cur); cur = ''; continue
+            depth += (c in '({') - (c in ')}')
+        cur += c
+    return parts_ + [cur]
+
+@functools.lru_cache(None)
+def values(expr, f, depth=0):
+    """The [(text, English)] a part of a key takes as the code gives it: a literal; an enum's member
+    names (.ToString) or numbers (&); the literals or enum members a name is set to or handed in."""
+    expr = re.sub(r'\s*_\s*\n\s*', ' ', expr).strip()
+    while re.match(r'^(CStr|CInt)?\((.*)\)$', expr, re.S) and len(split(expr[expr.index('(') + 1:-1], ',')) == 1:
+        expr = expr[expr.index('(') + 1:-1].strip()
+    if re.match(r'^"[^"]*"$', expr):
+        return [(expr[1:-1], None)]
+    if expr.startswith('{'):
+        return [(v, None) for v in re.findall(r'"([^"]*)"', expr)]
+    if depth > 2:
+        return []
+    names = bool(re.search(r'\.ToString(\(\))?$', expr))
+    chain = re.sub(r'\.ToString(\(\))?$', '', expr)
+    while re.search(r'\([^()]*\)', chain):
+        chain = re.sub(r'\([^()]*\)', '', chain)
+    chain = re.sub(r'\.Item$', '', chain)
+    e, _, name = chain.rpartition('.')
+    e = e.rpartition('.')[2]
+    if not re.match(r'^\w+$', name):
+        return []
+    if e in enums:
+        return [(name if names else str(v), words(name)) for m, v, _ in members(e) if m == name]
+    enum = None
+    for scope in ({f: sources.get(f, '')}, parts):
+        found = {t for s in scope.values() for t in re.findall(r'\b' + name + r'\b(?:\(\))?\s+As\s+(?:New\s+)?(?:\w+\.)?(\w+)', s) if t in enums}
+        if found:
+            enum = found.pop() if len(found) == 1 else HINTS.get(name)
+            break
+    enum = enum or HINTS.get(name)
+    if name in GIVEN:
+        return [(v, None) for v in GIVEN[name]]
+    if enum:
+        return [(m if names else str(v), words(m)) for m, v, alias in members(enum)
+                if not alias and not re.search(r'_(START|END)$', m)] if names else \
+               list({str(v): (str(v), words(m)) for m, v, alias in reversed(members(enum))
+                     if not alias and not re.search(r'_(START|END)$', m)}.values())
+    # a name set to literals or members (in its own file, else any of the program's files), or a
+    # For Each over a list, or a parameter: what the method's callers in the file hand in
+    out = []
+    for scope in ({f: sources.get(f, '')}, sources):
+        for fn, s in scope.items():
+            for rhs in re.findall(r'\b' + name + r'\b(?:\s+As\s+(?:New\s+)?[\w.]+(?:\(Of \w+\))?)?\s*(?:=|From|(?=\(New String\(\) \{))\s*([^\n]+)', s):
+                if not re.search(r'\b' + name + r'\b', rhs):
+                    out += values(rhs.replace('New String() ', '').rstrip(')').lstrip('(') if '{' in rhs else rhs, fn, depth + 1)
+            for lst in re.findall(r'For Each ' + name + r' As \w+ In (\w+)', s):
+                out += values(lst, fn, depth + 1)
+            for sub, params in re.findall(r'Sub (\w+)\(([^)\n]*\bByVal ' + name + r' As [^)\n]*)\)', s):
+                i = [p.split(' As ')[0].split()[-1] for p in params.split(',')].index(name)
+                for args in re.findall(r'\b' + sub + r'\(([^\n]*)\)', s):
+                    a = split(args, ',')
+                    if len(a) > i and 'ByVal' not in args:
+                        out += values(a[i], fn, depth + 1)
+        if out:
+            break
+    return out
+
+# Names whose declarations the tool can't tell apart: the enum the program hands the key from
+# (clsSite's CommunicationError, cController's VentMode).
+HINTS = {'ErrorCode': 'CommunicationErrorCodes', 'VentMode': 'VentMode'}
+
+# modMain takes the "_FarmNet" keys, as FarmNet.vbproj's Product is FarmNet.
+GIVEN = {'appName': ['_FarmNet']}
+
+def pair(key):
+    # COMMON_off_on0 -> Off: a key ending in two words takes the index of one of them
+    m = re.match(r'.*_(off_on|on_off|no_yes|yes_no)([01])$', key, re.I)
+    return m and m.group(1).split('_')[int(m.group(2))].capitalize()
+
+for f, text in sources.items():
+    for coll, start in [(m.group(1), m.end()) for m in re.finditer(r'\b(Language_Alarm|Language)(?:\.Item)?\(', text)]:
+        arg = split(text[start:start + 1000], ')')[0]
+        if re.match(r'^\s*"[^"]+"\s*$', arg):
+            keys[coll].add(arg.strip()[1:-1])
+            continue
+        if re.search(r'\bLanguage\b|As Lang\b|index_lng|RequestedLangauge', arg) or not arg.strip():
+            continue
+        # a built key: every combination of the values its parts take
+        built = [('', None)]
+        for part in split(arg, '&'):
+            if re.match(r'^\s*"[^"]*"\s*$', part):
+                built = [(k + part.strip()[1:-1], e) for k, e in built]
+            elif all(pair(k + '0') for k, _ in built):
+                built = [(k + i, pair(k + i)) for k, _ in built for i in '01']
+            else:
+                built = [(k + v, ev or e) for k, e in built for v, ev in values(part, f)]
+        for k, e in built:
+            if k and not k.endswith('_'):
+                keys[coll].add(k)
+                if e:
+                    texts.setdefault(k, e)
+form = lambda f: os.path.basename(f).split('.')[0].lower()
+for f, text in sources.items():
+    # The designers' own texts: Me.<control>.<Text|ToolTipText> = "...", by form (the file name's stem)
     for ctl, prop, value in re.findall(r'Me\.(\w+)\.(Text|ToolTipText) = "([^"]+)"', text):
-        designer[(ctl, prop)] = value
-for f in files:
-    text = open(f, encoding='utf-8-sig', errors='replace').read()
+        designer[(form(f), ctl, prop)] = value
+for f, text in sources.items():
     # <control>.<Text|ToolTipText> = Language("KEY"): the key's English is the designer's text.
     for ctl, prop, key in re.findall(r'(\w+)\.(Text|ToolTipText) = (?:CStr\()?Language(?:\.Item)?\("([^"]+)"\)\)?\s*$', text, re.M):
         if key in texts or ctl == 'Me':
             continue
-        value = designer.get((ctl, prop), '')
-        # A designer default ("ToolStripButton3", "Label3") says nothing: the control's name does.
-        if value == '' or re.match(r'^(ToolStrip\w*|Label|Button|CheckBox|GroupBox)\d+$', value):
-            name = re.sub(r'^(btn|lbl|chk|cmd|txt|grp|frm|opt|mnu)', '', ctl)
+        value = designer.get((form(f), ctl, prop), '')
+        # A designer default ("ToolStripButton3", "Label3") or the control's own name as its text
+        # ("lblFTPAddress") says nothing: the control's name does.
+        if value in ('', ctl) or re.match(r'^(ToolStrip\w*|Label|Button|CheckBox|GroupBox)\d+$', value):
+            name = re.sub(r'^(btn|lbl|chk|cmd|txt|grp|frm|opt|mnu)', '', re.sub(r'^[ml]_', '', ctl))
             name = re.sub(r'ToolStripMenuItem\d*$', '', name)
             value = re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', name).replace('_', ' ').strip()
         texts[key] = value.replace('&&', '&').replace('&', '')
