@@ -17,13 +17,13 @@ parts = {f: read(f) for f in glob.glob(os.path.join(src, '..', '..', '0*', 'src'
 def words(name):
     # CE_CreatingModemDevice -> Creating Modem Device, PLATINUM_PRO -> Platinum Pro
     name = re.sub(r'^[A-Z]{1,4}_(?=[A-Z][a-z])', '', name).strip('_')
-    name = ' '.join(w.capitalize() if w.isupper() and w.isalpha() and len(w) > 2 else w for w in name.split('_'))
+    name = ' '.join(w.capitalize() if w.isupper() and w.isalpha() and len(w) > 1 else w for w in name.split('_'))
     return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', name).strip()
 
 enums = {}
 for t in parts.values():
     for name, body in re.findall(r'\bEnum\s+(\w+)[^\n]*\n(.*?)\n\s*End Enum', t, re.S):
-        enums.setdefault(name, re.findall(r'^\s*(\w+)\s*(?:=\s*([\w.]+))?', re.sub(r"'.*", '', body), re.M))
+        enums.setdefault(name, re.findall(r'^[ \t]*(\w+)[ \t]*(?:=[ \t]*([\w.]+))?', re.sub(r"'.*", '', body), re.M))
 
 def members(name):
     # [(member, value, alias)]: a member takes its given number, another member's, or the last one plus one
