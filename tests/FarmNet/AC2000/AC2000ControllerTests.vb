@@ -72,7 +72,12 @@ Public Class AC2000ControllerTests
         control.ControlType = type
         Assert.True(control.SetControllerVersion(False))
         control.InitTablePreferencesBasicData()
-        control.CommandsData = CommandsSet
+        ' clsSite.LoadControllerCommandsData: the tables' sizes and layouts from DB\ControllersCommands.DB
+        Dim root As New XElement("CommandsSet")
+        With control.ControllerInfo
+            Utilities.GetControllerCommandsData(root, .ControllerType, .ControllerVersionMajor, .ControllerVersionMinor, .ControllerVersionRevision, .ControllerMemoryVersion)
+        End With
+        control.CommandsData = root
         control.CreateMainScreenObject()
         control.SetReferenceOFSensorsDBManager(FarmNet.modGlobals.g_objSensorsDBManager)
         control.ReceiveOnce()
@@ -86,28 +91,6 @@ Public Class AC2000ControllerTests
         control.DefaultMainScreen(manager)
         Return control
     End Function
-
-    ''' <summary>
-    ''' The tables' sizes and layout versions of an 8.13 AC2000, as clsSite hands them over from
-    ''' DB\ControllersCommands.DB (which holds no AC2000 section yet).
-    ''' </summary>
-    Private Shared ReadOnly Property CommandsSet As XElement
-        Get
-            Return <Version_08.13>
-                       <Command_2><Size>12</Size><Version>1</Version></Command_2>
-                       <Command_17><Size>80</Size><Version>1</Version></Command_17>
-                       <Command_18><Size>31</Size><Version>4</Version></Command_18>
-                       <Command_21><Size>56</Size><Version>1</Version></Command_21>
-                       <Command_23><Size>224</Size><Version>2</Version></Command_23>
-                       <Command_25><Size>1</Size><Version>1</Version></Command_25>
-                       <Command_50><Size>60</Size><Version>5</Version></Command_50>
-                       <Command_52><Size>2</Size><Version>2</Version></Command_52>
-                       <Command_56><Size>4</Size><Version>1</Version></Command_56>
-                       <Command_81><Size>1</Size><Version>1</Version></Command_81>
-                       <Command_82><Size>7</Size><Version>1</Version></Command_82>
-                   </Version_08.13>
-        End Get
-    End Property
 
     <Fact>
     Public Sub BroilerMainScreen()
