@@ -39,14 +39,16 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
     head = ['key'] + LANGS + [''] * (26 - 1 - len(LANGS)) + ATTRS
     rows.append(head)
     menuid = 0
-    for order, (menu, items) in enumerate(menus, 1):
+    for order, menu in enumerate(menus, 1):
+        # a menu given as (name, items, type) is offered, with its items, to that controller type only
+        menu, items, mtype = menu if len(menu) == 3 else menu + (ctype,)
         menuid += 1; parent = menuid
         rows.append(['Menu_Item_%d' % parent] + [menu] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
-                    [str(parent), '0', '0', str(order), '0', '0', 'ALL', 'ALL', '0', '', ctype])
+                    [str(parent), '0', '0', str(order), '0', '0', 'ALL', 'ALL', '0', '', mtype])
         for sub, item in enumerate(items, 1):
             menuid += 1
             # an item given as (name, type) is offered to that controller type only
-            item, itype = item if isinstance(item, tuple) else (item, ctype)
+            item, itype = item if isinstance(item, tuple) else (item, mtype)
             rows.append(['Menu_Item_%d' % menuid] + [item] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
                         [str(menuid), str(parent), '1', str(sub), '0', '0', 'ALL', 'ALL', '0', '', itype])
     rows.append(['END_OF_MENU_ITEMS'])
@@ -92,17 +94,25 @@ if __name__ == '__main__':
         ('History', case_keys(smart, 'SetReferenceToHistoryCommand')),
     ], sorted(glob.glob(os.path.join(root, '027_Smart', 'src', '*.vb'))) + [smart], words=anywords)
 
-    # Language282.CSV, as cController.LoadControlLanguageFromCSV gives it to the RFS6: the RFS6 menus
-    # (controller type 5, RFS6Controller, so the 2.82's rows can stand beside them) and the texts of
-    # 019 and cControl_RFS6.
+    # Language282.CSV, as cController.LoadControlLanguageFromCSV gives it to the RFS6 and the Platinum
+    # 2.82: the RFS6 menus (controller type 5, RFS6Controller), beside them the menus and table keys
+    # cControl2_82 selects by (type 28, Platinum3_082_AC2000CO2), and the texts of 019, cControl_RFS6,
+    # 022 and cControl2_82.
     rfs6 = os.path.join(fn, 'cControl_RFS6.vb')
+    p282 = os.path.join(fn, 'cControl2_82.vb')
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language282.CSV'), [
         ('Control', case_keys(rfs6, 'ControlMenuTables')),
         ('Management', case_keys(rfs6, 'ManagmentMenuTables')),
         ('History', case_keys(rfs6, 'SetReferenceToHistoryCommand')),
         ('Test', case_keys(rfs6, 'TestMenuTables')),
         ('Calibration', case_keys(rfs6, 'CalibrationMenuTables')),
-    ], sorted(glob.glob(os.path.join(root, '019_RFS6Tables', 'src', '*.vb'))) + [rfs6], ctype='5', words=anywords)
+    ] + [(m, case_keys(p282, sub), '28') for m, sub in (
+        ('Control', 'ControlMenuTables'), ('Device', 'DeviceMenuTables'), ('Management', 'ManageMenuTables'),
+        ('Scale', 'ScaleMenuTables'), ('History', 'SetReferenceToHistoryCommand'), ('Test', 'TestMenuTables'),
+        ('Service', 'ServiceMenuTables'), ('Installation', 'InstallMenuTables'))],
+       sorted(glob.glob(os.path.join(root, '019_RFS6Tables', 'src', '*.vb'))) + [rfs6] +
+       sorted(glob.glob(os.path.join(root, '022_Belrirel', 'src', '**', '*.vb'), recursive=True)) + [p282],
+       ctype='5', words=anywords)
 
     # Language223.CSV: the Platinum 2.23 family (and the 4.0x/4.09/Pigs classes built on cControl2_23):
     # the menus and table keys cControl2_23 opens, the texts of their tables and classes, the
