@@ -109,7 +109,6 @@ Public Class clsEventsManager
         ActiveFeedBinChanged
         CloseCollectBox
         CloseFarmManualy
-        Collect_ProgressBarStartCollectToExcel
         CONTROLLER_DB_PROPERTY_READ_DONE
         CONTROLLER_DB_PROPERTY_READ_START
         HISTORY_TABLE_READ_PROCESS_END
@@ -140,7 +139,8 @@ Public Class clsEventsManager
         EnterApplicationShutDownMode = ApplicationEndRequest
         HISTORY_TABLE_READ_DONE = DoneReadingHistoryTable
         UPDATE_PROGRESS_BAR_VALUE = UpdateProgressBar
-        Collect_ProgressBarUpdate = UpdateProgressBar
+        Collect_ProgressBarStartCollectToExcel = CollectSaveToFileStart
+        Collect_ProgressBarUpdate = CollectSaveToFileDone
         READ_PROGRESS_CHANGE = UpdateProgressBar
         UPDATE_PROGRESS_BAR_MAX_VALUE = SetProgressBarMaxValue
         CommunicationDisconnect = DisconnectRequestByUser
