@@ -16,7 +16,7 @@ Public Class CollectTests
 
     ' Temperature history (83): one record a growth day (three Singles, the average first);
     ' the growth day (11) tells how many days the controller holds.
-    Private Shared Sub SetTemperatureHistory(farm As ProgramFarm, house As Byte, ParamArray averages As Single())
+    Friend Shared Sub SetTemperatureHistory(farm As ProgramFarm, house As Byte, ParamArray averages As Single())
         BitConverter.GetBytes(CShort(averages.Length)).CopyTo(farm.StandIn.Controllers(house).Tables(ProgramFarm.GROWTH_DAY).Bytes, 0)
         Dim history As Byte() = farm.StandIn.Controllers(house).Tables(ProgramFarm.TEMPERATURE_HISTORY).Bytes
         For day As Integer = 0 To averages.Length - 1
@@ -27,7 +27,7 @@ Public Class CollectTests
     End Sub
 
     ''' <summary>Collect button, the houses' Temperature checked (or none), Start; waits for the end.</summary>
-    Private Shared Sub Collect(farm As ProgramFarm, chooseHouses As Boolean)
+    Friend Shared Sub Collect(farm As ProgramFarm, chooseHouses As Boolean)
         farm.ToolButton("btnCollect").PerformClick()
         Dim form As Form = ProgramFarm.OpenForm("frmNewCollect")
         For Each house As TreeNode In CType(form.Controls.Find("tvHouses", True)(0), TreeView).Nodes
