@@ -37,19 +37,28 @@ Public Class cPrinter
         PageNumber = 0
     End Sub
 
+    ''' <summary>
+    ''' The page and its margins in points (the page settings give 1/100 inch): the page is printed
+    ''' in points, the unit in which libgdiplus places text whatever the page unit.
+    ''' </summary>
+    Private Const POINTS_PER_HUNDREDTH_INCH As Single = 0.72F
+
     Private ReadOnly Property Bounds As Rectangle
         Get
-            Return m_objPrintDocument.DefaultPageSettings.Bounds
+            Dim r As Rectangle = m_objPrintDocument.DefaultPageSettings.Bounds
+            Return New Rectangle(CInt(r.X * POINTS_PER_HUNDREDTH_INCH), CInt(r.Y * POINTS_PER_HUNDREDTH_INCH), CInt(r.Width * POINTS_PER_HUNDREDTH_INCH), CInt(r.Height * POINTS_PER_HUNDREDTH_INCH))
         End Get
     End Property
 
     Private ReadOnly Property Margins As Margins
         Get
-            Return m_objPrintDocument.DefaultPageSettings.Margins
+            Dim m As Margins = m_objPrintDocument.DefaultPageSettings.Margins
+            Return New Margins(CInt(m.Left * POINTS_PER_HUNDREDTH_INCH), CInt(m.Right * POINTS_PER_HUNDREDTH_INCH), CInt(m.Top * POINTS_PER_HUNDREDTH_INCH), CInt(m.Bottom * POINTS_PER_HUNDREDTH_INCH))
         End Get
     End Property
 
     Public Sub PrintPageHeader(ByVal g As Graphics)
+        g.PageUnit = GraphicsUnit.Point
         If PageNumber = 0 Then m_intRowIndex = 0
         PageNumber += 1
         m_sngY = Margins.Top
@@ -86,7 +95,7 @@ Public Class cPrinter
         For i As Integer = 0 To Math.Min(widths.Count, Cells.Count) - 1
             Dim cell As New RectangleF(sngX, m_sngY, widths(i), sngHeight)
             g.DrawRectangle(Pens.Black, cell.X, cell.Y, cell.Width, cell.Height)
-            g.DrawString(Cells(i), RowFont, Brushes.Black, cell, New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter})
+            g.DrawString(Cells(i), RowFont, Brushes.Black, cell, New StringFormat(StringFormatFlags.NoWrap Or StringFormatFlags.NoClip) With {.Trimming = StringTrimming.EllipsisCharacter})
             sngX += widths(i)
         Next
         m_sngY += sngHeight

@@ -642,12 +642,12 @@ Public Class frmNewHistoryBrowser
         ToolStripbtnExcel.Enabled = False
         If Not IO.Directory.Exists(CollectResultFolder) Then Exit Sub
 
-        If Not IO.Directory.GetFiles(CollectResultFolder, "*.xls").Length > 0 Then Exit Sub
+        If Not IO.Directory.GetFiles(CollectResultFolder, "*.xls*").Length > 0 Then Exit Sub
 
         ToolStripbtnExcel.Enabled = True
-        ' The "*.xls" pattern also matches .xlsx files, since a three-letter extension pattern
-        ' matches longer extensions. Only the first file returned is kept.
-        m_listCollectExcel.Add(DBKey, IO.Directory.GetFiles(CollectResultFolder, "*.xls")(0))
+        ' The "*.xls*" pattern matches .xls and .xlsx files (on every platform; Windows alone also
+        ' matches .xlsx with "*.xls"). Only the first file returned is kept.
+        m_listCollectExcel.Add(DBKey, IO.Directory.GetFiles(CollectResultFolder, "*.xls*")(0))
 
     End Sub
 

@@ -83,10 +83,16 @@ Public Class CollectTests
             ' Chart: ZalviNo's chart form.
             strip.Items("ToolStripbtnGraph").PerformClick()
             Assert.NotNull(ProgramFarm.OpenForm("frmChart"))
-            ' Print: the page setup first.
+            ' Print: the page setup (OK), then the table to the default printer (.ci/run's CUPS-PDF: ~/PDF).
+            Dim pdfFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+            Dim printed As Date = Date.Now
             strip.Items("ToolStripbtnPrint").PerformClick()
-            ' No printer here: the page setup refuses ("No printers are installed."), as the code shows it.
-            Assert.Contains(farm.Messages, Function(m) m.Contains("No printers are installed."))
+            Assert.Contains("PageSetupDialog", farm.Dialogs)
+            Dim pdf As String = ProgramFarm.WaitFor(Function() If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf").FirstOrDefault(Function(f) File.GetLastWriteTime(f) >= printed.AddSeconds(-1)), Nothing), 60)
+            Assert.True(pdf IsNot Nothing, "printed PDF")
+            ' The page's text once CUPS-PDF has written it.
+            Dim text As Func(Of String) = Function() Process.Start(New ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}).StandardOutput.ReadToEnd()
+            Assert.Contains("22.5", ProgramFarm.WaitFor(Function() If(text().Contains("Flock"), text(), Nothing), 30))
             farm.Messages.Clear()
             ' Export to CSV, into the folder chosen in the dialog.
             farm.DialogFolder = farm.Folder.TrimEnd("\"c)
@@ -94,6 +100,11 @@ Public Class CollectTests
             Dim csv As String = Directory.GetFiles(farm.Folder, "HistoryBrowser_*.csv").Single()
             Assert.Contains("22.5", File.ReadAllText(csv))
             Assert.Empty(farm.Messages)
+            ' Excel: the code looks Excel up in the registry; where no Excel is (Mono's registry holds no
+            ' App Paths key, Windows' no ProgramFilesDir key) the lookup throws, and a user's click
+            ' lands in the program's thread exception handler, which logs it.
+            Assert.True(strip.Items("ToolStripbtnExcel").Enabled)
+            Assert.Throws(Of NullReferenceException)(Sub() strip.Items("ToolStripbtnExcel").PerformClick())
         End Using
     End Sub
 
