@@ -80,6 +80,8 @@ Partial Public Class Utilities
                         ret_val = DateAdd(DateInterval.Second, time_in_sec, New Date(Now.Year, Now.Month, Now.Day, 12, 0, 0))
                     Case REFERENCE_TIME.Now
                         ret_val = DateAdd(DateInterval.Second, time_in_sec, Now)
+                    Case REFERENCE_TIME.JAN1_2000
+                        ret_val = DateAdd(DateInterval.Second, time_in_sec, New Date(2000, 1, 1, 0, 0, 0))
                 End Select
 
         End Select
