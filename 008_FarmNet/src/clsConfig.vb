@@ -414,9 +414,9 @@ End Structure
     Public CollectWatchdogTimeInMinutes As Integer
 
     Public Sub initialize()
-        ' By default collection runs hourly from "00:00", and the watchdog is 60 minutes.
+        ' By default collection runs once a day at "00:00", and the watchdog is 60 minutes.
         CollectTime = "00:00"
-        TimeIntervals = COLLECT_RESULOTION.HOUR_1_OM
+        TimeIntervals = COLLECT_RESULOTION.OnceADay
         AutoCollectActive = False
         CollectWatchdogTimeInMinutes = 60
     End Sub
@@ -429,9 +429,9 @@ End Structure
         Dim HoursFromConfig As Integer = CInt(Val(CollectTime.Split(":")(0)))
         Dim MinutesFromConfig As Integer = CInt(Val(CollectTime.Split(":")(1)))
 
-        ' In hourly mode the target is today at CollectTime. Once that time has passed the
+        ' Once a day the target is today at CollectTime. Once that time has passed the
         ' difference is negative, so nothing is due until the next day.
-        If TimeIntervals = COLLECT_RESULOTION.HOUR_1_OM Then
+        If TimeIntervals = COLLECT_RESULOTION.OnceADay Then
             CompletedNextTime = New DateTime(Now.Year, Now.Month, Now.Day, HoursFromConfig, MinutesFromConfig, 0)
         Else
             CollectStartTime = CDate(ConvertCollectTimeResulotion(TimeIntervals, COLLECT_RESULOTION_TIME_FORMAT.AS_DATE, REFERENCE_TIME.JAN1_2000, , True))
