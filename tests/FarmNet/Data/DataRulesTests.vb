@@ -9,14 +9,17 @@ Imports Xunit
 Public Class DataRulesTests
 
     ''' <summary>
-    ''' Once a day (HOUR_1_OM) at CollectTime: due only within the minute before that time.
+    ''' The auto collect's resolutions as frmAutoCollect saves them: once a day (OnceADay) at
+    ''' CollectTime, due only within the minute before that time; every N hours, due within the
+    ''' minute before each Nth hour counted from 1 Jan 2000.
     ''' </summary>
     <Fact>
-    Public Sub TheDailyAutoCollectIsDueOnlyInTheMinuteBeforeItsTime()
+    Public Sub TheAutoCollectIsDueOnlyInTheMinuteBeforeItsTime()
         If Now.Second >= 58 Then Threading.Thread.Sleep(3000)
         Dim nextMinute As Date = Now.AddMinutes(1)
         Dim schedule As New FarmNet.AutoCollectSetting
         schedule.initialize()
+        schedule.TimeIntervals = COLLECT_RESULOTION.OnceADay
         schedule.CollectTime = nextMinute.ToString("HH:mm")
         Dim seconds As Integer
         Assert.True(schedule.TimeToCollect(seconds))
@@ -25,6 +28,10 @@ Public Class DataRulesTests
         schedule.CollectTime = Now.AddMinutes(5).ToString("HH:mm")
         Assert.False(schedule.TimeToCollect(seconds))
         Assert.Equal(-1, seconds)
+
+        schedule.TimeIntervals = COLLECT_RESULOTION.Two_Hours
+        Dim toNext As Integer = 7200 - CInt(Math.Floor((Now - New Date(2000, 1, 1)).TotalSeconds)) Mod 7200
+        Assert.Equal(toNext < 60, schedule.TimeToCollect(seconds))
     End Sub
 
     ''' <summary>
