@@ -80,7 +80,7 @@ Public Class TemperatureCurve
             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
         Next
 
-        If m_enumVentMode = DalnoMex.VentMode.vent_heater_cooler Then
+        If m_enumVentMode = DalnoMex.VentMode.PRECISION Then
             ' Day
             dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Day").ToString
             ' Vent
@@ -129,7 +129,7 @@ Public Class TemperatureCurve
             ' Six columns are Day, Vent, Heat, Cool, Lo Alarm, Hi Alarm; four are Day, Vent, Lo
             ' Alarm, Hi Alarm. Column indices in validation, UpdateStruct and the chart handler
             ' depend on this order.
-            If m_enumVentMode = DalnoMex.VentMode.vent_heater_cooler Then
+            If m_enumVentMode = DalnoMex.VentMode.PRECISION Then
                 m_intTableTotalColumns = 6
             Else
                 m_intTableTotalColumns = 4
@@ -150,7 +150,7 @@ Public Class TemperatureCurve
 
         Dim i As Integer
 
-        If m_enumVentMode = DalnoMex.VentMode.vent_heater_cooler Then
+        If m_enumVentMode = DalnoMex.VentMode.PRECISION Then
             For i = 1 To m_intTableTotalRows
                 dg_table.AddData(temp_curve(i).Day, i - 1, 0)
                 ' A row with Day 0 shows 0 for every temperature whatever is stored. IIf evaluates
@@ -187,7 +187,7 @@ Public Class TemperatureCurve
 
         Dim i As Integer
 
-        If m_enumVentMode = DalnoMex.VentMode.vent_only Then
+        If m_enumVentMode = DalnoMex.VentMode.STANDARD Then
             For i = 1 To m_intTableTotalRows
                 temp_curve(i).Day = dg_table(i - 1, 0)
                 temp_curve(i).Vent = TempToTransmit(dg_table(i - 1, 1))
@@ -241,7 +241,7 @@ Public Class TemperatureCurve
             Exit Sub
         End If
 
-        If m_enumVentMode = DalnoMex.VentMode.vent_only Then
+        If m_enumVentMode = DalnoMex.VentMode.STANDARD Then
             Select Case col_num
                 ' Day 0 marks an unused row, so every column in the row is zeroed in the grid and
                 ' in help_array. There is no Exit Sub: the value then goes through the shared
@@ -428,7 +428,7 @@ Public Class TemperatureCurve
             Exit Sub
         End If
 
-        If m_enumVentMode = DalnoMex.VentMode.vent_only Then
+        If m_enumVentMode = DalnoMex.VentMode.STANDARD Then
             Select Case col_num
                 Case 0
                     '-2..999

@@ -77,7 +77,7 @@ Public Class RalsatorTemperatureCurveTests
         prefs.EventManager = m_objEventManager
         prefs.LangCollection = New LanguageCollection(Lang.ENGLISH)
         prefs.TemperatureUnit = TempUnits.Fahrenhait
-        prefs.VentMode = VentMode.vent_only
+        prefs.VentMode = VentMode.STANDARD
         prefs.m_objControllerCommandsSet = <Commands><Command_29><Size>330</Size><Version>5</Version></Command_29></Commands>
         Dim table As New TemperatureCurve()
         table.InitializeTable(prefs)
