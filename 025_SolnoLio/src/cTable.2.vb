@@ -92,7 +92,7 @@ Partial Public MustInherit Class cTable
 		If buffer Is Nothing OrElse buffer.Length < TableSize + 1 Then ReDim Preserve buffer(TableSize)
 		Try
 			Dim objMessageAssembly As Object = m_objTableInitSet.CommunicationMessageAssembly
-			For Each objBlock As Object In objMessageAssembly.GetBlocksData(TableSize)
+			For Each objBlock As Object In BlocksOf(objMessageAssembly, TableSize)
 				Dim bytBlock(objBlock.BlockSize) As Byte
 				If Not objMessageAssembly.ReadMainScreen(bytBlock, Primary, TableCommand, CUShort(objBlock.BlockSize), CUShort(Offset + objBlock.BlockOffset), CByte(TableVersion)) Then Return False
 				Array.Copy(bytBlock, 0, buffer, 1 + objBlock.BlockOffset, objBlock.BlockSize)
@@ -102,6 +102,16 @@ Partial Public MustInherit Class cTable
 			WriteErrorToFile("cTable", "ReadData", Primary, TableCommand, ex.ToString)
 			Return False
 		End Try
+	End Function
+
+	''' <summary>
+	''' The blocks of a table of TableSize bytes: a copy of the message assembly's one list, taken
+	''' under its lock, so that reads on other threads (hot keys, relay test) do not change it.
+	''' </summary>
+	Private Shared Function BlocksOf(ByVal objMessageAssembly As Object, ByVal TableSize As Integer) As Object
+		SyncLock objMessageAssembly
+			Return objMessageAssembly.GetBlocksData(TableSize).ToArray()
+		End SyncLock
 	End Function
 
 	''' <summary>
@@ -116,7 +126,7 @@ Partial Public MustInherit Class cTable
 				Return True
 			End If
 			Dim objMessageAssembly As Object = m_objTableInitSet.CommunicationMessageAssembly
-			For Each objBlock As Object In objMessageAssembly.GetBlocksData(TableSize)
+			For Each objBlock As Object In BlocksOf(objMessageAssembly, TableSize)
 				Dim bytBlock(objBlock.BlockSize - 1) As Byte
 				Array.Copy(buffer, 1 + objBlock.BlockOffset, bytBlock, 0, objBlock.BlockSize)
 				If Not objMessageAssembly.ProtocolObj.TransmitMessage(bytBlock, Primary, TableCommand, CUShort(objBlock.BlockSize), Offset + objBlock.BlockOffset, CByte(TableVersion)) Then Return False
