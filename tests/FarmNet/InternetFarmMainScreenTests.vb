@@ -46,6 +46,7 @@ Public Class InternetFarmMainScreenTests
                     <Table Command="1" Size="6" Data="000001170300"/>
                     <Table Command="49" Size="12"/>
                     <Table Command="56" Size="4"/>
+                    <Table Command="105" Size="24"/>
                     <Table Command="121" Size="210" Data=<%= BitConverter.ToString(mainScreen).Replace("-", "") %>/>
                     <Table Command="144" Size="134"/>
                 </Controller>
