@@ -1653,7 +1653,6 @@ Public Enum CountdownEventsID
     CloseAlarmBotton
     DoFunctionFinished
     DoProtectedFunction
-    RECONNECT_TO_CONTROLLER2
     UPDATE_MESSAGE_BOARD
     UpdateAfterReceiveConfig
     AUTO_COLLECT = AutoCollectStart
@@ -1670,6 +1669,7 @@ Public Enum CountdownEventsID
     UPDATE_STATUS_BAR = UpdateStatusBar
     ShowCommStatus = UpdateCOMStatus
     LostSiteConnection = EnterLostConnectionToSiteMode
+    RECONNECT_TO_CONTROLLER2 = LeaveLostConnectionToSiteMode
     VelvonoErrorLostConnectionToSite = EnterLostConnectionToSiteMode
     OpenCommunicationForm = OpenConnectionForm
     MainUIFieldControls = UpdateMainScreenUIControls
