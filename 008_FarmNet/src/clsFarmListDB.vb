@@ -554,6 +554,7 @@ Public Class clsFarmListDB
                     Info.ControllerVersionMajor = CInt(listFields(1))
                     Info.ControllerVersionMinor = CInt(listFields(2))
                     Info.ControllerVersionRevision = CInt(listFields(3))
+                    Info.MainScreenIndex = ControllersInfo.Count + 1
                     ControllersInfo.Add(Info)
                 Next
             End If
