@@ -5,8 +5,8 @@ Imports DalnoMex
 ''' the on and off points of the five egg room outputs HK_EggRoom shows, heater, fan 1, fan 2,
 ''' cooling and humidifier. Written from its callers on the Platinum Pro egg room table (018) of
 ''' the same rows. Rows 0 to 3 are temperatures (TempToView/TempToTransmit), row 4 the humidifier
-''' in percent. The command number is the free one between the 4.08 egg room tables (167, 168)
-''' and the 4.09 ones (171, 172), as none is named.
+''' in percent. No file names its command number; it takes 174, after the 4.09's (171-173): 170
+''' is the daily history property table (Tables_Commands) the 4.0x history reads first.
 ''' </summary>
 Public Class EggRoom
     Inherits SolnoLio.cPlatinumTable
@@ -36,7 +36,7 @@ Public Class EggRoom
 
     Public Sub New()
         MyBase.New()
-        m_intTableCommandID = 170
+        m_intTableCommandID = 174
         m_intRecordSize = Len(m_objStruct)
         enable_send_to = True
     End Sub

@@ -21,7 +21,7 @@ Public Class Controller408Tests
     ' control and thermostat (2 Shorts), zero pressure and reminder (2 Singles).
     Private Const RECEIVE_ONCE_SIZE As Integer = 10 + 81 + 8 + 5 + 27 + 4 + 8
     Private Const HK_EGG_ROOM As Integer = 168
-    Private Const EGG_ROOM As Integer = 170
+    Private Const EGG_ROOM As Integer = 174
     Private Const EGG_ROOM_SET_POINT As Integer = 98
     Private Const MAIN_SCREEN As Integer = 121
     Private Const ANALOG_SENSORS As Integer = 51
@@ -49,7 +49,7 @@ Public Class Controller408Tests
                     <Table Command="49" Size="12"/>
                     <Table Command="144" Size=<%= RECEIVE_ONCE_SIZE %>/>
                     <Table Command="168" Size="34"/>
-                    <Table Command="170" Size="36"/>
+                    <Table Command="174" Size="36"/>
                     <Table Command="98" Size="14"/>
                     <Table Command="51" Size="12"/>
                     <Table Command="135" Size="28"/>

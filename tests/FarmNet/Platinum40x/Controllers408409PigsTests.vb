@@ -37,6 +37,14 @@ Public MustInherit Class PlatinumHouseRun
     ''' controller's version, with their sizes.
     ''' </summary>
     Protected Sub New(controllerType As ControllerType, version As Integer())
+        Start(controllerType, version)
+    End Sub
+
+    ''' <summary>For a test class that picks the model in each test (Start).</summary>
+    Protected Sub New()
+    End Sub
+
+    Protected Sub Start(controllerType As ControllerType, version As Integer())
         modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
         modConsts.SettingFolder = m_strFolder & "Setting\"
         modConsts.DBFolder = m_strFolder & "DB\"
@@ -200,6 +208,7 @@ Public MustInherit Class PlatinumHouseRun
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If m_objStandIn Is Nothing Then Return
         Try
             Site.m_objHouseInFocus = Nothing
             m_frmMain.Hide()
@@ -215,11 +224,38 @@ Public MustInherit Class PlatinumHouseRun
     End Sub
 End Class
 
+''' <summary>
+''' History / Temperature through each 4.0x model's own class (cControl_403's history, which the
+''' 4.05, 4.06 and 4.08 classes keep): three days read, shown and charted.
+''' </summary>
+<Collection("WinForms")>
+Public Class Platinum40xHistoryTests
+    Inherits PlatinumHouseRun
+
+    Private Const HISTORY_TEMPERATURE As Integer = 83
+
+    <Theory>
+    <InlineData(3, "cControl_403")>
+    <InlineData(5, "cControl_405")>
+    <InlineData(6, "cControl_406")>
+    <InlineData(8, "cControl_408")>
+    Public Sub TemperatureHistoryIsShownAndCharted(minor As Integer, className As String)
+        Start(ControllerType.Classic_Platinum_23, {4, minor, 1})
+        Assert.Equal(className, Control.GetType().Name)
+        SetHistory(HISTORY_TEMPERATURE, 12, {20.0F, 21.0F, 22.0F, 21.0F, 22.5F, 23.0F, 22.0F, 23.5F, 25.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
+        Dim chart As Form = OpenHistoryAndChart("Temperature")
+        Assert.Equal(3, ShownTable.Rows.Count)
+        Assert.Equal(23.5, CDbl(ShownTable.Rows(2)(2)), 1)
+        Assert.NotNull(chart)
+        chart.Dispose()
+    End Sub
+End Class
+
 <Collection("WinForms")>
 Public Class Controller408HouseTests
     Inherits PlatinumHouseRun
 
-    Private Const EGG_ROOM As Integer = 170
+    Private Const EGG_ROOM As Integer = 174
 
     Public Sub New()
         MyBase.New(ControllerType.Classic_Platinum_23, {4, 8, 1})
