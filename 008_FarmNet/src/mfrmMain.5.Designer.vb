@@ -385,7 +385,6 @@ Partial Class mfrmMain
         Me.SendLogToVelvonoToolStripMenuItem.Name = "SendLogToVelvonoToolStripMenuItem"
         Me.SendLogToVelvonoToolStripMenuItem.Size = New System.Drawing.Size(191, 22)
         Me.SendLogToVelvonoToolStripMenuItem.Text = "Send Log To Velvono"
-        Me.SendLogToVelvonoToolStripMenuItem.Visible = False
         '
         'OpenConfigFileToolStripMenuItem
         '

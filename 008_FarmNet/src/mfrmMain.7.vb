@@ -695,6 +695,11 @@ Partial Friend Class mfrmMain
     Private Sub ResetRNPLogToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ResetRNPLogToolStripMenuItem.Click
         RestartLog("RNP_Logger")
     End Sub
+    Private Sub SendLogToVelvonoToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SendLogToVelvonoToolStripMenuItem.Click
+        Dim frmLogMail As New frmVelvonoLogMail
+        frmLogMail.ShowDialog()
+        frmLogMail.Dispose()
+    End Sub
 
     ''' <summary>
     ''' The status bar is set to connected before leaving the table screen.
