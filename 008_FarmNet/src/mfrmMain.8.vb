@@ -118,7 +118,11 @@ Partial Friend Class mfrmMain
     Private Sub ViewLog(LogName As String)
         Dim strFile As String = LogsFolder & LogName & ".Log"
         If File.Exists(strFile) Then
-            Process.Start(strFile)
+            Try
+                Process.Start(strFile)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message.ToString, My.Application.Info.Title)
+            End Try
         Else
             MessageBox.Show(strFile, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
