@@ -4,6 +4,31 @@ Public Class frmVelvonoLogMail
         ' The form is only hidden, not closed, so the subject, message and attachment fields stay
         ' readable.
         Me.Hide()
+        SendLogMail()
+    End Sub
+
+    ''' <summary>
+    ''' Mails the subject, message and attached files to the support address of the program's skin
+    ''' through the mail sender of the collect uploads (clsMail, with the server and account of
+    ''' config_set.FTP_Setting); a failure is shown.
+    ''' </summary>
+    Private Sub SendLogMail()
+        Dim objMail As New FilesUploader.clsMail
+        Dim objSet As New FilesUploader.UploadDefinitionSet
+        Dim objSkins As New Skin_Setting
+        objSkins.init()
+        objSet.Domain = config_set.FTP_Setting.URL
+        objSet.DomainPortNumber = config_set.FTP_Setting.Port
+        objSet.CredentialUserName = config_set.FTP_Setting.UserName
+        objSet.CredentialPassword = config_set.FTP_Setting.PWD
+        objSet.FarmName = config_set.global_set(config_set.comm_set.conn_type)
+        objSet.UploadedFilePath = txtAttach.Text.Split({";"c}, StringSplitOptions.RemoveEmptyEntries).ToList()
+        objSet.MailTargetAddress = New List(Of String) From {objSkins.Skins(objSkins.Active_Skin).SupportMail.Replace("mailto:", "")}
+        objSet.MailSubject = txtSubject.Text
+        objSet.MailBody = RichTextBox1.Text
+        If Not objMail.UploadFile(objSet) Then
+            MessageBox.Show(objMail.ErrorDescription, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
     End Sub
 
     ''' <summary>
@@ -32,6 +57,8 @@ Public Class frmVelvonoLogMail
 
     Private Sub frmVelvonoLogMail_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Array.Clear(AttachFileSelector.FileNames, 0, AttachFileSelector.FileNames.Length)
+        ' The program's log is attached to begin with.
+        txtAttach.Text = LogsFolder & My.Application.Info.ProductName & ".Log"
     End Sub
 
 End Class

@@ -107,6 +107,29 @@ Public Class SettingsScreensTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Fonts And Colors: the main screen font picked in the font dialog is kept for the
+    ''' connection in use and the main screen takes it.
+    ''' </summary>
+    <Fact>
+    Public Sub TheChosenMainScreenFontIsKept()
+        Using program As New ProgramWindow
+            program.Click("ColorToolStripMenuItem")
+            Dim frm As Form = ProgramWindow.OpenForm("frmFont")
+            Dim strFont As String = Nothing
+            ProgramWindow.WhenShown("DialogForm", Sub(dlg)
+                                                      Dim fonts As ListBox = dlg.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)().Concat({c})).OfType(Of ListBox)().First(Function(l) Not IsNumeric(l.Items(0)) AndAlso Not l.Items.Contains("Regular"))
+                                                      fonts.SelectedIndex = fonts.Items.Count - 1
+                                                      strFont = fonts.Items(fonts.SelectedIndex).ToString()
+                                                      dlg.AcceptButton.PerformClick()
+                                                  End Sub)
+            program.Member(Of Button)(frm, "btnMainScreen").PerformClick()
+            Dim config As FarmNet.Config = ProgramWindow.Restart()
+            Assert.Equal(strFont, config.font_set.Main_Screen_FontName(config.comm_set.conn_type))
+            Assert.Equal(strFont, program.Member(Of DataGridView)(program.Main, "grdMainShow").Font.Name)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheFarmNameIsKept()
         Using program As New ProgramWindow(LOCAL_CONFIG)
