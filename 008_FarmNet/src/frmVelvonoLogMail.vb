@@ -2,8 +2,10 @@ Public Class frmVelvonoLogMail
     Public AttachFileSelector As New OpenFileDialog
     Private Sub btnSend_Click(sender As Object, e As EventArgs) Handles btnSend.Click
         ' The form is only hidden, not closed, so the subject, message and attachment fields stay
-        ' readable.
+        ' readable; the dialog result ends the caller's ShowDialog (under Mono hiding alone leaves
+        ' the main window disabled).
         Me.Hide()
+        Me.DialogResult = DialogResult.OK
         SendLogMail()
     End Sub
 
