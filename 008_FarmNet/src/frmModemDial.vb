@@ -50,8 +50,12 @@ Friend Class frmModemDial
         Return CInt(m_objDtForGrid.Rows(FarmListGrid.CurrentRow.Index).Item(RECORD_ID_COLUMN))
     End Function
 
+    ''' <summary>
+    ''' The farm list's current record follows the selected farm; with none selected it stays (-1
+    ''' would begin a new, empty record).
+    ''' </summary>
     Private Sub SelectCurrentRow()
-        g_objFarmListDBManager.SetCurrentRecord(SelectedRecordID())
+        If SelectedRecordID() >= 0 Then g_objFarmListDBManager.SetCurrentRecord(SelectedRecordID())
         EnableRecordButtons()
     End Sub
 

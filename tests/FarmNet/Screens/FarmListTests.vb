@@ -50,6 +50,31 @@ Public Class FarmListTests
     End Sub
 
     ''' <summary>
+    ''' Add on the modem farm list: the farm is kept in FarmList.DB and stands selected for Dial.
+    ''' </summary>
+    <Fact>
+    Public Sub AModemFarmIsAddedAndSelectedForDial()
+        Using program As New ProgramWindow("<Config><global_set><languageIndex>ENGLISH</languageIndex></global_set><comm_set><conn_type>Modem</conn_type></comm_set></Config>")
+            program.Click("btnModem")
+            Dim list As Form = ProgramWindow.OpenForm("frmModemDial")
+            ProgramWindow.WhenShown("frmAddListModem", Sub(add)
+                                                           ProgramWindow.Find(Of TextBox)(add, "txtname").Text = "Hill Farm"
+                                                           ProgramWindow.Find(Of TextBox)(add, "txtphone").Text = "5550101"
+                                                           ProgramWindow.Find(Of Button)(add, "cmdOk").PerformClick()
+                                                       End Sub)
+            Dim items As List(Of ToolStripItem) = list.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).ToList()
+            items.First(Function(i) i.Name = "btnAddRecord").PerformClick()
+            Assert.True(items.First(Function(i) i.Name = "btnDial").Enabled)
+
+            Dim farms As New FarmNet.clsFarmListDB
+            farms.LoadDB()
+            farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.ModemList
+            Dim records As DataTable = farms.GetActiveListData(FarmNet.clsFarmListDB.enumFieldNames.FarmName, FarmNet.clsFarmListDB.enumFieldNames.FarmPhone)
+            Assert.Equal({"Hill Farm", "5550101"}, records.Rows.Cast(Of DataRow)().Single().ItemArray.Select(Function(v) CStr(v)).ToArray())
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A record begun and never saved is dropped when the list changes; a deleted record leaves the
     ''' file.
     ''' </summary>
