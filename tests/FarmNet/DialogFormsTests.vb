@@ -48,6 +48,26 @@ Public Class DialogFormsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The recipient list as the upload setup opens it: New adds the edited address ticked for
+    ''' sending, Save keeps the list in Config.xml.
+    ''' </summary>
+    <Fact>
+    Public Sub ANewRecipientIsKeptTickedForSending()
+        Using program As New ProgramWindow
+            Using form As New FarmNet.frmMailAddress
+                form.Show()
+                ProgramWindow.WhenShown("frmMailAddressEditor", Sub(editor)
+                                                                    editor.Controls("txtMailAddress").Text = "office@example.org"
+                                                                    Click(editor, "btnOK")
+                                                                End Sub)
+                ProgramWindow.Find(Of Button)(form, "btnNew").PerformClick()
+                ProgramWindow.Find(Of Button)(form, "btnSave").PerformClick()
+            End Using
+            Assert.Equal({"office@example.org"}, ProgramWindow.Restart().EMail_Setting.AddressesSelectedForReceive())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheUserMessageClosesAfterItsDisplayTime()
         Using form As New FarmNet.frmUserMessages

@@ -130,6 +130,19 @@ Public Class SettingsScreensTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The siren toggle (enabled once a farm is connected) is saved when the program closes.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSirenSettingIsKept()
+        Using program As New ProgramWindow
+            program.Member(Of ToolStripItem)(program.Main, "SirenActivationToolStripMenuItem").Enabled = True
+            program.Click("SirenActivationToolStripMenuItem")
+            program.Main.GetType().GetMethod("DoApplicationCloseAction", ProgramWindow.FLAGS).Invoke(program.Main, Nothing)
+            Assert.True(ProgramWindow.Restart().global_set.ActiveSiren)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheFarmNameIsKept()
         Using program As New ProgramWindow(LOCAL_CONFIG)
