@@ -15,7 +15,8 @@ Public Class ConfigMigrationTests
         modConsts.SettingFolder = folder
         Directory.CreateDirectory(folder)
         ' 4.04: control_set moves to the end; 4.09: the farm name; the old serial house mask (5:
-        ' houses 1 and 3); 4.15: the collect resolution as a number.
+        ' houses 1 and 3); 4.15: the collect resolution as a number; 4.21: the selected houses and
+        ' tables of the old collect set.
         File.WriteAllText(folder & "Config.xml",
             <Config>
                 <control_set><search_image_settings><controllers_image_settings>
@@ -24,15 +25,31 @@ Public Class ConfigMigrationTests
                 </controllers_image_settings></search_image_settings></control_set>
                 <global_set><CurrentFarmName>Old Farm</CurrentFarmName><languageIndex>ENGLISH</languageIndex></global_set>
                 <main_screen_set><CollectResolution>3</CollectResolution></main_screen_set>
+                <NewCollect_Set><SitesCollectSet><SiteCollectSet>
+                    <FarmName>North</FarmName><HouseSelectedForCollect>true</HouseSelectedForCollect>
+                    <CollectPreferences><Seperator>;</Seperator><CollectToAscii>false</CollectToAscii><CollectToExcel>true</CollectToExcel>
+                        <CollectDir>Collect</CollectDir><SelectedUploadMethod>Email</SelectedUploadMethod></CollectPreferences>
+                    <HouseCollectSet>
+                        <HouseCollectSet><HouseSelectedForCollect>true</HouseSelectedForCollect><HouseData><ControllerID>1</ControllerID></HouseData>
+                            <Tables><TableName>Daily History</TableName></Tables></HouseCollectSet>
+                        <HouseCollectSet><HouseSelectedForCollect>false</HouseSelectedForCollect><HouseData><ControllerID>2</ControllerID></HouseData>
+                            <Tables><TableName>Alarm History</TableName></Tables></HouseCollectSet>
+                    </HouseCollectSet>
+                </SiteCollectSet></SitesCollectSet></NewCollect_Set>
             </Config>.ToString())
 
         ProgramWindow.Restart()
 
         Dim saved As XElement = XElement.Load(folder & "Config.xml")
-        Assert.Equal("control_set", saved.Elements().Last().Name.LocalName)
+        Assert.Equal({"global_set", "main_screen_set", "control_set", "CollectSetting"}, saved.Elements().Select(Function(x) x.Name.LocalName))
         Assert.Equal("Ten_Minutes", saved.<main_screen_set>.<CollectResolution>.Value)
         Assert.Equal(COLLECT_RESULOTION.Ten_Minutes, FarmNet.modGlobals.config_set.main_screen_set.CollectResolution)
         Assert.Equal(New Byte() {1, 3}, FarmNet.modGlobals.config_set.SiteHousesImageForLocalConnection_Set.HousesIDs.ToArray())
+        With FarmNet.modGlobals.config_set.CollectSetting
+            Assert.Equal({1}, .GetHousesMarkedForCollect("North"))
+            Assert.Equal({"Daily History"}, .GetHouseTablesMarkedForCollect("North", 1))
+            Assert.Equal("Email", .FarmCollectPreferences("North").SelectedUploadMethod)
+        End With
         ' The loaded file is kept as the archive copy, the one read when Config.xml does not parse.
         File.WriteAllText(folder & "Config.xml", "<Config><global_set>")
         Assert.Equal(COLLECT_RESULOTION.Ten_Minutes, ProgramWindow.Restart().main_screen_set.CollectResolution)
