@@ -147,8 +147,10 @@ for f, text in sources.items():
     # The designers' own texts: Me.<control>.<Text|ToolTipText> = "...", by form (the file name's stem)
     for ctl, prop, value in re.findall(r'Me\.(\w+)\.(Text|ToolTipText) = "([^"]+)"', text):
         designer[(form(f), ctl, prop)] = value
+candidates = {}
 for f, text in sources.items():
-    # <control>.<Text|ToolTipText> = Language("KEY"): the key's English is the designer's text.
+    # <control>.<Text|ToolTipText> = Language("KEY"): the key's English is the designer's text (the
+    # text most of the key's controls carry).
     for ctl, prop, key in re.findall(r'(\w+)\.(Text|ToolTipText) = (?:CStr\()?Language(?:\.Item)?\("([^"]+)"\)\)?\s*$', text, re.M):
         if key in texts or ctl == 'Me':
             continue
@@ -159,7 +161,8 @@ for f, text in sources.items():
             name = re.sub(r'^(btn|lbl|chk|cmd|txt|grp|frm|opt|mnu)', '', re.sub(r'^[ml]_', '', ctl))
             name = re.sub(r'ToolStripMenuItem\d*$', '', name)
             value = re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', name).replace('_', ' ').strip()
-        texts[key] = value.replace('&&', '&').replace('&', '')
+        candidates.setdefault(key, []).append(value.replace('&&', '&').replace('&', ''))
+texts.update((k, max(v, key=v.count)) for k, v in candidates.items())
 # The sensors server's answers: Language("COMMON_WCF_" & error code name) (frmSensorsDBServiceRegister).
 codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsSensorDBManager.8.vb'), encoding='utf-8-sig').read()
 keys['Language'].update('COMMON_WCF_' + c for c in re.findall(r'^\s*(Err_\w+) = -', codes, re.M))
