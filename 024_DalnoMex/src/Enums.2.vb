@@ -281,8 +281,6 @@ Public Enum ControllerType As Integer
     ControlID_2_23
     CONTROLLER_AC2000_VG_Pig
     CONTROLLER_VALVE
-    ControlRH5M
-    ControlRHFSE
     CROPUS_32
     CROPUS_6
     CropX
@@ -641,6 +639,8 @@ Public Enum ControllerType As Integer
     Pigs_Platinum = PLATINUM_PIGS
     RFS6Controller = RFS6
     CONTOLLER_SMART = SMART
+    ControlRH5M = HighLayerPlatinum
+    ControlRHFSE = HighLayerPlatinum4_03
     NoController = NONE
     NONE_SELECT = NONE
     PLATINUM_ALONE_2_1100 = VIRTUAL_PLATINUM_CONTROLS_START
