@@ -301,9 +301,9 @@ Partial Public MustInherit Class cController
                 CtrlVerMajor = 3
             End If
         Else
-            ' For every other type, only enum values above 1100 and the Platinum Pro (HighLayerPlatinum) take the
-            ' memory version from the device.
-            If m_enumControllerType > 1100 OrElse m_enumControllerType = ControllerType.HighLayerPlatinum Then
+            ' For every other type, only enum values above 1100 take the memory version from the
+            ' device.
+            If m_enumControllerType > 1100 Then
                 CtrlMemoryVersion = CType(objVersion.MemoryVersion, Integer)
             End If
 

@@ -533,7 +533,7 @@ Partial Public MustInherit Class cController
             Case ControllerType.RFS2
                 m_strControlTypeLanguageFile += "LANGUAGE_RFS6.CSV"
 
-            Case ControllerType.HighLayerPlatinum
+            Case ControllerType.HighLayerPlatinum, ControllerType.PlatinumProFirst To ControllerType.PlatinumProLast
                 m_strControlTypeLanguageFile += "LANGUAGE_PLATINUM_PRO.CSV"
 
         End Select
