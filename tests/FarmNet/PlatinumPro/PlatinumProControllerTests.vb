@@ -36,6 +36,7 @@ Public Class PlatinumProControllerTests
         m_objStandIn = New ControllerStandIn.StandIn(
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="20" ProtocolVersion="515" SubType="0" BigEndian="false">
+                    <Table Command="1" Size="6" Data="1A0400010600"/>
                     <Table Command="4" Size="12"/>
                     <Table Command="14" Size="22"/>
                     <Table Command="33" Size="10"/>
@@ -105,6 +106,28 @@ Public Class PlatinumProControllerTests
         Assert.True(second.LoadDevicesGroupDefinition())
         Assert.False(second.LoadIOMap())
         Assert.Equal(16, CType(second.TablesPreferencesInitiatorObj.Configurator, ControllerConfiguration.clsControllerConfiguratorManager).TotalRelays)
+    End Sub
+
+    ''' <summary>
+    ''' The version table (memory version 26, controller type 4, firmware 6.01) makes the pinged
+    ''' Platinum Pro (type 20) the 1104 type with the device's memory version; a Platinum 2.23
+    ''' keeps its type and the default memory version.
+    ''' </summary>
+    <Fact>
+    Public Sub TheVersionGivesThePlatinumProItsTypeAndMemoryVersion()
+        Dim control As New FarmNet.cControl_PlatinumPro(m_objCommunication.MessageAssembly)
+        control.ControlType = ControllerType.HighLayerPlatinum
+        control.ControlNumber = CONTROLLER_ID
+        Assert.True(control.SetControllerVersion())
+        Assert.Equal(ControllerType.PLATINUM_PLUS_PRO_PRECISION, control.ControlType)
+        Assert.Equal(MEMORY_VERSION, control.CtrlMemoryVersion)
+
+        Dim classic As New FarmNet.cControl2_23(m_objCommunication.MessageAssembly)
+        classic.ControlType = ControllerType.Classic_Platinum_23
+        classic.ControlNumber = CONTROLLER_ID
+        Assert.True(classic.SetControllerVersion())
+        Assert.Equal(ControllerType.Classic_Platinum_23, classic.ControlType)
+        Assert.Equal(-1, classic.CtrlMemoryVersion)
     End Sub
 
     Private Function DownloadedController() As FarmNet.cControl_PlatinumPro
