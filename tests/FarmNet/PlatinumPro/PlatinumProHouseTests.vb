@@ -44,6 +44,7 @@ Public Class PlatinumProHouseTests
         ' clsSite: CreateControllerObject, the version, InitController.
         m_objControl = New cControl_PlatinumPro(m_objProgram.Communication.MessageAssembly)
         m_objControl.ControlNumber = ID
+        m_objControl.ColumnIndexInMainScreenGrid = 1
         m_objControl.ControlType = ControllerType.PLATINUM_PRO
         m_objControl.IsBigEndian = False
         m_objControl.CtrlMemoryVersion = 26
@@ -90,7 +91,7 @@ Public Class PlatinumProHouseTests
     ''' Service / Nipple Flushing as the main form opens it: read into the settings grid, a cell
     ''' edited and the table sent back.
     ''' </summary>
-    <Fact(Skip:="intermittent: the read ends in SHOW_DATA_FAILED about one run in six (first in a clean run); the cause is not found yet (issue 9)")>
+    <Fact>
     Public Sub ASettingsTableIsReadEditedAndSent()
         ' Row 1 starts 06:30 for 5 minutes, Auto (20 start times, 20 on-times, 20 statuses).
         Dim bytes(79) As Byte
@@ -100,7 +101,13 @@ Public Class PlatinumProHouseTests
         m_objProgram.StandIn.Controllers(ID).Tables(NIPPLE_FLUSH).Bytes = bytes
         FocusOnTheHouse()
 
-        Dim table As DataTable = m_objProgram.OpenTable(m_objControl, "SERVICE", "Nipple Flushing")
+        ' The house in focus: the program's table timer shows the table once read
+        ' (READING_NONE_HISTROY_DONE is READING_DATA_DONE).
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("SERVICE", "Nipple Flushing", "Nipple Flushing", New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        Dim table As DataTable = m_objProgram.FormMember(Of DataTable)("dt_tables")
         Assert.Equal("06:30", table.Rows(1)(0).ToString)
         Assert.Equal("5", table.Rows(1)(1).ToString)
         table.Rows(1)(1) = "12"
@@ -156,6 +163,10 @@ Public Class PlatinumProHouseTests
         Dim site As Object = GetType(modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
         Dim houses As LinkedList(Of cController) = CType(site.GetType.GetField("controllers_list").GetValue(site), LinkedList(Of cController))
         site.GetType.GetField("m_objHouseInFocus").SetValue(site, houses.AddFirst(m_objControl))
+        ' Its settings tab, as the site adds it for a house it has loaded (the table screen lays out
+        ' its grid on it).
+        Dim addTab As MethodInfo = site.GetType.GetMethod("UpdateSettingTabs", BindingFlags.Instance Or BindingFlags.NonPublic)
+        addTab.Invoke(site, {CInt(ID), [Enum].Parse(addTab.GetParameters()(1).ParameterType, "AddTab")})
     End Sub
 
     Private Shared Function Errors() As String
