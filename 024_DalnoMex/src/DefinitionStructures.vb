@@ -87,6 +87,8 @@ Public Structure colors
     Sub copy_exist_set(exist_set As colors)
         ' The length of TableCaptionBackColor sets the count for all sixteen arrays. Any array
         ' that is shorter here or in exist_set throws IndexOutOfRangeException.
+        ' A saved set without colors (a Config.xml with no AppColorsSettings) leaves this set unchanged.
+        If IsNothing(exist_set.TableCaptionBackColor) Then Exit Sub
         For i As Integer = 0 To exist_set.TableCaptionBackColor.Length - 1
             If exist_set.TableCaptionBackColor(i).has_valid_value(0, Nothing) Then TableCaptionBackColor(i) = exist_set.TableCaptionBackColor(i)
             If exist_set.TableCaptionForeColor(i).has_valid_value(0, Nothing) Then TableCaptionForeColor(i) = exist_set.TableCaptionForeColor(i)
