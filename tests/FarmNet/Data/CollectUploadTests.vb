@@ -69,4 +69,30 @@ Public Class CollectUploadTests
             objMail.Stop()
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A collect set to FTP: ProgramFarm's short Config.xml names the FTP stand-in as the upload
+    ''' target; both houses' Excel files are stored in its folder once both are saved.
+    ''' </summary>
+    <Fact>
+    Public Sub ACollectSetToFTPStoresItsExcelFilesOnTheFTPServer()
+        Using farm As New ProgramFarm()
+            Dim objFtp As New FtpStandIn(farm.Folder & "ftp", "farm", "secret")
+            objFtp.Start()
+            CollectTests.SetTemperatureHistory(farm, 1, 21.5F)
+            CollectTests.SetTemperatureHistory(farm, 2, 25.5F)
+            Dim xConfig As XElement = XElement.Load(modConsts.SettingFolder & "Config.xml")
+            xConfig.Descendants("SelectedUploadMethod").Single().Value = "FTP"
+            xConfig.Add(<FTP_Setting><URL>127.0.0.1</URL><Port><%= objFtp.Port %></Port><Folder>North</Folder><UserName>farm</UserName><PWD>secret</PWD></FTP_Setting>)
+            xConfig.Save(modConsts.SettingFolder & "Config.xml")
+            farm.Connect()
+            CollectTests.Collect(farm, True)
+
+            Dim arrFiles = {1, 2}.Select(Function(h) {Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0", "House_" & h, "EXCEL_Files", "Flock1_0House_" & h & ".xlsx"),
+                                                     Path.Combine(farm.Folder & "ftp", "North", "Flock1_0House_" & h & ".xlsx")}).ToList()
+            Dim strStored As String = ProgramFarm.WaitFor(Function() If(arrFiles.All(Function(f) File.Exists(f(1)) AndAlso File.ReadAllBytes(f(1)).SequenceEqual(File.ReadAllBytes(f(0)))), "", Nothing), 90)
+            objFtp.Stop()
+            Assert.True(strStored IsNot Nothing, "ftp " & farm.Logs())
+        End Using
+    End Sub
 End Class
