@@ -71,7 +71,7 @@ Partial Public Structure Debug_Setting
         LogAlarmProcess = exist_set.LogAlarmProcess
         EneableSiloEvents = exist_set.EneableSiloEvents
         CollectSiloEvents = exist_set.CollectSiloEvents
-        SiloEventsCollectResolution = exist_set.SiloEventsCollectResolution
+        If Utilities.has_valid_value(exist_set.SiloEventsCollectResolution, , SiloEventsCollectResolution) Then SiloEventsCollectResolution = exist_set.SiloEventsCollectResolution
         LeakDebug = exist_set.LeakDebug
         HideMessageForm = exist_set.HideMessageForm
         PreventScanningAtStartup = exist_set.PreventScanningAtStartup
