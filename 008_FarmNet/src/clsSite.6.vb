@@ -596,7 +596,7 @@ Partial Class clsSite
                 If nodeTmp.Value.ControlType = ControllerType.PLATINUM_ALONE_ETHERNET_TAP10 Then
                     listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.PLATINUM_ALONE_ETHERNET_TAP10, CShort(nodeTmp.Value.CtrlVerMajor), CShort(nodeTmp.Value.CtrlVerMinor), CShort(nodeTmp.Value.CtrlVerRevision)))
                 End If
-                If nodeTmp.Value.ControlType = ControllerType.RSW2 Or nodeTmp.Value.ControlType = ControllerType.RFS6 Or nodeTmp.Value.ControlType = ControllerType.SMART Then
+                If nodeTmp.Value.ControlType = ControllerType.RSW2 Or nodeTmp.Value.ControlType = ControllerType.RFS6 Or nodeTmp.Value.ControlType = ControllerType.SMART Or nodeTmp.Value.ControlType = ControllerType.PLATINUM_2_82 Then
                     listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(nodeTmp.Value.ControllerInfo))
                 End If
                 If nodeTmp.Value.ControlType = ControllerType.IrrigationX Then
