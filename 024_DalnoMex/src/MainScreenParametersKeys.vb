@@ -377,6 +377,17 @@ Public Enum MainScreenParametersKeys As Integer
     CurtainOutside
     CurtainsCurvePressure1
     CurtainsLanguageChannel1
+    CurtainsLanguageChannel2
+    CurtainsLanguageChannel3
+    CurtainsLanguageChannel4
+    CurtainsLanguageChannel5
+    CurtainsLanguageChannel6
+    CurtainsLanguageChannel7
+    CurtainsLanguageChannel8
+    CurtainsLanguageChannel9
+    CurtainsLanguageChannel10
+    CurtainsLanguageChannel11
+    CurtainsLanguageChannel12
     CYCLE_COUNT
     CYCLE_OFF
     CYCLE_ON
@@ -678,6 +689,18 @@ Public Enum MainScreenParametersKeys As Integer
     TEMPERATURE_SET_POINT
     TEMPERATURE_SET_POINT_OFFSET
     TemperatureSensors1To6
+    TemperatureSensor2
+    TemperatureSensor3
+    TemperatureSensor4
+    TemperatureSensor5
+    TemperatureSensor6
+    TemperatureSensor7
+    TemperatureSensor8
+    TemperatureSensor9
+    TemperatureSensor10
+    TemperatureSensor11
+    TemperatureSensor12
+    TemperatureSensor13
     TempSetPoint
     Tunnel1
     TunnelFanStatus
