@@ -123,21 +123,31 @@ Public Class Control282Tests
         Return False
     End Function
 
-    Private Shared Function Parameter(key As MainScreenParametersKeys) As MainScreenParameterExtendDefinition
-        Return New MainScreenParameterExtendDefinition With {.Key = key, .Name = key.ToString, .DisplayStatus = True, .ReleventInfo = "[ALL],[xx]"}
-    End Function
-
+    ''' <summary>
+    ''' The main screen as the site lays it out for its houses (LoadMainScreenData: the rows
+    ''' relevant to the 2.82, each house's defaults) and the house reads it: the growth day, the
+    ''' tunnel reference and each of the 13 temperature sensors are shown in rows of their own.
+    ''' </summary>
     <Fact>
-    Public Sub MainScreenShowsTheControllersGrowthDay()
+    Public Sub MainScreenShowsTheControllersValues()
         Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(MAIN_SCREEN).Bytes
         BitConverter.GetBytes(21S).CopyTo(bytes, 74)
+        BitConverter.GetBytes(2550S).CopyTo(bytes, 90)
+        ' Temperature sensor 6 (of 13 from byte 94).
+        BitConverter.GetBytes(3010S).CopyTo(bytes, 104)
         Dim control As FarmNet.cControl2_82 = Controller282()
-        Dim manager As New clsMainScreenParametersManager(ControllerType.Platinum3_082_AC2000CO2, {2, 82, 5},
-            New List(Of MainScreenParameterExtendDefinition) From {Parameter(MainScreenParametersKeys.Growth_Day), Parameter(MainScreenParametersKeys.EmptyHouseTextStatus)})
-        control.DefaultMainScreen(manager)
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(Nothing)
+        site.controllers_list.AddLast(control)
+        site.LoadMainScreenData()
+        Dim manager As clsMainScreenParametersManager = CType(site.GetType().GetField("m_objMainScreenParametersManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(site), clsMainScreenParametersManager)
 
         Assert.Equal(MainScreenTableReadProcessStates.SUCCESSS, control.ReadAndDisplayMainScreenData())
+        For Each key As MainScreenParametersKeys In {MainScreenParametersKeys.Growth_Day, MainScreenParametersKeys.TunnelReferenceTemperature, MainScreenParametersKeys.TemperatureSensor6}
+            Assert.Contains(key, manager.DisplayedItemsKeys)
+        Next
         Assert.Equal("21", CStr(manager.GetItemValueByKey(MainScreenParametersKeys.Growth_Day, CONTROLLER_ID)))
+        Assert.Equal("25.5", CStr(manager.GetItemValueByKey(MainScreenParametersKeys.TunnelReferenceTemperature, CONTROLLER_ID)))
+        Assert.Equal("(30.1)", CStr(manager.GetItemValueByKey(MainScreenParametersKeys.TemperatureSensor6, CONTROLLER_ID)))
     End Sub
 
     ''' <summary>
