@@ -554,6 +554,9 @@ Public Class clsFarmListDB
                     Info.ControllerVersionMajor = CInt(listFields(1))
                     Info.ControllerVersionMinor = CInt(listFields(2))
                     Info.ControllerVersionRevision = CInt(listFields(3))
+                    ' The image keeps the houses in the order the scan found them, the order
+                    ' AddControllerFoundInScan numbered their main screen columns.
+                    Info.MainScreenIndex = ControllersInfo.Count + 1
                     ControllersInfo.Add(Info)
                 Next
             End If
