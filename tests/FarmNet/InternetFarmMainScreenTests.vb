@@ -117,4 +117,25 @@ Public Class InternetFarmMainScreenTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ReconnectingWithTheSiteImageGivesTheHouseItsSettingsTab()
+        ' FarmList.DB as the first Connect leaves it: the found house and its type and version.
+        Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImage", "1")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImageAttribute", "[PlatinumPlus,3,23,1]")
+        farmList.Save(modConsts.DBFolder & "FarmList.DB")
+        Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
+        Using frm As Form = CType(Activator.CreateInstance(typeMainForm), Form)
+            frm.Show()
+            Dim farms As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet"), 30)
+            farms.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnDial").PerformClick()
+            Dim tabs As TabControl = CType(typeMainForm.GetProperty("HousesSettingTablesTabs", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), TabControl)
+            Dim tab As TabPage = WaitFor(Function() tabs.TabPages.Cast(Of TabPage)().FirstOrDefault(Function(t) t.Name = "1"), 90)
+            Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+            site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
+            Assert.NotNull(tab)
+            frm.Hide()
+        End Using
+    End Sub
+
 End Class
