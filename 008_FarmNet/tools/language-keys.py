@@ -84,8 +84,13 @@ def values(expr, f, depth=0):
     if name in GIVEN:
         return [(v, None) for v in GIVEN[name]]
     if enum:
-        return [(m if names else str(v), words(m)) for m, v, alias in members(enum)
-                if not alias and not re.search(r'_(START|END)$', m)] if names else \
+        # By name: every name of a value, as Mono's Enum.ToString may give an alias (VentMode 0
+        # reads PrecisionMode); the English is the first name's.
+        first = {}
+        for m, v, alias in members(enum):
+            first.setdefault(v, m)
+        return [(m, words(first[v])) for m, v, alias in members(enum)
+                if not re.search(r'_(START|END)$', m)] if names else \
                list({str(v): (str(v), words(m)) for m, v, alias in reversed(members(enum))
                      if not alias and not re.search(r'_(START|END)$', m)}.values())
     # a name set to literals or members (in its own file, else any of the program's files), or a
