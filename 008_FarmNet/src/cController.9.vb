@@ -518,7 +518,7 @@ Partial Public MustInherit Class cController
              ControllerType.T500, ControllerType.TC2000InlineHG, _
              ControllerType.NovaS, _
              ControllerType.TC2000FL_MultiFan, _
-             ControllerType.TC3000, ControllerType.T300, ControllerType.SFControl
+             ControllerType.TC3000, ControllerType.T300, ControllerType.SFControl, ControllerType.PLATINUM_PIGS
                 m_strControlTypeLanguageFile += "Language223.CSV"
 
             Case ControllerType.RFS6, ControllerType.Platinum3_082_AC2000CO2
