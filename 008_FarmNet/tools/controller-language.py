@@ -62,6 +62,10 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
         for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*&', t):
             if not k.startswith('Alarm_List_'):
                 for i in range(16): keys[k + str(i)] = None
+        # a key built from a name that holds a literal (Dim s_col As String = "..._Col": Language(s_col & i))
+        for var, k in re.findall(r'\b(\w+)(?:\s+As\s+String)?\s*=\s*"([A-Za-z0-9_]+)"', t):
+            if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*&', t):
+                for i in range(16): keys[k + str(i)] = None
         for k in re.findall(r'"(HK_[A-Za-z0-9_]+)"', t): keys[k] = None
     for k in extra: keys[k] = None
     for k in sorted(keys):
