@@ -345,6 +345,7 @@ Partial Public MustInherit Class cHistoryTable
 
         objChart.InitializeChart()
         objChart.ShowChart()
+        Return True
     End Function
 
     ''' <summary>
