@@ -142,6 +142,13 @@ for f, text in sources.items():
                 keys[coll].add(k)
                 if e:
                     texts.setdefault(k, e)
+# modMain's tab caption of a Smart house: its type key takes "_" and the Smart type's number
+# ("COMMON_Control_Type" & "61_9" & "_FarmNet"), one a type the enum numbers.
+smart = next(v for m, v, _ in members('ControllerType') if m == 'CONTOLLER_SMART')
+for m, v in enums['SmartType']:
+    if re.match(r'^\d+$', v or ''):
+        keys['Language'].add('COMMON_Control_Type%d_%s_FarmNet' % (smart, v))
+        texts['COMMON_Control_Type%d_%s_FarmNet' % (smart, v)] = words(m.replace('Controller_', ''))
 form = lambda f: os.path.basename(f).split('.')[0].lower()
 for f, text in sources.items():
     # The designers' own texts: Me.<control>.<Text|ToolTipText> = "...", by form (the file name's stem)
