@@ -343,7 +343,7 @@ Public Class cControl_Smart
                 Case "HISTORY"
                     ' The save callback is set on the configurator before GetTable is called.
                     CType(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB
-                    m_objHistoryDBManager.GetTable(RequestedTableLangaugeName, m_strRequestedTableMultiLanguageName)
+                    m_objHistoryDBManager.GetTable(RequestedTableKey, m_strRequestedTableMultiLanguageName)
             End Select
 
             InitiateRelatedTable()

@@ -10,8 +10,13 @@ Public Class Rsw2ControllerTests
 
     ' Receive once: kg, GP, feed by quantity, feed cycle. Main screen (version 3): the alarm part,
     ' daily feed 150 and 80, silo 4000 and 3000, mode, auger 1 on, auger 2 off, alarm, feed by
-    ' quantity and feed cycle on. Feed time line 1: 06:00 to 07:00, on 5, off 10.
+    ' quantity and feed cycle on. Feed time line 1: 06:00 to 07:00, on 5, off 10. Feed supply
+    ' history: its property table (signatures 7 and 9, the controller at record 3) and three records
+    ' (date, growth day, index, supply 1 and 2, inventory 1 and 2).
     Private Shared Function StandIn() As XElement
+        Dim history As String = String.Concat(Enumerable.Range(1, 3).Select(Function(r) BitConverter.ToString(
+            New Short() {CShort(22629 + r), CShort(r), CShort(r), CShort(100 * r), CShort(50 * r), CShort(4000 - 100 * r), 3000}.
+            SelectMany(Function(value) BitConverter.GetBytes(value)).ToArray()).Replace("-", "")))
         Return _
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="4" ProtocolVersion="515" SubType="0" BigEndian="false">
@@ -20,6 +25,8 @@ Public Class Rsw2ControllerTests
                     <Table Command="44" Size="26" Data="00000000000000000000000096005000A00FB80B000100000101"/>
                     <Table Command="43" Size="2" Data="2602"/>
                     <Table Command="56" Size="60" Data="6801A401050A"/>
+                    <Table Command="30" Size="12" Data="070000000900000003000000"/>
+                    <Table Command="34" Size="140" RecordSize="14" Data=<%= history %>/>
                 </Controller>
             </ControllerStandIn>
     End Function
@@ -41,6 +48,39 @@ Public Class Rsw2ControllerTests
             table.Rows(0)(1) = "09:30"
             program.SendTable(control)
             Assert.Equal(New Byte() {&H3A, 2, &HA4, 1, 5, 10}, program.StoredBytes(56).Take(6).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShowsTheFeedSupplyHistoryAndItsChart()
+        Using program As New ProgramController(StandIn())
+            Dim control As New cControl_Rsw2(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.RSW2)
+
+            control.SetReferenceToRequestedControllerTable("HISTORY", "Feed Supply", "Feed Supply", New List(Of TableGridEventsHandlerDefinition))
+            ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
+            Dim table As DataTable = program.FormMember(Of DataTable)("dt_tables")
+            Assert.Equal({"100", "200", "300"}, table.AsEnumerable().Select(Function(row) CStr(row("Supply1"))).ToArray())
+
+            ' The chart comes without a "No Graph" message (a modal box, closed here if shown).
+            Dim message As String = Nothing
+            Dim timer As New System.Windows.Forms.Timer() With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToArray()
+                                           message = box.Text : box.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            control.LoadChart()
+            timer.Dispose()
+            Dim chart As Form = Application.OpenForms.OfType(Of Form)().Single(Function(f) f.GetType().Name = "frmChart")
+            Try
+                Assert.Null(message)
+                Dim series As Dundas.Charting.WinControl.Series = chart.Controls.Find("Chart", True).OfType(Of Dundas.Charting.WinControl.Chart)().Single().Series(0)
+                Assert.Equal({100.0, 200.0, 300.0}, series.Points.Take(3).Select(Function(point) point.YValues(0)).ToArray())
+            Finally
+                chart.Dispose()
+            End Try
         End Using
     End Sub
 

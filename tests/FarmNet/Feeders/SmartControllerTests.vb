@@ -64,7 +64,7 @@ Public Class SmartControllerTests
             Dim control As New cControl_Smart(program.Communication.MessageAssembly)
             program.Load(control, ControllerType.SMART)
 
-            control.SetReferenceToRequestedControllerTable("HISTORY", "History", "History", New List(Of TableGridEventsHandlerDefinition))
+            control.SetReferenceToRequestedControllerTable("HISTORY", "History", "Historia", New List(Of TableGridEventsHandlerDefinition))
             ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
             Dim table As DataTable = program.FormMember(Of DataTable)("dt_tables")
             Assert.Equal({"10", "20", "30"}, table.AsEnumerable().Select(Function(row) CStr(row("Water"))).ToArray())
