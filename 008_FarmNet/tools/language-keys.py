@@ -161,11 +161,11 @@ for f, text in sources.items():
             continue
         value = designer.get((form(f), ctl, prop), '')
         # A designer default ("ToolStripButton3", "Label3") or the control's own name as its text
-        # ("lblFTPAddress") says nothing: the control's name does.
-        if value in ('', ctl) or re.match(r'^(ToolStrip\w*|Label|Button|CheckBox|GroupBox)\d+$', value):
+        # ("lblFTPAddress") or another control's name ("lblPortNumber") says nothing: the control's name does.
+        if value in ('', ctl) or re.match(r'^(ToolStrip\w*|Label|Button|CheckBox|GroupBox)\d+$|^(btn|lbl|chk|cmd|txt|grp|frm|opt|mnu)[A-Z]\w*$', value):
             name = re.sub(r'^(btn|lbl|chk|cmd|txt|grp|frm|opt|mnu)', '', re.sub(r'^[ml]_', '', ctl))
             name = re.sub(r'ToolStripMenuItem\d*$', '', name)
-            value = re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', name).replace('_', ' ').strip()
+            value = re.sub(r'(?<=[a-z])(?=[A-Z])|(?<=[A-Z])(?=[A-Z][a-z])', ' ', name).replace('_', ' ').strip()
         candidates.setdefault(key, []).append(value.replace('&&', '&').replace('&', ''))
 texts.update((k, max(v, key=v.count)) for k, v in candidates.items())
 # The sensors server's answers: Language("COMMON_WCF_" & error code name) (frmSensorsDBServiceRegister).
