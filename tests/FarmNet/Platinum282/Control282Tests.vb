@@ -56,6 +56,8 @@ Public Class Control282Tests
                     <Table Command="11" Size="2"/>
                     <Table Command="13" Size="2"/>
                     <Table Command="83" Size="960"/>
+                    <Table Command="39" Size="6"/>
+                    <Table Command="31" Size="66"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -180,6 +182,27 @@ Public Class Control282Tests
         control.TransmitAll()
         Assert.True(Pumped(Function() BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMPERATURE_CURVE).Bytes, CURVE_RECORD + 2 + 4) = 28.0F), "state " & control.ReadingTableProcessState().ToString)
         Assert.True(Pumped(Function() control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED), "state " & control.ReadingTableProcessState().ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Control > Min/Max Level as the menu opens it, with the sizes the program's DB gives: the mode
+    ''' (by day) picks the day table (31), whose records fill the table grid.
+    ''' </summary>
+    <Fact>
+    Public Sub MinMaxLevelOpensItsDayTable()
+        Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(31).Bytes
+        BitConverter.GetBytes(7S).CopyTo(bytes, 6)
+        bytes(10) = 90
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB")
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+
+        control.SetReferenceToRequestedControllerTable("CONTROL", "Min/Max Level", "Min/Max Level", New List(Of TableGridEventsHandlerDefinition))
+        Dim dt_tables As DataTable = CType(MainFormField("dt_tables"), DataTable)
+        Assert.True(Pumped(Function() dt_tables.Rows.Count > 1), "state " & control.ReadingTableProcessState().ToString)
+        Assert.Equal({"7", "90"}, dt_tables.Rows(0).ItemArray.Select(Function(o) CStr(o)).Where(Function(v) v = "7" OrElse v = "90"))
     End Sub
 
     ''' <summary>
