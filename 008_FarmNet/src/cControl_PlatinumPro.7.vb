@@ -359,13 +359,13 @@ Partial Public Class cControl_PlatinumPro
                 "HUMIDITY_OUT_AVG", "HUMIDITY_OUT_MAX", "CO2_MIN", "CO2_MAX", "CO2_AVG", "WATER_CON", "FEED_CON", "LEVEL"})
             End If
 
-            ' Fallback sensor counts chosen by the type name, used only when the file did not
-            ' supply one.
+            ' Fallback sensor counts chosen by the type's names (all of them: a value with several
+            ' names prints only one), used only when the file did not supply one.
             If _intTempAttribute = -1 Then
-
-                If Me.m_enumControllerType.ToString.Contains("PLATINUM_PLUS_PRO") Then
+                Dim _strTypeNames As String = String.Join(",", [Enum].GetNames(GetType(ControllerType)).Where(Function(n) [Enum].Parse(GetType(ControllerType), n).Equals(Me.m_enumControllerType)))
+                If _strTypeNames.Contains("PLATINUM_PLUS_PRO") Then
                     _intTempAttribute = 36
-                ElseIf Me.m_enumControllerType.ToString.Contains("AC2000") Then
+                ElseIf _strTypeNames.Contains("AC2000") Then
                     _intTempAttribute = 6
                 Else
                     _intTempAttribute = 18
