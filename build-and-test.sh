@@ -7,7 +7,7 @@ export MONO_IOMAP=all
 # Mono can hang finalizing a WinForms tray icon while it unloads the test domain, after every test
 # has run ("Finalization of domain Tests timed out", no summary), and can crash natively at the
 # start (SIGSEGV, no summary): only a run that ended with no failed test and no summary is repeated.
-for attempt in 1 2 3; do
+for attempt in 1 2 3 4; do
     log=$(mktemp)
     if xvfb-run -a mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/Tests.dll -parallel none 2>&1 | tee "$log"; then
         rm -f "$log"; exit 0
