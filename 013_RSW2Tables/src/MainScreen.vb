@@ -134,15 +134,6 @@ Public Class MainScreen
     End Property
 
     ''' <summary>
-    ''' FarmNet's main screen read: reads the whole table and answers in Communication.ProtocolError
-    ''' values, 0 when the read succeeded, else the message assembly's last Nack.
-    ''' </summary>
-    Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
-        If ReadData(Primary, 0US) Then Return 0
-        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
-    End Function
-
-    ''' <summary>
     ''' As the default property, table("name") resolves here and returns an empty string for any
     ''' group and number.
     ''' </summary>

@@ -441,14 +441,6 @@ Public Class MainScreen
             Return m_structMainScreen.Light(LightIndex)
         End Get
     End Property
-    ''' <summary>
-    ''' FarmNet's main screen read: reads the whole table and answers in Communication.ProtocolError
-    ''' values, 0 when the read succeeded, else the message assembly's last Nack.
-    ''' </summary>
-    Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
-        If ReadData(Primary, 0US) Then Return 0
-        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
-    End Function
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
 
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)

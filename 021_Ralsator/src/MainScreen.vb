@@ -39,15 +39,6 @@ Public Class MainScreen
     End Sub
 #End Region
 
-    ''' <summary>
-    ''' FarmNet's main screen read (cControl2_23.ReadMainScreenTable): reads the whole table and answers in
-    ''' Communication.ProtocolError values, 0 when the read succeeded, else the message assembly's last Nack.
-    ''' </summary>
-    Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
-        If ReadData(Primary, 0US) Then Return 0
-        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
-    End Function
-
 #Region "Properties"
     ''' <summary>
     ''' The property is untyped, so it returns Object and every member access on it is late bound. A

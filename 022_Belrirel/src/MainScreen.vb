@@ -45,15 +45,6 @@ Public Class MainScreen
         End Get
     End Property
 
-    ''' <summary>
-    ''' FarmNet's main screen read: reads the whole table and answers in Communication.ProtocolError
-    ''' values, 0 when the read succeeded, else the message assembly's last Nack.
-    ''' </summary>
-    Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
-        If ReadData(Primary, 0US) Then Return 0
-        Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
-    End Function
-
 #Region "Room and Ambient"
 
     Public ReadOnly Property WaterSupply() As String

@@ -45,6 +45,16 @@ Partial Public MustInherit Class cTable
 	End Function
 
 	''' <summary>
+	''' FarmNet's main screen read (the MainScreen tables of the 2.23, 4.0x, 2.82, RSW2 and Smart): reads
+	''' the whole table and answers in Communication.ProtocolError values, 0 when the read succeeded,
+	''' else the message assembly's last Nack.
+	''' </summary>
+	Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
+		If ReadData(Primary, 0US) Then Return 0
+		Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
+	End Function
+
+	''' <summary>
 	''' Moves the bytes read into the structure.
 	''' </summary>
 	Public Overloads Sub CopyData()

@@ -10,15 +10,6 @@ Public Class MainScreen
 		m_intTableCommandID = 11
 	End Sub
 
-	''' <summary>
-	''' FarmNet's main screen read: reads the whole table and answers in Communication.ProtocolError
-	''' values, 0 when the read succeeded, else the message assembly's last Nack.
-	''' </summary>
-	Public Function ReadMainScreen(ByVal Primary As Byte, ByVal ReloadProtocolConfig As Boolean) As Integer
-		If ReadData(Primary, 0US) Then Return 0
-		Return m_objTableInitSet.CommunicationMessageAssembly.GetProtocolError()
-	End Function
-
 #Region "Locals"
 	Private m_structMainScreen As New MainScreen_Struct
 
