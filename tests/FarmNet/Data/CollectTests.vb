@@ -82,7 +82,11 @@ Public Class CollectTests
             Dim strip As ToolStrip = browser.Controls.OfType(Of ToolStrip)().First()
             ' Chart: ZalviNo's chart form.
             strip.Items("ToolStripbtnGraph").PerformClick()
-            Assert.NotNull(ProgramFarm.OpenForm("frmChart"))
+            Dim chart As Form = ProgramFarm.OpenForm("frmChart")
+            Assert.NotNull(chart)
+            ' Closed before printing: Mono's X11 can wait forever repainting the chart's scroll bars while
+            ' the page setup dialog disables the open forms.
+            chart.Dispose()
             ' Print: the page setup (OK), then the table to the default printer (.ci/run's CUPS-PDF: ~/PDF).
             Dim pdfFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
             Dim printed As Date = Date.Now
