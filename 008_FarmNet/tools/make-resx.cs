@@ -63,7 +63,7 @@ static class MakeResx {
         }
         foreach (var kv in byFile) {
             var path = Path.Combine(args[1], kv.Key + ".resx");
-            using (var rw = new ResXResourceWriter(path)) {
+            using (var rw = new ResXResourceWriter(new StreamWriter(path, false, new System.Text.UTF8Encoding(false)))) {
                 foreach (var p in kv.Value) {
                     switch (p[2]) {
                         case "Icon": rw.AddResource(p[1], BlankIcon()); break;
