@@ -178,6 +178,8 @@ texts.update((k, max(v, key=v.count)) for k, v in candidates.items())
 # The sensors server's answers: Language("COMMON_WCF_" & error code name) (frmSensorsDBServiceRegister).
 codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsSensorDBManager.8.vb'), encoding='utf-8-sig').read()
 keys['Language'].update('COMMON_WCF_' + c for c in re.findall(r'^\s*(Err_\w+) = -', codes, re.M))
+# The alarm texts: "Alarm_List_" & (alarm code And 255) (histories, active alarms, the alarm upload).
+keys['Language_Alarm'].update('Alarm_List_%d' % n for n in range(256))
 def english(key):
     if key in texts:
         return texts[key]

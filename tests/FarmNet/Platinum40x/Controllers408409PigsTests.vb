@@ -19,9 +19,9 @@ Public MustInherit Class PlatinumHouseRun
     Protected Const CONTROLLER_ID As Byte = 7
     ''' <summary>
     ''' The 4.0x history reads its property table first (cControl_403's DailyHistoryPropertyTable,
-    ''' command 170: master and table signatures, the controller's current record index).
+    ''' command 178: master and table signatures, the controller's current record index).
     ''' </summary>
-    Protected Const HISTORY_PROPERTY As Integer = 170
+    Protected Const HISTORY_PROPERTY As Integer = 178
     Protected Const MAIN_SCREEN As Integer = 121
     Protected Const MAIN_SCREEN_SIZE As Integer = 224
 
@@ -173,10 +173,10 @@ Public MustInherit Class PlatinumHouseRun
     ''' The controller's history: its property table (two signatures, the index of its last record)
     ''' and the history's records, read a record a step.
     ''' </summary>
-    Protected Sub SetHistory(command As Integer, recordSize As Integer, records As Byte())
+    Protected Sub SetHistory(command As Integer, recordSize As Integer, records As Byte(), Optional propertyCommand As Integer = HISTORY_PROPERTY)
         Dim tables As Dictionary(Of Integer, ControllerStandIn.Table) = m_objStandIn.Controllers(CONTROLLER_ID).Tables
         Dim properties As Byte() = {&H11, &H11, 0, 0, &H22, &H22, 0, 0, CByte(records.Length \ recordSize), 0, 0, 0}
-        tables(HISTORY_PROPERTY) = New ControllerStandIn.Table With {.Command = HISTORY_PROPERTY, .Bytes = properties}
+        tables(propertyCommand) = New ControllerStandIn.Table With {.Command = propertyCommand, .Bytes = properties}
         tables(command) = New ControllerStandIn.Table With {.Command = command, .RecordSize = recordSize, .Bytes = records}
     End Sub
 
@@ -288,6 +288,26 @@ Public Class Controller408HouseTests
         Assert.Equal(23.0F, BitConverter.ToSingle(Bytes(EGG_ROOM), 0), 3)
         ' The heater's off point keeps its gap above the on point.
         Assert.Equal(23.2F, BitConverter.ToSingle(Bytes(EGG_ROOM), 4), 3)
+    End Sub
+
+    ''' <summary>
+    ''' The Alarms history reads the alarm property table (175), not the egg room's history (167)
+    ''' or hot key (168), then its records (87: day, index, source, state, DOS time); the source
+    ''' names its text in Alarm.csv.
+    ''' </summary>
+    <Fact>
+    Public Sub AlarmsHistoryIsReadBesideTheEggRoomTables()
+        Dim records As New List(Of Byte)
+        For Each alarm As UShort() In {New UShort() {5, 1, 3, 1}, New UShort() {6, 2, 4, 1}}
+            records.AddRange(alarm.SelectMany(Function(v) BitConverter.GetBytes(v)))
+            records.AddRange(BitConverter.GetBytes(&H5A216000UI))
+        Next
+        SetHistory(87, 12, records.ToArray(), 175)
+        Dim chart As Form = OpenHistoryAndChart("Alarms")
+        Assert.Equal(2, ShownTable.Rows.Count)
+        Assert.Equal("6", CStr(ShownTable.Rows(1)(2)))
+        Assert.Equal("Alarm List 4", CStr(ShownTable.Rows(1)(1)))
+        If chart IsNot Nothing Then chart.Dispose()
     End Sub
 End Class
 

@@ -17,7 +17,7 @@ Public Class PlatinumProHouseTests
     Private Const ID As Byte = ProgramController.CONTROLLER_ID
     Private Const MAIN_SCREEN As Integer = 121
     Private Const NIPPLE_FLUSH As Integer = 139
-    Private Const HISTORY_PROPERTY As Integer = 170
+    Private Const HISTORY_PROPERTY As Integer = 178
     Private Const TEMPERATURE_HISTORY As Integer = 83
 
     Private ReadOnly m_objProgram As ProgramController
