@@ -5,8 +5,7 @@ Imports DalnoMex
 ''' the on and off points of the five egg room outputs HK_EggRoom shows, heater, fan 1, fan 2,
 ''' cooling and humidifier. Written from its callers on the Platinum Pro egg room table (018) of
 ''' the same rows. Rows 0 to 3 are temperatures (TempToView/TempToTransmit), row 4 the humidifier
-''' in percent. No file names its command number; it takes 174, after the 4.09's (171-173): 170
-''' is the daily history property table (Tables_Commands) the 4.0x history reads first.
+''' in percent. No file names its command number; it takes 174, after the 4.09's (171-173).
 ''' </summary>
 Public Class EggRoom
     Inherits SolnoLio.cPlatinumTable
