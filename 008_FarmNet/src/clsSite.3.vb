@@ -33,9 +33,8 @@ Partial Friend Class clsSite
         Do Until m_enumSreachProcessState = SearchProcessStates.Done
 
 
-            ' Each pass runs one state step and then pumps pending window messages, so the splash
-            ' form and the user input stay responsive during a long search.
-            Application.DoEvents()
+            ' Each pass runs one state step. This is the search thread: the UI thread keeps pumping
+            ' the window messages, so the splash form and the user input stay responsive.
 
             Utilities.WriteLoggerFile("", "", 0, 0, "SEARCH STATE: " & m_enumSreachProcessState.ToString, 0, config_set.DebugSet.LogScanProcess, True, , , False)
 

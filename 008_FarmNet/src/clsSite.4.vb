@@ -50,9 +50,6 @@ Partial Friend Class clsSite
         ' The loop ends only when the state becomes NoPingProcess; every path through DonePing,
         ' including its Catch, sets it.
         Do While PingToAllControllersNotFinished()
-            ' Processes pending Windows messages between steps so the form keeps responding during
-            ' the scan.
-            Application.DoEvents()
             WriteLoggerFile("", "", Nothing, Nothing, "PING STATE: " & m_enumPingProcessState.ToString, 0,
                             config_set.DebugSet.LogScanProcess, True, "", False, False)
             Select Case m_enumPingProcessState
@@ -308,7 +305,6 @@ Partial Friend Class clsSite
             m_enumLoadControllerConfigState = LoadControllerConfigurationStates.LOAD_CONTROLLER_INSTALL_DATA
         End If
         Do While LoadControllerConfigProcessInProcess()
-            Application.DoEvents()
             WriteLoggerFile("", "", Nothing, Nothing, "STATE: " & m_enumLoadControllerConfigState.ToString, 0,
                             config_set.DebugSet.LogScanProcess, True, "", False, False)
             Select Case m_enumLoadControllerConfigState

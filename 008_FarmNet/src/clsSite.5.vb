@@ -32,11 +32,10 @@ Partial Class clsSite
     ''' <summary>
     ''' Runs at the top of every pass and can override the state the previous step chose. Order
     ''' gives priority: network error first, then the idle reasons, then a missing controller. With
-    ''' nothing to report it returns the current state unchanged. DoEvents lets pending UI events
-    ''' run before the flags are read.
+    ''' nothing to report it returns the current state unchanged. It runs on the main-screen thread,
+    ''' which pumps no window messages (that is the UI thread's alone).
     ''' </summary>
     Private Function CheckRequestForStopReadingMainScreen() As MainScreenTableReadProcessStates
-        My.Application.DoEvents()
         If m_boolNetworkError Then
             m_strMainScreenStopReasone = "****  NETWORK FAILURE  *****"
             ' While already waiting for recovery, stay in WAIT_FOR_NETWORK_RECOVER so

@@ -730,14 +730,16 @@ Public Class clsTimers
 #Region "Countdown"
     ''' <summary>
     ''' Counter is measured in CountdownTimer ticks. Entries are only queued here and are counted
-    ''' down by CountdownTimerTick.
+    ''' down by CountdownTimerTick. Any thread may queue: the queue is shared under its own lock.
     ''' </summary>
     Public Sub StartCoundown(ByVal EventClient As String, ByVal CountdownEventID As CountdownEventsID, ByVal Counter As Integer, Optional ByVal EventParameters As List(Of Object) = Nothing)
         Dim NewCountdownEvent As New CountdownEventDef(EventParameters)
         NewCountdownEvent.Counter = Counter
         NewCountdownEvent.EventClient = EventClient
         NewCountdownEvent.enumCountdownTarget = CountdownEventID
-        m_objCountdownTargetList.Enqueue(NewCountdownEvent)
+        SyncLock m_objCountdownTargetList
+            m_objCountdownTargetList.Enqueue(NewCountdownEvent)
+        End SyncLock
     End Sub
 
     Private Class CountdownEventDef
@@ -798,7 +800,10 @@ Public Class clsTimers
                     ' DoEvents lets other handlers run mid-drain. Anything they enqueue through
                     ' StartCoundown is picked up by this same loop and counted down on this tick.
                     Application.DoEvents()
-                    Dim Level1List As CountdownEventDef = m_objCountdownTargetList.Dequeue
+                    Dim Level1List As CountdownEventDef
+                    SyncLock m_objCountdownTargetList
+                        Level1List = m_objCountdownTargetList.Dequeue
+                    End SyncLock
                     If Level1List IsNot Nothing Then
                         ' The counter is decremented before the zero test, so a Counter of 1 fires
                         ' on the very next tick. A Counter of 0 or less never equals zero here, so
@@ -820,13 +825,18 @@ Public Class clsTimers
                 End While
 
                 ' Unexpired entries were parked in m_objQueue2 so the drain loop could end.
-                ' Refilling from it keeps their original order.
-                If m_objQueue2.Count > 0 Then
-                    m_objCountdownTargetList.Clear()
-                    While m_objQueue2.Count > 0
-                        m_objCountdownTargetList.Enqueue(m_objQueue2.Dequeue)
-                    End While
-                End If
+                ' Refilling from it keeps their original order; entries queued since the loop
+                ' ended go after them.
+                SyncLock m_objCountdownTargetList
+                    If m_objQueue2.Count > 0 Then
+                        While m_objCountdownTargetList.Count > 0
+                            m_objQueue2.Enqueue(m_objCountdownTargetList.Dequeue)
+                        End While
+                        While m_objQueue2.Count > 0
+                            m_objCountdownTargetList.Enqueue(m_objQueue2.Dequeue)
+                        End While
+                    End If
+                End SyncLock
             Catch ex As Exception
                 Utilities.WriteErrorToFile("clsTimers", "CountdownTimerTick", 0, 0, ex.ToString, 0, False, "", False)
             End Try

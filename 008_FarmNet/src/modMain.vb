@@ -392,6 +392,11 @@ Module modMain
     ''' in every branch that matches. btnSendTo is disabled whatever flag is.
     ''' </summary>
     Public Sub EnableDisableMainScreenTools(ByVal flag As Boolean)
+        ' The tools belong to the UI thread; the site's threads (the ping's end) hand the call to it.
+        If g_frmMainForm.InvokeRequired Then
+            g_frmMainForm.Invoke(New Action(Of Boolean)(AddressOf EnableDisableMainScreenTools), flag)
+            Exit Sub
+        End If
         Try
             g_frmMainForm.btnHotKeys.Enabled = flag
             g_frmMainForm.btnUploadSettings.Enabled = flag
