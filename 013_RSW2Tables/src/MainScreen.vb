@@ -219,11 +219,11 @@ Public Class MainScreen
         Get
             Select Case Table_Version
                 Case 3
-                    Return CShort(RoundNumber(WeightToViewNoFormat(main_screen.silo2_qty), 0))
+                    Return CShort(Fix(RoundNumber(WeightToViewNoFormat(main_screen.silo2_qty), 0)))
                 Case 4
-                    Return CShort(RoundNumber(WeightToViewNoFormat(main_screen_Ver4.silo2_qty), 0))
+                    Return CShort(Fix(RoundNumber(WeightToViewNoFormat(main_screen_Ver4.silo2_qty), 0)))
                 Case 5
-                    Return CShort(RoundNumber(WeightToViewNoFormat(main_screen_Ver5.silo2_qty), 0))
+                    Return CShort(Fix(RoundNumber(WeightToViewNoFormat(main_screen_Ver5.silo2_qty), 0)))
                 Case Else
                     Return 0
             End Select
@@ -234,11 +234,11 @@ Public Class MainScreen
         Get
             Select Case Table_Version
                 Case 3
-                    Return CShort(RoundNumber(WeightToViewNoFormat(main_screen.silo1_qty), 0))
+                    Return CShort(Fix(RoundNumber(WeightToViewNoFormat(main_screen.silo1_qty), 0)))
                 Case 4
-                    Return CShort(RoundNumber(WeightToViewNoFormat(main_screen_Ver4.silo1_qty), 0))
+                    Return CShort(Fix(RoundNumber(WeightToViewNoFormat(main_screen_Ver4.silo1_qty), 0)))
                 Case 5
-                    Return CShort(RoundNumber(WeightToViewNoFormat(main_screen_Ver5.silo1_qty), 0))
+                    Return CShort(Fix(RoundNumber(WeightToViewNoFormat(main_screen_Ver5.silo1_qty), 0)))
                 Case Else
                     Return 0
             End Select
