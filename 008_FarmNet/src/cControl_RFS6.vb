@@ -169,7 +169,7 @@ Public Class cControl_RFS6
                 Case "MANAGEMENT" : ManagmentMenuTables(RequestedTableKey)
                 ' The save function is set on the configurator before GetTable so the history
                 ' table it creates can save to the database.
-                Case "HISTORY" : CType(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB : m_objHistoryDBManager.GetTable(RequestedTableKey, m_strRequestedTableMultiLanguageName)
+                Case "HISTORY" : CType(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB : m_objHistoryDBManager.GetTable(RequestedTableKey, m_strRequestedTableMultiLanguageName) : Exit Sub
                 Case "TEST" : TestMenuTables(RequestedTableKey)
                 Case "CALIBRATION" : CalibrationMenuTables(RequestedTableKey)
             End Select

@@ -344,6 +344,7 @@ Public Class cControl_Smart
                     ' The save callback is set on the configurator before GetTable is called.
                     CType(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).SaveHistoryTableDatabaseFunction = AddressOf m_objHistoryDBManager.SaveHistoryDB
                     m_objHistoryDBManager.GetTable(RequestedTableKey, m_strRequestedTableMultiLanguageName)
+                    Exit Sub
             End Select
 
             InitiateRelatedTable()
