@@ -139,8 +139,8 @@ Partial Friend Class clsSite
                 m_listIntSiteExistControllersIDs = New List(Of Integer)
             End If
             ' Added before the count is read below, so the count includes this ID: the third ID
-            ' recorded passes 3 to MainScreenIndex. The ID is kept even if no handler can be
-            ' created.
+            ' recorded passes 3 to MainScreenIndex. The ID is dropped again when no handler can
+            ' be created, so a refused house takes no grid column.
             m_listIntSiteExistControllersIDs.Add(m_intPingTargetControllerID.Value)
 
             new_node = CreateControllerObject(m_intPingTargetControllerID.Value,
@@ -166,6 +166,7 @@ Partial Friend Class clsSite
                 m_intFirstLoadIndicator += 1
                 Return True
             Else
+                m_listIntSiteExistControllersIDs.Remove(m_intPingTargetControllerID.Value)
                 Return False
             End If
         Catch ex As Exception
