@@ -120,6 +120,13 @@ Public Class ProgramController
         Loop
     End Sub
 
+    ''' <summary>
+    ''' What the program wrote to its logs (errors included).
+    ''' </summary>
+    Public Function LoggedText() As String
+        Return String.Concat(Directory.GetFiles(modConsts.LogsFolder).Select(Function(file) IO.File.ReadAllText(file)))
+    End Function
+
     Public Function StoredBytes(command As Integer) As Byte()
         Return StandIn.Controllers(CONTROLLER_ID).Tables(command).Bytes
     End Function

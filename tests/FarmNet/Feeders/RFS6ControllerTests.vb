@@ -56,6 +56,7 @@ Public Class RFS6ControllerTests
 
             control.SetReferenceToRequestedControllerTable("HISTORY", "Feed Consumption", "Feed Consumption", New List(Of TableGridEventsHandlerDefinition))
             ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
+            Assert.DoesNotContain("Set_Reference", program.LoggedText())
             Dim table As DataTable = program.FormMember(Of DataTable)("dt_tables")
             Assert.Equal({"100", "200", "300"}, table.AsEnumerable().Select(Function(row) CStr(row("Daily"))).ToArray())
 

@@ -9,8 +9,9 @@ Imports Xunit
 Public Class Rsw2ControllerTests
 
     ' Receive once: kg, GP, feed by quantity, feed cycle. Main screen (version 3): the alarm part,
-    ' daily feed 150 and 80, silo 4000 and 3000, mode, auger 1 on, auger 2 off, alarm, feed by
-    ' quantity and feed cycle on. Feed time line 1: 06:00 to 07:00, on 5, off 10. Feed supply
+    ' daily feed 150 and 80, silo 4321 and 7777 (odd amounts), mode, auger 1 on, auger 2 off, alarm, feed by
+    ' quantity and feed cycle on. Feed time line 1: 06:00 to 07:00, on 5, off 10. Light line 1:
+    ' 06:00 to 18:00. Feed supply
     ' history: its property table (signatures 7 and 9, the controller at record 3) and three records
     ' (date, growth day, index, supply 1 and 2, inventory 1 and 2).
     Private Shared Function StandIn() As XElement
@@ -22,9 +23,10 @@ Public Class Rsw2ControllerTests
                 <Controller ID="7" Type="4" ProtocolVersion="515" SubType="0" BigEndian="false">
                     <Table Command="1" Size="6" Data="000000030700"/>
                     <Table Command="53" Size="4" Data="00000101"/>
-                    <Table Command="44" Size="26" Data="00000000000000000000000096005000A00FB80B000100000101"/>
+                    <Table Command="44" Size="26" Data="00000000000000000000000096005000E110611E000100000101"/>
                     <Table Command="43" Size="2" Data="2602"/>
                     <Table Command="56" Size="60" Data="6801A401050A"/>
+                    <Table Command="57" Size="40" Data="68013804"/>
                     <Table Command="30" Size="12" Data="070000000900000003000000"/>
                     <Table Command="34" Size="140" RecordSize="14" Data=<%= history %>/>
                 </Controller>
@@ -40,7 +42,7 @@ Public Class Rsw2ControllerTests
             Assert.Equal(MainScreenTableReadProcessStates.ReadComplete, control.ReadAndDisplayMainScreenData())
             Dim manager As clsMainScreenParametersManager = program.MainScreenParameters
             Assert.Equal("150", CStr(manager.GetItemValueByKey(89, ProgramController.CONTROLLER_ID)))
-            Assert.Equal("4000", CStr(manager.GetItemValueByKey(101, ProgramController.CONTROLLER_ID)))
+            Assert.Equal({"4321", "7777"}, {CStr(manager.GetItemValueByKey(101, ProgramController.CONTROLLER_ID)), CStr(manager.GetItemValueByKey(102, ProgramController.CONTROLLER_ID))})
             Assert.Equal("09:10", CStr(manager.GetItemValueByKey(4, ProgramController.CONTROLLER_ID)))
 
             Dim table As DataTable = program.OpenTable(control, "CONTROL", "Feed Time")
@@ -48,6 +50,17 @@ Public Class Rsw2ControllerTests
             table.Rows(0)(1) = "09:30"
             program.SendTable(control)
             Assert.Equal(New Byte() {&H3A, 2, &HA4, 1, 5, 10}, program.StoredBytes(56).Take(6).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpensTheLightTableWithTheControllersTimes()
+        Using program As New ProgramController(StandIn())
+            Dim control As New cControl_Rsw2(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.RSW2)
+
+            Dim table As DataTable = program.OpenTable(control, "CONTROL", "Light")
+            Assert.Equal({"06:00", "18:00"}, {CStr(table.Rows(0)(1)), CStr(table.Rows(0)(2))})
         End Using
     End Sub
 

@@ -10,7 +10,8 @@ Public Class SmartControllerTests
 
     ' Receive once (version 2): relay 1 drives cooler 1 (group 9, device 0), the other relays
     ' none; one cooler; a Smart Cool, Celsius. Main screen: relay 1 on, growth day 21. Settings: cooling
-    ' to humidity 70 (byte 178). History: its property table (signatures 7 and 9, the controller at
+    ' to humidity 70 (byte 178). System (layout 2): the relays, curtain 1 open 30 and close 45, the
+    ' clock 12:30, the rest 0. History: its property table (signatures 7 and 9, the controller at
     ' record 3) and three hourly records (hour, day, humidity, temperatures, water, feed, index).
     Private Shared Function StandIn() As XElement
         Dim none As String = "00FFFF00"
@@ -23,6 +24,7 @@ Public Class SmartControllerTests
             New Short() {7, 21, 653, 2500, 2400, 2600, 2300, 2500, 2500, 2500, 1500, CShort(10 * r), 20, CShort(r)}.
             SelectMany(Function(value) BitConverter.GetBytes(value)).ToArray()).Replace("-", "")))
         Dim settings As String = New String("0"c, 356) & "4600"
+        Dim system As String = "09000000" & String.Concat(Enumerable.Repeat(none, 9)) & "1E002D0000000000" & "0C1E0000" & New String("0"c, 36)
         Return _
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="61" ProtocolVersion="515" SubType="0" BigEndian="false">
@@ -30,6 +32,7 @@ Public Class SmartControllerTests
                     <Table Command="12" Size="105" Data=<%= receiveOnce %>/>
                     <Table Command="11" Size="153" Data=<%= mainScreen %>/>
                     <Table Command="26" Size="432" Data=<%= settings %>/>
+                    <Table Command="27" Size="70" Data=<%= system %>/>
                     <Table Command="14" Size="12" Data="070000000900000003000000"/>
                     <Table Command="15" Size="280" RecordSize="28" Data=<%= history %>/>
                 </Controller>
@@ -59,6 +62,18 @@ Public Class SmartControllerTests
     End Sub
 
     <Fact>
+    Public Sub OpensTheSystemTableWithTheControllersValues()
+        Using program As New ProgramController(StandIn())
+            Dim control As New cControl_Smart(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.SMART)
+
+            Dim table As DataTable = program.OpenTable(control, "MAIN", "System")
+            Dim value As Func(Of String, String) = Function(key) CStr(table.Rows.Cast(Of DataRow)().First(Function(row) row(2).ToString() = key)(1))
+            Assert.Equal({"30", "45", "12:30"}, {value("System.Curt1.Open"), value("System.Curt1.Close"), value("System.Time")})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ShowsTheHistoryAndItsChart()
         Using program As New ProgramController(StandIn())
             Dim control As New cControl_Smart(program.Communication.MessageAssembly)
@@ -66,6 +81,7 @@ Public Class SmartControllerTests
 
             control.SetReferenceToRequestedControllerTable("HISTORY", "History", "Historia", New List(Of TableGridEventsHandlerDefinition))
             ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
+            Assert.DoesNotContain("Set_Reference", program.LoggedText())
             Dim table As DataTable = program.FormMember(Of DataTable)("dt_tables")
             Assert.Equal({"10", "20", "30"}, table.AsEnumerable().Select(Function(row) CStr(row("Water"))).ToArray())
 
