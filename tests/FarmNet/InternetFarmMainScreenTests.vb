@@ -118,6 +118,42 @@ Public Class InternetFarmMainScreenTests
     End Sub
 
     <Fact>
+    Public Sub AHouseTheProgramRefusesLeavesTheGridToTheOthers()
+        ' House 1 answers as an RSC2 (type 10), which the program refuses; the 2.23 is house 2.
+        Dim platinum As ControllerStandIn.Controller = m_objStandIn.Controllers(1)
+        platinum.ID = 2
+        m_objStandIn.Controllers(2) = platinum
+        m_objStandIn.Controllers(1) = New ControllerStandIn.Controller With {.ID = 1, .Type = 10, .ProtocolVersion = 515}
+        Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
+        ' The refusal is a message box: closed as the user does.
+        Dim refusal As String = Nothing
+        Dim timer As New Timer() With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToArray()
+                                       refusal = box.Text & refusal : box.Close()
+                                   Next
+                               End Sub
+        Using frm As Form = CType(Activator.CreateInstance(typeMainForm), Form)
+            frm.Show()
+            timer.Start()
+            Dim farms As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet"), 30)
+            farms.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnDial").PerformClick()
+
+            ' The 2.23 takes the first column.
+            Dim grid As DataGridView = CType(typeMainForm.GetProperty("grdMainShow", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), DataGridView)
+            Dim growthDay As String = WaitFor(Function() grid.Rows.Cast(Of DataGridViewRow)().
+                                                  Where(Function(r) r.Cells.Count > 1 AndAlso CStr(r.Cells(0).Value & "") = "Growth Day" AndAlso CStr(r.Cells(1).Value & "") <> "").
+                                                  Select(Function(r) CStr(r.Cells(1).Value)).FirstOrDefault(), 90)
+            timer.Dispose()
+            Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+            site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
+            Assert.NotNull(refusal)
+            Assert.Equal(CStr(GROWTH_DAY), growthDay)
+            frm.Hide()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReconnectingWithTheSiteImageGivesTheHouseItsSettingsTab()
         ' FarmList.DB as the first Connect leaves it: the found house and its type and version.
         Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
