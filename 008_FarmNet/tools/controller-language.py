@@ -85,7 +85,9 @@ if __name__ == '__main__':
         ('Calibration', ['Feed-1 Per Pulse', 'Feed-2 Per Pulse', 'Water Per Pulse']),
         ('Configuration', ['Relay Function', 'Silo Layout']),
     ], sorted(glob.glob(os.path.join(root, '013_RSW2Tables', 'src', '*.vb'))) +
-       [os.path.join(root, '008_FarmNet', 'src', 'cControl_Rsw2.vb')])
+       [os.path.join(root, '008_FarmNet', 'src', 'cControl_Rsw2.vb')],
+       # the per-pulse tables name their row's key in a field
+       re.findall(r'm_strRowKey\b[^"\n]*"(\w+)"', open(os.path.join(root, '013_RSW2Tables', 'src', 'CalibrationPerPulse.vb')).read()))
 
     # LANGUAGE_SMART_FAMILY.CSV: the menus and table keys cControl_Smart selects by, the texts of 027
     # and of cControl_Smart (its device group names, on/off words, alarm status).
