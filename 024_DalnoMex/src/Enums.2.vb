@@ -1741,7 +1741,7 @@ Public Enum DataDirection
     FromPlatinumToPrg = DATA_TO_PC
     FromSetClassToControl = DATA_TO_PC
     FromStructToTable = DATA_TO_PC
-    FromStructureToTable = DATA_TO_PC
+    FromStructureToTable = DATA_TO_CONTROLLER
     FromTableToForm = DATA_TO_PC
     FromVelvonoToWin = DATA_TO_PC
     GetData = DATA_TO_PC
@@ -1813,7 +1813,7 @@ Public Enum DataDirection
     FromStruct_To_ConvertBuffer = DATA_TO_CONTROLLER
     FromStructureToBuffer = DATA_TO_CONTROLLER
     FromStructureToByteArray = DATA_TO_CONTROLLER
-    FromTableToStructure = DATA_TO_CONTROLLER
+    FromTableToStructure = DATA_TO_PC
     FromVariableToBuffer = DATA_TO_CONTROLLER
     FromWinToVelvono = DATA_TO_CONTROLLER
     GridToStruct = DATA_TO_CONTROLLER
