@@ -8,23 +8,24 @@ Imports Xunit
 <Collection("WinForms")>
 Public Class SmartControllerTests
 
-    ' Receive once (version 2): relay 1 drives cooler 1 (group 9, device 0), the other relays
-    ' none; one cooler; a Smart Cool, Celsius. Main screen: relay 1 on, growth day 21. Settings: cooling
-    ' to humidity 70 (byte 178). System (layout 2): the relays, curtain 1 open 30 and close 45, the
-    ' clock 12:30, the rest 0. History: its property table (signatures 7 and 9, the controller at
-    ' record 3) and three hourly records (hour, day, humidity, temperatures, water, feed, index).
+    ' Receive once (version 2): relay 3 drives cooler 1 (group 9, device 0), the other relays
+    ' none; one cooler; a Smart Cool, Celsius. Main screen: relay 3 on, growth day 21. Settings:
+    ' cooling to humidity 70 (byte 178). System (layout 2): relay 3 the cooler, the other relays 0
+    ' (the choice "None"), curtain 1 open 30 and close 45, the clock 12:30, the rest 0. History: its
+    ' property table (signatures 7 and 9, the controller at record 3) and three hourly records
+    ' (hour, day, humidity, temperatures, water, feed, index).
     Private Shared Function StandIn() As XElement
         Dim none As String = "00FFFF00"
-        Dim receiveOnce As String = "09000000" & String.Concat(Enumerable.Repeat(none, 9)) &
+        Dim receiveOnce As String = none & none & "09000000" & String.Concat(Enumerable.Repeat(none, 7)) &
             String.Concat(Enumerable.Range(0, 12).Select(Function(i) If(i = 9, "01000000", "00000000"))) &
             "0000000000000000" & "020000000000000000"
-        Dim mainScreen As String = New String("0"c, 24) & "0900000001000000" & String.Concat(Enumerable.Repeat(none & "00000000", 9)) &
+        Dim mainScreen As String = New String("0"c, 24) & none & "00000000" & none & "00000000" & "0900000001000000" & String.Concat(Enumerable.Repeat(none & "00000000", 7)) &
             New String("0"c, 52) & "1500"
         Dim history As String = String.Concat(Enumerable.Range(1, 3).Select(Function(r) BitConverter.ToString(
             New Short() {7, 21, 653, 2500, 2400, 2600, 2300, 2500, 2500, 2500, 1500, CShort(10 * r), 20, CShort(r)}.
             SelectMany(Function(value) BitConverter.GetBytes(value)).ToArray()).Replace("-", "")))
         Dim settings As String = New String("0"c, 356) & "4600"
-        Dim system As String = "09000000" & String.Concat(Enumerable.Repeat(none, 9)) & "1E002D0000000000" & "0C1E0000" & New String("0"c, 36)
+        Dim system As String = New String("0"c, 16) & "09000000" & New String("0"c, 56) & "1E002D0000000000" & "0C1E0000" & New String("0"c, 36)
         Return _
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="61" ProtocolVersion="515" SubType="0" BigEndian="false">
@@ -62,7 +63,7 @@ Public Class SmartControllerTests
     End Sub
 
     <Fact>
-    Public Sub OpensTheSystemTableWithTheControllersValues()
+    Public Sub OpensTheSystemTableAndSendsAChangedRelay()
         Using program As New ProgramController(StandIn())
             Dim control As New cControl_Smart(program.Communication.MessageAssembly)
             program.Load(control, ControllerType.SMART)
@@ -70,6 +71,16 @@ Public Class SmartControllerTests
             Dim table As DataTable = program.OpenTable(control, "MAIN", "System")
             Dim value As Func(Of String, String) = Function(key) CStr(table.Rows.Cast(Of DataRow)().First(Function(row) row(2).ToString() = key)(1))
             Assert.Equal({"30", "45", "12:30"}, {value("System.Curt1.Open"), value("System.Curt1.Close"), value("System.Time")})
+
+            ' The relay rows (a Smart Cool has four) show each relay's choice; one changed and sent.
+            Dim relays As DataRow() = table.Rows.Cast(Of DataRow)().Where(Function(row) row(0).ToString().StartsWith("Relay")).ToArray()
+            Assert.Equal({"None", "None", "Cool", "None"}, relays.Select(Function(row) CStr(row(1)).Trim()).ToArray())
+            Dim expected As Byte() = program.StoredBytes(27).ToArray()
+            expected(0) = 3
+            relays(0)(1) = "Fan 1"
+            program.SendTable(control)
+            ' Relay 1 now fan 1 (group 3); relay 3's cooler, the curtains and the clock as they were.
+            Assert.Equal(expected, program.StoredBytes(27))
         End Using
     End Sub
 
