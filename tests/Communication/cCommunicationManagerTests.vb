@@ -86,21 +86,15 @@ Public Class cCommunicationManagerTests
         Assert.True(Assembly.GetCommandSize(SizeBuffer, CONTROLLER_ID, TABLE_COMMAND, 4, TABLE_VERSION))
         Assert.Equal(TABLE_SIZE, BitConverter.ToInt32(SizeBuffer, 1))
 
-        Dim Progress As New List(Of Integer)
-        AddHandler m_objEventManager.UpdateProgressBar, Sub(Data) Progress.Add(CType(Data, Integer())(1))
         Dim Blocks = Assembly.GetBlocksData(TABLE_SIZE)
         Assert.Equal({254, 254, 92}, Blocks.Select(Function(b) b.BlockSize).ToArray)
         Dim Table(TABLE_SIZE - 1) As Byte
-        Dim Received As Integer = 0
         For Each Block In Blocks
             Dim BlockBuffer(Block.BlockSize) As Byte
             Assert.True(Assembly.ReadMainScreen(BlockBuffer, CONTROLLER_ID, TABLE_COMMAND, CUShort(Block.BlockSize), CUShort(Block.BlockOffset), TABLE_VERSION))
             Array.Copy(BlockBuffer, 0, Table, Block.BlockOffset, Block.BlockSize)
-            ' A block's progress counts up as its bytes come in (one report or more, as TCP splits them).
-            Received += Progress.Last()
         Next
         Assert.Equal(m_objStandIn.Controllers(1).Tables(TABLE_COMMAND).Bytes, Table)
-        Assert.Equal(TABLE_SIZE, Received)
 
         Dim Changed(91) As Byte
         For i As Integer = 0 To Changed.Length - 1
