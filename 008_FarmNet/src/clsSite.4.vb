@@ -457,12 +457,13 @@ Partial Friend Class clsSite
                                                                             control.ControlNumber)
             Case Else
                 ' An unsupported type shows a modal message box, so the scan waits until the user
-                ' closes it, and no node is created.
-                MessageBox.Show("House " & control_num &
+                ' closes it, and no node is created. The site's threads call this: the box is the
+                ' UI thread's.
+                g_frmMainForm.Invoke(Sub() MessageBox.Show("House " & control_num &
                                 " controller type is " & m_structDeviceProtocolInfo.DeviceType.ToString &
                                 ". This type of controller currently not supported by FarmNet",
                                 My.Application.Info.ProductName,
-                                MessageBoxButtons.OK)
+                                MessageBoxButtons.OK))
                 Return Nothing
         End Select
 
