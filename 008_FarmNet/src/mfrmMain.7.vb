@@ -91,19 +91,19 @@ Partial Friend Class mfrmMain
 
     ''' <summary>
     ''' Measures with the label's Graphics. CInt rounds half to even, so 42.5 gives 42 and 43.5
-    ''' gives 44. Returns 0 if measuring fails.
+    ''' gives 44. Returns 0 if measuring fails. The Graphics is disposed here, on the UI thread: left
+    ''' to the finalizer thread, Mono frees its X11 drawing there while this thread draws.
     ''' </summary>
     Public Function GetStringLengthInPixel(ByVal TheString As String, ByVal TheStringFont As Font) As Integer
 
-        Dim theGraphics As Graphics
-
-        theGraphics = lblSettingGridHeader.CreateGraphics()
-        Try
-            m_objSize = theGraphics.MeasureString(TheString, TheStringFont)
-            GetStringLengthInPixel = CInt(m_objSize.Width)
-        Catch ex As Exception
-            GetStringLengthInPixel = 0
-        End Try
+        Using theGraphics As Graphics = lblSettingGridHeader.CreateGraphics()
+            Try
+                m_objSize = theGraphics.MeasureString(TheString, TheStringFont)
+                GetStringLengthInPixel = CInt(m_objSize.Width)
+            Catch ex As Exception
+                GetStringLengthInPixel = 0
+            End Try
+        End Using
 
     End Function
 
