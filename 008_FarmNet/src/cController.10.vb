@@ -350,9 +350,9 @@ Partial Public MustInherit Class cController
                 End If
             End If
             
-            ' Duplicates are detected by TableNameKey. A repeated table object is disposed and the
-            ' function returns False.
-            If CollectList.FirstOrDefault(Function(f) f.TableNameKey = TableNameKey) Is Nothing Then
+            ' Duplicates are detected by TableName (the key stored above). A repeated table object is
+            ' disposed and the function returns False.
+            If CollectList.FirstOrDefault(Function(f) f.TableName = TableNameKey) Is Nothing Then
                 CollectList.Add(TableObj)
                 ' CollectList is ByRef, so the caller's variable receives the new list sorted by
                 ' TableName.
@@ -419,15 +419,13 @@ Partial Public MustInherit Class cController
         "ConnectionType", "CollectedTablesLanguageNames", "CollectedTablesKeyNames", "CollectTargetFolder", "CollectDateAndTime"}
         Dim CollectedTablesLanguageNames As String
         Dim CollectedTablesKeyNames As String
-        ' Sorted alphabetically by key, so the comma lists below come out in key order, not in
-        ' selection order.
         Dim _listKeyAndLanguageName As SortedList(Of String, String) = GetTablesNamesAndKeys()
         Dim tableName As String
-        ' Loops once per selected table but reads the name list by position. Positions past the
-        ' end of the name list throw and are logged individually.
+        ' One name per selected table, in the order of the collect list; a key with no language
+        ' name throws and is logged individually.
         For intKey As Integer = 0 To TablesSelectedForCollect.Count - 1
             Try
-                tableName = _listKeyAndLanguageName.Keys(intKey)
+                tableName = TablesSelectedForCollect(intKey).TableName
                 ' A comma goes before every name except the first, for example "Daily,Hourly".
                 If CollectedTablesLanguageNames <> "" Then
                     CollectedTablesLanguageNames &= ","
