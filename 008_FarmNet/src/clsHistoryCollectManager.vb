@@ -140,8 +140,9 @@ Public Class clsHistoryCollectManager
         ' after PrepareDBForCollect.
         Call UpdateCollectedTablesObjectsWithDBIndexes()
 
-        ' The thread is started last, once all collect state is in place.
-        Call RunThread(AddressOf CollectProcessThread)
+        ' The thread is started last, once all collect state is in place. It starts at
+        ' START_PROCESS, so StartProcess points the collect at this house's first table.
+        Call RunThread(AddressOf CollectProcessThread, False)
     End Sub
 
     Public Overrides Sub SaveHistoryDB(ByVal HistoryTableDB As DataTable)
