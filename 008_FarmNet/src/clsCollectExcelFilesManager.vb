@@ -4,7 +4,7 @@ Imports SpreadsheetLight
 
 ''' <summary>
 ''' Merges each collected DataSet into its house workbook on its own task, then raises
-''' SavingEXCELComplete with "OK" or the error text.
+''' SavingEXCELComplete with "OK" or the error text, and the workbook's file.
 ''' </summary>
 Friend Class clsCollectExcelFilesManager
 
@@ -28,7 +28,7 @@ Friend Class clsCollectExcelFilesManager
     End Class
     Private m_intTotalRows As Integer
     Private m_listIntTasksIDs As List(Of Integer) = New List(Of Integer)()
-    Public Event SavingEXCELComplete(ComplitionStatus As String)
+    Public Event SavingEXCELComplete(ComplitionStatus As String, EXCELFileFullName As String)
     Private m_objQueue As Queue(Of cEXCELCollectResult) = New Queue(Of cEXCELCollectResult)()
     Private m_objLock As Object = New Object()
 
@@ -58,9 +58,9 @@ Friend Class clsCollectExcelFilesManager
                     Dim objSaveResult = SaveCollectToExcel()
 
                     If String.IsNullOrEmpty(objSaveResult.ErrorMsg) Then
-                        RaiseEvent SavingEXCELComplete("OK")
+                        RaiseEvent SavingEXCELComplete("OK", objSaveResult.CollectTargetEXCELFile)
                     Else
-                        RaiseEvent SavingEXCELComplete(objSaveResult.ErrorMsg)
+                        RaiseEvent SavingEXCELComplete(objSaveResult.ErrorMsg, objSaveResult.CollectTargetEXCELFile)
                     End If
                 End Function)
 

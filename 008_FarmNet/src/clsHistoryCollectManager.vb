@@ -39,7 +39,6 @@ Public Class clsHistoryCollectManager
     Private WithEvents m_objCollectExcelFilesManager As clsCollectExcelFilesManager
     Private m_listStrEXCELTask As Dictionary(Of Integer, String)
 
-    Private m_intCurrentHouseNumber As Integer
     Private m_intTotalRows As Integer
     Private m_intSvaedRowCounter As Integer
     Private m_intProgressBarValue As Integer
@@ -319,21 +318,27 @@ Public Class clsHistoryCollectManager
 
         Try
             For index = 0 To m_listObjCollectTables.Count - 1
-                ' Tables that never reached the dataset are left out of both outputs.
-                If m_dsObjPCHistoryTablesData.Tables.Contains(m_listObjCollectTables(index).TableName) Then
+                ' Each table as the collect DB holds it: the earlier collects' rows and this one's
+                ' (the text file and the Excel sheet are written from the whole table). Tables that
+                ' never reached the DB are left out of both outputs.
+                Dim dtCollected As DataTable = m_objCollectDataBase.GetTable(m_listObjCollectTables(index).TableName)
+                If dtCollected IsNot Nothing Then
                     ' The copy is taken before SaveCollectResultsToASCII runs. That call removes
-                    ' the RecordIndex column from the dataset's own table, so the Excel dataset
-                    ' keeps RecordIndex and the dataset table loses it.
-                    objDatasetCollectedTable.Tables.Add(m_dsObjPCHistoryTablesData.Tables(m_listObjCollectTables(index).TableName).Copy)
+                    ' the RecordIndex column from the table it gets, so the Excel dataset keeps
+                    ' RecordIndex.
+                    objDatasetCollectedTable.Tables.Add(dtCollected.Copy)
                     If (m_objCollectPreferences.CollectToAscii) Then
-                        Call SaveCollectResultsToASCII(m_dsObjPCHistoryTablesData.Tables(m_listObjCollectTables(index).TableName))
+                        Call SaveCollectResultsToASCII(dtCollected)
                     End If
                 End If
             Next
 
             If (m_objCollectPreferences.CollectToExcel) Then
-                ' Kept for the completion handler, which runs after this method has returned.
-                Me.m_intCurrentHouseNumber = m_objController.ControlNumber
+                ' Kept for the completion handler, which runs after this method has returned, when
+                ' the collect may have moved on to the next house: the house of each workbook.
+                SyncLock m_objExcelSync
+                    m_listStrEXCELTask(m_objController.ControlNumber) = Me.m_strCollectTargetFolder & "EXCEL_Files\" & Me.m_strCollectResultDBFileName & ".xlsx"
+                End SyncLock
                 ' This "EXCEL;house;path;" string is raised again on completion in
                 ' HandleSavingToEXCELComplete; both must stay identical for the UI to match them.
                 Call EventManagerObj.Raise_Event(Events.Collect_ProgressBarStartCollectToExcel, "EXCEL;" & m_objController.ControlNumber & ";" & _
@@ -762,13 +767,14 @@ Public Class clsHistoryCollectManager
                                                                         "Update the index of the: " + m_objTable.TableName + " new index: " & CType(m_objTable, cHistoryTable).PCTableIndex, , True, True)
 
             Dim ColumnNameStr As String = Nothing
+            For j As Integer = 0 To objDT.Columns.Count - 1
+                If ColumnNameStr <> "" Then ColumnNameStr &= ","
+                ColumnNameStr &= objDT.Columns.Item(j).ColumnName
+            Next
             ' The row is found by TableCommandID. A table with no row gets a new one; otherwise
-            ' its TableIndex is overwritten with the PCTableIndex just reached.
+            ' its TableIndex and column list are overwritten (an empty column list is not saved,
+            ' and the next collect's DB would have no TableColumns column to update).
             If GetParamFromDT("TableName", objDT, "TableCommandID = '" & CStr(m_objTable.TableCmd) & "'") = "" Then
-                For j As Integer = 0 To objDT.Columns.Count - 1
-                    If ColumnNameStr <> "" Then ColumnNameStr &= ","
-                    ColumnNameStr &= objDT.Columns.Item(j).ColumnName
-                Next
                 m_objCollectDataBase.InsertData("TabelsIndexes", _
                                                 New String() {CStr(m_objTable.TableCmd), _
                                                               m_objTable.Table_Version, _
@@ -933,16 +939,19 @@ Public Class clsHistoryCollectManager
     End Sub
 
     ''' <summary>
-    ''' Only the exact status "OK" counts as success; anything else shows the error message for this
-    ''' house.
+    ''' Only the exact status "OK" counts as success; anything else shows the error message for the
+    ''' house of the saved workbook.
     ''' </summary>
-    Private Sub HandleSavingToEXCELComplete(ByVal ComplitionStatus As String)
+    Private Sub HandleSavingToEXCELComplete(ByVal ComplitionStatus As String, ByVal EXCELFileFullName As String)
+        Dim intHouseNumber As Integer
+        SyncLock m_objExcelSync
+            intHouseNumber = m_listStrEXCELTask.First(Function(house) house.Value = EXCELFileFullName).Key
+        End SyncLock
 
         If (ComplitionStatus <> "OK") Then
-            UpdateMainScreenMessage("Saving house " + m_objController.ControlNumber.ToString + " collected data ERROR", True, Color.Red.ToArgb, Color.LightGray.ToArgb, True)
+            UpdateMainScreenMessage("Saving house " + intHouseNumber.ToString + " collected data ERROR", True, Color.Red.ToArgb, Color.LightGray.ToArgb, True)
         Else
-            Call EventManagerObj.Raise_Event(Events.Collect_ProgressBarUpdate, "EXCEL;" & m_intCurrentHouseNumber & ";" & _
-                                             Me.m_strCollectTargetFolder & "EXCEL_Files\" & Me.m_strCollectResultDBFileName & ".xlsx;")
+            Call EventManagerObj.Raise_Event(Events.Collect_ProgressBarUpdate, "EXCEL;" & intHouseNumber & ";" & EXCELFileFullName & ";")
         End If
     End Sub
 
