@@ -14,6 +14,8 @@ Imports Xunit
 <Collection("WinForms")>
 Public Class CollectTests
 
+    Private Const HUMIDITY_HISTORY As Integer = 84
+
     ' Temperature history (83): one record a growth day (three Singles, the average first);
     ' the growth day (11) tells how many days the controller holds.
     Friend Shared Sub SetTemperatureHistory(farm As ProgramFarm, house As Byte, ParamArray averages As Single())
@@ -26,13 +28,15 @@ Public Class CollectTests
         Next
     End Sub
 
-    ''' <summary>Collect button, the houses' Temperature checked (or none), Start; waits for the end.</summary>
-    Friend Shared Sub Collect(farm As ProgramFarm, chooseHouses As Boolean)
+    ''' <summary>Collect button, the houses' Temperature (and the tables named) checked (or none), Start; waits for the end.</summary>
+    Friend Shared Sub Collect(farm As ProgramFarm, chooseHouses As Boolean, ParamArray moreTables As String())
         farm.ToolButton("btnCollect").PerformClick()
         Dim form As Form = ProgramFarm.OpenForm("frmNewCollect")
         For Each house As TreeNode In CType(form.Controls.Find("tvHouses", True)(0), TreeView).Nodes
             house.Checked = chooseHouses
-            house.Nodes("Temperature").Checked = chooseHouses
+            For Each table As String In {"Temperature"}.Concat(moreTables)
+                house.Nodes(table).Checked = chooseHouses
+            Next
         Next
         CType(form.Controls.Find("btnStart", True)(0), Button).PerformClick()
         Assert.True(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnCollect").Enabled, "", Nothing), 120) IsNot Nothing, "collect end")
@@ -109,6 +113,37 @@ Public Class CollectTests
             ' lands in the program's thread exception handler, which logs it.
             Assert.True(strip.Items("ToolStripbtnExcel").Enabled)
             Assert.Throws(Of NullReferenceException)(Sub() strip.Items("ToolStripbtnExcel").PerformClick())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Two tables a house, collected twice: each house collects both of its tables (the second house
+    ''' from its own first table on), the collect file names them, and the second collect adds the
+    ''' controller's new day to the text and Excel files, which keep the earlier days.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryTableOfEveryHouseIsCollectedAndASecondCollectAddsTheNewDays()
+        Using farm As New ProgramFarm(HUMIDITY_HISTORY)
+            SetTemperatureHistory(farm, 1, 21.5F, 22.5F)
+            SetTemperatureHistory(farm, 2, 25.5F, 26.0F)
+            farm.Connect()
+            Collect(farm, True, "Humidity")
+            Dim house2 As String = Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0", "House_2")
+            Dim excel2 As String = Path.Combine(house2, "EXCEL_Files", "Flock1_0House_2.xlsx")
+            Assert.True(ProgramFarm.WaitFor(Function() If(File.Exists(excel2), "", Nothing), 90) IsNot Nothing, "Excel file " & farm.Logs())
+            Assert.Contains("<CollectedTablesKeyNames>Humidity,Temperature<", File.ReadAllText(Path.Combine(house2, "Flock1_0House_2.RDB")))
+            Assert.True(File.Exists(Path.Combine(house2, "TEXT_Files", "Humidity.txt")), farm.Logs())
+
+            SetTemperatureHistory(farm, 2, 25.5F, 26.0F, 27.5F)
+            Dim saved As Date = File.GetLastWriteTime(excel2)
+            Collect(farm, True, "Humidity")
+            Assert.True(ProgramFarm.WaitFor(Function() If(File.GetLastWriteTime(excel2) > saved, "", Nothing), 90) IsNot Nothing, "Excel file saved again " & farm.Logs())
+            ' The header and the three days.
+            Assert.Equal(4, File.ReadAllLines(Path.Combine(house2, "TEXT_Files", "Temperature.txt")).Length)
+            Dim texts As List(Of String) = WorkbookTexts(excel2)
+            Assert.Contains("25.5", texts)
+            Assert.Contains("27.5", texts)
+            Assert.DoesNotContain("TableColumns", farm.LogText())
         End Using
     End Sub
 
