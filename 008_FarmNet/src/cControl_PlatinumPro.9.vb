@@ -94,14 +94,11 @@ Partial Public Class cControl_PlatinumPro
         ' previous one first.
         InitRelaysTestLayout()
 
-        ' The shared relay test object and its table are created once, and later loads reuse them.
-        If g_objRelaysTest Is Nothing Then
-
-            g_objRelaysTest = New RelaysTest
-            Me.InitiateRelatedTable()
-            g_objRelaysTest.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
-
-        End If
+        ' The shared relay test object is made for this house on every load, as the other families
+        ' do: one left by another house (of this family or another) reads that house's table.
+        g_objRelaysTest = New RelaysTest
+        Me.InitiateRelatedTable()
+        g_objRelaysTest.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
 
         ' Any earlier relay test form is closed before m_frmRelaysTestLayout is replaced.
         CloseRelayTestForm()

@@ -476,7 +476,7 @@ Public Class clsRelayTestLayoutManager
 
                     AddEmergencyLabel()
                 End If
-            Case RelayCardType.CH_16
+            Case RelayCardType.CH_16, RelayCardType.NORMALY_CLOSE
                 If IsFiratContainerInRow(relayNumber) Then
                     m_objRelayContainer = New NCFirstRelayContainer(m_objConfig.FormLayout.ResolutionDisplay, m_objPoint, relayNumber, "", SwitchImageList, OnOffImageList, False)
                 ElseIf IsLastContainerInRow(relayNumber) Then
@@ -486,7 +486,7 @@ Public Class clsRelayTestLayoutManager
 
                 End If
 
-            Case RelayCardType.WinchRelay
+            Case RelayCardType.WinchRelay, RelayCardType.NORMALY_OPEN
                 If IsFiratContainerInRow(relayNumber) Then
                     m_objRelayContainer = New NOFirstRelayContainer(m_objConfig.FormLayout.ResolutionDisplay, m_objPoint, relayNumber, "", SwitchImageList, OnOffImageList)
                 ElseIf IsLastContainerInRow(relayNumber) Then

@@ -147,7 +147,8 @@ Public Class PlatinumProControllerTests
     Public Sub TheRelayTestShowsEachRelayOfTheCardsWithTheControllersValues()
         Dim control As FarmNet.cControl_PlatinumPro = DownloadedController()
         FarmNet.modGlobals.ApplicationTimersClassObj = New FarmNet.clsTimers
-        FarmNet.modGlobals.g_objRelaysTest = Nothing
+        ' Another family's relay test was open before (the 2.82's).
+        FarmNet.modGlobals.g_objRelaysTest = New Belrirel.RelaysTest
 
         control.LoadRelayTest(False, False)
 
@@ -155,8 +156,10 @@ Public Class PlatinumProControllerTests
         Dim frm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType.Name = "frmRelaysLayout")
         If frm Is Nothing Then frm = CType(GetType(FarmNet.cController).GetField("m_frmRelaysTestLayout", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(control), Form)
         Dim panel As Control = frm.Controls("House_7_RelayTestPanel")
-        ' The relays of the multi-relay card (the layout draws the card kinds it knows).
-        Assert.Equal(8, panel.Controls.Cast(Of Control).Count(Function(c) c.Name.StartsWith("RelayContainer")))
+        ' The house's own relay test, and the relays of both cards (the multi-relay and the normally
+        ' closed one).
+        Assert.IsType(Of PlatinumPro.RelaysTest)(relays)
+        Assert.Equal(16, panel.Controls.Cast(Of Control).Count(Function(c) c.Name.StartsWith("RelayContainer")))
 
         ' Relay 3 draws 2.5 A (its record's current value, after the device ID).
         Dim intRecordSize As Integer = CInt(relays.TableSize) \ 16
