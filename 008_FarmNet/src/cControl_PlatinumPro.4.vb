@@ -14,7 +14,9 @@ Partial Public Class cControl_PlatinumPro
     Private Function LoadControllrtInstallData() As Boolean
             Dim objControllerConfiguration As ProgramConfig
             ' The configuration is read from the controller only when its signature has changed.
-            ' Otherwise the data and table factory from the previous load stay in use.
+            ' Otherwise the data and table factory from the previous load stay in use, or, on the
+            ' first load of this object (a restart), the program configuration saved under that
+            ' signature is taken below.
             If m_objConfigurator.SignatureHasChanged(SignatureType.PlatinumPro) = True Then
                 objControllerConfiguration = New ProgramConfig
                 Call ReadProgramConfigFromController(objControllerConfiguration)
@@ -140,6 +142,9 @@ Partial Public Class cControl_PlatinumPro
                         Throw New Exception("While Copy Config Data to controller class!")
                     End Try
                 End If
+            ElseIf m_objProgramConfigData Is Nothing Then
+                m_objProgramConfigData = m_objConfigurator.GetConfiguration(ConfigurationType.ProgramConfig)
+                m_objTablesFactory = New PlatinumPro.PlatinumProTableFactory(m_enumControllerType, ControllerInfo.ControllerMemoryVersion, m_objProgramConfigData)
             End If
 
             ' Appends one zero entry per silo slot and never clears the list first, so every call
