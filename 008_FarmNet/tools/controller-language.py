@@ -183,6 +183,10 @@ if __name__ == '__main__':
                sorted(glob.glob(os.path.join(src, 'cControl_PlatinumPro*.vb')) + glob.glob(os.path.join(src, 'frmRelaysLayout*.vb'))) +
                [os.path.join(src, f) for f in ('RelayTestFormLayout.vb', '_Cntrls_RelayTestContainer.vb', 'cController.12.vb')])
     captions = [k for f in sources for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"(\w+)"\)', open(f, encoding='utf-8-sig', errors='replace').read())]
+    # the names of the device groups the code asks the devices groups manager about: the
+    # DeviceGroup_ rows (in key order, a group's ID is its row's place among them) name the groups
+    groups = [k for f in sources for k in re.findall(r'(?:DeviceInGroupIsConnected|DevicesInGroup|DevicesConnectedInGroup|IsDeviceConnected|InstalledDevicesForGroup|MaxDevicesForGroup)\(\s*"(\w+)"', open(f, encoding='utf-8-sig', errors='replace').read())]
+    captions += ['DeviceGroup_' + g for g in dict.fromkeys(groups)]
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'LANGUAGE_PLATINUM_PRO.CSV'),
           [(m, factory_keys(m)) for m in ('Control', 'Device', 'Management', 'Scale', 'History', 'Test', 'Service', 'Installation')],
           sources, captions)
