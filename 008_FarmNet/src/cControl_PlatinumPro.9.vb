@@ -52,9 +52,15 @@ Partial Public Class cControl_PlatinumPro
     Protected Overrides Sub SetLanguageForDevices(DevicesList As List(Of List(Of String)), ZonesList As List(Of List(Of String)))
 
         'Set Selected Language All Devices MultiString Name from Memory Language Structure  ----
-        m_listObjDevicesMultiLanguageNames.Clear()
-        ' The existing list instance is refilled rather than replaced.
-        m_listObjDevicesMultiLanguageNames.AddRange(DevicesList)
+        ' This family's language file has no device section (ReadCSV hands an empty list): its
+        ' group names are the file's DeviceGroup_ rows, which the parameterless overload takes from
+        ' the language collection.
+        If DevicesList.Count > 0 Then
+            m_listObjDevicesMultiLanguageNames.Clear()
+            m_listObjDevicesMultiLanguageNames.AddRange(DevicesList)
+        Else
+            SetLanguageForDevices()
+        End If
 
         ' Group definitions are reloaded with the new names only after a definition has been set.
         If m_objDevicesGroupsDefinition IsNot Nothing Then
