@@ -157,6 +157,75 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Control / Temperature Curve and Humidity Treatment and the Curve hot key read and convert
+    ''' with the sizes of the shipped DB\ControllersCommands.DB (each table's structure).
+    ''' </summary>
+    <Fact>
+    Public Sub TheControlTablesAndAHotKeyReadWithTheShippedSizes()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        For Each key As String In {"Temperature Curve", "Humidity Treatment"}
+            m_objControl.SetReferenceToRequestedControllerTable("CONTROL", key, key, New List(Of TableGridEventsHandlerDefinition))
+            ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+            Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
+        Next
+        Dim args As Object() = {CByte(modEnums.HotKey_E.CurveStatus), Nothing}
+        GetType(cControl_PlatinumPro).GetMethod("CreateRequestedHotKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(m_objControl, args)
+        Dim hotKey As SolnoLio.cTable = CType(args(1), SolnoLio.cTable)
+        Assert.True(hotKey.ReadData(ID, 0US))
+        hotKey.CopyData(DataDirection.FromDevice)
+    End Sub
+
+    ''' <summary>
+    ''' The next start: the same signatures, so the configuration saved by the first load is
+    ''' taken (no program configuration read); the house loads and builds its menus as the site
+    ''' does (clsSite.LoadControllerSucceded).
+    ''' </summary>
+    <Fact>
+    Public Sub AHouseLoadsAgainFromItsSavedConfiguration()
+        Dim second As New cControl_PlatinumPro(m_objProgram.Communication.MessageAssembly)
+        second.ControlNumber = ID
+        second.ColumnIndexInMainScreenGrid = 1
+        second.ControlType = ControllerType.PLATINUM_PRO
+        second.IsBigEndian = False
+        second.CtrlMemoryVersion = 26
+        ' Firmware 6.01 (the version table).
+        second.CtrlVerMajor = 6
+        second.CtrlVerMinor = 1
+        second.InitTablePreferencesBasicData()
+        Dim commands As New XElement("CommandsSet")
+        With second.ControllerInfo
+            Utilities.GetControllerCommandsData(commands, .ControllerType, .ControllerVersionMajor, .ControllerVersionMinor, .ControllerVersionRevision, .ControllerMemoryVersion)
+        End With
+        second.CommandsData = commands
+        second.CreateMainScreenObject()
+        second.DefaultMainScreen(m_objMainScreen)
+        Assert.True(second.GetControllerSignature(False, True))
+        Assert.True(second.LoadControllerHardwareMap())
+        Assert.True(second.LoadDevicesGroupDefinition())
+        second.LoadIOMap()
+        second.ReceiveOnce()
+        Assert.True(second.LoadConfigProcessSucceded, "LoadConfigProcessSucceded" & Errors())
+        second.LoadControlLanguageFromCSV()
+        second.InitiateTablePreferences()
+        second.ReadControllerExtraConfigurationData()
+        second.InitControlerSpecailMembers()
+        second.InitMainScreenTableData()
+        Assert.True(second.BuildMenu(), "BuildMenu" & Errors())
+    End Sub
+
+    ''' <summary>
+    ''' The devices groups take their names from the language file's DeviceGroup_ rows (the Pro's
+    ''' file has no device section): a device of output group 3 has its group's name.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDevicesGroupsHaveTheirNames()
+        Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), DevicesGroupsManager.cDevicesGroupsManager)
+        Assert.NotEqual("", groups.GroupKeyName(3))
+        Assert.NotEqual("", groups.GroupNameForDisplay(3))
+    End Sub
+
+    ''' <summary>
     ''' The site's house in focus, as clsSite sets it once the house is loaded.
     ''' </summary>
     Private Sub FocusOnTheHouse()
