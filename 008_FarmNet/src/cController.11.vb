@@ -251,6 +251,10 @@ Partial Public MustInherit Class cController
             Exit Sub
         Catch ex As Exception
             Utilities.WriteErrorToFile("cController", "CheckAlarm", m_intControllerNumber, , ex.ToString)
+        Finally
+            ' The alarms window lists m_lstLastSentAlarms, which DisplayAlarm makes from these alarms.
+            SetAlarmShow()
+            DisplayAlarm()
         End Try
     End Sub
 
