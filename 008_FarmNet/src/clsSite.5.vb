@@ -238,6 +238,12 @@ Partial Class clsSite
                 Utilities.WriteLoggerFile("clsSite", "PrepareToReadMainScreen", CurrentControllerInMainScreenProcess.Value.ControlNumber, , "END", , config_set.DebugSet.LogMainScreenThread)
                 Exit Sub
             End If
+            ' Throttles reads: the state stays PREPARE_TO_READ_MAIN_SCREEN and is re-entered each
+            ' pass until the wait has passed. ReadMainScreenDone restarts the stopwatch, so the
+            ' wait runs from the end of the previous read. Example: with 500 ms configured, the
+            ' next read starts no sooner than 500 ms after the last finished. The steps below run
+            ' once for each house pass, when the wait is over.
+            If m_objStopwatch.ElapsedMilliseconds < config_set.global_set.WaitTimeBetweenMainScreenRequestInMiliSeconds Then Exit Try
             ' During first load a per-house message is shown. Afterwards the message is hidden on
             ' each of the next m_intMainScreenFirstPass passes.
             If m_intFirstLoadIndicator > 0 Then
@@ -258,14 +264,8 @@ Partial Class clsSite
                 If m_intGrowthDayForRSW = 0 Then m_intGrowthDayForRSW = Now.Day
                 CurrentControllerInMainScreenProcess.Value.GrowthDay = m_intGrowthDayForRSW
             End If
-            ' Throttles reads: the state stays PREPARE_TO_READ_MAIN_SCREEN and is re-entered each
-            ' pass until the wait has passed. ReadMainScreenDone restarts the stopwatch, so the
-            ' wait runs from the end of the previous read. Example: with 500 ms configured, the
-            ' next read starts no sooner than 500 ms after the last finished.
-            If m_objStopwatch.ElapsedMilliseconds >= config_set.global_set.WaitTimeBetweenMainScreenRequestInMiliSeconds Then
-                m_objStopwatch.Stop()
-                GO_TO_NEXT_MAIN_SCREEN_STATE()
-            End If
+            m_objStopwatch.Stop()
+            GO_TO_NEXT_MAIN_SCREEN_STATE()
         Catch ex As Exception
             WriteErrorToFile("clsSite", "PrepareToReadMainScreen", , , ex.ToString)
             DONE_MAIN_SCREEN_PROCESS()
