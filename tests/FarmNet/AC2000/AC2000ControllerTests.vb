@@ -172,6 +172,33 @@ Public Class AC2000ControllerTests
     End Sub
 
     ''' <summary>
+    ''' Control > Temperature: a day's vent temperature edited in the grid reaches the controller.
+    ''' </summary>
+    <Fact>
+    Public Sub BroilerTemperatureTableSends()
+        StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
+        Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
+        Dim temperature As Byte() = Bytes(AC2000_Broiler.Tablesi.Control_Temperature)
+        BitConverter.GetBytes(1US).CopyTo(temperature, 0)                     ' day 1: vent, heat, cool
+        BitConverter.GetBytes(30.0F).CopyTo(temperature, 2)
+        BitConverter.GetBytes(28.0F).CopyTo(temperature, 6)
+        BitConverter.GetBytes(33.0F).CopyTo(temperature, 10)
+
+        ShowSettingsTab()
+        control.SetReferenceToRequestedControllerTable("CONTROL", "Temperature", "Temperature", Nothing)
+        WaitForTableJob(control)
+        Assert.Equal(30.0, CDbl(ShownTable().Rows(0)(1)))
+
+        ShownTable().Rows(0)(1) = "31"
+        control.CheckValAll(0, 1)
+        control.TransmitAll()
+        WaitForTableJob(control)
+        Assert.Equal(31.0F, BitConverter.ToSingle(Bytes(AC2000_Broiler.Tablesi.Control_Temperature), 2))
+    End Sub
+
+    ''' <summary>
     ''' The relay test: the relays' layout names each relay by its code, and the relays' status shows
     ''' which is on (the first relay is the top bit of the 28).
     ''' </summary>
