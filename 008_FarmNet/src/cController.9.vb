@@ -305,17 +305,18 @@ Partial Public MustInherit Class cController
 
     Public Overridable Sub ReadSetDataFromController()
         Try
-            ' If an exception escapes, this state stays at READ_SET_PROCESS_IN_PROGRESS. The
+            ' The states are those the reading timer acts on (clsTimers.ManageSetTablesReadStates).
+            ' If an exception escapes, this state stays at READING_SET_TABLE_STARTED. The
             ' failure is reported only through the READ_SET_FAILED event.
-            m_enumReadingTableProcessState = ReadWriteTablesStates.READ_SET_PROCESS_IN_PROGRESS
+            m_enumReadingTableProcessState = ReadWriteTablesStates.READING_SET_TABLE_STARTED
             m_enumReadingTableProcessStage = ReadingTableProcessStage.TRANSMIT_SET_DATA_TO_CONTROLLER
 
             If SetTableObj.ReadData(m_intControllerNumber, 0) Then
 
-                m_enumReadingTableProcessState = ReadWriteTablesStates.READ_SET_PROCESS_COMPLETED
+                m_enumReadingTableProcessState = ReadWriteTablesStates.READING_SET_TABLE_DONE
 
             Else
-                m_enumReadingTableProcessState = ReadWriteTablesStates.READ_SET_PROCESS_FAILED
+                m_enumReadingTableProcessState = ReadWriteTablesStates.READING_SET_DATA_FAILED
             End If
         Catch ex As System.Exception
             EventManagerObj.Raise_Event(DalnoMex.clsEventsManager.Events.READ_SET_FAILED, ReadWriteTablesStates.READ_SET_PROCESS_FAILED)

@@ -131,6 +131,13 @@ Public Class frmSet
         Me.ClientSize = New Size(Math.Max(datagrid.Right, cmdSend.Right) + datagrid.Left, cmdSend.Bottom + 10)
     End Sub
 
+    ''' <summary>
+    ''' The set table goes with its window: a later Send To sends the table on the main screen.
+    ''' </summary>
+    Private Sub frmSet_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        SetTableObj = Nothing
+    End Sub
+
     Private Sub cmdSend_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSend.Click
         datagrid.EndEdit()
         mySite.m_objHouseInFocus.Value.TransmitSet()
