@@ -9,8 +9,18 @@ LANGS = ["english", "spanish", "polish", "chinese", "hebrew", "russian", "portug
 ATTRS = ["menuid", "parentmenuid", "menulevel", "menuorder", "orderforversion", "orderformode",
          "controllerversion", "controllermode", "iconid", "andup", "controllertype"]
 WIDTH = 37
+# English texts of keys whose names don't read as one (hot key captions, messages), from their callers
+TEXTS = {'PP_Extension_Msg0': 'No relay extension is installed in this house.',
+         'PP_Extension_Msg1': 'The relay extension test is not available.',
+         'PPE_HK_Temp_And_Hum': 'Temperature & Humidity', 'PPE_HK_Curve_Status': 'Curve Status',
+         'PPE_HK_Curtain_Pos': 'Curtain Position', 'PPE_HK_BirdScaleAndFeed': 'Bird Scale & Feed',
+         'PPE_HK_Light_Status': 'Light Status', 'PPE_HK_Analog_Output': 'Analog Output',
+         'PPE_HK_Natural_Status': 'Natural Status', 'PPE_HK_SensorOutScreen': 'Sensors Out',
+         'PPE_HK_WeatherStationScreen': 'Weather Station', 'PPE_HK_Water_Consumption': 'Water Consumption',
+         'PPE_HK_Feed_Consumption': 'Feed Consumption'}
 
 def english(k):
+    if k in TEXTS: return TEXTS[k]
     m = re.match(r'.*_(OFF_ON|NO_YES|ON_OFF|YES_NO)(\d+)$', k, re.I)
     if m:
         i = int(m.group(2)); words = m.group(1).split('_')
@@ -67,6 +77,8 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*&', t):
                 for i in range(16): keys[k + str(i)] = None
         for k in re.findall(r'"(HK_[A-Za-z0-9_]+)"', t): keys[k] = None
+        # the hot key captions the controller lists (m_listStrHotHeysCaptionKeys)
+        for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"(\w+)"\)', t): keys[k] = None
     for k in extra: keys[k] = None
     for k in sorted(keys):
         rows.append([k] + [english(k)] * 19)
@@ -131,6 +143,7 @@ if __name__ == '__main__':
     extra += ['RelayCode_NATURAL', 'RelayCode_TUNNEL', 'RelayCode_SET_TEMPERATURE']
     extra += ['AnalogSensor_' + n for n in enum_names(os.path.join(ral, 'modConsts.vb'), 'AnalogSensorsCodes')]
     extra += ['DigitalSensorsCodes_' + n for n in enum_names(os.path.join(ral, 'modConsts.vb'), 'DigitalSensorsCodes')]
+    extra += ['PP_Extension_Msg0', 'PP_Extension_Msg1']
     extra += ['HouseDimention_' + n for n in enum_names(os.path.join(root, '024_DalnoMex', 'src', 'Generic_Types.vb'), 'HouseDimention')]
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language223.CSV'), [
         ('Control', case_keys(c3, 'ControlMenuTables')),
