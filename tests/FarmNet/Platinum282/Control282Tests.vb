@@ -126,6 +126,24 @@ Public Class Control282Tests
     End Function
 
     ''' <summary>
+    ''' The Hot Keys list of a 2.82 shows each hot key's caption.
+    ''' </summary>
+    <Fact>
+    Public Sub HotKeysListShowsTheCaptions()
+        ' The shipped language file in place of the fixture's.
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        control.InitControlerSpecailMembers()
+        control.SetHotKeysCaption()
+        Dim hotKeys As ToolStripDropDownButton = CType(CType(m_frmMain.Controls.Find("ToolStrip1", True)(0), ToolStrip).Items("btnHotKeys"), ToolStripDropDownButton)
+        Dim shown = hotKeys.DropDownItems.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Text).ToList()
+        Assert.Equal(9, shown.Count)
+        Assert.Equal("Temperature & Humidity", shown(0))
+        Assert.DoesNotContain("", shown)
+    End Sub
+
+    ''' <summary>
     ''' The main screen as the site lays it out for its houses (LoadMainScreenData: the rows
     ''' relevant to the 2.82, each house's defaults) and the house reads it: the growth day, the
     ''' tunnel reference and each of the 13 temperature sensors are shown in rows of their own.
