@@ -12,8 +12,8 @@ WIDTH = 37
 # English texts of keys whose names don't read as one (hot key captions, messages), from their callers
 TEXTS = {'PP_Extension_Msg0': 'No relay extension is installed in this house.',
          'PP_Extension_Msg1': 'The relay extension test is not available.',
-         'PPE_HK_Temp_And_Hum': 'Temperature & Humidity', 'PPE_HK_Curve_Status': 'Curve Status',
-         'PPE_HK_Curtain_Pos': 'Curtain Position', 'PPE_HK_BirdScaleAndFeed': 'Bird Scale & Feed',
+         'PPE_HK_Temp_And_Hum': 'Temperature and Humidity', 'PPE_HK_Curve_Status': 'Curve Status',
+         'PPE_HK_Curtain_Pos': 'Curtain Position', 'PPE_HK_BirdScaleAndFeed': 'Bird Scale and Feed',
          'PPE_HK_Light_Status': 'Light Status', 'PPE_HK_Analog_Output': 'Analog Output',
          'PPE_HK_Natural_Status': 'Natural Status', 'PPE_HK_SensorOutScreen': 'Sensors Out',
          'PPE_HK_WeatherStationScreen': 'Weather Station', 'PPE_HK_Water_Consumption': 'Water Consumption',
