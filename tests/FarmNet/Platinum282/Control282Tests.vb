@@ -139,7 +139,7 @@ Public Class Control282Tests
         Dim hotKeys As ToolStripDropDownButton = CType(CType(m_frmMain.Controls.Find("ToolStrip1", True)(0), ToolStrip).Items("btnHotKeys"), ToolStripDropDownButton)
         Dim shown = hotKeys.DropDownItems.Cast(Of ToolStripItem)().Where(Function(i) i.Available).Select(Function(i) i.Text).ToList()
         Assert.Equal(9, shown.Count)
-        Assert.Equal("Temperature & Humidity", shown(0))
+        Assert.Equal("Temperature and Humidity", shown(0))
         Assert.DoesNotContain("", shown)
     End Sub
 
