@@ -915,11 +915,11 @@ Partial Friend Class mfrmMain
     End Sub
 
     ''' <summary>
-    ''' Shows the silo events history table of the house in focus; only the 4.0x classes
-    ''' (cControl_403 and those built on it) have one, for the others it does nothing.
+    ''' Shows the silo events history table of the house in focus; only cControl_406 and the
+    ''' classes built on it (4.08, Pigs) have one, for the others it does nothing.
     ''' </summary>
     Private Sub DisplaySiloEventsTableToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisplaySiloEventsTableToolStripMenuItem.Click
-        If Not TypeOf mySite.m_objHouseInFocus?.Value Is cControl_403 Then Exit Sub
+        If Not TypeOf mySite.m_objHouseInFocus?.Value Is cControl_406 Then Exit Sub
         m_objListSettingTablesGridEventRequest.Clear()
         mySite.SettingModeRequest("HISTORY", "Silo Events", "Silo Events", m_objListSettingTablesGridEventRequest)
     End Sub
