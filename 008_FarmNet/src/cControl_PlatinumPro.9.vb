@@ -52,9 +52,15 @@ Partial Public Class cControl_PlatinumPro
     Protected Overrides Sub SetLanguageForDevices(DevicesList As List(Of List(Of String)), ZonesList As List(Of List(Of String)))
 
         'Set Selected Language All Devices MultiString Name from Memory Language Structure  ----
-        m_listObjDevicesMultiLanguageNames.Clear()
-        ' The existing list instance is refilled rather than replaced.
-        m_listObjDevicesMultiLanguageNames.AddRange(DevicesList)
+        ' This family's language file has no device section (ReadCSV hands an empty list): its
+        ' group names are the file's DeviceGroup_ rows, which the parameterless overload takes from
+        ' the language collection.
+        If DevicesList.Count > 0 Then
+            m_listObjDevicesMultiLanguageNames.Clear()
+            m_listObjDevicesMultiLanguageNames.AddRange(DevicesList)
+        Else
+            SetLanguageForDevices()
+        End If
 
         ' Group definitions are reloaded with the new names only after a definition has been set.
         If m_objDevicesGroupsDefinition IsNot Nothing Then
@@ -94,14 +100,11 @@ Partial Public Class cControl_PlatinumPro
         ' previous one first.
         InitRelaysTestLayout()
 
-        ' The shared relay test object and its table are created once, and later loads reuse them.
-        If g_objRelaysTest Is Nothing Then
-
-            g_objRelaysTest = New RelaysTest
-            Me.InitiateRelatedTable()
-            g_objRelaysTest.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
-
-        End If
+        ' The shared relay test object is made for this house on every load, as the other families
+        ' do: one left by another house (of this family or another) reads that house's table.
+        g_objRelaysTest = New RelaysTest
+        Me.InitiateRelatedTable()
+        g_objRelaysTest.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
 
         ' Any earlier relay test form is closed before m_frmRelaysTestLayout is replaced.
         CloseRelayTestForm()
