@@ -140,7 +140,7 @@ Partial Public MustInherit Class cController
 
 #End Region 'general
 
-	Protected control_pass() As Short
+	Protected control_pass(6) As Short
 	Protected main_password As Short
 	Protected _PasswordRequired As Boolean
 	Protected m_objControllerAlarms As cNetAlarm

@@ -1,9 +1,10 @@
 ''' <summary>
 ''' Asks for a controller's password (clsSite.LoadPassword). The typed number is checked against
 ''' the controller's passwords of each level (owner to visitor); the first that matches becomes
-''' the controller's MainPassword and PasswordLevel and the dialog returns OK. A wrong password is
-''' refused and the dialog stays open. When DisplayTime seconds pass without a right password the
-''' dialog closes with OK and TimerExpire set, which the site takes as a failed login.
+''' the controller's MainPassword and PasswordLevel and the dialog returns Yes. A wrong password is
+''' refused and the dialog stays open. Closed without a right password it returns OK, which
+''' LoadPassword takes as no password given (the house is not loaded; when DisplayTime seconds ran
+''' out, TimerExpire set, it loads as still needing one).
 ''' </summary>
 Public Class frmLoginNew
 
@@ -33,7 +34,7 @@ Public Class frmLoginNew
                 ControllerObj.MainPassword = shortPassword
                 ControllerObj.PasswordLevel = passLevel
                 tmrDisplayTime.Enabled = False
-                Me.DialogResult = Windows.Forms.DialogResult.OK
+                Me.DialogResult = Windows.Forms.DialogResult.Yes
                 Me.Close()
                 Exit Sub
             End If
@@ -44,9 +45,12 @@ Public Class frmLoginNew
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        tmrDisplayTime.Enabled = False
-        Me.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Close()
+    End Sub
+
+    Private Sub frmLoginNew_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
+        tmrDisplayTime.Enabled = False
+        If Me.DialogResult <> Windows.Forms.DialogResult.Yes Then Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub tmrDisplayTime_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrDisplayTime.Tick
@@ -54,7 +58,6 @@ Public Class frmLoginNew
         If m_intSecondsShown >= DisplayTime Then
             tmrDisplayTime.Enabled = False
             TimerExpire = True
-            Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
     End Sub
