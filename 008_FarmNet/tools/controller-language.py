@@ -5,7 +5,10 @@ Menu_Item row a menu and a table, English the key the controller class selects b
 END_OF_MENU_ITEMS, then the texts cController.ReadCSV loads: every key the controller's tables ask
 of Language(...), a key built by appending a number with the numbers 0-15."""
 import re, glob, os, sys
-LANGS = ["english", "spanish", "polish", "chinese", "hebrew", "russian", "portuguese", "japanese", "korean", "Romanian"]
+# the language columns by their Lang values (1-17): the program selects the ten first and Arabic to
+# Italian (modMain takes ALL as Arabic; clsXML gives French for English)
+LANGS = ["english", "spanish", "polish", "chinese", "hebrew", "russian", "portuguese", "japanese", "korean", "Romanian",
+         "END_OF_LANGUAGE", "ALL", "Arabic", "Czech", "French", "German", "Italian"]
 ATTRS = ["menuid", "parentmenuid", "menulevel", "menuorder", "orderforversion", "orderformode",
          "controllerversion", "controllermode", "iconid", "andup", "controllertype"]
 WIDTH = 37
@@ -33,6 +36,17 @@ def case_keys(f, sub):
     for line in re.findall(r'^\s*Case\s+(".*)$', body, re.M):
         keys += [k for k in re.findall(r'"([^"]+)"', line) if k not in keys]
     return keys
+
+def widen(path):
+    # a menu file written by hand (017's PP_PIGS_MENU.CSV, comma separated): the header names every
+    # language column and each menu row's added columns (11-17) take its English text
+    text = open(path, encoding='utf-8-sig', newline='').read()
+    rows = [l.split(',') for l in text.splitlines()]
+    rows[0][11:1 + len(LANGS)] = LANGS[10:]
+    for r in rows[1:]:
+        if r[0].startswith('Menu_Item'): r[11:1 + len(LANGS)] = [r[1]] * (len(LANGS) - 10)
+    eol = '\r\n' if '\r\n' in text else '\n'
+    open(path, 'w', encoding='utf-8', newline='').write(eol.join(','.join(r) for r in rows) + eol)
 
 def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCollection)', devices=()):
     rows = []
@@ -186,3 +200,5 @@ if __name__ == '__main__':
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'LANGUAGE_PLATINUM_PRO.CSV'),
           [(m, factory_keys(m)) for m in ('Control', 'Device', 'Management', 'Scale', 'History', 'Test', 'Service', 'Installation')],
           sources, captions)
+
+    widen(os.path.join(root, '017_PlatinumPigs', 'LanguageFiles', 'PP_PIGS_MENU.CSV'))
