@@ -22,6 +22,24 @@ Public Class SettingsScreensTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' An English start (the configuration reads it as French) shows the controllers' menus in
+    ''' that language: the 2.23 family's and the pig controller's menu files, as their English reads.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEnglishStartShowsTheControllerMenusInItsLanguage()
+        Using program As New ProgramWindow
+            Dim lng As Lang = FarmNet.modGlobals.config_set.global_set.languageIndex
+            Dim menu As New SolnoLio.clsControllerMenu(modConsts.LanguageFolder & "Language223.CSV")
+            Assert.True(menu.BuildMenu(ControllerType.PLATINUM_PLUS, {3, 23, 1}, VentMode.PRECISION.ToString))
+            Assert.Equal("Temperature Curve", menu.MenuItemName("Control", CByte(0), lng))
+            Dim pigs As New SolnoLio.clsControllerMenu(IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(ProgramWindow).Assembly.CodeBase).LocalPath),
+                                                                       "..", "..", "..", "017_PlatinumPigs", "LanguageFiles", "PP_PIGS_MENU.CSV"))
+            Assert.True(pigs.BuildMenu(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1}, CType(0, VentMode).ToString))
+            Assert.Equal("Growth Day And Group", pigs.MenuItemName("MANAGEMENT", CByte(2), lng))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheNetworkSetupIsKept()
         Using program As New ProgramWindow(LOCAL_CONFIG)
