@@ -544,8 +544,9 @@ Partial Class clsSite
 
     Public Sub ChangeFarmName(ByVal OldFarmName As String)
         Try
-            ' m_strFarmName must already hold the new name. Creating a folder that already exists
-            ' raises no error.
+            ' The site takes the new name that the settings hold. Creating a folder that already
+            ' exists raises no error.
+            Me.m_strFarmName = config_set.global_set(config_set.comm_set.conn_type)
             My.Computer.FileSystem.CreateDirectory(HistoryFolder & Me.m_strFarmName)
             If System.IO.Directory.Exists(HistoryFolder & OldFarmName) Then
                 ' Only top-level files are copied, and existing ones are overwritten. The old

@@ -50,8 +50,8 @@ Public Class frmFarmName
             ' Saved now: the program's close keeps the farm name that Config.xml holds.
             config_set.Save()
 
-            g_frmMainForm.SetApplicationCaption(True)
             mySite.ChangeFarmName(old_farm_name)
+            g_frmMainForm.SetApplicationCaption(True)
 
             Me.Close()
         Else

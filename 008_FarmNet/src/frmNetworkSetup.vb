@@ -53,13 +53,20 @@ Friend Class frmNetworkSetup
     End Sub
 
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
-        config_set.comm_set.conn_type = m_arrayTransports(Math.Max(0, cmbConnection.SelectedIndex))
+        Dim newType As Utilities.TransportDevices = m_arrayTransports(Math.Max(0, cmbConnection.SelectedIndex))
         config_set.comm_set.port_name = cmbPort.Text.Trim
         config_set.comm_set.baud_rate = CInt(Val(cmbBaudRate.Text))
         config_set.comm_set.modem_name = cmbModem.Text.Trim
-        config_set.Save()
         Me.Close()
-        mySite.ConnectToSite()
+        ' A new connection type goes through the site, which drops the open link, switches and
+        ' opens the new type's farm list (the form it reopens once the link is down).
+        If newType <> config_set.comm_set.conn_type Then
+            NextConnectionFormToOpen = {ConnectionFormsType.NetworkSetup, ConnectionFormsType.ModemFarmList, ConnectionFormsType.InternetFarmList}(Math.Max(0, cmbConnection.SelectedIndex))
+            mySite.ChangeCommunicationDevice(newType, 0)
+        Else
+            mySite.ConnectToSite()
+        End If
+        config_set.Save()
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click

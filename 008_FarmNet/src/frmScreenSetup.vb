@@ -1,8 +1,9 @@
 Imports DalnoMex
 
 ''' <summary>
-''' Customize the main screen for the connection in use (config_set.main_screen_set, one entry a
-''' connection type): the customized screen on or off and its three colors. OK saves Config.xml.
+''' Customize the main screen for the connection in use (one entry a connection type): the
+''' customized screen on or off (config_set.main_screen_set) and the back colors of the main grid's
+''' three row bands (config_set.AppColorsSettings). OK saves Config.xml.
 ''' </summary>
 Public Class frmScreenSetup
     Inherits System.Windows.Forms.Form
@@ -40,11 +41,11 @@ Public Class frmScreenSetup
         btnThird.Text = Language("COMMON_Third_Color")
         btnOk.Text = Language("COMMON_OK")
         btnCancel.Text = Language("COMMON_Cancel")
-        With config_set.main_screen_set
-            chkCustom.Checked = .cust_main_screen(ct)
-            btnFirst.BackColor = Color.FromArgb(.FirstColor(ct) Or &HFF000000)
-            btnSecond.BackColor = Color.FromArgb(.SecondColor(ct) Or &HFF000000)
-            btnThird.BackColor = Color.FromArgb(.ThirdColor(ct) Or &HFF000000)
+        chkCustom.Checked = config_set.main_screen_set.cust_main_screen(ct)
+        With config_set.AppColorsSettings
+            btnFirst.BackColor = Color.FromArgb(.MainFirstBackColor(ct) Or &HFF000000)
+            btnSecond.BackColor = Color.FromArgb(.MainSecondBackColor(ct) Or &HFF000000)
+            btnThird.BackColor = Color.FromArgb(.MainThirdBackColor(ct) Or &HFF000000)
         End With
     End Sub
 
@@ -57,13 +58,14 @@ Public Class frmScreenSetup
 
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
         Dim ct As Integer = config_set.comm_set.conn_type
-        With config_set.main_screen_set
-            .cust_main_screen(ct) = chkCustom.Checked
-            .FirstColor(ct) = btnFirst.BackColor.ToArgb
-            .SecondColor(ct) = btnSecond.BackColor.ToArgb
-            .ThirdColor(ct) = btnThird.BackColor.ToArgb
+        config_set.main_screen_set.cust_main_screen(ct) = chkCustom.Checked
+        With config_set.AppColorsSettings
+            .MainFirstBackColor(ct) = btnFirst.BackColor.ToArgb
+            .MainSecondBackColor(ct) = btnSecond.BackColor.ToArgb
+            .MainThirdBackColor(ct) = btnThird.BackColor.ToArgb
         End With
         config_set.Save()
+        g_frmMainForm.grdMainShow.Refresh()
         Me.Close()
     End Sub
 

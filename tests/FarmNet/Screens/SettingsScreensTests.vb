@@ -47,6 +47,7 @@ Public Class SettingsScreensTests
             Dim frm As Form = ProgramWindow.OpenForm("frmNetworkSetup")
             ProgramWindow.Find(Of ComboBox)(frm, "cmbConnection").SelectedIndex = 1
             ProgramWindow.Find(Of Button)(frm, "btnOk").PerformClick()
+            Assert.NotNull(ProgramWindow.OpenForm("frmModemDial"))
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Assert.Equal(Utilities.TransportDevices.Modem, CType(config.comm_set.conn_type, Utilities.TransportDevices))
             Assert.Equal("", CStr(config.global_set(CType(config.comm_set.conn_type, Utilities.TransportDevices))))
@@ -66,7 +67,7 @@ Public Class SettingsScreensTests
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Dim ct As Integer = config.comm_set.conn_type
             Assert.True(config.main_screen_set.cust_main_screen(ct))
-            Assert.Equal(Color.Red.ToArgb, config.main_screen_set.FirstColor(ct))
+            Assert.Equal(Color.Red.ToArgb, config.AppColorsSettings.MainFirstBackColor(ct))
         End Using
     End Sub
 
@@ -169,6 +170,8 @@ Public Class SettingsScreensTests
             Dim frm As Form = ProgramWindow.OpenForm("frmFarmName")
             ProgramWindow.Find(Of TextBox)(frm, "txtFarmName").Text = "North Farm"
             ProgramWindow.Find(Of Button)(frm, "btnSave").PerformClick()
+            Assert.Contains("North Farm", program.Main.Text)
+            Assert.True(IO.Directory.Exists(modConsts.HistoryFolder & "North Farm"))
             program.Main.GetType().GetMethod("DoApplicationCloseAction", ProgramWindow.FLAGS).Invoke(program.Main, Nothing)
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Assert.Equal("North Farm", CStr(config.global_set(CType(config.comm_set.conn_type, Utilities.TransportDevices))))
