@@ -10,6 +10,16 @@ Partial Class mfrmMain
 
 #Region "VelvonoGrid"
 
+    ' The designer fixes the cells' font (DefaultCellStyle) and Mono grows no row for a larger one:
+    ' the cells take the grid's font, the rows a height that shows it.
+    Private Sub grdMainShow_FontChanged(sender As Object, e As EventArgs) Handles grdMainShow.FontChanged
+        grdMainShow.DefaultCellStyle.Font = grdMainShow.Font
+        grdMainShow.RowTemplate.Height = grdMainShow.Font.Height + 4
+        For Each row As DataGridViewRow In grdMainShow.Rows
+            row.Height = Math.Max(row.Height, grdMainShow.RowTemplate.Height)
+        Next
+    End Sub
+
     Private Sub grdMainShow_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles grdMainShow.CellPainting
         If (e.RowIndex < 0) OrElse (e.ColumnIndex < 0) Then Exit Sub
         If mySite.NodeByMainGridIndex(e.ColumnIndex) IsNot Nothing Then

@@ -145,7 +145,7 @@ Public Class SettingsScreensTests
             program.Member(Of Button)(frm, "btnMainScreen").PerformClick()
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Assert.Equal(strFont, config.font_set.Main_Screen_FontName(config.comm_set.conn_type))
-            Assert.Equal(strFont, program.Member(Of DataGridView)(program.Main, "grdMainShow").Font.Name)
+            Assert.Equal(strFont, program.Member(Of DataGridView)(program.Main, "grdMainShow").DefaultCellStyle.Font.Name)
         End Using
     End Sub
 
