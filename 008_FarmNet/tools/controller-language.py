@@ -13,7 +13,14 @@ ATTRS = ["menuid", "parentmenuid", "menulevel", "menuorder", "orderforversion", 
          "controllerversion", "controllermode", "iconid", "andup", "controllertype"]
 WIDTH = 37
 
+# the texts written from their callers of keys that would read as the key and a number (texts.tsv)
+TEXTS = {}
+for line in open(os.path.join(os.path.dirname(os.path.abspath(__file__)), 'texts.tsv'), encoding='utf-8'):
+    k, e, where = (line.rstrip('\n').split('\t') + ['', ''])[:3]
+    if not line.startswith('#') and where in ('', 'controllers'): TEXTS[k] = e
+
 def english(k):
+    if k in TEXTS: return TEXTS[k]
     m = re.match(r'.*_(OFF_ON|NO_YES|ON_OFF|YES_NO)(\d+)$', k, re.I)
     if m:
         i = int(m.group(2)); words = m.group(1).split('_')

@@ -180,6 +180,10 @@ codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsS
 keys['Language'].update('COMMON_WCF_' + c for c in re.findall(r'^\s*(Err_\w+) = -', codes, re.M))
 # The alarm texts: "Alarm_List_" & (alarm code And 255) (histories, active alarms, the alarm upload).
 keys['Language_Alarm'].update('Alarm_List_%d' % n for n in range(256))
+# the texts written from their callers of keys that would read as the key and a number (texts.tsv)
+for line in open(os.path.join(here, 'texts.tsv'), encoding='utf-8'):
+    k, e, where = (line.rstrip('\n').split('\t') + ['', ''])[:3]
+    if not line.startswith('#') and where in ('', 'program'): texts[k] = e
 def english(key):
     if key in texts:
         return texts[key]
