@@ -40,6 +40,22 @@ Public Class SettingsScreensTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The prompts and messages whose keys end in a number read as English, not as the key: the
+    ''' program's (delete a farm, unsent changes, the collect's end, the tray balloon) and a
+    ''' controller's value-out-of-range message.
+    ''' </summary>
+    <Fact>
+    Public Sub MessagesReadAsEnglishNotAsTheirKey()
+        Using program As New ProgramWindow
+            For Each key As String In {"COMMON_Question7", "COMMON_Question8", "COMMON_Message3", "COMMON_Tray_Msg0"}
+                Assert.DoesNotMatch("\d$", CStr(FarmNet.modGlobals.Language(key)))
+            Next
+            Dim range As String = IO.File.ReadAllLines(modConsts.LanguageFolder & "LANGUAGE_RSW2.CSV").First(Function(l) l.StartsWith("RSW2_Msg0" & vbTab))
+            Assert.DoesNotMatch("\d$", range.Split(CChar(vbTab))(FarmNet.modGlobals.config_set.global_set.languageIndex))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheNetworkSetupIsKept()
         Using program As New ProgramWindow(LOCAL_CONFIG)
