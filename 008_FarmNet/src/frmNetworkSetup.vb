@@ -59,10 +59,13 @@ Friend Class frmNetworkSetup
         config_set.comm_set.modem_name = cmbModem.Text.Trim
         Me.Close()
         ' A new connection type goes through the site, which drops the open link, switches and
-        ' opens the new type's farm list (the form it reopens once the link is down).
+        ' opens the new type's farm list (the form it reopens once the link is down); a switch the
+        ' user cancels keeps the form of the type in use.
         If newType <> config_set.comm_set.conn_type Then
+            Dim previousForm As ConnectionFormsType = NextConnectionFormToOpen
             NextConnectionFormToOpen = {ConnectionFormsType.NetworkSetup, ConnectionFormsType.ModemFarmList, ConnectionFormsType.InternetFarmList}(Math.Max(0, cmbConnection.SelectedIndex))
             mySite.ChangeCommunicationDevice(newType, 0)
+            If config_set.comm_set.conn_type <> newType Then NextConnectionFormToOpen = previousForm
         Else
             mySite.ConnectToSite()
         End If
