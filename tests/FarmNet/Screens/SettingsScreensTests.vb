@@ -22,6 +22,40 @@ Public Class SettingsScreensTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' An English start (the configuration reads it as French) shows the controllers' menus in
+    ''' that language: the 2.23 family's and the pig controller's menu files, as their English reads.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEnglishStartShowsTheControllerMenusInItsLanguage()
+        Using program As New ProgramWindow
+            Dim lng As Lang = FarmNet.modGlobals.config_set.global_set.languageIndex
+            Dim menu As New SolnoLio.clsControllerMenu(modConsts.LanguageFolder & "Language223.CSV")
+            Assert.True(menu.BuildMenu(ControllerType.PLATINUM_PLUS, {3, 23, 1}, VentMode.PRECISION.ToString))
+            Assert.Equal("Temperature Curve", menu.MenuItemName("Control", CByte(0), lng))
+            Dim pigs As New SolnoLio.clsControllerMenu(IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(ProgramWindow).Assembly.CodeBase).LocalPath),
+                                                                       "..", "..", "..", "017_PlatinumPigs", "LanguageFiles", "PP_PIGS_MENU.CSV"))
+            Assert.True(pigs.BuildMenu(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1}, CType(0, VentMode).ToString))
+            Assert.Equal("Growth Day And Group", pigs.MenuItemName("MANAGEMENT", CByte(2), lng))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The prompts and messages whose keys end in a number read as English, not as the key: the
+    ''' program's (delete a farm, unsent changes, the collect's end, the tray balloon) and a
+    ''' controller's value-out-of-range message.
+    ''' </summary>
+    <Fact>
+    Public Sub MessagesReadAsEnglishNotAsTheirKey()
+        Using program As New ProgramWindow
+            For Each key As String In {"COMMON_Question7", "COMMON_Question8", "COMMON_Message3", "COMMON_Tray_Msg0"}
+                Assert.DoesNotMatch("\d$", CStr(FarmNet.modGlobals.Language(key)))
+            Next
+            Dim range As String = IO.File.ReadAllLines(modConsts.LanguageFolder & "LANGUAGE_RSW2.CSV").First(Function(l) l.StartsWith("RSW2_Msg0" & vbTab))
+            Assert.DoesNotMatch("\d$", range.Split(CChar(vbTab))(FarmNet.modGlobals.config_set.global_set.languageIndex))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheNetworkSetupIsKept()
         Using program As New ProgramWindow(LOCAL_CONFIG)
@@ -29,6 +63,7 @@ Public Class SettingsScreensTests
             Dim frm As Form = ProgramWindow.OpenForm("frmNetworkSetup")
             ProgramWindow.Find(Of ComboBox)(frm, "cmbConnection").SelectedIndex = 1
             ProgramWindow.Find(Of Button)(frm, "btnOk").PerformClick()
+            Assert.NotNull(ProgramWindow.OpenForm("frmModemDial"))
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Assert.Equal(Utilities.TransportDevices.Modem, CType(config.comm_set.conn_type, Utilities.TransportDevices))
             Assert.Equal("", CStr(config.global_set(CType(config.comm_set.conn_type, Utilities.TransportDevices))))
@@ -48,7 +83,7 @@ Public Class SettingsScreensTests
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Dim ct As Integer = config.comm_set.conn_type
             Assert.True(config.main_screen_set.cust_main_screen(ct))
-            Assert.Equal(Color.Red.ToArgb, config.main_screen_set.FirstColor(ct))
+            Assert.Equal(Color.Red.ToArgb, config.AppColorsSettings.MainFirstBackColor(ct))
         End Using
     End Sub
 
@@ -126,7 +161,7 @@ Public Class SettingsScreensTests
             program.Member(Of Button)(frm, "btnMainScreen").PerformClick()
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Assert.Equal(strFont, config.font_set.Main_Screen_FontName(config.comm_set.conn_type))
-            Assert.Equal(strFont, program.Member(Of DataGridView)(program.Main, "grdMainShow").Font.Name)
+            Assert.Equal(strFont, program.Member(Of DataGridView)(program.Main, "grdMainShow").DefaultCellStyle.Font.Name)
         End Using
     End Sub
 
@@ -151,6 +186,8 @@ Public Class SettingsScreensTests
             Dim frm As Form = ProgramWindow.OpenForm("frmFarmName")
             ProgramWindow.Find(Of TextBox)(frm, "txtFarmName").Text = "North Farm"
             ProgramWindow.Find(Of Button)(frm, "btnSave").PerformClick()
+            Assert.Contains("North Farm", program.Main.Text)
+            Assert.True(IO.Directory.Exists(modConsts.HistoryFolder & "North Farm"))
             program.Main.GetType().GetMethod("DoApplicationCloseAction", ProgramWindow.FLAGS).Invoke(program.Main, Nothing)
             Dim config As FarmNet.Config = ProgramWindow.Restart()
             Assert.Equal("North Farm", CStr(config.global_set(CType(config.comm_set.conn_type, Utilities.TransportDevices))))
