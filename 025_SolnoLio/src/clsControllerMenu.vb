@@ -18,7 +18,8 @@ Public Class clsControllerMenu
     ''' used as column positions into this order.
     ''' </summary>
     Private LANGUAGE_COLUMNS_NAMES As New List(Of String)({"key", "english", "spanish", "polish", "chinese", "hebrew", _
-                                                            "russian", "portuguese", "japanese", "korean", "Romanian"})
+                                                            "russian", "portuguese", "japanese", "korean", "Romanian", _
+                                                            "END_OF_LANGUAGE", "ALL", "Arabic", "Czech", "French", "German", "Italian"})
     Private MENUS_ATTRIB_COLUMNS_NAMES As New List(Of String)({"menuid", "parentmenuid", "menulevel", "menuorder", _
                                                                 "orderforversion", "orderformode", "controllerversion", _
                                                                 "controllermode", "iconid", "andup", "controllertype"})
