@@ -1367,9 +1367,9 @@ Public Class cControl_403
         End If
         m_frmRelaysTestLayout.load_tabs = load_tab
         g_frmMainForm.ShowCommunicationInfoForm(DataDirection.Receive)
-        ' The status is set to idle before the timer starts, so the first tick sees the idle
-        ' state.
-        _RelayTestStatus = RelayTestStaus.relay_test_idle
+        ' The timer's first tick reads the table (READ_TABLE, the 2.23's WaitForReply and the
+        ' 4.06's Read); relay_test_idle is IDLE, on which the timer only waits.
+        _RelayTestStatus = RelayTestStaus.READ_TABLE
         ApplicationTimersClassObj.relaysTableTimer.Start()
     End Sub
 

@@ -370,8 +370,11 @@ Partial Friend Class clsSite
 
             m_objControllerInProcess.Value.BuildMenu()
 
-            ' The loaded house gets its setting tab, as a reconnected house does.
-            UpdateSettingTabs(m_objControllerInProcess.Value.ControlNumber, _AddRemoveSettingTab.AddTab)
+            ' The loaded house gets its setting tab, as a reconnected house does; a house taken
+            ' from the site image (still to validate) gets it when its reconnect succeeds.
+            If Not m_objControllerInProcess.Value.ControllerNeedToValidate Then
+                UpdateSettingTabs(m_objControllerInProcess.Value.ControlNumber, _AddRemoveSettingTab.AddTab)
+            End If
 
             m_enumSreachProcessState = SearchProcessStates.GetNextController
 
