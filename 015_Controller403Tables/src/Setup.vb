@@ -219,7 +219,9 @@ Public Class Setup
         Dim row_num As Integer
         Dim s As PressureUnits
 
-        For s = PressureUnits.PSI To PressureUnits.IDEX_400
+        ' The controller's units in its own numbering, 0 (PSI) to 5 (IDEX_400) as PressUnitSetup
+        ' reads them (DalnoMex numbers PSI and IDEX_400 otherwise): the entry's index is the byte sent.
+        For s = 0 To 5
             dg_display.ComboCellList(2, 1) = Language.Item("PP_Pressure_Unit" & CStr(CByte(s)))
         Next
 

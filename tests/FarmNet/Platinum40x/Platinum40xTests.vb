@@ -176,8 +176,8 @@ Public Class Platinum40xTests
         MainGridTable().Rows(GROWING_ZONE_ROW)(1) = "3"
         control.TransmitAll()
         Assert.True(PumpUntil(Function() m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes(4) = 3))
-        ' (The 4.03 lists PressureUnits.PSI To IDEX_400: no entries in DalnoMex's enum, issue 8.)
-        If minor >= 5 Then Assert.Equal(PRESSURE_UNIT, m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes(3))
+        ' The pressure unit the user did not change goes back as it was read.
+        Assert.Equal(PRESSURE_UNIT, m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes(3))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
