@@ -67,6 +67,8 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*&', t):
                 for i in range(16): keys[k + str(i)] = None
         for k in re.findall(r'"(HK_[A-Za-z0-9_]+)"', t): keys[k] = None
+        # the hot keys' caption keys (m_listStrHotHeysCaptionKeys.Add(n, "PP_FeedScale"))
+        for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"([A-Za-z0-9_]+)"\)', t): keys[k] = None
     for k in extra: keys[k] = None
     for k in sorted(keys):
         rows.append([k] + [english(k)] * 19)
