@@ -12,16 +12,6 @@ LANGS = ["english", "spanish", "polish", "chinese", "hebrew", "russian", "portug
 ATTRS = ["menuid", "parentmenuid", "menulevel", "menuorder", "orderforversion", "orderformode",
          "controllerversion", "controllermode", "iconid", "andup", "controllertype"]
 WIDTH = 37
-# English texts of keys whose names don't read as one (hot key captions, messages), from their callers
-TEXTS = {'PP_Extension_Msg0': 'No relay extension is installed in this house.',
-         'PP_Extension_Msg1': 'The relay extension test is not available.',
-         'PPE_HK_Temp_And_Hum': 'Temperature and Humidity', 'PPE_HK_Curve_Status': 'Curve Status',
-         'PPE_HK_Curtain_Pos': 'Curtain Position', 'PPE_HK_BirdScaleAndFeed': 'Bird Scale and Feed',
-         'PPE_HK_Light_Status': 'Light Status', 'PPE_HK_Analog_Output': 'Analog Output',
-         'PPE_HK_Natural_Status': 'Natural Status', 'PPE_HK_SensorOutScreen': 'Sensors Out',
-         'PPE_HK_WeatherStationScreen': 'Weather Station', 'PPE_HK_Water_Consumption': 'Water Consumption',
-         'PPE_HK_Feed_Consumption': 'Feed Consumption'}
-
 # the texts written from their callers of keys that would read as the key and a number (texts.tsv)
 TEXTS = {}
 for line in open(os.path.join(os.path.dirname(os.path.abspath(__file__)), 'texts.tsv'), encoding='utf-8'):
