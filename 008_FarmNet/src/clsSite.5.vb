@@ -246,9 +246,7 @@ Partial Class clsSite
             ' During first load a per-house message is shown. Afterwards the message is hidden on
             ' each of the next m_intMainScreenFirstPass passes.
             If m_intFirstLoadIndicator > 0 Then
-                ' Once a read, when the wait below has passed: each pass of the wait queued another
-                ' message form, and the countdown timer's drain loop never ended under load.
-                If m_objStopwatch.ElapsedMilliseconds >= config_set.global_set.WaitTimeBetweenMainScreenRequestInMiliSeconds Then UpdateUserMessage(Language("COMMON_MSG_ReceiveHouse").ToString.Replace("#", CurrentControllerInMainScreenProcess.Value.ControlNumber) & vbCrLf & Language("COMMON_MSG_PleaseWait"), , True, True, True)
+                UpdateUserMessage(Language("COMMON_MSG_ReceiveHouse").ToString.Replace("#", CurrentControllerInMainScreenProcess.Value.ControlNumber) & vbCrLf & Language("COMMON_MSG_PleaseWait"), , True, True, True)
             Else
                 If m_intMainScreenFirstPass > 0 Then
                     HideUserMessage()
