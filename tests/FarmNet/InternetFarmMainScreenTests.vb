@@ -117,6 +117,52 @@ Public Class InternetFarmMainScreenTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A pig house (type 46, which the ping takes as not found) comes in from the site image beside
+    ''' the 2.23 house: loaded, then validated by its reconnect, it takes its settings tab after the
+    ''' 2.23's, and the 2.23 keeps its own.
+    ''' </summary>
+    <Fact>
+    Public Sub APigHouseFromTheSiteImageTakesItsTabBesideTheOthers()
+        Dim pigs As New ControllerStandIn.Controller With {.ID = 2, .Type = CInt(ControllerType.Platinum3_23_AC2000Pigs), .ProtocolVersion = 515, .SubType = 4}
+        pigs.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {0, 0, 1, 6, 4, 0}}
+        Dim commands As New XElement("CommandsSet")
+        Utilities.GetControllerCommandsData(commands, ControllerType.Platinum3_23_AC2000Pigs, 4, 6, 1, 0)
+        For Each command As XElement In commands.Elements()
+            Dim intCommand As Integer = CInt(command.Name.LocalName.Replace("Command_", ""))
+            pigs.Tables(intCommand) = New ControllerStandIn.Table With {.Command = intCommand, .Bytes = New Byte(CInt(command.<Size>.Value) - 1) {}}
+        Next
+        m_objStandIn.Controllers(2) = pigs
+        Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
+        farmList.Element("DirectInternetList").SetElementValue("NumberOfControllersInSite", "2")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImage", "1,2")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImageAttribute", "[PlatinumPlus,3,23,1];[PLATINUM_PIGS,4,6,1]")
+        farmList.Save(modConsts.DBFolder & "FarmList.DB")
+        ' The notice that not every house has the configured language is answered.
+        Dim closer As New Timer With {.Interval = 500}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
+                                        f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
+        Using frm As Form = CType(Activator.CreateInstance(typeMainForm), Form)
+            frm.Show()
+            Dim farms As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet"), 30)
+            farms.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnDial").PerformClick()
+            Dim tabs As TabControl = CType(typeMainForm.GetProperty("HousesSettingTablesTabs", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), TabControl)
+            Dim names As String = WaitFor(Function() If(tabs.TabPages.Count = 2, String.Join(",", tabs.TabPages.Cast(Of TabPage)().Select(Function(t) t.Name)), Nothing), 120)
+            Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+            site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
+            closer.Stop()
+            Assert.Equal("1,2", names)
+            ' (A tab asked for the pig house while it still waited for its reconnect went in at -1.)
+            Assert.DoesNotContain(Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories), Function(f) File.ReadAllText(f).Contains("Insertion index was out of range"))
+            frm.Hide()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ReconnectingWithTheSiteImageGivesTheHouseItsSettingsTab()
         ' FarmList.DB as the first Connect leaves it: the found house and its type and version.
