@@ -38,12 +38,12 @@ Public Class SensorHistory
         Dim data_value As Single = 0
         For i = 0 To m_intNofRecordsInBlock - 1
             m_objHistoryRecord = New SensorHistoryRecordData
-            ' Values are read as minimum, average, maximum, matching the column order above but
-            ' not the field order of ControllerHistorySensorData.
-            ElementConverterA(conv_buf, data_value, data_direction, j) 'Utility
-            m_objHistoryRecord.UpdateData(SensorStructMembers.Minimum, data_value)
+            ' Values are read in the field order of ControllerHistorySensorData, the record's
+            ' layout: average, minimum, maximum.
             ElementConverterA(conv_buf, data_value, data_direction, j) 'Utility
             m_objHistoryRecord.UpdateData(SensorStructMembers.Average, data_value)
+            ElementConverterA(conv_buf, data_value, data_direction, j) 'Utility
+            m_objHistoryRecord.UpdateData(SensorStructMembers.Minimum, data_value)
             ElementConverterA(conv_buf, data_value, data_direction, j) 'Utility
             m_objHistoryRecord.UpdateData(SensorStructMembers.Maximum, data_value)
             m_intCalcIndexA += m_intRecordSize

@@ -68,6 +68,8 @@ Public Class CollectTests
             Assert.Contains("22.5", WorkbookTexts(excel1))
             Assert.Contains("25.5", WorkbookTexts(excel2))
             Assert.Contains("27", File.ReadAllText(Path.Combine(flock, "House_2", "TEXT_Files", "Temperature.txt")))
+            ' Day 1: minimum, average, maximum in their columns.
+            Assert.Equal({"1", "24.5", "25.5", "26.5"}, File.ReadAllLines(Path.Combine(flock, "House_2", "TEXT_Files", "Temperature.txt"))(1).Split(","c).Take(4).Select(Function(v) v.Trim()).ToArray())
 
             ' The history browser opens the farm's collect folder: one tab a house, its tables listed.
             farm.ToolButton("btnHistoryBrowse").PerformClick()

@@ -231,9 +231,9 @@ Public Class Control282Tests
     Public Sub TemperatureHistoryIsShownAndCharted()
         BitConverter.GetBytes(2S).CopyTo(m_objStandIn.Controllers(CONTROLLER_ID).Tables(13).Bytes, 0)
         Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(HISTORY_TEMPERATURE).Bytes
-        ' A day's record: minimum, average, maximum.
+        ' A day's record: average, minimum, maximum (SolnoLio's ControllerHistorySensorData).
         For i As Integer = 0 To 5
-            BitConverter.GetBytes(20.0F + i).CopyTo(history, 4 * i)
+            BitConverter.GetBytes({21.0F, 20.0F, 22.0F, 24.0F, 23.0F, 25.0F}(i)).CopyTo(history, 4 * i)
         Next
         Dim control As FarmNet.cControl2_82 = Controller282()
         FocusOn(control)

@@ -242,7 +242,8 @@ Public Class Platinum40xHistoryTests
     Public Sub TemperatureHistoryIsShownAndCharted(minor As Integer, className As String)
         Start(ControllerType.Classic_Platinum_23, {4, minor, 1})
         Assert.Equal(className, Control.GetType().Name)
-        SetHistory(HISTORY_TEMPERATURE, 12, {20.0F, 21.0F, 22.0F, 21.0F, 22.5F, 23.0F, 22.0F, 23.5F, 25.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
+        ' Three days, each average, minimum, maximum (SolnoLio's ControllerHistorySensorData).
+        SetHistory(HISTORY_TEMPERATURE, 12, {21.0F, 20.0F, 22.0F, 22.5F, 21.0F, 23.0F, 23.5F, 22.0F, 25.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
         Dim chart As Form = OpenHistoryAndChart("Temperature")
         Assert.Equal(3, ShownTable.Rows.Count)
         Assert.Equal(23.5, CDbl(ShownTable.Rows(2)(2)), 1)
