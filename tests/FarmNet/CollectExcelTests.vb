@@ -53,7 +53,7 @@ Public Class CollectExcelTests
 
     Private Class CompletionWaiter
         Public ReadOnly Status As New TaskCompletionSource(Of String)
-        Public Sub OnComplete(ByVal ComplitionStatus As String)
+        Public Sub OnComplete(ByVal ComplitionStatus As String, ByVal EXCELFileFullName As String)
             Status.TrySetResult(ComplitionStatus)
         End Sub
     End Class
