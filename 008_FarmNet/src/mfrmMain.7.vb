@@ -920,6 +920,7 @@ Partial Friend Class mfrmMain
     ''' </summary>
     Private Sub DisplaySiloEventsTableToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisplaySiloEventsTableToolStripMenuItem.Click
         If Not TypeOf mySite.m_objHouseInFocus?.Value Is cControl_406 Then Exit Sub
+        mySite.m_objHouseInFocus.Value.DisplaySiloEvent = True
         m_objListSettingTablesGridEventRequest.Clear()
         mySite.SettingModeRequest("HISTORY", "Silo Events", "Silo Events", m_objListSettingTablesGridEventRequest)
     End Sub

@@ -251,6 +251,43 @@ Public Class Platinum40xHistoryTests
     End Sub
 End Class
 
+''' <summary>
+''' Tools > Silo Events Log > Display Silo Events Table on a 4.06 house: its property table (the
+''' first Short of table 169, the last record's index) and the records are read and shown.
+''' </summary>
+<Collection("WinForms")>
+Public Class Controller406SiloEventsTests
+    Inherits PlatinumHouseRun
+
+    Private Const SILO_EVENTS As Integer = 169
+
+    Public Sub New()
+        MyBase.New(ControllerType.Classic_Platinum_23, {4, 6, 1})
+    End Sub
+
+    <Fact>
+    Public Sub TheMenuItemShowsTheSiloEvents()
+        ' Three records of 24 bytes: event code (the first one's, 3, is the index), growth day,
+        ' silo, the record's own index (1-3).
+        Dim records(71) As Byte
+        For intRecord As Integer = 0 To 2
+            BitConverter.GetBytes(CShort(If(intRecord = 0, 3, 1))).CopyTo(records, intRecord * 24)
+            BitConverter.GetBytes(CShort(5 + intRecord)).CopyTo(records, intRecord * 24 + 2)
+            BitConverter.GetBytes(1S).CopyTo(records, intRecord * 24 + 4)
+            BitConverter.GetBytes(CShort(intRecord + 1)).CopyTo(records, intRecord * 24 + 6)
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SILO_EVENTS) = New ControllerStandIn.Table With {.Command = SILO_EVENTS, .RecordSize = 24, .Bytes = records}
+        GetType(FarmNet.cController).GetField("m_objHistoryDBManager", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Control, New FarmNet.clsHistoryTableReadManager(Control, False))
+        ' The site as a connection leaves it (no collect running), with the house in focus.
+        Site.SetClassMainMembersToThereDefaults()
+        Site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(Control)
+        Dim main As Object = GetType(FarmNet.modGlobals).GetField("g_frmMainForm", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        main.GetType().GetMethod("DisplaySiloEventsTableToolStripMenuItem_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(main, {Nothing, EventArgs.Empty})
+        Assert.True(RunUntil(Function() ShownTable.Rows.Count = 3), "the silo events are shown")
+        Assert.Equal("7", ShownTable.Rows(2)("GrowthDay").ToString())
+    End Sub
+End Class
+
 <Collection("WinForms")>
 Public Class Controller408HouseTests
     Inherits PlatinumHouseRun
