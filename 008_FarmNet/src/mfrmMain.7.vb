@@ -880,6 +880,7 @@ Partial Friend Class mfrmMain
         MainScreenPanel.Visible = False
         SettingTablesScreenPanel.Visible = True
         EnableDisableMainScreenTools(False)
+        ShowSiloEventsLogToolStripMenuItem.Enabled = True
         BuildMenuForSelectedController()
     End Sub
 
