@@ -125,7 +125,8 @@ if __name__ == '__main__':
     # Language282.CSV, as cController.LoadControlLanguageFromCSV gives it to the RFS6 and the Platinum
     # 2.82: the RFS6 menus (controller type 5, RFS6Controller), beside them the menus and table keys
     # cControl2_82 selects by (type 28, Platinum3_082_AC2000CO2), and the texts of 019, cControl_RFS6,
-    # 022 and cControl2_82 and of the SolnoLio bases the 022 tables inherit (history headers...).
+    # 022 and cControl2_82 (and its base BasePlatinumController in cController.12: the hot key
+    # headers) and of the SolnoLio bases the 022 tables inherit (history headers...).
     rfs6 = os.path.join(fn, 'cControl_RFS6.vb')
     p282 = os.path.join(fn, 'cControl2_82.vb')
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language282.CSV'), [
@@ -139,7 +140,7 @@ if __name__ == '__main__':
         ('Scale', 'ScaleMenuTables'), ('History', 'SetReferenceToHistoryCommand'), ('Test', 'TestMenuTables'),
         ('Service', 'ServiceMenuTables'), ('Installation', 'InstallMenuTables'))],
        sorted(glob.glob(os.path.join(root, '019_RFS6Tables', 'src', '*.vb'))) + [rfs6] +
-       sorted(glob.glob(os.path.join(root, '022_Belrirel', 'src', '**', '*.vb'), recursive=True)) + [p282] +
+       sorted(glob.glob(os.path.join(root, '022_Belrirel', 'src', '**', '*.vb'), recursive=True)) + [p282, os.path.join(fn, 'cController.12.vb')] +
        sorted(f for n in ('cPlatinumTable*', 'cPlatinumHistoryBaseClass*', 'PlatinumHistoryMessages', 'SensorHistory', 'HistoryPropertyBaseTable')
               for f in glob.glob(os.path.join(root, '025_SolnoLio', 'src', n + '.vb'))),
        ctype='5', words=anywords)
