@@ -253,6 +253,33 @@ Public Class Platinum40xHistoryTests
 End Class
 
 ''' <summary>
+''' The Hot Keys drop-down on each model (clsSite.CreateHotKey asks the house's CreateHotKey): the
+''' Scales, Light, Analog output, Water and feed and Feed bin hot keys (the pig house also its
+''' temperature, curve and curtains keys, and no scales) are read with the sizes ControllersCommands.DB
+''' gives that model; a table it lacks read 0 bytes and showed "Failed To Read HotKey!!".
+''' </summary>
+<Collection("WinForms")>
+Public Class Platinum40xHotKeysTests
+    Inherits PlatinumHouseRun
+
+    <Theory>
+    <InlineData(ControllerType.Classic_Platinum_23, 5, "3,4,5,6,8")>
+    <InlineData(ControllerType.Classic_Platinum_23, 9, "3,4,5,6,8")>
+    <InlineData(ControllerType.Platinum3_23_AC2000Pigs, 6, "0,1,2,4,5,6,8")>
+    Public Sub TheHotKeysAreReadFromTheHouse(controllerType As ControllerType, minor As Integer, keys As String)
+        Start(controllerType, {4, minor, 1})
+        For Each key As Byte In keys.Split(","c).Select(Function(k) CByte(k))
+            Dim reads As New List(Of Integer)
+            Dim fails As New List(Of Integer)
+            Dim table As Object = Control.CreateHotKey(key, Sub(data) reads.Add(data(0)), Sub(data) fails.Add(data(0)), Sub(data) Return)
+            Assert.True(RunUntil(Function() reads.Count > 0 OrElse fails.Count > 0), "hot key " & key)
+            Assert.True(fails.Count = 0, "hot key " & key & " " & table.ToString & " failed")
+            Control.RemoveHotKeyTable(table.ToString, CONTROLLER_ID, key)
+        Next
+    End Sub
+End Class
+
+''' <summary>
 ''' Tools > Silo Events Log > Display Silo Events Table on a 4.06 house: its property table (the
 ''' first Short of table 169, the last record's index) and the records are read and shown.
 ''' </summary>
