@@ -11,10 +11,11 @@ Public Class HK_AnalogOutoput
 
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
-        ' This runs after the base setup. The key is built from the member name, e.g.
+        ' This runs after the base setup, whose list already holds these numbers (7 to 12): the
+        ' 4.06's names take their place. The key is built from the member name, e.g.
         ' "PP_AnalogOutput" & "VARIABLE_HEAT_1".
         For en As Analog_Outputs = Analog_Outputs.VARIABLE_HEAT_1 To Analog_Outputs.VARIABLE_STIR_FAN_4
-            m_listStrAnalogOutput.Add(en, Language.Item("PP_AnalogOutput" & en.ToString))
+            m_listStrAnalogOutput(en) = Language.Item("PP_AnalogOutput" & en.ToString)
         Next
 
     End Sub
