@@ -256,7 +256,8 @@ End Class
 ''' The Hot Keys drop-down on each model (clsSite.CreateHotKey asks the house's CreateHotKey): the
 ''' Scales, Light, Analog output, Water and feed and Feed bin hot keys (the pig house also its
 ''' temperature, curve and curtains keys, and no scales) are read with the sizes ControllersCommands.DB
-''' gives that model; a table it lacks read 0 bytes and showed "Failed To Read HotKey!!".
+''' gives that model (the 4.09 also its Feed Scale); a table it lacks read 0 bytes and showed
+''' "Failed To Read HotKey!!".
 ''' </summary>
 <Collection("WinForms")>
 Public Class Platinum40xHotKeysTests
@@ -264,7 +265,7 @@ Public Class Platinum40xHotKeysTests
 
     <Theory>
     <InlineData(ControllerType.Classic_Platinum_23, 5, "3,4,5,6,8")>
-    <InlineData(ControllerType.Classic_Platinum_23, 9, "3,4,5,6,8")>
+    <InlineData(ControllerType.Classic_Platinum_23, 9, "3,4,5,6,8,11")>
     <InlineData(ControllerType.Platinum3_23_AC2000Pigs, 6, "0,1,2,4,5,6,8")>
     Public Sub TheHotKeysAreReadFromTheHouse(controllerType As ControllerType, minor As Integer, keys As String)
         Start(controllerType, {4, minor, 1})
@@ -276,6 +277,8 @@ Public Class Platinum40xHotKeysTests
             Assert.True(fails.Count = 0, "hot key " & key & " " & table.ToString & " failed")
             Control.RemoveHotKeyTable(table.ToString, CONTROLLER_ID, key)
         Next
+        ' Each table made whole (the 4.06's analog output names once threw on a number the list held).
+        Assert.DoesNotContain("Failed to initialize", String.Join("", Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f))))
     End Sub
 End Class
 
