@@ -35,7 +35,7 @@ Partial Public MustInherit Class cController
 	Protected m_objMainScreen As Object
 	Protected m_listStrDevicesGroupString As SortedDictionary(Of Byte, String)
 	Protected m_objGetSizeCommand As cCommandSize
-	Protected m_objUpdateVariablesList As List(Of Object)
+	Protected m_objUpdateVariablesList As New List(Of Object)
 	Protected m_enumDataDirection As DataDirection
 	Protected m_enumReadingTableProcessStage As ReadingTableProcessStage
 
