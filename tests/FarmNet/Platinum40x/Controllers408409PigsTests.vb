@@ -436,6 +436,7 @@ Public Class PlatinumPigsHouseTests
     Private Const GROWTH_DAY As Integer = 11
     Private Const FLOCK_NUMBER As Integer = 13
     Private Const HISTORY_TEMPERATURE As Integer = 83
+    Private Const SETUP As Integer = 49
 
     Public Sub New()
         MyBase.New(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1})
@@ -450,6 +451,20 @@ Public Class PlatinumPigsHouseTests
 
         Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, Control.ReadAndDisplayMainScreenData())
         Assert.Equal("33", Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.GROWTH_DAY))
+    End Sub
+
+    ''' <summary>
+    ''' Installation > Setup: the house takes the units it read (the site's timers call
+    ''' UpdateVariables after the read; it threw on a list that nothing made).
+    ''' </summary>
+    <Fact>
+    Public Sub SetupIsReadAndTheHouseTakesItsUnits()
+        Dim setupBytes(11) As Byte
+        setupBytes(11) = CByte(WeightUnits.LB)
+        SetBytes(SETUP, setupBytes)
+        OpenTable("INSTALLATION", "Setup")
+        Control.UpdateVariables()
+        Assert.Equal(WeightUnits.LB, Control.WeightUnit)
     End Sub
 
     <Fact>
