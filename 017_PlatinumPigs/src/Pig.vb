@@ -225,6 +225,7 @@ Public Class SetupPig
         VariablesList.Add(install_setup.Pressure_Unit)
         VariablesList.Add(install_setup.Capacity_unit)
         VariablesList.Add(install_setup.Length_Unit)
+        VariablesList.Add(install_setup.Growing_Zone)
         VariablesList.Add(install_setup.MinimumVent)
         VariablesList.Add(install_setup.C_Natural)
         VariablesList.Add(install_setup.C_Tunnel)
