@@ -454,17 +454,23 @@ Public Class PlatinumPigsHouseTests
     End Sub
 
     ''' <summary>
-    ''' Installation > Setup: the house takes the units it read (the site's timers call
-    ''' UpdateVariables after the read; it threw on a list that nothing made).
+    ''' Installation > Setup: the house takes the units and growing zone it read (the site's timers
+    ''' call UpdateVariables after the read; it threw on a list that nothing made, and the pig's
+    ''' list left the growing zone out).
     ''' </summary>
     <Fact>
     Public Sub SetupIsReadAndTheHouseTakesItsUnits()
         Dim setupBytes(11) As Byte
+        setupBytes(4) = 3
+        setupBytes(5) = 1
         setupBytes(11) = CByte(WeightUnits.LB)
         SetBytes(SETUP, setupBytes)
         OpenTable("INSTALLATION", "Setup")
         Control.UpdateVariables()
         Assert.Equal(WeightUnits.LB, Control.WeightUnit)
+        ' The list is read by place, as the 4.03's Setup gives it: the growing zone after the units.
+        Dim configurator As Object = GetType(FarmNet.cController).GetField("m_objTablesConfigurator", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Control)
+        Assert.Equal(3, CInt(configurator.GrowingZone))
     End Sub
 
     <Fact>
