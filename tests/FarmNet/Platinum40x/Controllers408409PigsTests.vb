@@ -253,6 +253,36 @@ Public Class Platinum40xHistoryTests
 End Class
 
 ''' <summary>
+''' The Hot Keys drop-down on each model (clsSite.CreateHotKey asks the house's CreateHotKey): the
+''' Scales, Light, Analog output, Water and feed and Feed bin hot keys (the pig house also its
+''' temperature, curve and curtains keys, and no scales) are read with the sizes ControllersCommands.DB
+''' gives that model (the 4.09 also its Feed Scale); a table it lacks read 0 bytes and showed
+''' "Failed To Read HotKey!!".
+''' </summary>
+<Collection("WinForms")>
+Public Class Platinum40xHotKeysTests
+    Inherits PlatinumHouseRun
+
+    <Theory>
+    <InlineData(ControllerType.Classic_Platinum_23, 5, "3,4,5,6,8")>
+    <InlineData(ControllerType.Classic_Platinum_23, 9, "3,4,5,6,8,11")>
+    <InlineData(ControllerType.Platinum3_23_AC2000Pigs, 6, "0,1,2,4,5,6,8")>
+    Public Sub TheHotKeysAreReadFromTheHouse(controllerType As ControllerType, minor As Integer, keys As String)
+        Start(controllerType, {4, minor, 1})
+        For Each key As Byte In keys.Split(","c).Select(Function(k) CByte(k))
+            Dim reads As New List(Of Integer)
+            Dim fails As New List(Of Integer)
+            Dim table As Object = Control.CreateHotKey(key, Sub(data) reads.Add(data(0)), Sub(data) fails.Add(data(0)), Sub(data) Return)
+            Assert.True(RunUntil(Function() reads.Count > 0 OrElse fails.Count > 0), "hot key " & key)
+            Assert.True(fails.Count = 0, "hot key " & key & " " & table.ToString & " failed")
+            Control.RemoveHotKeyTable(table.ToString, CONTROLLER_ID, key)
+        Next
+        ' Each table made whole (the 4.06's analog output names once threw on a number the list held).
+        Assert.DoesNotContain("Failed to initialize", String.Join("", Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f))))
+    End Sub
+End Class
+
+''' <summary>
 ''' Tools > Silo Events Log > Display Silo Events Table on a 4.06 house: its property table (the
 ''' first Short of table 169, the last record's index) and the records are read and shown.
 ''' </summary>
@@ -406,6 +436,7 @@ Public Class PlatinumPigsHouseTests
     Private Const GROWTH_DAY As Integer = 11
     Private Const FLOCK_NUMBER As Integer = 13
     Private Const HISTORY_TEMPERATURE As Integer = 83
+    Private Const SETUP As Integer = 49
 
     Public Sub New()
         MyBase.New(ControllerType.Platinum3_23_AC2000Pigs, {4, 6, 1})
@@ -420,6 +451,26 @@ Public Class PlatinumPigsHouseTests
 
         Assert.Equal(MainScreenTableReadProcessStates.READ_MAIN_SCREEN_TABLE_SUCCEED, Control.ReadAndDisplayMainScreenData())
         Assert.Equal("33", Control.GetMainScreenItemValueByKey(MainScreenParametersKeys.GROWTH_DAY))
+    End Sub
+
+    ''' <summary>
+    ''' Installation > Setup: the house takes the units and growing zone it read (the site's timers
+    ''' call UpdateVariables after the read; it threw on a list that nothing made, and the pig's
+    ''' list left the growing zone out).
+    ''' </summary>
+    <Fact>
+    Public Sub SetupIsReadAndTheHouseTakesItsUnits()
+        Dim setupBytes(11) As Byte
+        setupBytes(4) = 3
+        setupBytes(5) = 1
+        setupBytes(11) = CByte(WeightUnits.LB)
+        SetBytes(SETUP, setupBytes)
+        OpenTable("INSTALLATION", "Setup")
+        Control.UpdateVariables()
+        Assert.Equal(WeightUnits.LB, Control.WeightUnit)
+        ' The list is read by place, as the 4.03's Setup gives it: the growing zone after the units.
+        Dim configurator As Object = GetType(FarmNet.cController).GetField("m_objTablesConfigurator", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Control)
+        Assert.Equal(3, CInt(configurator.GrowingZone))
     End Sub
 
     <Fact>
