@@ -164,7 +164,7 @@ Public Class PlatinumPigsTests
         Assert.Equal(New Byte() {1, 0, 0, 3, 2, 1, 0, 1, 4, 1, 0, 1}, Bytes(SETUP))
         Dim variables As New List(Of Object)
         table.UpdateVariables(variables)
-        Assert.Equal(New Object() {CByte(0), CByte(1), CByte(3), CByte(0), CByte(1), CByte(1), CByte(0), CByte(1)}, variables.ToArray())
+        Assert.Equal(New Object() {CByte(0), CByte(1), CByte(3), CByte(0), CByte(1), CByte(2), CByte(1), CByte(0), CByte(1)}, variables.ToArray())
     End Sub
 
     ''' <summary>
