@@ -88,11 +88,11 @@ Public Class ProgramSensorsUploadTests
                 ' The main screen's growth day, with the flock and house, as the house held them.
                 Dim dtRealTime As DataTable = objServer.Store.Table("RealTimeTags")
                 Assert.True(WaitFor(Function() dtRealTime.Rows.Count > 0))
-                Assert.All(dtRealTime.Rows.Cast(Of DataRow)(), Sub(r)
-                                                                   Assert.Equal(CInt(GROWTH_DAY), CInt(r("GrowthDay")))
-                                                                   Assert.Equal(1, CInt(r("HouseID")))
-                                                                   Assert.Equal(intAccount, CInt(r("FarmID")))
-                                                               End Sub)
+                ' The first row: the server goes on adding rows on its own thread meanwhile.
+                Dim r As DataRow = dtRealTime.Rows(0)
+                Assert.Equal(CInt(GROWTH_DAY), CInt(r("GrowthDay")))
+                Assert.Equal(1, CInt(r("HouseID")))
+                Assert.Equal(intAccount, CInt(r("FarmID")))
                 ' The main screen's sensors are described to the server the first time.
                 Assert.True(WaitFor(Function() objServer.Store.Table("TagsMetaData").Rows.Count > 0))
                 ' The next read after the interval goes up again.

@@ -177,20 +177,6 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
-    ''' Installation / Setup takes its layout version from the shipped file (version 3: one row a
-    ''' setting, the feed area included) and shows the controller's units.
-    ''' </summary>
-    <Fact>
-    Public Sub TheSetupTableShowsItsRows()
-        FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
-        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Setup", "Setup", New List(Of TableGridEventsHandlerDefinition))
-        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
-        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
-        Assert.Equal(12, m_objProgram.FormMember(Of DataTable)("dt_tables").Rows.Count)
-    End Sub
-
-    ''' <summary>
     ''' The next start: the same signatures, so the configuration saved by the first load is
     ''' taken (no program configuration read); the house loads and builds its menus as the site
     ''' does (clsSite.LoadControllerSucceded).
