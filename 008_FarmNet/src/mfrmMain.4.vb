@@ -230,6 +230,9 @@ Partial Class mfrmMain
     Public Sub UpdateCOMStatus(ByVal EventParameters As List(Of Object))
         Try
             Dim objIcon As Icon
+            ' The icon it replaces is disposed here on the UI thread: left to the finalizer,
+            ' libgdiplus frees it on that thread while the UI thread draws.
+            Dim objOldIcon As Icon = StatusBarPanel2.Icon
             ' (0) is compared case-insensitively with the trimmed status text. (1) is appended to
             ' the icon file name, so 3 gives SkinFolder\CommonIcons\NetworkIcon3.ico. (2) is the
             ' font color. If the icon file is missing, the error is logged and the previous icon
@@ -246,6 +249,7 @@ Partial Class mfrmMain
 
                 StatusBarPanel2.Icon = objicon2
             End If
+            If objOldIcon IsNot Nothing Then objOldIcon.Dispose()
         Catch ex As Exception
             WriteErrorToFile("mfrmMain", "UpdateCOMStatus", 0, 0, ex.ToString)
         End Try
