@@ -400,7 +400,7 @@ Partial Friend Class clsSite
 			Try
 				' The column is indexed by controller ID. Any failure, such as a missing
 				' column, is silently ignored.
-				g_frmMainForm.grdMainShow.Columns(controller_id).HeaderCell.Style.Font = New Font(g_frmMainForm.grdMainShow.Font.FontFamily, 16, FontStyle.Bold)
+				g_frmMainForm.grdMainShow.Columns(controller_id).HeaderCell.Style.Font = g_frmMainForm.HeaderFont(FontStyle.Bold)
 				g_frmMainForm.grdMainShow.Columns(controller_id).HeaderText = controller_name
 				g_frmMainForm.grdMainShow.Columns(controller_id).HeaderCell.Style.ForeColor = Color.DodgerBlue
 				g_frmMainForm.grdMainShow.Columns(controller_id).Width = config_set.cols_width(config_set.comm_set.conn_type).col_width(controller_id)

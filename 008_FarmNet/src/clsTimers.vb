@@ -936,7 +936,7 @@ Public Class clsTimers
         If g_frmMainForm.grdMainShow.InvokeRequired Then
             g_frmMainForm.grdMainShow.Invoke(New UpdateMainScreenGridColumnHeadersDelegate(AddressOf UpdateMainScreenGridColumnHeaders), New Object() {controller_number, controller_name})
         Else
-            g_frmMainForm.grdMainShow.Columns.Item(controller_number).HeaderCell.Style.Font = New Font(g_frmMainForm.grdMainShow.Font.FontFamily, 16, FontStyle.Regular)
+            g_frmMainForm.grdMainShow.Columns.Item(controller_number).HeaderCell.Style.Font = g_frmMainForm.HeaderFont(FontStyle.Regular)
             g_frmMainForm.grdMainShow.Columns.Item(controller_number).HeaderText = controller_name
             g_frmMainForm.grdMainShow.Columns.Item(controller_number).HeaderCell.Style.ForeColor = Color.DodgerBlue
         End If

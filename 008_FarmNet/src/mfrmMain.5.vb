@@ -170,6 +170,16 @@ Partial Friend Class mfrmMain
         Utilities.DisposeObject(dtCopy)
         grdMainShow.RefreshEdit()
     End Sub
+    ' The main grid's 16 pt column header fonts, one a family and style, shared by every column
+    ' and every rebuild: a Font left to the finalizer is freed by libgdiplus on that thread while
+    ' the UI thread draws.
+    Private ReadOnly m_objHeaderFonts As New Dictionary(Of String, Font)
+    Friend Function HeaderFont(ByVal style As FontStyle) As Font
+        Dim key As String = grdMainShow.Font.FontFamily.Name & "|" & style.ToString()
+        If Not m_objHeaderFonts.ContainsKey(key) Then m_objHeaderFonts(key) = New Font(grdMainShow.Font.FontFamily, 16, style)
+        Return m_objHeaderFonts(key)
+    End Function
+
     Public Sub buildDataGrid()
 
         Dim i As Integer
@@ -220,12 +230,12 @@ Partial Friend Class mfrmMain
                 ' Whatever width was applied is written back into the settings, so auto-fit widths
                 ' also become the saved widths.
                 config_set.cols_width(config_set.comm_set.conn_type).col_width(i) = grdMainShow.Columns(i).Width
-                grdMainShow.Columns(i).HeaderCell.Style.Font = New Font(grdMainShow.Font.FontFamily, 16, FontStyle.Regular)
+                grdMainShow.Columns(i).HeaderCell.Style.Font = HeaderFont(FontStyle.Regular)
                 grdMainShow.Columns(i).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 grdMainShow.Columns(i).SortMode = DataGridViewColumnSortMode.NotSortable
                 grdMainShow.Columns(i).HeaderCell.Style.ForeColor = Color.LightSteelBlue
             Next
-            grdMainShow.Columns(0).HeaderCell.Style.Font = New Font(grdMainShow.Font.FontFamily, 16, FontStyle.Bold)
+            grdMainShow.Columns(0).HeaderCell.Style.Font = HeaderFont(FontStyle.Bold)
             grdMainShow.Columns(0).HeaderCell.Style.ForeColor = Color.Green
             grdMainShow.Columns(0).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             grdMainShow.Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
@@ -460,6 +470,7 @@ Partial Friend Class mfrmMain
 
         End If
         g.DrawString(StatusBarPanel1.Text, sb.Font, _FontBrush, r)
+        P.Dispose()
 
     End Sub
 
