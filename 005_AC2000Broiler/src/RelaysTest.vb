@@ -165,6 +165,9 @@ Public Class RelaysTest
 		' from RelayLight.
 		Me.relay_images.Images.Add(close_icon)
 		Me.relay_images.Images.Add(open_icon)
+		' The image list keeps copies; the icons are disposed here rather than by the finalizer.
+		close_icon.Dispose()
+		open_icon.Dispose()
 	End Sub
 	Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
 		MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
