@@ -158,8 +158,8 @@ Public Class RelayTestContainersPanel
         ' The Single is turned into text with the current culture's format, so 1.5 can show as
         ' "1,5".
         m_lblRelayCurrentValuesLabel.Text = CurrentVal
-        m_picRelayOnOffPic.Image = m_objOnOffImageList.Images(ActiveState)
-        m_picRelaySwitchStatePic.Image = m_objSwitchImageList.Images(SwitchState)
+        frmRelays.SetImage(m_picRelayOnOffPic, m_objOnOffImageList.Images(ActiveState))
+        frmRelays.SetImage(m_picRelaySwitchStatePic, m_objSwitchImageList.Images(SwitchState))
     End Sub
 
 End Class

@@ -84,13 +84,13 @@ Partial Public Class cControl2_23
                         If m_frmRelaysTestLayout IsNot Nothing Then PicBox.Visible = False
                     Else
                         If m_frmRelaysTestLayout IsNot Nothing Then PicBox.Visible = True
-                        If m_frmRelaysTestLayout IsNot Nothing Then PicBox.Image = CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images.Item(g_objRelaysTest.RelayImage(LinkCellNum, SwCard) - 1)
+                        If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PicBox, CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images.Item(g_objRelaysTest.RelayImage(LinkCellNum, SwCard) - 1))
                     End If
 
                     PicBox = New PictureBox
                     If m_frmRelaysTestLayout IsNot Nothing Then PicBox = m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBox).Controls("Light" & GrpbxNo)
                     ' RelayLight is used directly as a zero-based image list index.
-                    If m_frmRelaysTestLayout IsNot Nothing Then PicBox.Image = CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images.Item(g_objRelaysTest.RelayLight(LinkCellNum))
+                    If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PicBox, CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images.Item(g_objRelaysTest.RelayLight(LinkCellNum)))
 
                     LinkCellNum += 1
                     GrpbxNo += 1

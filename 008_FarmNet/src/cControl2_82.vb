@@ -1682,13 +1682,13 @@ Public Class cControl2_82
                         If m_frmRelaysTestLayout IsNot Nothing Then PB.Visible = False 'No relays exists
                     Else
                         If m_frmRelaysTestLayout IsNot Nothing Then PB.Visible = True
-                        If m_frmRelaysTestLayout IsNot Nothing Then PB.Image = CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images(CType(g_objRelaysTest, Belrirel.RelaysTest).RelayImage(RelayLine, SwitchID) - 1)
+                        If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PB, CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images(CType(g_objRelaysTest, Belrirel.RelaysTest).RelayImage(RelayLine, SwitchID) - 1))
                     End If
 
 
                     PB = New PictureBox
                     If m_frmRelaysTestLayout IsNot Nothing Then PB = CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("Light" & LineIndex)
-                    If m_frmRelaysTestLayout IsNot Nothing Then PB.Image = CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, Belrirel.RelaysTest).RelayLight(RelayLine))
+                    If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PB, CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, Belrirel.RelaysTest).RelayLight(RelayLine)))
 
 
 

@@ -1194,7 +1194,7 @@ Public Class cControl_AC2000Broiler
                         If (m_frmRelaysTestLayout IsNot Nothing) Then tmpPicture.Visible = True
                         ' The relay image index is the light state inverted with Xor 1, while the
                         ' light image below uses the state itself.
-                        If (m_frmRelaysTestLayout IsNot Nothing) Then tmpPicture.Image = CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images(CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).RelayLight(n) Xor 1)
+                        If (m_frmRelaysTestLayout IsNot Nothing) Then frmRelays.SetImage(tmpPicture, CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images(CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).RelayLight(n) Xor 1))
                     End If
                     tmpPicture = New PictureBox
 
@@ -1204,14 +1204,14 @@ Public Class cControl_AC2000Broiler
                         ' first 28 on the other types.
                         If (x + 1) <= 32 Then
                             If (m_frmRelaysTestLayout IsNot Nothing) Then tmpPicture = CType(m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & card_index).Controls("Light" & (x + 1)), PictureBox)
-                            If (m_frmRelaysTestLayout IsNot Nothing) Then tmpPicture.Image = CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).RelayLight(n))
+                            If (m_frmRelaysTestLayout IsNot Nothing) Then frmRelays.SetImage(tmpPicture, CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).RelayLight(n)))
                         End If
                     Else
                         If (x + 1) <= 28 Then
 
                             If (m_frmRelaysTestLayout IsNot Nothing) Then tmpPicture = CType(m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & card_index).Controls("Light" & (x + 1)), PictureBox)
 
-                            If (m_frmRelaysTestLayout IsNot Nothing) Then tmpPicture.Image = CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).RelayLight(n))
+                            If (m_frmRelaysTestLayout IsNot Nothing) Then frmRelays.SetImage(tmpPicture, CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).RelayLight(n)))
                         End If
                     End If
                     n += 1

@@ -109,6 +109,17 @@ Partial Public Class frmRelays
         If e.Button = MouseButtons.Left Then m_boolIsMouseDown = False
     End Sub
 
+    ''' <summary>
+    ''' Shows the image in the box and disposes the image it replaces, here on the UI thread: each
+    ''' ImageList.Images(i) is a new copy, and the replaced copies, left to the finalizer, were
+    ''' freed by libgdiplus on that thread while the UI thread drew.
+    ''' </summary>
+    Friend Shared Sub SetImage(ByVal box As PictureBox, ByVal image As Image)
+        Dim old As Image = box.Image
+        box.Image = image
+        If old IsNot Nothing Then old.Dispose()
+    End Sub
+
     Private Sub btnClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
