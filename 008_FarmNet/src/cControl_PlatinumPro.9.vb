@@ -20,6 +20,13 @@ Partial Public Class cControl_PlatinumPro
 
     Private Sub InitRelaysTestLayout()
 
+        ' The layout makes the relay test's controls, measuring their text and drawing their
+        ' images with GDI+, which is not safe beside the UI thread's drawing: LoadIOMap runs on
+        ' the site's search thread, which hands the layout to the UI thread.
+        If g_frmMainForm.InvokeRequired Then
+            g_frmMainForm.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf InitRelaysTestLayout))
+            Return
+        End If
         Utilities.DisposeObject(m_ObjRelayTestLayoutManager)
         m_ObjRelayTestLayoutManager = New clsRelayTestLayoutManager(DalnoMex.modConsts.SettingFolder, m_objConfigurator.InstalledRelaysCard, m_objConfigurator.InstalledRelaysCardSlots,
                                                                         m_objConfigurator.TotalChannelsPerRelayCard, m_objConfigurator.FirstAbsChannelsPerRelayCard,
