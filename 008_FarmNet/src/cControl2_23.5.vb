@@ -76,7 +76,7 @@ Partial Public Class cControl2_23
 
                     If m_frmRelaysTestLayout IsNot Nothing Then g_objRelaysTest.SetRelayLabels(LinkCellNum, SwCard, m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBox).Controls("lblRelayDown" & GrpbxNo), m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBox).Controls("lblRelayUp" & GrpbxNo))
 
-                    PicBox = New PictureBox
+                    PicBox = Nothing
                     If m_frmRelaysTestLayout IsNot Nothing Then PicBox = m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBox).Controls("PB" & GrpbxNo)
                     ' An image value of 0 means no image. Other values are 1-based, hence the -1
                     ' to get the image list index.
@@ -87,7 +87,7 @@ Partial Public Class cControl2_23
                         If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PicBox, CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images.Item(g_objRelaysTest.RelayImage(LinkCellNum, SwCard) - 1))
                     End If
 
-                    PicBox = New PictureBox
+                    PicBox = Nothing
                     If m_frmRelaysTestLayout IsNot Nothing Then PicBox = m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBox).Controls("Light" & GrpbxNo)
                     ' RelayLight is used directly as a zero-based image list index.
                     If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PicBox, CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images.Item(g_objRelaysTest.RelayLight(LinkCellNum)))

@@ -1672,9 +1672,9 @@ Public Class cControl2_82
                     End If
 
 
-                    ' A new PictureBox keeps PB non-null when no form exists; every use is also
-                    ' guarded by the form check.
-                    PB = New PictureBox
+                    ' Every use of PB is guarded by the form check. No throwaway PictureBox is made
+                    ' a tick: each made a new Bitmap that was left to the finalizer.
+                    PB = Nothing
                     If m_frmRelaysTestLayout IsNot Nothing Then PB = CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("PB" & LineIndex)
                     ' An image code of 0 hides the picture. Other codes index the image list from
                     ' 1, so code 1 is image 0.
@@ -1686,7 +1686,7 @@ Public Class cControl2_82
                     End If
 
 
-                    PB = New PictureBox
+                    PB = Nothing
                     If m_frmRelaysTestLayout IsNot Nothing Then PB = CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("Light" & LineIndex)
                     If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PB, CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, Belrirel.RelaysTest).RelayLight(RelayLine)))
 

@@ -1151,7 +1151,7 @@ Public Class cControl_AC2000Broiler
         Try
             CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).ReadRelatedTables()
             Dim n As Integer = 1
-            Dim tmpPicture As New PictureBox
+            Dim tmpPicture As PictureBox = Nothing
             ' AC_Pro_2 shows 7 groups of five relays (35 relays); the other types show 6 groups
             ' (30 relays).
             For i As Integer = 1 To IIf(ControlType = ControllerType.AC_Pro_2, 7, 6)
@@ -1184,7 +1184,7 @@ Public Class cControl_AC2000Broiler
                     If (m_frmRelaysTestLayout IsNot Nothing) Then
                         CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).SetRelayLabels(n, i, m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & card_index).Controls("lblRelayDown" & (x + 1)), m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & card_index).Controls("lblRelayUp" & (x + 1)))
                     End If
-                    tmpPicture = New PictureBox
+                    tmpPicture = Nothing
                     If (m_frmRelaysTestLayout IsNot Nothing) Then tmpPicture = CType(m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & card_index).Controls("PB" & (x + 1)), PictureBox)
 
                     ' A relay that is not in the layout has its picture hidden.
@@ -1196,7 +1196,7 @@ Public Class cControl_AC2000Broiler
                         ' light image below uses the state itself.
                         If (m_frmRelaysTestLayout IsNot Nothing) Then frmRelays.SetImage(tmpPicture, CType(m_frmRelaysTestLayout, frmRelays).ImgListRelay.Images(CType(g_objRelaysTest, AC2000_Broiler.RelaysTest).RelayLight(n) Xor 1))
                     End If
-                    tmpPicture = New PictureBox
+                    tmpPicture = Nothing
 
                     If ControlType = ControllerType.AC_Pro_2 Then
 
