@@ -150,7 +150,9 @@ Public Class SmtpStandIn
                                     objMessage.Append(strData & vbCrLf)
                                 End While
                                 Dim strFile As String = Path.Combine(m_strMailFolder, DateTime.Now.ToString("yyyyMMdd_HHmmss_fff") & "_" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".eml")
-                                File.WriteAllText(strFile, objMessage.ToString(), m_objLatin1)
+                                ' Written beside it and renamed, so a reader never finds the message half written.
+                                File.WriteAllText(strFile & ".tmp", objMessage.ToString(), m_objLatin1)
+                                File.Move(strFile & ".tmp", strFile)
                                 strFrom = ""
                                 listTo.Clear()
                                 Reply(objStream, "250 OK message kept")
