@@ -336,8 +336,10 @@ Public Class clsHistoryCollectManager
             If (m_objCollectPreferences.CollectToExcel) Then
                 ' Kept for the completion handler, which runs after this method has returned, when
                 ' the collect may have moved on to the next house: the house of each workbook.
+                ' The workbook the manager saves and names again in its completion event.
+                Dim strExcelFile As String = Me.m_strCollectTargetFolder & "EXCEL_Files\" & Me.m_strCollectResultDBFileName & ".xlsx"
                 SyncLock m_objExcelSync
-                    m_listStrEXCELTask(m_objController.ControlNumber) = Me.m_strCollectTargetFolder & "EXCEL_Files\" & Me.m_strCollectResultDBFileName & ".xlsx"
+                    m_listStrEXCELTask(m_objController.ControlNumber) = strExcelFile
                 End SyncLock
                 ' This "EXCEL;house;path;" string is raised again on completion in
                 ' HandleSavingToEXCELComplete; both must stay identical for the UI to match them.
@@ -345,7 +347,7 @@ Public Class clsHistoryCollectManager
                                      Me.m_strCollectTargetFolder & "EXCEL_Files\" & Me.m_strCollectResultDBFileName & ".xlsx;")
 
                 If Not Directory.Exists(Me.m_strCollectTargetFolder & "EXCEL_Files") Then My.Computer.FileSystem.CreateDirectory(Me.m_strCollectTargetFolder & "EXCEL_Files")
-                Me.m_objCollectExcelFilesManager.AddCollectResultForSaving(Me.m_strCollectTargetFolder & "EXCEL_Files\" & Me.m_strCollectResultDBFileName & ".xlsx", objDatasetCollectedTable)
+                Me.m_objCollectExcelFilesManager.AddCollectResultForSaving(strExcelFile, objDatasetCollectedTable)
             End If
         Catch ex As Exception
             ' Example result: "[HistoryCollectManager],[SaveCollectResultsToTXTFiles],[5],["
