@@ -44,7 +44,7 @@ Partial Public MustInherit Class cController
                     Throw New Exception("Failed To Read Command Size.")
                 End If
             End If
-            Call TableObj.DoRefresh(m_dtObjTableData)
+            Call TableObj.DoRefresh(m_dtObjTableData, g_frmMainForm)
             If Not set_form Is Nothing Then
                 ShowSetForm()
             End If

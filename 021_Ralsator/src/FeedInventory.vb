@@ -226,7 +226,7 @@ Public Class FeedInventory
 
     End Function
 
-    Public Overrides Sub DoRefresh(ByRef dg_table As datagridTable)
+    Public Overrides Sub DoRefresh(ByRef dg_table As datagridTable, Optional ByVal UiThread As System.ComponentModel.ISynchronizeInvoke = Nothing)
         Try
             ' The event below is raised even when the read fails or throws.
             If CBool(m_objMainScreen.ReadData(m_intControllerID, 0)) = True Then
@@ -237,7 +237,7 @@ Public Class FeedInventory
                 For z As Integer = 0 To m_snlArrayFeedInventory.Length - 1
                     m_snlArrayFeedInventory(z) = m_objMainScreen.Feeder(z)
                 Next
-                UpdateDownGrid(True)
+                If UiThread IsNot Nothing AndAlso UiThread.InvokeRequired Then UiThread.Invoke(New Action(Sub() UpdateDownGrid(True)), Nothing) Else UpdateDownGrid(True)
             Else
                 Utilities.WriteErrorToFile("FeedInventory", "RefreshTable", CType(m_intControllerID, Byte), m_intTableCommandID, "Failed to read main screen")
             End If

@@ -771,9 +771,9 @@ Partial Public MustInherit Class cTable
 	''' Runs only when m_boolRefreshTable is set. It reads the main buffer and the related tables,
 	''' then moves the buffer into the structure and then into the grid. That order matters because
 	''' each step uses the result of the one before. _EventManager must be assigned before this
-	''' runs.
+	''' runs. The grid's table is bound, so it is filled on UiThread's thread when one is given.
 	''' </summary>
-	Public Overridable Sub DoRefresh(ByRef dg_table As datagridTable)
+	Public Overridable Sub DoRefresh(ByRef dg_table As datagridTable, Optional ByVal UiThread As System.ComponentModel.ISynchronizeInvoke = Nothing)
 
 		If Not m_boolRefreshTable Then
 			Return
@@ -783,13 +783,17 @@ Partial Public MustInherit Class cTable
 		ReadData(m_intControllerID, 0)
 		ReadRelatedTables()
 		CopyData(DataDirection.FromBufferToTable)
-		ConvertDataFromStructureToDataTable(dg_table)
+		Dim table As datagridTable = dg_table
+		Dim show As Action = Sub()
+								 ConvertDataFromStructureToDataTable(table)
 
-		If m_objChart IsNot Nothing Then
-			If m_objChart.RealTimeData Then
-				RefreshChart(dg_table)
-			End If
-		End If
+								 If m_objChart IsNot Nothing Then
+									 If m_objChart.RealTimeData Then
+										 RefreshChart(table)
+									 End If
+								 End If
+							 End Sub
+		If UiThread IsNot Nothing AndAlso UiThread.InvokeRequired Then UiThread.Invoke(show, Nothing) Else show()
 
 		_EventManager.Raise_Event(clsEventsManager.Events.PauseRefreshing, Nothing)
 
