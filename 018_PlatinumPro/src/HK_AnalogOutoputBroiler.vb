@@ -14,13 +14,20 @@ Public Class HK_AnalogOutoputBroiler
     ''' type it holds at run time.
     ''' </summary>
     Private m_structHK As Object
-    Private m_listStructHK As List(Of HK_AnalogOutoput_Struct)
-    Private m_listStructHKNew As List(Of HK_AnalogOutoput_Struct_New)
+    Private m_listStructHK As New List(Of HK_AnalogOutoput_Struct)
+    Private m_listStructHKNew As New List(Of HK_AnalogOutoput_Struct_New)
     Private Structure HK_AnalogOutoput_Struct_New
         Public FunctionCode As Integer ' Function code bit wise
         Public Output As Byte
         Public Voltage As Single
     End Structure
+    ''' <summary>
+    ''' Command 125, the analog output hot key of the 4.03 tables whose hot key numbers (80, 82, 86,
+    ''' 156) this family shares.
+    ''' </summary>
+    Public Sub New()
+        m_intTableCommandID = 125
+    End Sub
     Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As Generic.List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         m_intTableTotalColumns = 3

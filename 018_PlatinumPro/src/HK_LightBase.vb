@@ -11,9 +11,18 @@ Public Class HK_LightBase
     Protected strOn As String
     Protected strFeed As String
     Protected strNoFeed As String
-    Protected m_strListLightMultiLang As List(Of String)
+    Protected m_strListLightMultiLang As New List(Of String)
     Private m_objDownGridProperties As GridProperties
     Private TOTAL_LIGHT_COMM As Byte
+
+    ''' <summary>
+    ''' Command 120, the light hot key of the 4.03 tables whose hot key numbers (80, 82, 86, 156)
+    ''' this family shares; this record is theirs with the light table flag added.
+    ''' </summary>
+    Public Sub New()
+        m_intTableCommandID = 120
+        m_objDtForDownGrid = New DataTable
+    End Sub
 
     ''' <summary>
     ''' Counts are re-read from the data table on every get, so they reflect the last UpdateDownGrid
@@ -34,6 +43,8 @@ Public Class HK_LightBase
 
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        ' The light dimmers' communication channels, as LightDimmerComm counts them.
+        TOTAL_LIGHT_COMM = If(m_intMemoryVersion > 21, 10, 4)
         ' Versions 0 to 2 share the first layout, version 3 adds the LightTable byte, and every
         ' later version uses the Ver5 layout.
         Select Case Me.Table_Version

@@ -76,8 +76,18 @@ Public Class HK_Natural
         End Get
     End Property
 
-    Protected m_listObjCurtainSet As List(Of HK_Natural_Curtains)
+    Protected m_listObjCurtainSet As New List(Of HK_Natural_Curtains)
     Private Refresh_Grid As Boolean
+
+    ''' <summary>
+    ''' No table of the project names this hot key's command: 223, free in every family, lies
+    ''' between the natural program's set point (222) and its table (224).
+    ''' </summary>
+    Public Sub New()
+        m_intTableCommandID = 223
+        m_boolShowDownGrid = True
+        m_objDtForDownGrid = New DataTable
+    End Sub
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
