@@ -19,6 +19,10 @@ Public Class PlatinumProHouseTests
     Private Const NIPPLE_FLUSH As Integer = 139
     Private Const HISTORY_PROPERTY As Integer = 178
     Private Const TEMPERATURE_HISTORY As Integer = 83
+    ' The groups' places among the language file's DeviceGroup_ rows.
+    Private Const LIGHT As Byte = 38
+    Private Const LIGHT_DIMMER As Byte = 39
+    Private Const WATER_METER As Byte = 73
 
     Private ReadOnly m_objProgram As ProgramController
     Private ReadOnly m_objControl As cControl_PlatinumPro
@@ -26,8 +30,9 @@ Public Class PlatinumProHouseTests
 
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
-        ' configuration download test; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
+        ' configuration download test, with an analog output card, the light and light dimmer
+        ' groups and 20 water meters; the rest 1024 bytes.
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 33}, {33, 20}, {35, 10}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
@@ -37,9 +42,11 @@ Public Class PlatinumProHouseTests
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
         tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
         tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.MULTI_RELAY, 0,
-                            9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
-        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
-        tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN}
+                            9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0,
+                            17, 0, 0, 0, CARD_KIND.ANALOG_OUT_CARD, 2, 1, 2, 4, 0, 0}
+        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT,
+                            LIGHT, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY, LIGHT_DIMMER, 0, 2, 0, OutputDeviceTypeIs.IS_ANALOG_OUT}
+        tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN, WATER_METER, 0, 20, 0, InputDeviceTypeIs.IS_DIGITAL_IN}
 
         ' clsSite: CreateControllerObject, the version, InitController.
         m_objControl = New cControl_PlatinumPro(m_objProgram.Communication.MessageAssembly)
@@ -175,6 +182,73 @@ Public Class PlatinumProHouseTests
         Assert.True(hotKey.ReadData(ID, 0US))
         hotKey.CopyData(DataDirection.FromDevice)
     End Sub
+
+    ''' <summary>
+    ''' The Light, Analog Output, Natural and Water Meter hot keys, as the hot keys manager reads
+    ''' them (the shipped sizes), show the controller's values.
+    ''' </summary>
+    <Fact>
+    Public Sub TheLightAnalogOutputNaturalAndWaterMeterHotKeysShowTheControllersValues()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        ' Signal, spike, natural, light table, the two lights' relays, ten targets and ten
+        ' currents (the lights take the last ones), in the table's 37 bytes.
+        Dim lights(36) As Byte
+        Array.Copy(New Byte() {1, 0, 1, 1, 1, 0, 11, 12, 13, 14, 15, 16, 17, 18, 19, 20, 31, 32, 33, 34, 35, 36, 37, 38, 39, 40}, lights, 26)
+        tables(120).Bytes = lights
+        ' A record (function, output, voltage) for each channel of the analog output card: the
+        ' first drives light dimmer 1 at 55, the others nothing.
+        Dim analog As New List(Of Byte)
+        For Each functionCode As Integer In {LIGHT_DIMMER Or (1 << 24), -1, -1, -1}
+            analog.AddRange(BitConverter.GetBytes(functionCode))
+            analog.Add(If(functionCode = -1, CByte(0), CByte(55)))
+            analog.AddRange(BitConverter.GetBytes(0.0F))
+        Next
+        tables(125).Bytes = analog.ToArray()
+        ' The conditions (six Singles, four Shorts), then wind direction and the humidities.
+        Dim natural(62) As Byte
+        BitConverter.GetBytes(180).CopyTo(natural, 32)
+        BitConverter.GetBytes(60).CopyTo(natural, 36)
+        BitConverter.GetBytes(70).CopyTo(natural, 40)
+        tables(223).Bytes = natural
+        Dim meters(79) As Byte
+        For i As Integer = 0 To 19
+            BitConverter.GetBytes(1001 + i).CopyTo(meters, i * 4)
+        Next
+        tables(258).Bytes = meters
+
+        Dim light As DataTable = HotKeyGrid(modEnums.HotKey_E.Light)
+        Assert.Equal("LIGHT 2", light.Rows(1)(0).ToString)
+        Assert.Equal("20%", light.Rows(1)(2).ToString)
+        Assert.Equal("40%", light.Rows(1)(3).ToString)
+        Dim output As DataTable = HotKeyGrid(modEnums.HotKey_E.AnalogOutput)
+        Assert.Equal(4, output.Rows.Count)
+        Assert.Contains("Light Dimmer", output.Rows(0)(1).ToString)
+        Assert.Equal("55", output.Rows(0)(2).ToString)
+        Assert.Equal("NONE", output.Rows(1)(1).ToString)
+        Dim naturalGrid As DataTable = HotKeyGrid(modEnums.HotKey_E.Natural)
+        Assert.Equal("180", naturalGrid.Rows(1)(1).ToString)
+        Assert.Equal("70", naturalGrid.Rows(3)(3).ToString)
+        Dim water As DataTable = HotKeyGrid(modEnums.HotKey_E.WaterMeter)
+        Assert.Equal("1001", water.Rows(0)(1).ToString)
+        Assert.Equal("1020", water.Rows(9)(3).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' The hot key as the house makes it, read and shown as the hot keys manager and the site do.
+    ''' </summary>
+    Private Function HotKeyGrid(hotKey As modEnums.HotKey_E) As DataTable
+        Dim args As Object() = {CByte(hotKey), Nothing}
+        GetType(cControl_PlatinumPro).GetMethod("CreateRequestedHotKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(m_objControl, args)
+        Dim table As SolnoLio.cTable = CType(args(1), SolnoLio.cTable)
+        Assert.True(table.ReadData(ID, 0US), hotKey.ToString & Errors())
+        table.CopyData(DataDirection.TransferFromRotem)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Return dg_table.GetDataTable
+    End Function
 
     ''' <summary>
     ''' The next start: the same signatures, so the configuration saved by the first load is
