@@ -79,9 +79,13 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
     for f in sources:
         t = open(f, encoding='utf-8-sig', errors='replace').read()
         for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_. ]+)"\s*\)', t): keys[k] = None
-        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*&', t):
+        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*[&+]', t):
             if not k.startswith('Alarm_List_'):
                 for i in range(16): keys[k + str(i)] = None
+        # the keys of a list of literals whose items are asked for (Language.Item(list.Item(i)))
+        for var, body in re.findall(r'\b(\w+)\s+As\s+New\s+List\(Of\s+String\)\(New\s+String\(\)\s*\{(.*?)\}', t, re.S):
+            if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'(?:\.Item)?\(', t):
+                for k in re.findall(r'"([A-Za-z0-9_]+)"', body): keys[k] = None
         # a key built from a name that holds a literal (Dim s_col As String = "..._Col": Language(s_col & i))
         for var, k in re.findall(r'\b(\w+)(?:\s+As\s+String)?\s*=\s*"([A-Za-z0-9_]+)"', t):
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*&', t):
