@@ -27,7 +27,7 @@ Public Class PlatinumProHouseTests
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
         ' configuration download test; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 15}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
@@ -38,7 +38,9 @@ Public Class PlatinumProHouseTests
         tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
         tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.MULTI_RELAY, 0,
                             9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
-        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
+        ' and the ten light dimmers (the group's ID is its DeviceGroup_ row's place in the language file)
+        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT,
+                            LightDimmerGroup(), 0, 10, 0, OutputDeviceTypeIs.IS_ANALOG_OUT_OR_COMM}
         tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN}
 
         ' clsSite: CreateControllerObject, the version, InitController.
@@ -175,6 +177,51 @@ Public Class PlatinumProHouseTests
         Assert.True(hotKey.ReadData(ID, 0US))
         hotKey.CopyData(DataDirection.FromDevice)
     End Sub
+
+    ''' <summary>
+    ''' Installation / Light Dimmer and Communication show the dimmer the controller gives its first
+    ''' channel (table 237: a device ID a channel, -1 for none).
+    ''' </summary>
+    <Fact>
+    Public Sub TheLightDimmerTablesShowTheControllersDimmers()
+        Dim dimmer As New DeviceID With {.GroupID = LightDimmerGroup(), .DeviceNumber = 0, .IOType = DeviceIOType.L_DIMMER_AO}
+        Dim bytes As New List(Of Byte)(BitConverter.GetBytes(dimmer.Addr))
+        For i As Integer = 1 To 9
+            bytes.AddRange(BitConverter.GetBytes(-1))
+        Next
+        m_objProgram.StandIn.Controllers(ID).Tables(237).Bytes = bytes.ToArray()
+        Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), DevicesGroupsManager.cDevicesGroupsManager)
+        Dim name As String = groups.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " 1"
+        Assert.Equal(name, OpenedTable("Light Dimmer").Rows(0)(1).ToString)
+        Assert.Equal("NONE", OpenedTable("Light Dimmer").Rows(1)(1).ToString)
+        ' the two serial rows, a header row, then the four channels
+        Assert.Equal(name, OpenedTable("Communication").Rows(3)(1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Installation / Setup names its rows (version 3, wind speed and growing zones).
+    ''' </summary>
+    <Fact>
+    Public Sub TheSetupRowsHaveTheirNames()
+        Dim table As DataTable = OpenedTable("Setup")
+        Assert.Equal("Ventilation Mode", table.Rows(0)(0).ToString)
+        Assert.Equal("Natural Ventilation", table.Rows(9)(0).ToString)
+        Assert.Equal("No", table.Rows(9)(1).ToString)
+    End Sub
+
+    Private Function OpenedTable(key As String) As DataTable
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", key, key, New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
+        Return m_objProgram.FormMember(Of DataTable)("dt_tables")
+    End Function
+
+    Private Shared Function LightDimmerGroup() As Byte
+        Dim keys As List(Of String) = IO.File.ReadAllLines(modConsts.LanguageFolder & "LANGUAGE_PLATINUM_PRO.CSV").Select(Function(l) l.Split(ControlChars.Tab)(0)).Where(Function(k) k.StartsWith("DeviceGroup_")).ToList()
+        Return CByte(keys.IndexOf("DeviceGroup_LightDimmer"))
+    End Function
 
     ''' <summary>
     ''' The next start: the same signatures, so the configuration saved by the first load is
