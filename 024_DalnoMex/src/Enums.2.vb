@@ -1770,7 +1770,7 @@ Public Enum DataDirection
     STRUCT_TO_DATAGRID = DATA_TO_PC
     StructTable = DATA_TO_PC
     TableToClass = DATA_TO_PC
-    To_Struct = DATA_TO_PC
+    To_Struct = DATA_TO_CONTROLLER
     ToDataGrid = DATA_TO_PC
     ToGrid = DATA_TO_PC
     ToMemory = DATA_TO_PC

@@ -45,7 +45,7 @@ Public Class PlatinumProHouseTests
                             9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0,
                             17, 0, 0, 0, CARD_KIND.ANALOG_OUT_CARD, 2, 1, 2, 4, 0, 0}
         tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT,
-                            LIGHT, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY, LIGHT_DIMMER, 0, 2, 0, OutputDeviceTypeIs.IS_ANALOG_OUT}
+                            LIGHT, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY, LIGHT_DIMMER, 0, 10, 0, OutputDeviceTypeIs.IS_ANALOG_OUT}
         tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN, WATER_METER, 0, 20, 0, InputDeviceTypeIs.IS_DIGITAL_IN}
 
         ' clsSite: CreateControllerObject, the version, InitController.
@@ -248,6 +248,48 @@ Public Class PlatinumProHouseTests
         table.AddRowsAndColumnsToDatatable(dg_table)
         table.ConvertDataFromStructureToDataTable(dg_table)
         Return dg_table.GetDataTable
+    ''' Installation / Light Dimmer and Communication show the dimmer the controller gives its first
+    ''' channel (table 237: a device ID a channel, -1 for none).
+    ''' </summary>
+    <Fact>
+    Public Sub TheLightDimmerTablesShowTheControllersDimmers()
+        Dim dimmer As New DeviceID With {.GroupID = LightDimmerGroup(), .DeviceNumber = 0, .IOType = DeviceIOType.L_DIMMER_AO}
+        Dim bytes As New List(Of Byte)(BitConverter.GetBytes(dimmer.Addr))
+        For i As Integer = 1 To 9
+            bytes.AddRange(BitConverter.GetBytes(-1))
+        Next
+        m_objProgram.StandIn.Controllers(ID).Tables(237).Bytes = bytes.ToArray()
+        Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), DevicesGroupsManager.cDevicesGroupsManager)
+        Dim name As String = groups.GroupNameForDisplay("LightDimmer", TypeOfIO.Output) & " 1"
+        Assert.Equal(name, OpenedTable("Light Dimmer").Rows(0)(1).ToString)
+        Assert.Equal("NONE", OpenedTable("Light Dimmer").Rows(1)(1).ToString)
+        ' the two serial rows, a header row, then the four channels
+        Assert.Equal(name, OpenedTable("Communication").Rows(3)(1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Installation / Setup names its rows (version 3, wind speed and growing zones).
+    ''' </summary>
+    <Fact>
+    Public Sub TheSetupRowsHaveTheirNames()
+        Dim table As DataTable = OpenedTable("Setup")
+        Assert.Equal("Ventilation Mode", table.Rows(0)(0).ToString)
+        Assert.Equal("Natural Ventilation", table.Rows(9)(0).ToString)
+        Assert.Equal("No", table.Rows(9)(1).ToString)
+    End Sub
+
+    Private Function OpenedTable(key As String) As DataTable
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", key, key, New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
+        Return m_objProgram.FormMember(Of DataTable)("dt_tables")
+    End Function
+
+    Private Shared Function LightDimmerGroup() As Byte
+        Dim keys As List(Of String) = IO.File.ReadAllLines(modConsts.LanguageFolder & "LANGUAGE_PLATINUM_PRO.CSV").Select(Function(l) l.Split(ControlChars.Tab)(0)).Where(Function(k) k.StartsWith("DeviceGroup_")).ToList()
+        Return CByte(keys.IndexOf("DeviceGroup_LightDimmer"))
     End Function
 
     ''' <summary>
