@@ -45,7 +45,7 @@ Public Class PlatinumProHouseTests
                             9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0,
                             17, 0, 0, 0, CARD_KIND.ANALOG_OUT_CARD, 2, 1, 2, 4, 0, 0}
         tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT,
-                            LIGHT, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY, LIGHT_DIMMER, 0, 10, 0, OutputDeviceTypeIs.IS_ANALOG_OUT}
+                            LIGHT, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, LIGHT_DIMMER, 0, 10, 0, OutputDeviceTypeIs.IS_ANALOG_OUT}
         tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN, WATER_METER, 0, 20, 0, InputDeviceTypeIs.IS_DIGITAL_IN}
 
         ' clsSite: CreateControllerObject, the version, InitController.
@@ -190,10 +190,10 @@ Public Class PlatinumProHouseTests
     <Fact>
     Public Sub TheLightAnalogOutputNaturalAndWaterMeterHotKeysShowTheControllersValues()
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
-        ' Signal, spike, natural, light table, the two lights' relays, ten targets and ten
-        ' currents (the lights take the last ones), in the table's 37 bytes.
+        ' Signal, spike, natural, light table, the ten lights' relays, ten targets and ten
+        ' currents, in the table's 37 bytes.
         Dim lights(36) As Byte
-        Array.Copy(New Byte() {1, 0, 1, 1, 1, 0, 11, 12, 13, 14, 15, 16, 17, 18, 19, 20, 31, 32, 33, 34, 35, 36, 37, 38, 39, 40}, lights, 26)
+        Array.Copy(New Byte() {1, 0, 1, 1, 1, 0, 0, 0, 0, 0, 0, 0, 0, 0, 11, 12, 13, 14, 15, 16, 17, 18, 19, 20, 31, 32, 33, 34, 35, 36, 37, 38, 39, 40}, lights, 34)
         tables(120).Bytes = lights
         ' A record (function, output, voltage) for each channel of the analog output card: the
         ' first drives light dimmer 1 at 55, the others nothing.
@@ -218,8 +218,8 @@ Public Class PlatinumProHouseTests
 
         Dim light As DataTable = HotKeyGrid(modEnums.HotKey_E.Light)
         Assert.Equal("LIGHT 2", light.Rows(1)(0).ToString)
-        Assert.Equal("20%", light.Rows(1)(2).ToString)
-        Assert.Equal("40%", light.Rows(1)(3).ToString)
+        Assert.Equal("12%", light.Rows(1)(2).ToString)
+        Assert.Equal("32%", light.Rows(1)(3).ToString)
         Dim output As DataTable = HotKeyGrid(modEnums.HotKey_E.AnalogOutput)
         Assert.Equal(4, output.Rows.Count)
         Assert.Contains("Light Dimmer", output.Rows(0)(1).ToString)
@@ -248,12 +248,15 @@ Public Class PlatinumProHouseTests
         table.AddRowsAndColumnsToDatatable(dg_table)
         table.ConvertDataFromStructureToDataTable(dg_table)
         Return dg_table.GetDataTable
+    End Function
+
+    ''' <summary>
     ''' Installation / Light Dimmer and Communication show the dimmer the controller gives its first
     ''' channel (table 237: a device ID a channel, -1 for none).
     ''' </summary>
     <Fact>
     Public Sub TheLightDimmerTablesShowTheControllersDimmers()
-        Dim dimmer As New DeviceID With {.GroupID = LightDimmerGroup(), .DeviceNumber = 0, .IOType = DeviceIOType.L_DIMMER_AO}
+        Dim dimmer As New DeviceID With {.GroupID = LIGHT_DIMMER, .DeviceNumber = 0, .IOType = DeviceIOType.L_DIMMER_AO}
         Dim bytes As New List(Of Byte)(BitConverter.GetBytes(dimmer.Addr))
         For i As Integer = 1 To 9
             bytes.AddRange(BitConverter.GetBytes(-1))
@@ -285,11 +288,6 @@ Public Class PlatinumProHouseTests
         ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
         Return m_objProgram.FormMember(Of DataTable)("dt_tables")
-    End Function
-
-    Private Shared Function LightDimmerGroup() As Byte
-        Dim keys As List(Of String) = IO.File.ReadAllLines(modConsts.LanguageFolder & "LANGUAGE_PLATINUM_PRO.CSV").Select(Function(l) l.Split(ControlChars.Tab)(0)).Where(Function(k) k.StartsWith("DeviceGroup_")).ToList()
-        Return CByte(keys.IndexOf("DeviceGroup_LightDimmer"))
     End Function
 
     ''' <summary>
