@@ -20,10 +20,11 @@ for line in open(os.path.join(os.path.dirname(os.path.abspath(__file__)), 'texts
 
 def english(k):
     if k in TEXTS: return TEXTS[k]
+    # 0 is Off / No and 1 On / Yes, whatever the key's word order (DalnoMex ON_OFF, YES_NO)
     m = re.match(r'.*_(OFF_ON|NO_YES|ON_OFF|YES_NO)(\d+)$', k, re.I)
     if m:
-        i = int(m.group(2)); words = m.group(1).split('_')
-        return words[i].capitalize() if i < 2 else ''
+        i = int(m.group(2)); words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
+        return words[i] if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
     k = k.split('.')[-1]
     s = re.sub(r'^(?:[A-Z0-9]+|Ac2m?)_', '', k).replace('_', ' ')
