@@ -20,10 +20,12 @@ for line in open(os.path.join(os.path.dirname(os.path.abspath(__file__)), 'texts
 
 def english(k):
     if k in TEXTS: return TEXTS[k]
-    # 0 is Off / No and 1 On / Yes, whatever the key's word order (DalnoMex ON_OFF, YES_NO)
+    # 0 is Off / No and 1 On / Yes, whatever the key's word order (DalnoMex ON_OFF, YES_NO); the
+    # AC2000's Ac2_Yes_No0 is its Yes (Configuration shows it for an empty house of 1)
     m = re.match(r'.*_(OFF_ON|NO_YES|ON_OFF|YES_NO)(\d+)$', k, re.I)
     if m:
-        i = int(m.group(2)); words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
+        i = int(m.group(2)); words = m.group(1).title().split('_')
+        if not k.startswith('Ac2'): words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
         return words[i] if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
     k = k.split('.')[-1]
