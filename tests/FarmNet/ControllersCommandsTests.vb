@@ -40,6 +40,7 @@ Public Class ControllersCommandsTests
                                New Object() {ControllerType.AC2000Breeder, 8, 10, 0, 18, 31S, 4S},
                                New Object() {ControllerType.Classic_Platinum_23, 4, 7, 1, 121, 220S, 11S},
                                New Object() {ControllerType.Classic_Platinum_23, 4, 5, 3, 105, 24S, 5S},
+                               New Object() {ControllerType.Classic_Platinum_23, 2, 23, 17, 122, 22S, 1S},
                                New Object() {ControllerType.PLATINUM_PRO, 5, 10, 2, 121, 76S, 5S}}
                 Dim root As New XElement("CommandsSet")
                 Utilities.GetControllerCommandsData(root, CType(found(0), ControllerType), CShort(found(1)), CShort(found(2)), CShort(found(3)), -1)

@@ -58,6 +58,8 @@ Public Class Control282Tests
                     <Table Command="83" Size="960"/>
                     <Table Command="39" Size="6"/>
                     <Table Command="31" Size="66"/>
+                    <Table Command="22" Size="11"/>
+                    <Table Command="123" Size="56"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -221,6 +223,37 @@ Public Class Control282Tests
         Dim dt_tables As DataTable = CType(MainFormField("dt_tables"), DataTable)
         Assert.True(Pumped(Function() dt_tables.Rows.Count > 1), "state " & control.ReadingTableProcessState().ToString)
         Assert.Equal({"7", "90"}, dt_tables.Rows(0).ItemArray.Select(Function(o) CStr(o)).Where(Function(v) v = "7" OrElse v = "90"))
+    End Sub
+
+    ''' <summary>
+    ''' Test > Analog Sensors as the menu opens it, with the sizes the program's DB gives: the two
+    ''' cards' readings fill the table grid, and the refresh timer shows the next reading.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalogSensorsTestShowsAndRefreshesTheReadings()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        ' Both analog cards plugged in (plug and play, layout 6: alarm, digital, five slots, the cards).
+        tables(22).Bytes(7) = 1
+        tables(22).Bytes(8) = 1
+        BitConverter.GetBytes(42S).CopyTo(tables(123).Bytes, 0)
+        BitConverter.GetBytes(250S).CopyTo(tables(123).Bytes, 28)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB")
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+        Try
+            control.SetReferenceToRequestedControllerTable("TEST", "Analog Sensors", "Analog Sensors", New List(Of TableGridEventsHandlerDefinition))
+            Dim dt_tables As DataTable = CType(MainFormField("dt_tables"), DataTable)
+            Assert.True(Pumped(Function() dt_tables.Rows.Count = 11), "state " & control.ReadingTableProcessState().ToString)
+            Assert.Equal({"1", "42", "250"}, dt_tables.Rows(0).ItemArray.Select(Function(o) CStr(o)))
+
+            BitConverter.GetBytes(43S).CopyTo(tables(123).Bytes, 0)
+            Assert.True(Pumped(Function() CStr(dt_tables.Rows(0)(1)) = "43"), "shows " & CStr(dt_tables.Rows(0)(1)))
+        Finally
+            FarmNet.modGlobals.ApplicationTimersClassObj.m_timerRefreshTables.Stop()
+            Pumped(Function() FarmNet.modGlobals.testTablesThread Is Nothing OrElse Not FarmNet.modGlobals.testTablesThread.IsAlive)
+        End Try
     End Sub
 
     ''' <summary>
