@@ -7,7 +7,8 @@ Partial Public Class cControl_PlatinumPro
     Protected m_byteCheckCachChange As Boolean
     ''' <summary>
     ''' When the static pressure table read fails, SideVentSelection keeps its previous value.
-    ''' CopyData must run before SideVent is read.
+    ''' CopyData must run before SideVent is read. The vent and curtain state is decided again with
+    ''' it (ReceiveOnce decided it before the devices groups had their names).
     ''' </summary>
     Protected Sub GetSideVentSelection()
         DalnoMex.Utilities.WriteLoggerFile("PlatinumPro", "receive_Once", 0, 0, " Get minimum vent use mode (command 65) ", 0, False, True)
@@ -19,6 +20,7 @@ Partial Public Class cControl_PlatinumPro
         End If
         objTable.CopyData(DalnoMex.DataDirection.ReceiveCopy)
         m_objProgramConfigData.SideVentSelection = objTable.SideVent
+        VentAndCurtainsLevelBL()
     End Sub
 #Region "Controllers Signature Functions"
 
