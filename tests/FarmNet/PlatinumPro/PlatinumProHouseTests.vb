@@ -19,6 +19,8 @@ Public Class PlatinumProHouseTests
     Private Const NIPPLE_FLUSH As Integer = 139
     Private Const HISTORY_PROPERTY As Integer = 178
     Private Const TEMPERATURE_HISTORY As Integer = 83
+    Private Const CURTAIN_SETUP As Integer = 54
+    Private Const FANS_AIR_CAPACITY As Integer = 66
 
     Private ReadOnly m_objProgram As ProgramController
     Private ReadOnly m_objControl As cControl_PlatinumPro
@@ -27,7 +29,7 @@ Public Class PlatinumProHouseTests
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
         ' configuration download test; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}, {CURTAIN_SETUP, 15}, {FANS_AIR_CAPACITY, 120}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
@@ -40,6 +42,8 @@ Public Class PlatinumProHouseTests
                             9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
         tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
         tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN}
+        ' The output map: one device of output group 3 (CurtainOpen), number 1, on relay 1 of card 1.
+        tables(28).Bytes = {3, 1, 0, 1, 1, 0, 0, 0, 1, 0, 0, 0, 2, 7, 0, 0, 0, 0, 0, 0, 0, 0}
 
         ' clsSite: CreateControllerObject, the version, InitController.
         m_objControl = New cControl_PlatinumPro(m_objProgram.Communication.MessageAssembly)
@@ -223,6 +227,60 @@ Public Class PlatinumProHouseTests
         Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), DevicesGroupsManager.cDevicesGroupsManager)
         Assert.NotEqual("", groups.GroupKeyName(3))
         Assert.NotEqual("", groups.GroupNameForDisplay(3))
+    End Sub
+
+    ''' <summary>
+    ''' Installation / Curtain Setup (layout 3) opens for a house with a curtain (no message that
+    ''' none is defined), its row read, edited and sent (the curtain and its sensor IDs, open and
+    ''' close times, wind direction, stop fan).
+    ''' </summary>
+    <Fact>
+    Public Sub TheCurtainSetupIsReadEditedAndSent()
+        Dim bytes As New List(Of Byte)
+        bytes.AddRange(BitConverter.GetBytes(&H1000103I))
+        bytes.AddRange(BitConverter.GetBytes(-1I))
+        For Each value As Short In {100S, 80S, 1S}
+            bytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        bytes.Add(1)
+        m_objProgram.StandIn.Controllers(ID).Tables(CURTAIN_SETUP).Bytes = bytes.ToArray()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        Dim message As String = Nothing
+        Dim closer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
+                                        message = f.Text
+                                        f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Curtain Setup", "Curtain Setup", New List(Of TableGridEventsHandlerDefinition))
+        closer.Stop()
+        Assert.Null(message)
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        Dim table As DataTable = m_objProgram.FormMember(Of DataTable)("dt_tables")
+        Assert.Equal(1, table.Rows.Count)
+        Assert.Equal("100", table.Rows(0)(3).ToString)
+        table.Rows(0)(3) = "120"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(CShort(120), BitConverter.ToInt16(m_objProgram.StoredBytes(CURTAIN_SETUP), 8))
+        Assert.Equal(&H1000103I, BitConverter.ToInt32(m_objProgram.StoredBytes(CURTAIN_SETUP), 0))
+    End Sub
+
+    ''' <summary>
+    ''' The fans' air capacities (66, layout 5: 30 Singles) are read with the house's extra
+    ''' configuration.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFansAirCapacityIsReadWithTheHouse()
+        Dim bytes(119) As Byte
+        BitConverter.GetBytes(2500.0F).CopyTo(bytes, 4)
+        m_objProgram.StandIn.Controllers(ID).Tables(FANS_AIR_CAPACITY).Bytes = bytes
+        m_objControl.ReadControllerExtraConfigurationData()
+        Dim config As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        Assert.Equal(2500.0F, config.FanCapacity(66))
     End Sub
 
     ''' <summary>
