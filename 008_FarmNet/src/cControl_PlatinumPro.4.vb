@@ -515,7 +515,7 @@ Partial Public Class cControl_PlatinumPro
         ''' ReadControllerExtraConfigurationData.
         ''' </summary>
         Protected Overridable Sub ReadFanCapacity()
-            Dim objFanAirCapacity As New FanAirCapacity
+            Dim objFanAirCapacity As New PlatinumPro.FanAirCapacity
 
             objFanAirCapacity.InitializeTable(m_objTablesConfigurator)
             Dim boolSuccess As Boolean = True

@@ -1101,7 +1101,7 @@ LExit:
     End Sub
 
     Private Sub FansAirCapacity()
-        m_objTable = New Ralsator.FanAirCapacity()
+        m_objTable = New FanAirCapacity()
     End Sub
     Private Sub JalberaDrive()
         m_objTable = New JalberaDrive()
