@@ -29,7 +29,7 @@ Public Class PlatinumProHouseTests
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
         ' configuration download test; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}, {CURTAIN_SETUP, 15}, {FANS_AIR_CAPACITY, 120}}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}, {CURTAIN_SETUP, 15}, {FANS_AIR_CAPACITY, 8}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
@@ -270,17 +270,26 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
-    ''' The fans' air capacities (66, layout 5: 30 Singles) are read with the house's extra
-    ''' configuration.
+    ''' The fans' air capacities (66: the fan's device ID and its capacity, a record a fan) are read
+    ''' with the house, where the levels of ventilation look them up by the fan's ID, and
+    ''' Installation / Fans Air Capacity shows them.
     ''' </summary>
     <Fact>
-    Public Sub TheFansAirCapacityIsReadWithTheHouse()
-        Dim bytes(119) As Byte
-        BitConverter.GetBytes(2500.0F).CopyTo(bytes, 4)
-        m_objProgram.StandIn.Controllers(ID).Tables(FANS_AIR_CAPACITY).Bytes = bytes
+    Public Sub TheFansAirCapacityIsReadWithTheHouseAndShown()
+        Dim bytes As New List(Of Byte)
+        bytes.AddRange(BitConverter.GetBytes(&H1000103I))
+        bytes.AddRange(BitConverter.GetBytes(1699.0F))
+        m_objProgram.StandIn.Controllers(ID).Tables(FANS_AIR_CAPACITY).Bytes = bytes.ToArray()
         m_objControl.ReadControllerExtraConfigurationData()
         Dim config As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
-        Assert.Equal(2500.0F, config.FanCapacity(66))
+        Assert.Equal(1699.0F, config.FanCapacity(&H1000103I))
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Fans Air Capacity", "Fans Air Capacity", New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        ' Shown in the house's capacity unit (cfm: the controller's value / 1.699).
+        Assert.Equal("1000", m_objProgram.FormMember(Of DataTable)("dt_tables").Rows(0)(1).ToString)
     End Sub
 
     ''' <summary>
