@@ -225,6 +225,11 @@ Partial Public Class cControl_PlatinumPro
                 Return True
 
             End If
+        ElseIf m_ObjRelayTestLayoutManager Is Nothing Then
+            ' The first load of this object (a restart) with the signature unchanged: the devices
+            ' groups manager and the relay test take the IO map saved under it.
+            m_objDevicesGroupsManager.LoadIOMap(m_objConfigurator.GetConfiguration(ConfigurationType.IOMapType))
+            InitRelaysTestLayout()
         End If
         ' False also covers an unchanged signature, where nothing was read.
         Return False
