@@ -216,6 +216,9 @@ Public Class PlatinumProHouseTests
         second.InitControlerSpecailMembers()
         second.InitMainScreenTableData()
         Assert.True(second.BuildMenu(), "BuildMenu" & Errors())
+        ' Its devices are those of the IO map saved by the first load (the curtain of the output map).
+        Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(second), DevicesGroupsManager.cDevicesGroupsManager)
+        Assert.True(groups.AtLeastOneDeviceInGroupIsConnected("CurtainOpen", TypeOfIO.Outputs))
     End Sub
 
     ''' <summary>
