@@ -1723,7 +1723,7 @@ Public Enum DataDirection
     FromByteToElement = DATA_TO_PC
     FromByteToProperty = DATA_TO_PC
     FromCardToMatrix = DATA_TO_PC
-    FromCardToPC = DATA_TO_PC
+    FromCardToPC = DATA_TO_CONTROLLER
     FromController = DATA_TO_PC
     FromControllerToGrid = DATA_TO_PC
     FromControllerToObject = DATA_TO_PC
@@ -1860,7 +1860,7 @@ Public Enum DataDirection
     WindowsToController = DATA_TO_CONTROLLER
     WindowsToDevice = DATA_TO_CONTROLLER
     WindowsToTable = DATA_TO_CONTROLLER
-    WindowToStruct = DATA_TO_CONTROLLER
+    WindowToStruct = DATA_TO_PC
     Write = DATA_TO_CONTROLLER
     WRITE_DATA = DATA_TO_CONTROLLER
     write_to_byte_array = DATA_TO_CONTROLLER

@@ -23,6 +23,8 @@ Public Class PlatinumProHouseTests
     Private Const LIGHT As Byte = 38
     Private Const LIGHT_DIMMER As Byte = 39
     Private Const WATER_METER As Byte = 73
+    Private Const CURTAIN_SETUP As Integer = 54
+    Private Const FANS_AIR_CAPACITY As Integer = 66
 
     Private ReadOnly m_objProgram As ProgramController
     Private ReadOnly m_objControl As cControl_PlatinumPro
@@ -32,7 +34,7 @@ Public Class PlatinumProHouseTests
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
         ' configuration download test, with an analog output card, the light and light dimmer
         ' groups and 20 water meters; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 33}, {33, 20}, {35, 10}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 33}, {33, 20}, {35, 10}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}, {CURTAIN_SETUP, 15}, {FANS_AIR_CAPACITY, 8}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
@@ -47,6 +49,8 @@ Public Class PlatinumProHouseTests
         tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT,
                             LIGHT, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, LIGHT_DIMMER, 0, 10, 0, OutputDeviceTypeIs.IS_ANALOG_OUT}
         tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN, WATER_METER, 0, 20, 0, InputDeviceTypeIs.IS_DIGITAL_IN}
+        ' The output map: one device of output group 3 (CurtainOpen), number 1, on relay 1 of card 1.
+        tables(28).Bytes = {3, 1, 0, 1, 1, 0, 0, 0, 1, 0, 0, 0, 2, 7, 0, 0, 0, 0, 0, 0, 0, 0}
 
         ' clsSite: CreateControllerObject, the version, InitController.
         m_objControl = New cControl_PlatinumPro(m_objProgram.Communication.MessageAssembly)
@@ -204,8 +208,9 @@ Public Class PlatinumProHouseTests
             analog.AddRange(BitConverter.GetBytes(0.0F))
         Next
         tables(125).Bytes = analog.ToArray()
-        ' The conditions (six Singles, four Shorts), then wind direction and the humidities.
-        Dim natural(62) As Byte
+        ' The conditions (six Singles, four Shorts), then wind direction and the humidities, and the
+        ' record of the house's curtain.
+        Dim natural(100) As Byte
         BitConverter.GetBytes(180).CopyTo(natural, 32)
         BitConverter.GetBytes(60).CopyTo(natural, 36)
         BitConverter.GetBytes(70).CopyTo(natural, 40)
@@ -326,6 +331,9 @@ Public Class PlatinumProHouseTests
         second.InitControlerSpecailMembers()
         second.InitMainScreenTableData()
         Assert.True(second.BuildMenu(), "BuildMenu" & Errors())
+        ' Its devices are those of the IO map saved by the first load (the curtain of the output map).
+        Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(second), DevicesGroupsManager.cDevicesGroupsManager)
+        Assert.True(groups.AtLeastOneDeviceInGroupIsConnected("CurtainOpen", TypeOfIO.Outputs))
     End Sub
 
     ''' <summary>
@@ -337,6 +345,71 @@ Public Class PlatinumProHouseTests
         Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), DevicesGroupsManager.cDevicesGroupsManager)
         Assert.NotEqual("", groups.GroupKeyName(3))
         Assert.NotEqual("", groups.GroupNameForDisplay(3))
+    End Sub
+
+    ''' <summary>
+    ''' Installation / Curtain Setup (layout 3) opens for a house with a curtain (no message that
+    ''' none is defined), its row read, edited and sent (the curtain and its sensor IDs, open and
+    ''' close times, wind direction, stop fan).
+    ''' </summary>
+    <Fact>
+    Public Sub TheCurtainSetupIsReadEditedAndSent()
+        Dim bytes As New List(Of Byte)
+        bytes.AddRange(BitConverter.GetBytes(&H1000103I))
+        bytes.AddRange(BitConverter.GetBytes(-1I))
+        For Each value As Short In {100S, 80S, 1S}
+            bytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        bytes.Add(1)
+        m_objProgram.StandIn.Controllers(ID).Tables(CURTAIN_SETUP).Bytes = bytes.ToArray()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        Dim message As String = Nothing
+        Dim closer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
+                                        message = f.Text
+                                        f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Curtain Setup", "Curtain Setup", New List(Of TableGridEventsHandlerDefinition))
+        closer.Stop()
+        Assert.Null(message)
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        Dim table As DataTable = m_objProgram.FormMember(Of DataTable)("dt_tables")
+        Assert.Equal(1, table.Rows.Count)
+        Assert.Equal("100", table.Rows(0)(3).ToString)
+        table.Rows(0)(3) = "120"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(CShort(120), BitConverter.ToInt16(m_objProgram.StoredBytes(CURTAIN_SETUP), 8))
+        Assert.Equal(&H1000103I, BitConverter.ToInt32(m_objProgram.StoredBytes(CURTAIN_SETUP), 0))
+        ' The table read again after the send ends before the next test's house opens one.
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+    End Sub
+
+    ''' <summary>
+    ''' The fans' air capacities (66: the fan's device ID and its capacity, a record a fan) are read
+    ''' with the house, where the levels of ventilation look them up by the fan's ID, and
+    ''' Installation / Fans Air Capacity shows them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFansAirCapacityIsReadWithTheHouseAndShown()
+        Dim bytes As New List(Of Byte)
+        bytes.AddRange(BitConverter.GetBytes(&H1000103I))
+        bytes.AddRange(BitConverter.GetBytes(1699.0F))
+        m_objProgram.StandIn.Controllers(ID).Tables(FANS_AIR_CAPACITY).Bytes = bytes.ToArray()
+        m_objControl.ReadControllerExtraConfigurationData()
+        Dim config As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        Assert.Equal(1699.0F, config.FanCapacity(&H1000103I))
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Fans Air Capacity", "Fans Air Capacity", New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        ' Shown in the house's capacity unit (cfm: the controller's value / 1.699).
+        Assert.Equal("1000", m_objProgram.FormMember(Of DataTable)("dt_tables").Rows(0)(1).ToString)
     End Sub
 
     ''' <summary>
