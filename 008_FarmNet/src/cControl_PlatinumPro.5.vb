@@ -289,8 +289,9 @@ Partial Public Class cControl_PlatinumPro
         End Select
     End Sub
     Private Sub SetSystemParametersRelaytedTable()
-        ' Only Attic vent mode uses the PRE variant; every other vent mode uses STD.
-        If m_objProgramConfigData.VentMode = DalnoMex.VentMode.Attic Then
+        ' The precision vent mode uses the PRE variant, as SystemParameters shows its precision
+        ' layout for it; every other vent mode uses STD.
+        If m_objProgramConfigData.VentMode = DalnoMex.VentMode.PrecisionMode Then
             SetSystemParametersRelaytedTableForPRE()
         Else
             SetSystemParametersRelaytedTableForSTD()

@@ -67,7 +67,7 @@ Partial Public Class cControl_PlatinumPro
         End Select
 
         ' Version 17 is the only version that gets the New vent-and-curtain table; 11 to 16 get
-        ' the old one and 18 and up get TableVer5.
+        ' the old one, 18 to 23 TableVer5 and 24 up TableVer7.
         If m_intControllerMemoryVersion = 17 Then
             _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsNew)
             If (m_enumControllerType = ControllerType.Platinum9602 Or m_enumControllerType = ControllerType.Platinum9610) Then _TableRelatedObjectList.Add(New Sys_WaterAndFeed_Breeder)
@@ -77,7 +77,12 @@ Partial Public Class cControl_PlatinumPro
         ' Sys_WaterAndFeed_BreederNew from 23; at 17 they get the old breeder table above.
         If m_intControllerMemoryVersion >= 18 Then
 
-            _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer5)
+            ' SystemParameters shows the Ver5 curtains up to version 23 and the Ver7 ones after.
+            If m_intControllerMemoryVersion >= 24 Then
+                _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer7)
+            Else
+                _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer5)
+            End If
             _TableRelatedObjectList.Add(New Sys_Ammonia_Pre())
 
             If m_enumControllerType = ControllerType.Platinum9602 Or m_enumControllerType = ControllerType.Platinum9610 Then
