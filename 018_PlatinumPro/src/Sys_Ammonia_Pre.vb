@@ -15,6 +15,11 @@ Public Class Sys_Ammonia_Pre
 
     Private m_structAmmonia As Ammonia_PreTreatment
 
+    Public Sub New()
+        ' No file names this set point's command: a free number after the last the tables name.
+        m_intTableCommandID = 314
+    End Sub
+
 
     Public Property Fan() As Integer
         Get
@@ -28,8 +33,8 @@ Public Class Sys_Ammonia_Pre
     Private FanId As DeviceID
 
 
-    Private m_strComboList As List(Of String)
-    Private m_intComboList As List(Of Integer)
+    Private m_strComboList As New List(Of String)
+    Private m_intComboList As New List(Of Integer)
 
     Private m_strSelectedDevice As String
 

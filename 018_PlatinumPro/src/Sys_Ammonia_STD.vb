@@ -16,6 +16,11 @@ Public Class Sys_Ammonia_STD
     End Structure
 
     Private m_objStruct As Ammonia_STD_SetPoint
+
+    Public Sub New()
+        ' No file names this set point's command: a free number after the last the tables name.
+        m_intTableCommandID = 313
+    End Sub
     Public Property Delay() As Int32
         Get
             Return Me.m_objStruct.Delay

@@ -10,6 +10,11 @@ Public Class Sys_CO2_STD
     End Structure
     Dim m_objStruct As CO2_STD_SetPoint
 
+    Public Sub New()
+        ' No file names this set point's command: a free number after the last the tables name.
+        m_intTableCommandID = 312
+    End Sub
+
 #Region "My Interface"
     Public Property Delay() As Integer
         Get
@@ -41,9 +46,10 @@ Public Class Sys_CO2_STD
 
         ' The fields are copied in this fixed order in both directions, so the buffer layout
         ' depends on it; reordering or inserting a field shifts every later value.
-        Utilities.ElementConverterA(conv_buf, m_objStruct.Delay, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.MinOffTime, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_objStruct.BelowHeat, data_direction, 1)
+        Dim offset As Integer = 1
+        Utilities.ElementConverterA(conv_buf, m_objStruct.Delay, data_direction, offset)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.MinOffTime, data_direction, offset)
+        Utilities.ElementConverterA(conv_buf, m_objStruct.BelowHeat, data_direction, offset)
 
     End Sub
 
