@@ -200,10 +200,11 @@ Public Class Sys_CO2
         ' FanId is updated after every copy, so the fan name below uses the value just
         ' transferred.
         FanId.Addr = DirectCast(m_structCO2, CO2Treatment_ExtVer2).Fan
-        ' The selected-device text is set again only in this direction. Modes 0 and 1 use a text
-        ' key. Any other value names the fan, with the device number shown starting at 1, so
-        ' device number 0 appears as the group name followed by "1".
-        If data_direction = DataDirection.WindowsToDevice Then
+        ' The selected-device text is rebuilt when loading from the buffer, as Sys_Humidity and
+        ' Sys_Ammonia_Pre do. Modes 0 and 1 use a text key. Any other value names the fan, with
+        ' the device number shown starting at 1, so device number 0 appears as the group name
+        ' followed by "1".
+        If data_direction = DataDirection.IntoStruct Then
             Select Case DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment
                 Case 0, 1
                     m_strSelectedDevice = Language("PP_TreatmentBy" & DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment)
@@ -226,7 +227,7 @@ Public Class Sys_CO2
         Utilities.ElementConverterA(conv_buf, DirectCast(m_structCO2, CO2Treatment_ExtVer3).CO2ByHeater, data_direction, obj_element_size)
         Utilities.ElementConverterA(conv_buf, DirectCast(m_structCO2, CO2Treatment_ExtVer2).Fan, data_direction, obj_element_size)
         FanId.Addr = DirectCast(m_structCO2, CO2Treatment_ExtVer2).Fan
-        If data_direction = DataDirection.WindowsToDevice Then
+        If data_direction = DataDirection.IntoStruct Then
             Select Case DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment
                 Case 0, 1
                     m_strSelectedDevice = Language("PP_TreatmentBy" & DirectCast(m_structCO2, CO2Treatment_ExtVer2).CO2_Treatment)

@@ -115,7 +115,10 @@ Private m_listWOD as new Dictionary(Of integer,String)
             ' (Nothing), is logged and swallowed, so callers always get a value and never an
             ' exception.
             Try
-                Return m_objSys_VentAndCurtainLevels.m_structZoneInletSet.IsByPosition
+                ' The zone inlet setting is in the vent and curtain set point the memory version
+                ' reads (the Ver7, Ver5, New or first one; the related list holds one of them).
+                Dim objLevels As Object = If(If(If(CObj(m_objSys_VentAndCurtainLevelsTableVer7), m_objSys_VentAndCurtainLevelsTableVer5), m_objSys_VentAndCurtainLevelsNew), m_objSys_VentAndCurtainLevels)
+                Return objLevels.m_structZoneInletSet.IsByPosition
             Catch ex As Exception
                 ' The log names the field "IsByPosition", not the property, so search the error
                 ' file by that name.
