@@ -19,6 +19,7 @@ Public Class PlatinumProHouseTests
     Private Const NIPPLE_FLUSH As Integer = 139
     Private Const HISTORY_PROPERTY As Integer = 178
     Private Const TEMPERATURE_HISTORY As Integer = 83
+    Private Const WATER_ON_DEMAND As Integer = 239
 
     Private ReadOnly m_objProgram As ProgramController
     Private ReadOnly m_objControl As cControl_PlatinumPro
@@ -27,18 +28,31 @@ Public Class PlatinumProHouseTests
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
         ' configuration download test; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 15}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}, {WATER_ON_DEMAND, 8}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
-        For intCommand As Integer = 2 To 300
+        For intCommand As Integer = 2 To 320
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
             controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %> RecordSize=<%= If(intCommand = TEMPERATURE_HISTORY, 16, 1) %>/>)
         Next
+        ' The version table: memory version 26, controller type 4, firmware 6.01.
+        controller.Add(<Table Command="1" Size="6" Data="1A0400010600"/>)
         m_objProgram = New ProgramController(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
         tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
         tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.MULTI_RELAY, 0,
                             9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0}
-        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT}
+        ' Output groups 3 and 4 and the water on demand valves (74, the DeviceGroup_ row of WaterOnDemand).
+        tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT, 74, 0, 2, 0, OutputDeviceTypeIs.IS_DEVICE}
+        ' The output map: valve 1 of water on demand on a valves card; the set point names it.
+        Dim valve As Integer = 74 Or (1 << 8) Or (1 << 24)
+        Dim map As New List(Of Byte)(BitConverter.GetBytes(valve))
+        For Each value As Short In {1, 2, 3, 0}
+            map.AddRange(BitConverter.GetBytes(value))
+        Next
+        map.AddRange({CByte(2), CByte(CARD_KIND.VALVES_CARD)})
+        map.AddRange(New Byte(7) {})
+        tables(28).Bytes = map.ToArray()
+        tables(WATER_ON_DEMAND).Bytes = BitConverter.GetBytes(1.5F).Concat(BitConverter.GetBytes(valve)).ToArray()
         tables(35).Bytes = {0, 0, 6, 0, InputDeviceTypeIs.IS_ANALOG_IN}
 
         ' clsSite: CreateControllerObject, the version, InitController.
@@ -48,6 +62,8 @@ Public Class PlatinumProHouseTests
         m_objControl.ControlType = ControllerType.PLATINUM_PRO
         m_objControl.IsBigEndian = False
         m_objControl.CtrlMemoryVersion = 26
+        ' The type the site takes from the version table (PLATINUM_PLUS_PRO_PRECISION).
+        Assert.True(m_objControl.SetControllerVersion())
         m_objControl.InitTablePreferencesBasicData()
         ' LoadControllerCommandsData: the section of the shipped file for the type and version.
         Dim commands As New XElement("CommandsSet")
@@ -223,6 +239,62 @@ Public Class PlatinumProHouseTests
         Dim groups As DevicesGroupsManager.cDevicesGroupsManager = CType(GetType(cControl_PlatinumPro).GetField("m_objDevicesGroupsManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), DevicesGroupsManager.cDevicesGroupsManager)
         Assert.NotEqual("", groups.GroupKeyName(3))
         Assert.NotEqual("", groups.GroupNameForDisplay(3))
+    End Sub
+
+    ''' <summary>
+    ''' Control / System Parameters in the precision vent mode (the program configuration's 0):
+    ''' its set points read and shown (memory version 26: the Ver7 vent and curtain levels, the
+    ''' water on demand valve), the offset and the flush pressure edited and the set points sent.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemParametersShowsAndSendsItsSetPoints()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("CONTROL", "System Parameters", "System Parameters", New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        Dim table As DataTable = m_objProgram.FormMember(Of DataTable)("dt_tables")
+        Dim row As Func(Of String, DataRow) = Function(key) table.Rows.Cast(Of DataRow)().First(Function(r) r(2).ToString = key)
+        row("Sys_TempCurve_Struct.Offset")(1) = "1.5"
+        row("m_structSysWaterOnDemand.FlushPressure")(1) = "2.5"
+        m_objProgram.SendTable(m_objControl)
+        ' The temperature curve set point (101) after its four bytes; the valve's pressure (239) in
+        ' the controller's unit (PressureToTransmit: about a hundred times the shown one), its valve
+        ' kept.
+        Assert.Equal(1.5F, BitConverter.ToSingle(m_objProgram.StoredBytes(101), 4))
+        Assert.InRange(BitConverter.ToSingle(m_objProgram.StoredBytes(WATER_ON_DEMAND), 0), 249.0F, 251.0F)
+        Assert.Equal(74 Or (1 << 8) Or (1 << 24), BitConverter.ToInt32(m_objProgram.StoredBytes(WATER_ON_DEMAND), 4))
+    End Sub
+
+    ''' <summary>
+    ''' Control / Min/Max Level opens the table its level control (the program configuration's
+    ''' byte 12) picks, with the stand-in's values: by day with the curve (1) or by time (2).
+    ''' </summary>
+    <Fact>
+    Public Sub MinMaxLevelOpensTheTableItsLevelControlPicks()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        Dim setup As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        ' Record 1 of each (record 0 is not shown): day 8, levels 3 to 7 (31: day, cold minimum,
+        ' minimum, maximum, a spare byte); from 06:00, levels 4 to 6 (32: minimum, maximum, from).
+        Dim byDay(185) As Byte
+        byDay(6) = 8 : byDay(9) = 3 : byDay(10) = 7
+        m_objProgram.StandIn.Controllers(ID).Tables(31).Bytes = byDay
+        Dim byTime(123) As Byte
+        byTime(4) = 4 : byTime(5) = 6 : byTime(6) = 104 : byTime(7) = 1
+        m_objProgram.StandIn.Controllers(ID).Tables(32).Bytes = byTime
+        For Each level As Tuple(Of LevelControl, String, String) In {Tuple.Create(LevelControl.DayCurve, "MinMaxLevelDay", "8,3,7"), Tuple.Create(LevelControl.TimeCurve, "MinMaxLevelByTime", "06:00,4,6")}
+            setup.LevelControl = level.Item1
+            m_objControl.SetReferenceToRequestedControllerTable("CONTROL", "Min/Max Level", "Min/Max Level", New List(Of TableGridEventsHandlerDefinition))
+            ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+            Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, level.Item2 & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
+            Assert.Equal(level.Item2, modGlobals.TableObj.GetType.Name)
+            ' The table timer shows the table once read (its first row: day or from, minimum, maximum).
+            Dim table As DataTable = m_objProgram.FormMember(Of DataTable)("dt_tables")
+            Dim firstRow As Func(Of String) = Function() If(table.Rows.Count = 0, "", String.Join(",", table.Rows(0).ItemArray.Take(3)))
+            ProgramController.WaitFor(Function() firstRow() = level.Item3)
+            Assert.Equal(level.Item3, firstRow())
+        Next
     End Sub
 
     ''' <summary>
