@@ -31,6 +31,7 @@ Public Class PlatinumProTests
                 <Controller ID="7" Type="4" ProtocolVersion="515" SubType="0" BigEndian="false">
                     <Table Command="139" Size="80"/>
                     <Table Command="28" Size="44"/>
+                    <Table Command="312" Size="9"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -176,6 +177,26 @@ Public Class PlatinumProTests
         Assert.Equal(CARD_KIND.RELAY_CARD, devices(1).CardKind)
         Assert.Equal(CByte(1), devices(0).NormalyClose)
         Assert.Equal(CByte(0), devices(1).NormalyClose)
+    End Sub
+
+    ''' <summary>
+    ''' The standard models' CO2 set point of System Parameters (its command 312): delay, minimum
+    ''' off time (Int32 each) and below heat, one after another.
+    ''' </summary>
+    <Fact>
+    Public Sub TheStandardCO2SetPointReadsItsFieldsInTurn()
+        Dim bytes As New List(Of Byte)(BitConverter.GetBytes(30))
+        bytes.AddRange(BitConverter.GetBytes(120))
+        bytes.Add(1)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(312).Bytes = bytes.ToArray()
+        Dim table As New PlatinumPro.Sys_CO2_STD
+
+        table.InitializeTable(Preferences(table.TableCmd, 9, 1))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        Assert.Equal(30, table.Delay)
+        Assert.Equal(120, table.MinOffTime)
+        Assert.Equal(CByte(1), table.BelowHeat)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
