@@ -239,8 +239,10 @@ Partial Public Class SystemParameters
             ' exceptions are dropped without logging, and only a False return from TransmitData
             ' reaches the error file.
             Try
-                ' Runs before the transmit so each table sends its current values.
-                objTable.CopyData(DalnoMex.DataDirection.ToMemory)
+                ' Runs before the transmit so each table sends its current values (packed as
+                ' Sys_TemperatureCurve packs its heaters; ToMemory, the direction AirWeightConvertor
+                ' takes into a structure, read the controller's bytes back over the edits).
+                objTable.CopyData(DalnoMex.DataDirection.StructToArr)
                 ' FeedQuantityUpdate is still copied to memory on the line above; only its
                 ' transmission is skipped, matched by type name.
                 If objTable.GetType.Name <> "FeedQuantityUpdate" Then
