@@ -10,14 +10,16 @@ Public Enum LevelControl As Short
     CM_NONE
     Air
     ByWeight_Future
-    Flow
-    Level
     MIN_MAX_WEIGHT
-    Scale
-    TimeAndDayCurve
     BY_DAY_TIME = CM_ByDay
+    ' The Platinum Pro's names (MinMaxLevel picks the table by them, MinMaxLevelDay its layout):
+    ' by day (time and day), by day with the curve (level), soft (scale), by weight (flow).
+    TimeAndDayCurve = CM_ByDay
+    Level = CM_ByDayCurve
+    Scale = CM_SoftMin
+    Flow = CM_ByWeight
     DayCurve = CM_ByDayCurve
-    Time = CM_ByTime
+    Time = CM_ByDay
     TimeCurve = CM_ByTime
     SOFT = CM_SoftMin
     SoftMin = CM_SoftMin
