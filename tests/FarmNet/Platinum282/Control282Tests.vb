@@ -58,6 +58,14 @@ Public Class Control282Tests
                     <Table Command="83" Size="960"/>
                     <Table Command="39" Size="6"/>
                     <Table Command="31" Size="66"/>
+                    <Table Command="120" Size="106"/>
+                    <Table Command="121" Size="1"/>
+                    <Table Command="7" Size="18"/>
+                    <Table Command="129" Size="768"/>
+                    <Table Command="130" Size="34"/>
+                    <Table Command="132" Size="24"/>
+                    <Table Command="60" Size="82"/>
+                    <Table Command="65" Size="80"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -264,6 +272,82 @@ Public Class Control282Tests
         Assert.True(index.ReadData(CONTROLLER_ID))
         index.CopyData(DataDirection.FromController)
         Assert.Equal(35UI, CType(index, SolnoLio.HistoryPropertyBaseTable).CurrentControllerTableIndex)
+    End Sub
+
+    ''' <summary>
+    ''' The hot key as the house makes it (CreateRequestedHotKey, with the shipped DB's sizes), read
+    ''' and shown as the hot keys manager and the site do.
+    ''' </summary>
+    Private Function HotKeyGrid(hotKey As Byte) As DataTable
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        Dim args As Object() = {hotKey, Nothing}
+        GetType(FarmNet.cControl2_82).GetMethod("CreateRequestedHotKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, args)
+        Dim table As SolnoLio.cTable = CType(args(1), SolnoLio.cTable)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromController)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Return dg_table.GetDataTable
+    End Function
+
+    ''' <summary>
+    ''' Light Status (4): the dimmed light's new and present intensity, its analog output set to
+    ''' light 1 (function 5).
+    ''' </summary>
+    <Fact>
+    Public Sub LightStatusShowsTheLightsIntensity()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        BitConverter.GetBytes(75.0F).CopyTo(tables(132).Bytes, 4)
+        BitConverter.GetBytes(60.5F).CopyTo(tables(132).Bytes, 8)
+        tables(65).Bytes(0) = 5
+        Dim light As DataTable = HotKeyGrid(4)
+        Assert.Equal("75%", light.Rows(0)(2).ToString)
+        Assert.Equal("60.5%", light.Rows(0)(3).ToString)
+        Assert.Equal("-----", light.Rows(1)(2).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Weather Station (7): the station's house and humidity.
+    ''' </summary>
+    <Fact>
+    Public Sub WeatherStationShowsTheStationsReadings()
+        Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(7).Bytes
+        bytes(0) = 2
+        BitConverter.GetBytes(653S).CopyTo(bytes, 14)
+        Dim weather As DataTable = HotKeyGrid(7)
+        Assert.Equal("2", weather.Rows(0)(1).ToString)
+        Assert.Equal("65.3", weather.Rows(2)(1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Water (9) and Feed Consumption (10) read one table: the water's set, then the feed's.
+    ''' </summary>
+    <Fact>
+    Public Sub WaterAndFeedConsumptionShowTheirHours()
+        Dim bytes As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(129).Bytes
+        BitConverter.GetBytes(40.0F).CopyTo(bytes, 0)
+        BitConverter.GetBytes(12.0F).CopyTo(bytes, 384)
+        Assert.Equal("40", HotKeyGrid(9).Rows(0)(2).ToString)
+        Assert.Equal("12", HotKeyGrid(10).Rows(0)(2).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Natural Status (6) from the hot keys block (120), Analog Output (5) from its own table (130).
+    ''' </summary>
+    <Fact>
+    Public Sub NaturalStatusAndAnalogOutputShowTheControllersValues()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        ' Min_Vent(2): after the curtains, twelve Shorts and the four brooding temperatures.
+        BitConverter.GetBytes(25S).CopyTo(tables(120).Bytes, 64)
+        ' The eight outputs' percentages close the table.
+        tables(130).Bytes(26) = 42
+        Assert.Equal("25%", HotKeyGrid(6).Rows(0)(1).ToString)
+        Assert.Equal("42%", HotKeyGrid(5).Rows(0)(2).ToString)
     End Sub
 
 End Class
