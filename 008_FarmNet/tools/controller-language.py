@@ -126,7 +126,8 @@ if __name__ == '__main__':
     # 2.82: the RFS6 menus (controller type 5, RFS6Controller), beside them the menus and table keys
     # cControl2_82 selects by (type 28, Platinum3_082_AC2000CO2), and the texts of 019, cControl_RFS6,
     # 022 and cControl2_82 (and its base BasePlatinumController in cController.12: the hot key
-    # headers) and of the SolnoLio bases the 022 tables inherit (history headers...).
+    # headers) and of the SolnoLio bases the 022 tables inherit (history headers...), and the relay
+    # names.
     rfs6 = os.path.join(fn, 'cControl_RFS6.vb')
     p282 = os.path.join(fn, 'cControl2_82.vb')
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language282.CSV'), [
@@ -143,6 +144,10 @@ if __name__ == '__main__':
        sorted(glob.glob(os.path.join(root, '022_Belrirel', 'src', '**', '*.vb'), recursive=True)) + [p282, os.path.join(fn, 'cController.12.vb')] +
        sorted(f for n in ('cPlatinumTable*', 'cPlatinumHistoryBaseClass*', 'PlatinumHistoryMessages', 'SensorHistory', 'HistoryPropertyBaseTable')
               for f in glob.glob(os.path.join(root, '025_SolnoLio', 'src', n + '.vb'))),
+       # the relay names cControl2_82.GetRelayLanguageString asks for: a Belrirel.modConsts.Relays
+       # member's, or AS_RELAY_1 to 40 (codes 146-185)
+       ['RelayCode_' + r for r in enum_names(os.path.join(root, '022_Belrirel', 'src', 'modConsts.vb'), 'Relays')] +
+       ['RelayCode_AS_RELAY_%d' % i for i in range(1, 41)],
        ctype='5', words=anywords)
 
     # Language223.CSV: the Platinum 2.23 family (and the 4.0x/4.09/Pigs classes built on cControl2_23):
