@@ -296,16 +296,19 @@ Public Class Control282Tests
     End Function
 
     ''' <summary>
-    ''' Light Status (4): the dimmed light's new and present intensity, its analog output set to
-    ''' light 1 (function 5).
+    ''' Light Status (4): the lights by their relays' names (the shipped language file), the dimmed
+    ''' light's new and present intensity, its analog output set to light 1 (function 5).
     ''' </summary>
     <Fact>
     Public Sub LightStatusShowsTheLightsIntensity()
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
         Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
         BitConverter.GetBytes(75.0F).CopyTo(tables(132).Bytes, 4)
         BitConverter.GetBytes(60.5F).CopyTo(tables(132).Bytes, 8)
         tables(65).Bytes(0) = 5
         Dim light As DataTable = HotKeyGrid(4)
+        Assert.Equal("LIGHT1", light.Rows(0)(0).ToString)
         Assert.Equal("75%", light.Rows(0)(2).ToString)
         Assert.Equal("60.5%", light.Rows(0)(3).ToString)
         Assert.Equal("-----", light.Rows(1)(2).ToString)
