@@ -296,8 +296,9 @@ Public Class Control282Tests
     End Function
 
     ''' <summary>
-    ''' Light Status (4): the lights by their relays' names (the shipped language file), the dimmed
-    ''' light's new and present intensity, its analog output set to light 1 (function 5).
+    ''' Light Status (4): the lights by their relays' names, the relay's state (the shipped language
+    ''' file), the dimmed light's new and present intensity, its analog output set to light 1
+    ''' (function 5).
     ''' </summary>
     <Fact>
     Public Sub LightStatusShowsTheLightsIntensity()
@@ -307,8 +308,11 @@ Public Class Control282Tests
         BitConverter.GetBytes(75.0F).CopyTo(tables(132).Bytes, 4)
         BitConverter.GetBytes(60.5F).CopyTo(tables(132).Bytes, 8)
         tables(65).Bytes(0) = 5
+        tables(60).Bytes(2) = Belrirel.modConsts.Relays.light1
         Dim light As DataTable = HotKeyGrid(4)
         Assert.Equal("LIGHT1", light.Rows(0)(0).ToString)
+        ' Light 1 is laid on relay 1, whose output is off.
+        Assert.Equal("Off", light.Rows(0)(1).ToString)
         Assert.Equal("75%", light.Rows(0)(2).ToString)
         Assert.Equal("60.5%", light.Rows(0)(3).ToString)
         Assert.Equal("-----", light.Rows(1)(2).ToString)
