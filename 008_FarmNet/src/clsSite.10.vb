@@ -76,6 +76,9 @@ Partial Class clsSite
                 If Not openHotKeyForm Then
                     currHotKey.m_frmHotKeyForm.datagrid.AllowUserToAddRows = False
                     currHotKey.m_frmHotKeyForm.datagrid.DataSource = currHotKey.m_frmHotKeyForm.dt
+                    ' The grid hidden for the first read shows once bound: Mono makes a hidden bound
+                    ' grid's columns anew when it shows, losing what PrepareGridForDisplay sets on them.
+                    currHotKey.m_frmHotKeyForm.datagrid.Show()
                     currHotKey.m_frmHotKeyForm.datagrid.Refresh()
                     currHotKey.m_frmHotKeyForm.dgFormat.Reset()
                     currHotKey.m_frmHotKeyForm.dgFormat.Initialize(currHotKey.m_frmHotKeyForm.dt)
