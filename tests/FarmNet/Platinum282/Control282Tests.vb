@@ -123,8 +123,8 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>Pumps the window messages (the timer's ticks) until the condition holds.</summary>
-    Private Shared Function Pumped(condition As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(15)
+    Private Shared Function Pumped(condition As Func(Of Boolean), Optional seconds As Integer = 15) As Boolean
+        Dim until As Date = Now.AddSeconds(seconds)
         While Now < until
             Application.DoEvents()
             If condition() Then Return True
@@ -355,6 +355,35 @@ Public Class Control282Tests
         tables(130).Bytes(26) = 42
         Assert.Equal("25%", HotKeyGrid(6).Rows(0)(1).ToString)
         Assert.Equal("42%", HotKeyGrid(5).Rows(0)(2).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Light Status (4) as the Hot Keys list opens it (clsSite.CreateHotKey): its window's grid, shown
+    ''' once read, keeps the column headers the table gives it.
+    ''' </summary>
+    <Fact>
+    Public Sub HotKeyWindowKeepsTheTablesColumnHeaders()
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        control.InitControlerSpecailMembers()
+        control.SetHotKeysCaption()
+        FocusOn(control)
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(Nothing)
+
+        site.CreateHotKey(4, 4)
+        Dim window As FarmNet.FrmHotKeys = Nothing
+        Assert.True(Pumped(Function()
+                               window = Application.OpenForms.OfType(Of FarmNet.FrmHotKeys)().FirstOrDefault()
+                               Return window IsNot Nothing AndAlso window.Controls("datagrid").Visible
+                           End Function))
+        ' A few reads more.
+        Pumped(Function() False, 2)
+        Dim grid As DataGridView = CType(window.Controls("datagrid"), DataGridView)
+        Assert.Equal("HK Light Status0", grid.Columns(1).HeaderText)
+        window.Close()
     End Sub
 
 End Class
