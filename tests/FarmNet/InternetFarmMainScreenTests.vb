@@ -78,6 +78,9 @@ Public Class InternetFarmMainScreenTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         m_objStandIn.Stop()
         Try
             Directory.Delete(m_strFolder, True)

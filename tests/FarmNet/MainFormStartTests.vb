@@ -37,6 +37,9 @@ Public Class MainFormStartTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         Try
             Directory.Delete(m_strFolder, True)
         Catch ex As Exception

@@ -306,6 +306,9 @@ Public Class AC2000ControllerTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         Try
             m_frmMain.Hide()
             m_frmMain.Dispose()

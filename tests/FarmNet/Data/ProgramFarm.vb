@@ -154,6 +154,9 @@ Public Class ProgramFarm
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         StopClosing()
         Try
             Site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Site, Nothing)

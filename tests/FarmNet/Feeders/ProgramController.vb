@@ -132,6 +132,9 @@ Public Class ProgramController
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         MainForm.Hide()
         MainForm.Dispose()
         Communication.Disconnect()

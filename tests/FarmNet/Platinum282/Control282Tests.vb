@@ -65,6 +65,9 @@ Public Class Control282Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         m_frmMain.Hide()
         m_frmMain.Dispose()
         m_objCommunication.Disconnect()

@@ -208,6 +208,9 @@ Public MustInherit Class PlatinumHouseRun
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         If m_objStandIn Is Nothing Then Return
         Try
             Site.m_objHouseInFocus = Nothing

@@ -181,6 +181,9 @@ Public Class Platinum40xTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         If m_objCommunication IsNot Nothing Then m_objCommunication.Disconnect()
         If m_objStandIn IsNot Nothing Then m_objStandIn.Stop()
         m_frmMain.Hide()

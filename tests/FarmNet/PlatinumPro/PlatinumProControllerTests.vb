@@ -175,6 +175,9 @@ Public Class PlatinumProControllerTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         m_frmMain.Dispose()
         m_objCommunication.Disconnect()
         m_objStandIn.Stop()

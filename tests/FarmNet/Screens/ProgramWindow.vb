@@ -100,6 +100,9 @@ Public Class ProgramWindow
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The program stops its timers when it closes; a reading timer left running would show the next
+        ' test's table once more.
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
         For Each frm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot Main).ToList()
             frm.Dispose()
         Next
