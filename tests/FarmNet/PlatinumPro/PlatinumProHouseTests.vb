@@ -19,6 +19,10 @@ Public Class PlatinumProHouseTests
     Private Const NIPPLE_FLUSH As Integer = 139
     Private Const HISTORY_PROPERTY As Integer = 178
     Private Const TEMPERATURE_HISTORY As Integer = 83
+    Private Const MORTALITY_HISTORY As Integer = 88
+    Private Const HISTORY_VIEW_PROPERTY As Integer = 177
+    Private Const HISTORY_SETUP As Integer = 45
+    Private Const HISTORY_VIEW As Integer = 151
 
     Private ReadOnly m_objProgram As ProgramController
     Private ReadOnly m_objControl As cControl_PlatinumPro
@@ -27,11 +31,14 @@ Public Class PlatinumProHouseTests
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
         ' configuration download test; the rest 1024 bytes.
-        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 22}, {NIPPLE_FLUSH, 80}, {HISTORY_PROPERTY, 12}, {HISTORY_VIEW_PROPERTY, 12}}
+        ' The history records: temperature 16 bytes, mortality 60 (layout 2), History View 10 (the
+        ' index and the three items History Setup selects).
+        Dim recordSizes As New Dictionary(Of Integer, Integer) From {{TEMPERATURE_HISTORY, 16}, {MORTALITY_HISTORY, 60}, {HISTORY_VIEW, 10}}
         Dim controller As XElement = <Controller ID=<%= ID %> Type="20" ProtocolVersion="515" SubType="0" BigEndian="false"/>
         For intCommand As Integer = 2 To 300
             Dim intSize As Integer = If(sizes.ContainsKey(intCommand), sizes(intCommand), 1024)
-            controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %> RecordSize=<%= If(intCommand = TEMPERATURE_HISTORY, 16, 1) %>/>)
+            controller.Add(<Table Command=<%= intCommand %> Size=<%= intSize %> RecordSize=<%= If(recordSizes.ContainsKey(intCommand), recordSizes(intCommand), 1) %>/>)
         Next
         m_objProgram = New ProgramController(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
@@ -157,6 +164,49 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' History / Mortality takes its layout from the shipped file (2: the six counts and six
+    ''' updates, then day and index) and shows the controller's records.
+    ''' </summary>
+    <Fact>
+    Public Sub TheMortalityHistoryShowsTheRecords()
+        Dim records(1023) As Byte
+        For day As Integer = 1 To 3
+            BitConverter.GetBytes(10I * day).CopyTo(records, (day - 1) * 60 + 8)
+            BitConverter.GetBytes(CShort(day)).CopyTo(records, (day - 1) * 60 + 48)
+            BitConverter.GetBytes(CShort(day)).CopyTo(records, (day - 1) * 60 + 50)
+        Next
+        m_objProgram.StandIn.Controllers(ID).Tables(MORTALITY_HISTORY).Bytes = records
+        Dim table As DataTable = ShowHistory("Mortality", HISTORY_PROPERTY)
+        Assert.Equal(3, table.Rows.Count)
+        Assert.Equal("3", table.Rows(2)(0).ToString)
+        Assert.Equal("30", table.Rows(2)(1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' History / History View reads History Setup (the items the controller records) whole, as
+    ''' a table, then the records of the selected items.
+    ''' </summary>
+    <Fact>
+    Public Sub TheHistoryViewShowsTheItemsHistorySetupSelects()
+        ' History Setup: the first three items (growth day, time, target temperature) selected;
+        ' the grid shows at least two.
+        Dim definition(1023) As Byte
+        definition(0) = 1
+        definition(2) = 1
+        definition(4) = 1
+        m_objProgram.StandIn.Controllers(ID).Tables(HISTORY_SETUP).Bytes = definition
+        Dim records(1023) As Byte
+        For index As Integer = 1 To 3
+            BitConverter.GetBytes(index).CopyTo(records, (index - 1) * 10)
+            BitConverter.GetBytes(CShort(20 + index)).CopyTo(records, (index - 1) * 10 + 4)
+        Next
+        m_objProgram.StandIn.Controllers(ID).Tables(HISTORY_VIEW).Bytes = records
+        Dim table As DataTable = ShowHistory("History View", HISTORY_VIEW_PROPERTY)
+        Assert.Equal(3, table.Rows.Count)
+        Assert.Equal("23", table.Rows(2)(0).ToString)
+    End Sub
+
+    ''' <summary>
     ''' Control / Temperature Curve and Humidity Treatment and the Curve hot key read and convert
     ''' with the sizes of the shipped DB\ControllersCommands.DB (each table's structure).
     ''' </summary>
@@ -174,6 +224,20 @@ Public Class PlatinumProHouseTests
         Dim hotKey As SolnoLio.cTable = CType(args(1), SolnoLio.cTable)
         Assert.True(hotKey.ReadData(ID, 0US))
         hotKey.CopyData(DataDirection.FromDevice)
+    End Sub
+
+    ''' <summary>
+    ''' Installation / Setup takes its layout version from the shipped file (version 3: one row a
+    ''' setting, the feed area included) and shows the controller's units.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSetupTableShowsItsRows()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Setup", "Setup", New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        Assert.Equal(12, m_objProgram.FormMember(Of DataTable)("dt_tables").Rows.Count)
     End Sub
 
     ''' <summary>
@@ -226,6 +290,28 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' The History menu's table shown in the grid: its property table gives the controller's
+    ''' current record index (3).
+    ''' </summary>
+    Private Function ShowHistory(key As String, propertyCommand As Integer) As DataTable
+        Dim properties As New List(Of Byte)
+        properties.AddRange(BitConverter.GetBytes(&H1111I))
+        properties.AddRange(BitConverter.GetBytes(&H2222I))
+        properties.AddRange(BitConverter.GetBytes(3I))
+        m_objProgram.StandIn.Controllers(ID).Tables(propertyCommand).Bytes = properties.ToArray()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        m_objControl.SetReferenceToRequestedControllerTable("HISTORY", key, key, New List(Of TableGridEventsHandlerDefinition))
+        Dim table As DataTable = Nothing
+        ProgramController.WaitFor(Function()
+                                      table = m_objProgram.FormMember(Of DataTable)("dt_tables")
+                                      Return table IsNot Nothing AndAlso table.Rows.Count > 0
+                                  End Function)
+        Assert.True(table IsNot Nothing AndAlso table.Rows.Count > 0, key & Errors())
+        Return table
+    End Function
+
+    ''' <summary>
     ''' The site's house in focus, as clsSite sets it once the house is loaded.
     ''' </summary>
     Private Sub FocusOnTheHouse()
@@ -242,7 +328,7 @@ Public Class PlatinumProHouseTests
         Dim text As String = ""
         If IO.Directory.Exists(modConsts.LogsFolder) Then
             For Each f As String In IO.Directory.GetFiles(modConsts.LogsFolder, "*", IO.SearchOption.AllDirectories)
-                text &= String.Join(vbLf, IO.File.ReadAllLines(f).Where(Function(l) l.Contains("ERROR") OrElse l.Contains(" at ")).Take(40)) & vbLf
+                text &= String.Join(vbLf, IO.File.ReadAllLines(f).Where(Function(l) (l.Contains("ERROR") OrElse l.Contains(" at ")) AndAlso Not l.Contains("MyCol") AndAlso Not l.Contains("KeyNotFound") AndAlso Not l.Contains("get_Item")).Take(40)) & vbLf
             Next
         End If
         Return text
