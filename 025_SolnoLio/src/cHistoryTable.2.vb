@@ -23,9 +23,11 @@ Partial Public MustInherit Class cHistoryTable
     End Sub
 
     ''' <summary>
-    ''' Reads the records that follow the PC's last index, one block at a time.
+    ''' Reads the records that follow the PC's last index, one block at a time; a table that is no
+    ''' history table (the Platinum Pro's History Setup) is read whole, as any table.
     ''' </summary>
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
+        If Not IsHistoryTable Then Return MyBase.ReadData(Primary, offset)
         m_intControllerID = Primary
 
         If AllRecordsReceived() Then

@@ -268,6 +268,7 @@ Partial Public MustInherit Class cHistoryTable
 
         m_intCurrentPCIndex = 0
         m_boolUseGraph = True
+        IsHistoryTable = True
     End Sub
 
 
