@@ -94,6 +94,8 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*&', t):
                 for i in range(16): keys[k + str(i)] = None
         for k in re.findall(r'"(HK_[A-Za-z0-9_]+)"', t): keys[k] = None
+        # a key named by an enum member (Language(Vent_Mode.MinimumVent.ToString))
+        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*[A-Z]\w*\.([A-Z]\w*)\.ToString(?:\(\))?\s*\)', t): keys[k] = None
         # the hot key captions the controller lists (m_listStrHotHeysCaptionKeys)
         for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"(\w+)"\)', t): keys[k] = None
     for k in extra: keys[k] = None
