@@ -74,9 +74,10 @@ Public Class FanAirCapacity
     ''' unit), reverts to the last accepted value.
     ''' </summary>
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
+        If Not GeneralValidationOK(row_num, col_num, dg_table) Then Return
         Dim value As Object = dg_table(row_num, col_num, -1)
         Dim max As Object = If(CapacityUnit = CapcityUnits.cfm, 999999, 588581)
-        If value.ToString = "" OrElse Not IsNumeric(value) OrElse Not CheckMinus(value) OrElse Not CheckMinMaxValue(value, 0, max) Then
+        If Not CheckMinMaxValue(value, 0, max) Then
             dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
             Return
         End If
