@@ -237,7 +237,7 @@ Public Class FeedInventory
                 For z As Integer = 0 To m_snlArrayFeedInventory.Length - 1
                     m_snlArrayFeedInventory(z) = m_objMainScreen.Feeder(z)
                 Next
-                If UiThread IsNot Nothing AndAlso UiThread.InvokeRequired Then UiThread.Invoke(New Action(Sub() UpdateDownGrid(True)), Nothing) Else UpdateDownGrid(True)
+                OnUiThread(UiThread, Sub() UpdateDownGrid(True))
             Else
                 Utilities.WriteErrorToFile("FeedInventory", "RefreshTable", CType(m_intControllerID, Byte), m_intTableCommandID, "Failed to read main screen")
             End If

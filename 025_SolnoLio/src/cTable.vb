@@ -793,10 +793,17 @@ Partial Public MustInherit Class cTable
 									 End If
 								 End If
 							 End Sub
-		If UiThread IsNot Nothing AndAlso UiThread.InvokeRequired Then UiThread.Invoke(show, Nothing) Else show()
+		OnUiThread(UiThread, show)
 
 		_EventManager.Raise_Event(clsEventsManager.Events.PauseRefreshing, Nothing)
 
+	End Sub
+
+	''' <summary>
+	''' Runs work on UiThread's thread when one is given and the caller is on another; else here.
+	''' </summary>
+	Protected Shared Sub OnUiThread(ByVal UiThread As System.ComponentModel.ISynchronizeInvoke, ByVal work As Action)
+		If UiThread IsNot Nothing AndAlso UiThread.InvokeRequired Then UiThread.Invoke(work, Nothing) Else work()
 	End Sub
 
 	Protected Overridable Sub RefreshChart(ByVal dg_table As datagridTable)
