@@ -110,8 +110,6 @@ Public Class ProgramController
         WaitFor(Function() control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED OrElse
                            control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_FAILED)
         Assert.Equal(ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED, control.ReadingTableProcessState())
-        ' The table is read again after the send: that read ends before a next test opens a table.
-        WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
     End Sub
 
     Public Shared Sub WaitFor(condition As Func(Of Boolean))
