@@ -116,7 +116,7 @@ Partial Public Class cControl_PlatinumPro
                 _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevels)
 
             ' From 16 the STD list gets Sys_VentAndCurtainLevelsNew instead of the old levels
-            ' table. From 18 the Case Else adds TableVer5 on top of the New table.
+            ' table. From 18 the Case Else adds TableVer5 (TableVer7 from 24) on top of the New table.
             Case 16 To 17
                 _TableRelatedObjectList.Add(New Sys_CycleHeaters)
                 _TableRelatedObjectList.Add(New Sys_CurtainCalibration)
@@ -132,7 +132,12 @@ Partial Public Class cControl_PlatinumPro
                 _TableRelatedObjectList.Add(New Sys_STD_Curtain)
                 _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsNew)
 
-                _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer5)
+                ' As in the PRE list: the grid shows the Ver7 attic rows from version 24.
+                If m_intControllerMemoryVersion >= 24 Then
+                    _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer7)
+                Else
+                    _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer5)
+                End If
 
                 ' This model set adds 9608_DAN and differs from the one in the 16 to 17 branch.
                 ' From version 23 the newer breeder table is used.

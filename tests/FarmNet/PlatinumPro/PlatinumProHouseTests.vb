@@ -504,6 +504,32 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' In the standard vent mode, memory version 26, the grid's attic rows come from the Ver7 vent
+    ''' and curtain set point (110); the stand-in's fans are none (-1): the second pressure fan
+    ''' (105, after two floats) and the attic stop fan (110, after the zone inlet and two floats).
+    ''' </summary>
+    <Fact>
+    Public Sub SystemParametersShowsItsStandardVentModeLayout()
+        FocusOnTheHouse()
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        Dim setup As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        setup.VentMode = VentMode.STANDARD
+        m_objControl.InitiateTablePreferences()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        For Each fan As Tuple(Of Integer, Integer) In {Tuple.Create(105, 8), Tuple.Create(110, 22)}
+            Dim bytes(1023) As Byte
+            BitConverter.GetBytes(-1).CopyTo(bytes, fan.Item2)
+            tables(fan.Item1).Bytes = bytes
+        Next
+        m_objControl.SetReferenceToRequestedControllerTable("CONTROL", "System Parameters", "System Parameters", New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Dim atticStopFan As Func(Of DataRow) = Function() m_objProgram.FormMember(Of DataTable)("dt_tables").Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) r(2).ToString = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
+        ProgramController.WaitFor(Function() atticStopFan() IsNot Nothing)
+        Assert.True(atticStopFan() IsNot Nothing, Errors())
+        Assert.Equal(m_objControl.LanguageControl("PP_NONE").ToString, atticStopFan()(1).ToString)
+    End Sub
+
+    ''' <summary>
     ''' Control / Min/Max Level opens the table its level control (the program configuration's
     ''' byte 12) picks, with the stand-in's values: by day with the curve (1) or by time (2).
     ''' </summary>
