@@ -28,6 +28,10 @@ def english(k):
         if not k.startswith('Ac2'): words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
         return words[i] if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
+    # a history item (cPlatinumProHistoryTable), # the sensor's number: Temp # Min, Growth Day
+    if k.startswith('HistoryViewItem_') and not k[-1].isdigit():
+        s = ' '.join(w.capitalize() if w.isupper() and w.isalpha() else w for w in k[16:].replace('SENSOR', '#').split('_'))
+        return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', s)
     k = k.split('.')[-1]
     s = re.sub(r'^(?:[A-Z0-9]+|Ac2m?)_', '', k).replace('_', ' ')
     return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', s).strip()
@@ -227,6 +231,11 @@ if __name__ == '__main__':
     # DeviceGroup_ rows (in key order, a group's ID is its row's place among them) name the groups
     groups = [k for f in sources for k in re.findall(r'(?:DeviceInGroupIsConnected|DevicesInGroup|DevicesConnectedInGroup|IsDeviceConnected|InstalledDevicesForGroup|MaxDevicesForGroup)\(\s*"(\w+)"', open(f, encoding='utf-8-sig', errors='replace').read())]
     captions += ['DeviceGroup_' + g for g in dict.fromkeys(groups)]
+    # the names History Setup and History View give their columns (HistoryViewItem_ and the item of
+    # cPlatinumProHistoryTable's lists, a sensor's items TEMP_SENSOR_, the record's index and day)
+    items = re.findall(r'"([A-Z][A-Z0-9_]+)"', open(os.path.join(pp, 'cPlatinumProHistoryTable.vb'), encoding='utf-8-sig').read())
+    items = [re.sub(r'^TEMP_\d+_', 'TEMP_SENSOR_', i) for i in items] + ['RecordIndex', 'GrowthDay']
+    captions += ['HistoryViewItem_' + i for i in dict.fromkeys(items)]
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'LANGUAGE_PLATINUM_PRO.CSV'),
           [(m, factory_keys(m)) for m in ('Control', 'Device', 'Management', 'Scale', 'History', 'Test', 'Service', 'Installation')],
           sources, captions)

@@ -235,6 +235,17 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' History Setup names its items: the record's, then each temperature sensor's (its number for
+    ''' the # of its text).
+    ''' </summary>
+    <Fact>
+    Public Sub HistorySetupNamesItsItems()
+        Dim table As DataTable = ShowHistory("History Setup", HISTORY_PROPERTY)
+        Dim names As Func(Of String) = Function() String.Join(",", table.Rows.Cast(Of DataRow)().Take(8).Select(Function(r) r(0).ToString))
+        Assert.Equal("Growth Day,History Time,Target Temp,House Temp Min,House Temp Avg,House Temp Max,Temp 1 Min,Temp 1 Avg", names())
+    End Sub
+
+    ''' <summary>
     ''' Control / Temperature Curve and Humidity Treatment and the Curve hot key read and convert
     ''' with the sizes of the shipped DB\ControllersCommands.DB (each table's structure).
     ''' </summary>
