@@ -215,10 +215,29 @@ if __name__ == '__main__':
     # 018 and of the controller's FarmNet files.
     pp = os.path.join(root, '018_PlatinumPro', 'src')
     factory = open(os.path.join(pp, 'PlatinumProTableFactory.vb'), encoding='utf-8-sig').read()
+    # ControllerType's numbers: a member takes its given number, another member's, or the last plus one
+    # (an alias may name a later member: a second pass settles it)
+    members = re.findall(r'^[ \t]*(\w+)[ \t]*(?:=[ \t]*([\w.]+))?', re.sub(r"'.*", '', re.search(
+        r'Enum ControllerType\b.*?\n(.*?)\n\s*End Enum', open(os.path.join(root, '024_DalnoMex', 'src', 'Enums.2.vb'), encoding='utf-8-sig').read(), re.S).group(1)), re.M)
+    types = {}
+    for _ in range(2):
+        last = -1
+        for m, v in members:
+            last = types[m] = int(v) if v and re.match(r'-?\d+$', v) else types.get(v.split('.')[-1], 0) if v else last + 1
+    def offered(key, creator):
+        # a creator that selects on the model with no Case Else makes its table only for the models
+        # of the Cases that make one; a key registered in the Else of a model test, for those models
+        body = re.search(r'Sub ' + creator + r'\(\)(.*?)End Sub', factory, re.S).group(1)
+        if 'Select Case m_enumPaltinumType' in body and 'Case Else' not in body:
+            return ','.join(str(types[t]) for case in re.findall(r'Case (ControllerType\..*?)\n(?=\s*(?:\'.*\n\s*)*m_objTable = New)', body)
+                            for t in re.findall(r'ControllerType\.(\w+)', case))
+        test = re.search(r'If ((?:m_enumPaltinumType <> ControllerType\.\w+(?: And )?)+) Then\s*\n[^\n]*\n\s*Else\s*\n[^\n]*"\[\w+\]->' + re.escape(key) + '"', factory)
+        return ','.join(str(types[t]) for t in re.findall(r'ControllerType\.(\w+)', test.group(1))) if test else 'ALL'
     def factory_keys(menu):
         keys = []
-        for k in re.findall(r'Add\("\[' + menu.upper() + r'\]->([^"]+)"', factory):
-            if k not in keys: keys.append(k)
+        for k, creator in re.findall(r'Add\("\[' + menu.upper() + r'\]->([^"]+)", AddressOf (\w+)\)', factory):
+            # an item no model gets is left out
+            if k not in [x[0] for x in keys] and offered(k, creator): keys.append((k, offered(k, creator)))
         return keys
     # Its base class (BasePlatinumController, cController.12) and table base (cPlatinumTable) ask
     # for texts too; the hot key captions are keys handed to m_listStrHotHeysCaptionKeys.

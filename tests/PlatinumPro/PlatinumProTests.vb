@@ -57,6 +57,25 @@ Public Class PlatinumProTests
         Assert.Null(factory.CreateTable("Scale", "Scale layout"))
     End Sub
 
+    ''' <summary>
+    ''' The Pro's menu file offers a precision Pro (1104) only the tables the factory makes for it
+    ''' (the menus whose tables need no program folder).
+    ''' </summary>
+    <Fact>
+    Public Sub EachMenuItemOfAPrecisionProOpensATable()
+        Dim menu As New clsControllerMenu(Path.Combine(Path.GetDirectoryName(New Uri(GetType(PlatinumProTests).Assembly.CodeBase).LocalPath),
+                                                       "..", "..", "..", "008_FarmNet", "src", "LanguageFiles", "LANGUAGE_PLATINUM_PRO.CSV"))
+        Assert.True(menu.BuildMenu(ControllerType.PLATINUM_PLUS_PRO_PRECISION, {6, 1, 0}, VentMode.PRECISION.ToString))
+        Dim factory As New PlatinumPro.PlatinumProTableFactory(ControllerType.PLATINUM_PLUS_PRO_PRECISION, 26, New cProgramConfigData(26))
+        Dim missing As New List(Of String)
+        For Each main As String In {"Control", "History", "Test", "Service", "Installation"}
+            For i As Integer = 0 To menu.NumberOfMenuItems(main) - 1
+                If factory.CreateTable(main, menu.MenuItemKey(main, CByte(i))) Is Nothing Then missing.Add(main & "/" & menu.MenuItemKey(main, CByte(i)))
+            Next
+        Next
+        Assert.Empty(missing)
+    End Sub
+
     Private Function Preferences(command As Integer, size As Integer, version As Integer) As TablesPreferencesInitiator
         Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
         prefs.EventManager = m_objEventManager
