@@ -3,7 +3,8 @@ Imports DalnoMex.Utilities
 ''' <summary>
 ''' Each list field is indexed by the integer value of SignatureType or ConfigurationType: 0 is
 ''' hardware, 1 is program and 2 is the IO map, as the Check*Signature functions use them. All
-''' lists must hold at least three entries in that order.
+''' lists must hold at least three entries in that order; the configuration lists and the
+''' signatures hold a fourth, the global configuration (3).
 ''' </summary>
 Public Class clsControllerConfiguratorManager
   Implements IDisposable
@@ -53,6 +54,14 @@ Public Class clsControllerConfiguratorManager
       m_listObjConfigurationUpdateFunc.Add(AddressOf objConfig.UpdateConfiguration)
       m_listObjConfigurationData.Add(objConfig.m_objConfig)
     Next
+    ' The global configuration (ConfigurationType.Global_configuration: the values the house's
+    ' global tables hand on) is saved under the program signature and takes no part in the
+    ' signature checks.
+    Dim objGlobal As New clsGlobalConfiguration(ConfigFolder, FarmName, HouseInfo, SignaturesList(1))
+    m_listObjConfiguration.Add(objGlobal)
+    m_listObjConfigurationUpdateFunc.Add(AddressOf objGlobal.UpdateConfiguration)
+    m_listObjConfigurationData.Add(Nothing)
+    m_listStringSignature.Add(SignaturesList(1))
   End Sub
 
 #End Region
@@ -816,6 +825,30 @@ Friend Class clsProgramConfiguration
     m_objConfig = NewConfiguration
     ParseConfigData()
     ' Rebuilt from Signature so the save goes to the file for the new program signature.
+    m_strConfigFileName = m_strConfigFileNamePrefix & Signature & CONFIG_FILE_NAME_SUFFIX
+    Save()
+  End Sub
+
+End Class
+
+''' <summary>
+''' The last value a global table (GlobalSetting's scale mode, FanAirCapacity's fans) handed on,
+''' saved as Global_ + signature.
+''' </summary>
+Friend Class clsGlobalConfiguration
+  Inherits clsConfiguration
+
+  Public Sub New(ByVal ConfigFolder As String, ByVal FarmName As String, ByVal HouseInfo As DalnoMex.ControllerInfo, ByVal Signature As String)
+    MyBase.New(ConfigFolder, FarmName, HouseInfo, Signature)
+    m_strConfigFileNamePrefix = "Global_"
+  End Sub
+
+  Friend Overrides Sub ParseConfigData()
+
+  End Sub
+
+  Public Overrides Sub UpdateConfiguration(ByVal NewConfiguration As Object)
+    m_objConfig = NewConfiguration
     m_strConfigFileName = m_strConfigFileNamePrefix & Signature & CONFIG_FILE_NAME_SUFFIX
     Save()
   End Sub

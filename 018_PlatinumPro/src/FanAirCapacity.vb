@@ -41,6 +41,13 @@ Public Class FanAirCapacity
         Next
     End Sub
 
+    ''' <summary>
+    ''' The fans' capacities, which the house keeps as its global configuration.
+    ''' </summary>
+    Public Overrides Sub UpdateVariables(ByRef VariablesList As List(Of Object))
+        VariablesList.Add(m_listFansCapacity)
+    End Sub
+
     Public Overrides Sub SetRowsAndColsNum()
         m_intTableTotalColumns = 2
     End Sub

@@ -17,7 +17,7 @@ Public Class TempDefinitionBase
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As System.Collections.Generic.List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
-        m_intRecordSize = (Len(m_structTempDefinition.DeviceId) + m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.Output))
+        m_intRecordSize = (Len(m_structTempDefinition.DeviceId) + m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.TYPE_OUTPUT))
     End Sub
 
     Protected Overrides Sub CopyDataForReceive()
@@ -29,7 +29,7 @@ Public Class TempDefinitionBase
             m_structTempDefinition = New structTempDefinition
             Try
                 ElementConverterA(conv_buf, m_structTempDefinition.DeviceId, DataDirection.Receive, intCommandPointer)
-                For intSensorPointer = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.Output) - 1
+                For intSensorPointer = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.TYPE_OUTPUT) - 1
                     ElementConverterA(conv_buf, bytTempSensorNumber, DataDirection.Receive, intCommandPointer)
                     If m_structTempDefinition.TemperatureSensors Is Nothing Then m_structTempDefinition.TemperatureSensors = New List(Of Byte)
                     m_structTempDefinition.TemperatureSensors.Add(bytTempSensorNumber)
@@ -47,7 +47,7 @@ Public Class TempDefinitionBase
         For i = 0 To m_intTableTotalRows - 1
             m_structTempDefinition = m_listStructTempDefinition(i)
             ElementConverterA(conv_buf, m_structTempDefinition.DeviceId, DataDirection.Transmit, intCommandPointer)
-            For intSensorPointer = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.Output) - 1
+            For intSensorPointer = 0 To m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.TYPE_OUTPUT) - 1
                 bytTempSensorNumber = m_structTempDefinition.TemperatureSensors(intSensorPointer)
                 ElementConverterA(conv_buf, bytTempSensorNumber, DataDirection.Transmit, intCommandPointer)
             Next
@@ -60,8 +60,8 @@ Public Class TempDefinitionBase
         dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_R_Layout1")
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
         dg_display.TheDataGrid.Columns(0).Frozen = True
-        For i = 1 To m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.Output)
-            If m_objDevicesGroupsManager.IsDeviceConnected("Temperature", i, TypeOfIO.Output) Then
+        For i = 1 To m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.TYPE_OUTPUT)
+            If m_objDevicesGroupsManager.IsDeviceConnected("Temperature", i, TypeOfIO.TYPE_OUTPUT) Then
                 dg_display.ColumnPresentation(i) = New DataGridViewCheckBoxCell
                 dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
                 dg_display.TheDataGrid.Columns(i).HeaderText = Language("PP_Temp_Deff") & " " & i
@@ -77,7 +77,7 @@ Public Class TempDefinitionBase
     End Function
 
     Public Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalColumns = (1 + m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.Output))
+        m_intTableTotalColumns = (1 + m_objDevicesGroupsManager.MaxDevicesInGroup("Temperature", TypeOfIO.TYPE_OUTPUT))
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)

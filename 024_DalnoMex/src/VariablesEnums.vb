@@ -188,6 +188,11 @@ Public Enum TypeOfIO As Byte
     T_DI
     T_DO
     Virtual
+    ''' <summary>
+    ''' The Temperature group of Temp Definition's sensor columns (TempDefinitionBase): a name of its
+    ''' own, which the devices groups manager looks up among all groups, as SENSOR.
+    ''' </summary>
+    TYPE_OUTPUT
     [IN] = Input
     InputOnly = Input
     OUT = Output

@@ -487,6 +487,12 @@ Public Class PlatinumProHouseTests
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
         ' Shown in the house's capacity unit (cfm: the controller's value / 1.699).
         Assert.Equal("1000", m_objProgram.FormMember(Of DataTable)("dt_tables").Rows(0)(1).ToString)
+        ' The house keeps them as its global configuration.
+        Dim configurator As ControllerConfiguration.clsControllerConfiguratorManager = CType(GetType(cControl_PlatinumPro).GetField("m_objConfigurator", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), ControllerConfiguration.clsControllerConfiguratorManager)
+        Dim fans As Func(Of List(Of ControllerFanAirCapacityData)) = Function() TryCast(configurator.GetConfiguration(ConfigurationType.Global_configuration), List(Of ControllerFanAirCapacityData))
+        ProgramController.WaitFor(Function() fans() IsNot Nothing)
+        Assert.True(fans() IsNot Nothing, Errors())
+        Assert.Equal(1699.0F, fans()(0).AirCapacity)
     End Sub
 
     ''' <summary>
