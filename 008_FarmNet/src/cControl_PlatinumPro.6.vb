@@ -77,12 +77,7 @@ Partial Public Class cControl_PlatinumPro
         ' Sys_WaterAndFeed_BreederNew from 23; at 17 they get the old breeder table above.
         If m_intControllerMemoryVersion >= 18 Then
 
-            ' SystemParameters shows the Ver5 curtains up to version 23 and the Ver7 ones after.
-            If m_intControllerMemoryVersion >= 24 Then
-                _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer7)
-            Else
-                _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer5)
-            End If
+            _TableRelatedObjectList.Add(VentAndCurtainLevelsTable())
             _TableRelatedObjectList.Add(New Sys_Ammonia_Pre())
 
             If m_enumControllerType = ControllerType.Platinum9602 Or m_enumControllerType = ControllerType.Platinum9610 Then
@@ -97,6 +92,15 @@ Partial Public Class cControl_PlatinumPro
 
 
     End Sub
+    ''' <summary>
+    ''' The vent and curtain set point both lists give SystemParameters from memory version 18: it
+    ''' shows the Ver5 curtains up to version 23 and the Ver7 ones after.
+    ''' </summary>
+    Private Function VentAndCurtainLevelsTable() As cTable
+        If m_intControllerMemoryVersion >= 24 Then Return New Sys_VentAndCurtainLevelsTableVer7
+        Return New Sys_VentAndCurtainLevelsTableVer5
+    End Function
+
     ''' <summary>
     ''' The STD counterpart of the PRE list: a fixed base set, then tables chosen by memory version.
     ''' </summary>
@@ -132,12 +136,7 @@ Partial Public Class cControl_PlatinumPro
                 _TableRelatedObjectList.Add(New Sys_STD_Curtain)
                 _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsNew)
 
-                ' As in the PRE list: the grid shows the Ver7 attic rows from version 24.
-                If m_intControllerMemoryVersion >= 24 Then
-                    _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer7)
-                Else
-                    _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsTableVer5)
-                End If
+                _TableRelatedObjectList.Add(VentAndCurtainLevelsTable())
 
                 ' This model set adds 9608_DAN and differs from the one in the 16 to 17 branch.
                 ' From version 23 the newer breeder table is used.

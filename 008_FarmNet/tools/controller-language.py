@@ -237,7 +237,8 @@ if __name__ == '__main__':
         keys = []
         for k, creator in re.findall(r'Add\("\[' + menu.upper() + r'\]->([^"]+)", AddressOf (\w+)\)', factory):
             # an item no model gets is left out
-            if k not in [x[0] for x in keys] and offered(k, creator): keys.append((k, offered(k, creator)))
+            models = offered(k, creator)
+            if k not in [x[0] for x in keys] and models: keys.append((k, models))
         return keys
     # Its base class (BasePlatinumController, cController.12) and table base (cPlatinumTable) ask
     # for texts too; the hot key captions are keys handed to m_listStrHotHeysCaptionKeys.
