@@ -112,6 +112,18 @@ Public Class ProgramController
         Assert.Equal(ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED, control.ReadingTableProcessState())
     End Sub
 
+    ''' <summary>
+    ''' A read table's rows as the table screen lays them out (its rows and columns, then its data).
+    ''' </summary>
+    Public Shared Function GridOf(table As SolnoLio.cTable) As DataTable
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Return dg_table.GetDataTable
+    End Function
+
     Public Shared Sub WaitFor(condition As Func(Of Boolean))
         Dim until As Date = Now.AddSeconds(20)
         Do Until condition() OrElse Now > until

@@ -323,12 +323,7 @@ Public Class Control282Tests
         Dim table As SolnoLio.cTable = CType(args(1), SolnoLio.cTable)
         Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.CopyData(DataDirection.FromController)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
-        Return dg_table.GetDataTable
+        Return ProgramController.GridOf(table)
     End Function
 
     ''' <summary>

@@ -134,11 +134,9 @@ Public Class PlatinumProHouseTests
         bytes(41) = 5
         bytes(61) = 1
         m_objProgram.StandIn.Controllers(ID).Tables(NIPPLE_FLUSH).Bytes = bytes
-        FocusOnTheHouse()
-
         ' The house in focus: the program's table timer shows the table once read
         ' (READING_NONE_HISTROY_DONE is READING_DATA_DONE).
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
+        FocusOnTheHouse()
         m_objControl.SetReferenceToRequestedControllerTable("SERVICE", "Nipple Flushing", "Nipple Flushing", New List(Of TableGridEventsHandlerDefinition))
         ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
@@ -173,8 +171,6 @@ Public Class PlatinumProHouseTests
         Next
         m_objProgram.StandIn.Controllers(ID).Tables(TEMPERATURE_HISTORY).Bytes = records
         FocusOnTheHouse()
-        ' The History button: the table screen in place of the main screen.
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         m_objControl.SetReferenceToRequestedControllerTable("HISTORY", "Temperature", "Temperature", New List(Of TableGridEventsHandlerDefinition))
         Dim table As DataTable = Nothing
         ProgramController.WaitFor(Function()
@@ -252,7 +248,6 @@ Public Class PlatinumProHouseTests
     <Fact>
     Public Sub TheControlTablesAndAHotKeyReadWithTheShippedSizes()
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         For Each key As String In {"Temperature Curve", "Humidity Treatment"}
             m_objControl.SetReferenceToRequestedControllerTable("CONTROL", key, key, New List(Of TableGridEventsHandlerDefinition))
             ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
@@ -325,12 +320,7 @@ Public Class PlatinumProHouseTests
         Dim table As SolnoLio.cTable = CType(args(1), SolnoLio.cTable)
         Assert.True(table.ReadData(ID, 0US), hotKey.ToString & Errors())
         table.CopyData(DataDirection.TransferFromRotem)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
-        Return dg_table.GetDataTable
+        Return ProgramController.GridOf(table)
     End Function
 
     ''' <summary>
@@ -367,7 +357,6 @@ Public Class PlatinumProHouseTests
 
     Private Function OpenedTable(key As String) As DataTable
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", key, key, New List(Of TableGridEventsHandlerDefinition))
         ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
@@ -442,7 +431,6 @@ Public Class PlatinumProHouseTests
         bytes.Add(1)
         m_objProgram.StandIn.Controllers(ID).Tables(CURTAIN_SETUP).Bytes = bytes.ToArray()
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         Dim message As String = Nothing
         Dim closer As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
@@ -478,10 +466,9 @@ Public Class PlatinumProHouseTests
         bytes.AddRange(BitConverter.GetBytes(1699.0F))
         m_objProgram.StandIn.Controllers(ID).Tables(FANS_AIR_CAPACITY).Bytes = bytes.ToArray()
         m_objControl.ReadControllerExtraConfigurationData()
-        Dim config As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        Dim config As cProgramConfigData = ProgramConfig
         Assert.Equal(1699.0F, config.FanCapacity(&H1000103I))
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Fans Air Capacity", "Fans Air Capacity", New List(Of TableGridEventsHandlerDefinition))
         ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
@@ -503,7 +490,6 @@ Public Class PlatinumProHouseTests
     <Fact>
     Public Sub SystemParametersShowsAndSendsItsSetPoints()
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         m_objControl.SetReferenceToRequestedControllerTable("CONTROL", "System Parameters", "System Parameters", New List(Of TableGridEventsHandlerDefinition))
         ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
@@ -528,8 +514,7 @@ Public Class PlatinumProHouseTests
     <Fact>
     Public Sub SystemParametersShowsItsStandardVentModeLayout()
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
-        Dim setup As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        Dim setup As cProgramConfigData = ProgramConfig
         setup.VentMode = VentMode.STANDARD
         m_objControl.InitiateTablePreferences()
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
@@ -553,8 +538,7 @@ Public Class PlatinumProHouseTests
     <Fact>
     Public Sub MinMaxLevelOpensTheTableItsLevelControlPicks()
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
-        Dim setup As cProgramConfigData = CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        Dim setup As cProgramConfigData = ProgramConfig
         ' Record 1 of each (record 0 is not shown): day 8, levels 3 to 7 (31: day, cold minimum,
         ' minimum, maximum, a spare byte); from 06:00, levels 4 to 6 (32: minimum, maximum, from).
         Dim byDay(185) As Byte
@@ -586,7 +570,6 @@ Public Class PlatinumProHouseTests
         properties.AddRange(BitConverter.GetBytes(3I))
         m_objProgram.StandIn.Controllers(ID).Tables(propertyCommand).Bytes = properties.ToArray()
         FocusOnTheHouse()
-        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
         m_objControl.SetReferenceToRequestedControllerTable("HISTORY", key, key, New List(Of TableGridEventsHandlerDefinition))
         Dim table As DataTable = Nothing
         ProgramController.WaitFor(Function()
@@ -598,7 +581,8 @@ Public Class PlatinumProHouseTests
     End Function
 
     ''' <summary>
-    ''' The site's house in focus, as clsSite sets it once the house is loaded.
+    ''' The site's house in focus, as clsSite sets it once the house is loaded, and the Setting
+    ''' button's table screen in place of the main screen.
     ''' </summary>
     Private Sub FocusOnTheHouse()
         Dim site As Object = GetType(modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
@@ -608,7 +592,17 @@ Public Class PlatinumProHouseTests
         ' its grid on it).
         Dim addTab As MethodInfo = site.GetType.GetMethod("UpdateSettingTabs", BindingFlags.Instance Or BindingFlags.NonPublic)
         addTab.Invoke(site, {CInt(ID), [Enum].Parse(addTab.GetParameters()(1).ParameterType, "AddTab")})
+        m_objProgram.FormMember(Of Control)("SettingTablesScreenPanel").Visible = True
     End Sub
+
+    ''' <summary>
+    ''' The house's program configuration (cControl_PlatinumPro.m_objProgramConfigData).
+    ''' </summary>
+    Private ReadOnly Property ProgramConfig As cProgramConfigData
+        Get
+            Return CType(GetType(cControl_PlatinumPro).GetField("m_objProgramConfigData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), cProgramConfigData)
+        End Get
+    End Property
 
     Private Shared Function Errors() As String
         Dim text As String = ""
