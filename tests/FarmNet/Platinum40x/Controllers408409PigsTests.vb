@@ -88,6 +88,7 @@ Public MustInherit Class PlatinumHouseRun
         Control = New FarmNet.cControl2_23(m_objCommunication.MessageAssembly)
         If controllerType = ControllerType.Platinum3_23_AC2000Pigs Then Control = New FarmNet.cControl_PlatinumPigs(Control)
         Control.ControlNumber = CONTROLLER_ID
+        Control.ColumnIndexInMainScreenGrid = 1
         Control.ControlType = controllerType
         Control.IsBigEndian = False
         ' clsSite.SetControllerVersion
@@ -115,7 +116,13 @@ Public MustInherit Class PlatinumHouseRun
         Control.InitControlerSpecailMembers()
         Control.InitMainScreenTableData()
         Control.BuildMenu()
-        Site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(Control)
+        ' The farm's one house in the site's list and in focus, with its settings tab, as the site
+        ' adds them for a house it has loaded (the table screen lays out its grid on the tab).
+        Dim houses As LinkedList(Of FarmNet.cController) = CType(Site.GetType.GetField("controllers_list").GetValue(Site), LinkedList(Of FarmNet.cController))
+        houses.Clear()
+        Site.m_objHouseInFocus = houses.AddFirst(Control)
+        Dim addTab As MethodInfo = Site.GetType.GetMethod("UpdateSettingTabs", BindingFlags.Instance Or BindingFlags.NonPublic)
+        addTab.Invoke(Site, {CInt(CONTROLLER_ID), [Enum].Parse(addTab.GetParameters()(1).ParameterType, "AddTab")})
     End Sub
 
     Protected Shared ReadOnly Property Site As Object
