@@ -103,12 +103,14 @@ Public Class ProgramController
     End Function
 
     ''' <summary>
-    ''' The main form's Send: the grid's edits into the table and out on the port thread.
+    ''' The main form's Send: the grid's edits into the table and out on the port thread, until the
+    ''' main form's timer has ended the send (the menu is enabled again only then).
     ''' </summary>
     Public Sub SendTable(control As cController)
         control.TransmitAll()
-        WaitFor(Function() control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED OrElse
-                           control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_FAILED)
+        WaitFor(Function() (control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED OrElse
+                            control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_FAILED) AndAlso
+                           Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.Equal(ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED, control.ReadingTableProcessState())
     End Sub
 

@@ -167,13 +167,16 @@ Public MustInherit Class PlatinumHouseRun
         Assert.True(RunUntil(Function() ShownTable.Rows.Count > 0), "the table is shown")
     End Sub
 
-    ''' <summary>A cell edited in the grid, checked, then the table's Send button.</summary>
+    ''' <summary>
+    ''' A cell edited in the grid, checked, then the table's Send button, until the main form's
+    ''' timer has ended the send (the menu is enabled again only then).
+    ''' </summary>
     Protected Sub EditAndSend(row As Integer, col As Integer, value As String, command As Integer)
         Dim before As Byte() = CType(Bytes(command).Clone(), Byte())
         ShownTable.Rows(row)(col) = value
         Control.CheckValAll(row, col)
         Control.TransmitAll()
-        Assert.True(RunUntil(Function() Not Bytes(command).SequenceEqual(before)), "the edit is sent")
+        Assert.True(RunUntil(Function() Not Bytes(command).SequenceEqual(before) AndAlso Not FarmNet.modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled), "the edit is sent")
     End Sub
 
     ''' <summary>
