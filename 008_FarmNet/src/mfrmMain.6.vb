@@ -11,10 +11,11 @@ Partial Class mfrmMain
 #Region "VelvonoGrid"
 
     ' The designer fixes the cells' font (DefaultCellStyle) and Mono grows no row for a larger one:
-    ' the cells take the grid's font, the rows a height that shows it.
+    ' the cells take the grid's font, the rows a height that shows it. Mono draws a cell's text only
+    ' when the row holds its measured line (which can be a pixel over Font.Height) and 4 pixels more.
     Private Sub grdMainShow_FontChanged(sender As Object, e As EventArgs) Handles grdMainShow.FontChanged
         grdMainShow.DefaultCellStyle.Font = grdMainShow.Font
-        grdMainShow.RowTemplate.Height = grdMainShow.Font.Height + 4
+        grdMainShow.RowTemplate.Height = TextRenderer.MeasureText("0", grdMainShow.Font).Height + 4
         For Each row As DataGridViewRow In grdMainShow.Rows
             row.Height = Math.Max(row.Height, grdMainShow.RowTemplate.Height)
         Next
