@@ -648,6 +648,8 @@ Partial Friend Class mfrmMain
         dogFormat1.Reset()
         dogFormat1.Initialize(dt_tables)
         dt_tables = ControllerTableData
+        ' A table loads from here: the values its layout writes into the grid are no edits.
+        m_boolFinishLoadTable = False
         dogGrid.Show()
         dogGrid.DataSource = dt_tables
         ' Bound but kept hidden; ShowControllerTableInGrid reveals it once loading ends.
@@ -657,7 +659,7 @@ Partial Friend Class mfrmMain
 
     Public Sub ShowControllerTableInGrid()
         btnSendTo.Enabled = TableObj.EnableSendTo
-        ' Set False when a house tab is selected and True here once the table is shown.
+        ' Set False when a table starts loading (PrepareForShowControllerTableData) and True here once it is shown.
         m_boolFinishLoadTable = True
         btnPrint.Enabled = True
         dogGrid.Visible = True
