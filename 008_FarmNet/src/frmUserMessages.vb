@@ -42,6 +42,8 @@ Public Class frmUserMessages
             tmrDisplayTime.Enabled = False
             tmrBlink.Enabled = False
             Me.Close()
+            ' Mono keeps a form that an open modal box (the collect's end message) has disabled.
+            If Not IsDisposed Then Me.Dispose()
         End If
     End Sub
 
