@@ -877,6 +877,8 @@ Partial Friend Class mfrmMain
         mySite.StopAllTimers(False)
         mySite.ChangeFromMainScreenToTableMode(clsSite.SystemGeneralState.TABLE_READING)
         m_boolOnMainScreen = False
+        ' The house's tab, chosen while the main screen still shows (its Selected handler then does nothing).
+        HousesSettingTablesTabs.SelectedTab = HousesSettingTablesTabs.TabPages(CStr(mySite.m_objHouseInFocus.Value.ControlNumber))
         MainScreenPanel.Visible = False
         SettingTablesScreenPanel.Visible = True
         EnableDisableMainScreenTools(False)
