@@ -1,0 +1,100 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' The main window's screens as a user meets them (issue 35): the main grid in a larger font, a
+''' timed message while a modal box is open, the house tab the table screen opens on.
+''' </summary>
+<Collection("WinForms")>
+Public Class MainWindowScreensTests
+
+    ''' <summary>
+    ''' A main screen font of 16 pt bold (as Fonts And Colors or the next start sets it) draws the
+    ''' cells' text: Mono drew none in rows sized to Font.Height + 4.
+    ''' </summary>
+    <Fact>
+    Public Sub TheMainGridDrawsItsTextInALargeFont()
+        Using program As New ProgramWindow
+            program.Member(Of Panel)(program.Main, "MainScreenPanel").Visible = True
+            Dim grid As DataGridView = program.Member(Of DataGridView)(program.Main, "grdMainShow")
+            grid.Size = New Size(400, 200)
+            Dim dt As New DataTable
+            dt.Columns.Add("0")
+            dt.Rows.Add("Growth Day")
+            grid.DataSource = dt
+            grid.Font = New Font(grid.Font.FontFamily, 16, FontStyle.Bold)
+            Application.DoEvents()
+            Dim cell As Rectangle = grid.GetCellDisplayRectangle(0, 0, False)
+            Dim colours As New HashSet(Of Integer)
+            Using bmp As New Bitmap(grid.Width, grid.Height)
+                grid.DrawToBitmap(bmp, New Rectangle(0, 0, grid.Width, grid.Height))
+                For x As Integer = cell.Left + 3 To cell.Right - 4
+                    For y As Integer = cell.Top + 3 To cell.Bottom - 4
+                        colours.Add(bmp.GetPixel(x, y).ToArgb())
+                    Next
+                Next
+            End Using
+            Assert.True(colours.Count > 2, "the cell shows its text")
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' "All Houses Saved" (10 s) closes when its time is up though the collect's end box is open:
+    ''' Mono kept a form that a modal box had disabled, blank, for the rest of the run.
+    ''' </summary>
+    <Fact>
+    Public Sub ATimedMessageClosesWhileAModalBoxIsOpen()
+        Using program As New ProgramWindow
+            program.Main.GetType().GetMethod("DisplayUserMessage").Invoke(program.Main, {"All Houses Saved", 1, True, True, True})
+            Dim message As Form = ProgramWindow.OpenForm("frmUserMessages")
+            Dim closedUnderBox As Boolean = False
+            Dim timer As New Timer With {.Interval = 2500}
+            AddHandler timer.Tick, Sub()
+                                       timer.Stop()
+                                       closedUnderBox = message.IsDisposed
+                                       Application.OpenForms.Cast(Of Form)().First(Function(f) f.Modal).Close()
+                                   End Sub
+            timer.Start()
+            MessageBox.Show(program.Main, "The collect has finished.")
+            Assert.True(closedUnderBox)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Setting opens the table screen on the tab of the house in focus (house 2 of two).
+    ''' </summary>
+    <Fact>
+    Public Sub TheTableScreenShowsTheTabOfTheHouseInFocus()
+        Using farm As New ProgramFarm()
+            farm.Connect()
+            farm.Site.SetCurrentControllerInSettingMode(2)
+            farm.ToolButton("btnSetting").PerformClick()
+            Dim tabs As TabControl = CType(farm.MainForm.Controls.Find("HousesSettingTablesTabs", True)(0), TabControl)
+            Assert.Equal("2", CStr(tabs.SelectedTab.Tag))
+        End Using
+    End Sub
+End Class
+
+''' <summary>
+''' A 4.03's Temperature Curve opened after History / Temperature shows no cell as edited (red)
+''' and has no change to send.
+''' </summary>
+<Collection("WinForms")>
+Public Class TableOpenedAfterAnotherTests
+    Inherits PlatinumHouseRun
+
+    <Fact>
+    Public Sub ATableOpenedAfterAHistoryViewShowsNoEdits()
+        Start(ControllerType.Classic_Platinum_23, {4, 3, 1})
+        SetHistory(83, 12, {20.0F, 21.0F, 22.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
+        Dim chart As Form = OpenHistoryAndChart("Temperature")
+        If chart IsNot Nothing Then chart.Dispose()
+        OpenTable("CONTROL", "Temperature Curve")
+        Dim main As Object = GetType(FarmNet.modGlobals).GetField("g_frmMainForm", ProgramWindow.FLAGS).GetValue(Nothing)
+        Dim grid As DataGridView = CType(main.GetType().GetProperty("dogGrid", ProgramWindow.FLAGS).GetValue(main), DataGridView)
+        Assert.DoesNotContain(grid.Rows.Cast(Of DataGridViewRow).SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)), Function(c) c.Style.ForeColor = Color.Red)
+        Assert.False(CBool(main.GetType().GetProperty("ValueHasChanged").GetValue(main)))
+    End Sub
+End Class
