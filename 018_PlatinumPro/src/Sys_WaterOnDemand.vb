@@ -26,7 +26,7 @@ Public Class Sys_WaterOnDemand
         ''' Two 4-byte fields, 8 bytes in total.
         ''' </summary>
         Public FlushPressure As Single
-        Public DeviceId As UInt32
+        Public DeviceId As Integer
     End Structure
 
 
@@ -41,11 +41,11 @@ Public Class Sys_WaterOnDemand
         End Set
     End Property
 
-    Public Property Device_Id As UInt32
+    Public Property Device_Id As Integer
         Get
             Return (m_structSysWaterOnDemand.DeviceId)
         End Get
-        Set(value As UInt32)
+        Set(value As Integer)
 
             m_structSysWaterOnDemand.DeviceId = value
 

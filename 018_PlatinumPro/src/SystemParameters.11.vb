@@ -322,9 +322,8 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("m_structSysWaterOnDemand.DeviceId")
-            ' Device_Id is used as a dictionary key and throws KeyNotFoundException if m_listWOD
-            ' has no such key.
-            .Item(row_num, 1) = m_listWOD.Item(m_objSysWaterOnDemand.Device_Id)
+            ' A valve that is none of the house's valves shows as none.
+            .Item(row_num, 1) = m_listWOD(If(m_listWOD.ContainsKey(m_objSysWaterOnDemand.Device_Id), m_objSysWaterOnDemand.Device_Id, m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "m_structSysWaterOnDemand.DeviceId"
             .Item(row_num, 3) = row_num
             ' The combo count is given as one less than the number of entries in m_listWOD.

@@ -388,8 +388,8 @@ Partial Public Class SystemParameters
                 If PlatinumType <> ControllerType.PlatinumAqua Then
                     If m_intMemoryVersion >= 11 Then
                         ' The flush pressure is converted with PressureToTransmit before it is
-                        ' stored.
-                        m_objSysWaterOnDemand.Flush_Pressure = PressureToTransmit(Utilities.GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure"))
+                        ' stored; one not edited keeps the controller's value.
+                        If Utilities.GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure") <> PressureToView(m_objSysWaterOnDemand.Flush_Pressure) Then m_objSysWaterOnDemand.Flush_Pressure = PressureToTransmit(Utilities.GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure"))
                         ' The display cell is used as a position into m_listWOD.Keys, so the key
                         ' order of m_listWOD must match the order in which the device choices were
                         ' shown in the grid.

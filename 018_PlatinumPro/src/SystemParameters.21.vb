@@ -344,11 +344,12 @@ Partial Public Class SystemParameters
 				If Me.PlatinumType <> CType(1103, ControllerType) Then
 					'' pressure
 					If m_intMemoryVersion >= 11 Then
-						' Flush pressure goes through PressureToTransmit before storage.
-						m_objSysWaterOnDemand.Flush_Pressure = PressureToTransmit(CSng(Utilities.GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure")))
+						' Flush pressure goes through PressureToTransmit before storage; one not
+						' edited keeps the controller's value.
+						If Utilities.GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure") <> PressureToView(m_objSysWaterOnDemand.Flush_Pressure) Then m_objSysWaterOnDemand.Flush_Pressure = PressureToTransmit(CSng(Utilities.GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure")))
 						' The display value is used as a position within m_listWOD.Keys. The combo
 						' item order must therefore match the key order of m_listWOD.
-						m_objSysWaterOnDemand.Device_Id = CUInt(m_listWOD.Keys(dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "m_structSysWaterOnDemand.DeviceId"), 1)))
+						m_objSysWaterOnDemand.Device_Id = m_listWOD.Keys(dg_display.Item(Utilities.GetRowNumFromGridByName(dg_table, "m_structSysWaterOnDemand.DeviceId"), 1))
 					End If
 				End If
 

@@ -300,10 +300,10 @@ Partial Public Class SystemParameters
                 ' Only the single type compared above is excluded, so the other layer types still
                 ' reach this block. It also requires SYS_FLOOR_HEAT_VER11 or later.
                 If Me.m_intMemoryVersion >= Memory_Version.VER11 Then
-                    m_objSysWaterOnDemand.Flush_Pressure = Me.PressureToTransmit(GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure"))
+                    If GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure") <> Me.PressureToView(m_objSysWaterOnDemand.Flush_Pressure) Then m_objSysWaterOnDemand.Flush_Pressure = Me.PressureToTransmit(GetValueFromGridByName(dg_table, "m_structSysWaterOnDemand.FlushPressure"))
                     ' The display value is a position in m_listWOD. The key at that position is
-                    ' stored, converted to UInteger.
-                    m_objSysWaterOnDemand.Device_Id = CUInt(m_listWOD.Keys(CInt(dg_display(GetRowNumFromGridByName(dg_table, "m_structSysWaterOnDemand.DeviceId"), 1))))
+                    ' stored (-1 for none).
+                    m_objSysWaterOnDemand.Device_Id = m_listWOD.Keys(CInt(dg_display(GetRowNumFromGridByName(dg_table, "m_structSysWaterOnDemand.DeviceId"), 1)))
                 End If
             End If
 

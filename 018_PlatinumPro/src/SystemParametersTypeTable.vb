@@ -140,7 +140,7 @@ Partial Public Class SystemParameters
             If dg_display.Item(Decimal_rows(i), 0) = Language("MinMaxLevelByWeightSetPointAirChange") Then
                 dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.00}"
             ElseIf dg_display.Item(Decimal_rows(i), 0) = Language("m_structSysWaterOnDemand.FlushPressure") Then
-                dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.00}"
+                dg_display.CellFormat(Decimal_rows(i), 1) = m_arrayStrPressureDisplayFormat(_PressureUnit)
             Else
                 dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.0}"
             End If
