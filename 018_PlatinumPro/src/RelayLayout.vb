@@ -117,6 +117,15 @@ Public Class RelayLayoutBase
         UpdateChangesMonitorTracker(dg_table)
     End Sub
 
+    ''' <summary>
+    ''' The NC column holds a flag, which its check box shows.
+    ''' </summary>
+    Public Overrides Sub AddRowsAndColumnsToDatatable(ByRef dg_table As datagridTable)
+        dg_table.AddColumns(m_intTableTotalColumns)
+        dg_table.GetDataTable.Columns(NC_COLUMM).DataType = GetType(Boolean)
+        dg_table.AddRows(m_intTableTotalRows)
+    End Sub
+
     Public Overrides Sub SetRowsAndColsNum()
         MyBase.SetRowsAndColsNum()
         ' One extra column for the NC checkbox.

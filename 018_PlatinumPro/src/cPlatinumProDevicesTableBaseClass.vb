@@ -556,6 +556,9 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
                             End Select
                             CardBox += 1
                         Next
+                        ' With no first extension card in the setup, the extension box's channels
+                        ' follow the main box's cards.
+                        If m_intExtansionFirstChannelNumber = 0 Then m_intExtansionFirstChannelNumber = LastCardBox * m_objConfigurator.NumberOfChannelsPerCard(CARD_KIND.RELAY_CARD) + 1
 
                         ' Only main-box channels are placed here: installed box-0 relay cards
                         ' times channels per card. The loop stops at the first channel that is
