@@ -244,6 +244,12 @@ Partial Public Class cControl_PlatinumPro
             ' builds the table itself. A key left unchanged, including any key under an unlisted
             ' menu name, goes to the base class instead.
             If RequestedTableKey = "" Then
+                ' A table the menu refused (its card not installed, its devices not defined), its
+                ' message shown, is not opened; the screen keeps no other table in its place.
+                If TableObj Is Nothing Then
+                    g_frmMainForm.ClearSettingTablesTabPage()
+                    Exit Sub
+                End If
 
                 InitializeRequestedTableObject(TableObj, RequestedTableLangaugeName)
                 TableObj.RegisterForGridEvents(GridEventsRequest)
