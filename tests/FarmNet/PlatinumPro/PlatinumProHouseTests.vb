@@ -34,6 +34,7 @@ Public Class PlatinumProHouseTests
     Private ReadOnly m_objProgram As ProgramController
     Private ReadOnly m_objControl As cControl_PlatinumPro
     Private ReadOnly m_objMainScreen As clsMainScreenParametersManager
+    Private ReadOnly m_xmlCommands As New XElement("CommandsSet")
 
     Public Sub New()
         ' The cards (14), output and input groups (33, 35) and the output map (28) of the
@@ -53,9 +54,9 @@ Public Class PlatinumProHouseTests
         m_objProgram = New ProgramController(<ControllerStandIn Address="127.0.0.1" Port="0"><%= controller %></ControllerStandIn>)
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
         tables(4).Bytes = {1, 0, 0, 0, 2, 0, 0, 0, 3, 0, 0, 0}
-        tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 1, 0, 8, RelayCardType.MULTI_RELAY, 0,
-                            9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 1, 1, 8, RelayCardType.NORMALY_CLOSE, 0,
-                            17, 0, 0, 0, CARD_KIND.ANALOG_OUT_CARD, 2, 1, 2, 4, 0, 0}
+        tables(14).Bytes = {1, 0, 0, 0, CARD_KIND.RELAY_CARD, 0, 0, 0, 8, RelayCardType.MULTI_RELAY, 0,
+                            9, 0, 0, 0, CARD_KIND.RELAY_CARD, 1, 0, 1, 8, RelayCardType.NORMALY_CLOSE, 0,
+                            17, 0, 0, 0, CARD_KIND.ANALOG_OUT_CARD, 2, 0, 2, 4, 0, 0}
         tables(33).Bytes = {3, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 4, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY_OR_ANALOG_OUT,
                             LIGHT, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, LIGHT_DIMMER, 0, 10, 0, OutputDeviceTypeIs.IS_ANALOG_OUT,
                             74, 0, 2, 0, OutputDeviceTypeIs.IS_DEVICE}
@@ -85,11 +86,10 @@ Public Class PlatinumProHouseTests
         Assert.True(m_objControl.SetControllerVersion())
         m_objControl.InitTablePreferencesBasicData()
         ' LoadControllerCommandsData: the section of the shipped file for the type and version.
-        Dim commands As New XElement("CommandsSet")
         With m_objControl.ControllerInfo
-            Utilities.GetControllerCommandsData(commands, .ControllerType, .ControllerVersionMajor, .ControllerVersionMinor, .ControllerVersionRevision, .ControllerMemoryVersion)
+            Utilities.GetControllerCommandsData(m_xmlCommands, .ControllerType, .ControllerVersionMajor, .ControllerVersionMinor, .ControllerVersionRevision, .ControllerMemoryVersion)
         End With
-        m_objControl.CommandsData = commands
+        m_objControl.CommandsData = m_xmlCommands
         m_objControl.CreateMainScreenObject()
         m_objMainScreen = New clsMainScreenParametersManager(modConsts.LanguageFolder & "LanguageMainScreen.CSV", Lang.ENGLISH)
         m_objControl.DefaultMainScreen(m_objMainScreen)
@@ -242,6 +242,24 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Each History table of the menu reads records of the size the shipped file gives it (the
+    ''' stand-in's RecordSize): its layout version and record size there are its structure's.
+    ''' </summary>
+    <Fact>
+    Public Sub EachHistoryTableHasItsRecordLayoutInTheShippedFile()
+        Dim factory As Object = GetType(cControl_PlatinumPro).GetField("m_objTablesFactory", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl)
+        Dim wrong As New List(Of String)
+        For Each key As String In {"Temperature", "Humidity", "CO2", "Water", "Feed", "Feed Conversion", "Mortality", "Heaters", "Radiant Heaters", "Alarms", "Table Of Events", "Scale History", "Power Consumption", "Egg Room", "Egg Belt", "Egg Counter", "Ammonia"}
+            Dim table As SolnoLio.cTable = CType(factory.CreateTable("HISTORY", key), SolnoLio.cTable)
+            m_objControl.InitializeRequestedTableObject(table, key)
+            Dim record As Object = GetType(SolnoLio.cTable).GetField("m_intRecordSize", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(table)
+            Dim size As String = m_xmlCommands.Elements("Command_" & table.TableCmd).<Size>.Value
+            If size <> record.ToString Then wrong.Add(key & ": " & size & " <> " & record.ToString)
+        Next
+        Assert.Empty(wrong)
+    End Sub
+
+    ''' <summary>
     ''' Control / Temperature Curve and Humidity Treatment and the Curve hot key read and convert
     ''' with the sizes of the shipped DB\ControllersCommands.DB (each table's structure).
     ''' </summary>
@@ -281,9 +299,9 @@ Public Class PlatinumProHouseTests
             analog.AddRange(BitConverter.GetBytes(0.0F))
         Next
         tables(125).Bytes = analog.ToArray()
-        ' The conditions (six Singles, four Shorts), then wind direction and the humidities, and the
-        ' record of the house's curtain.
-        Dim natural(100) As Byte
+        ' The conditions (six Singles, four Shorts), then wind direction and the humidities: the
+        ' size the shipped file gives (63); then the record of the house's one curtain (38).
+        Dim natural(CInt(m_xmlCommands.<Command_223>.<Size>.Value) + 38 - 1) As Byte
         BitConverter.GetBytes(180).CopyTo(natural, 32)
         BitConverter.GetBytes(60).CopyTo(natural, 36)
         BitConverter.GetBytes(70).CopyTo(natural, 40)
@@ -353,6 +371,42 @@ Public Class PlatinumProHouseTests
         Assert.Equal("Ventilation Mode", table.Rows(0)(0).ToString)
         Assert.Equal("Natural Ventilation", table.Rows(9)(0).ToString)
         Assert.Equal("No", table.Rows(9)(1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Installation / Relay Layout: the two relay cards of the main box (box 0; the setup names no
+    ''' extension card) show each relay by its channel, the curtain on relay 1 with its normally
+    ''' closed flag (its map record's card type) as the check box's Boolean.
+    ''' </summary>
+    <Fact>
+    Public Sub TheRelayLayoutShowsEachRelayOnItsChannel()
+        Dim table As DataTable = OpenedTable("Relay Layout")
+        Assert.Equal(String.Join(",", Enumerable.Range(1, 16)), String.Join(",", table.Rows.Cast(Of DataRow)().Select(Function(r) r(0))))
+        Assert.DoesNotContain("NONE", table.Rows(0)(1).ToString)
+        Assert.Equal(New Object() {True, False}, {table.Rows(0)(3), table.Rows(8)(3)})
+    End Sub
+
+    ''' <summary>
+    ''' Installation / Analog Sensors on a house with no analog input card: the message, then no
+    ''' table (and no exception opening it).
+    ''' </summary>
+    <Fact>
+    Public Sub ATableOfACardNotInstalledGivesItsMessageOnly()
+        FocusOnTheHouse()
+        Dim shown As Boolean = False
+        Dim closer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
+                                        shown = True
+                                        f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", "Analog Sensors", "Analog Sensors", New List(Of TableGridEventsHandlerDefinition))
+        closer.Stop()
+        Assert.True(shown)
+        Assert.Null(modGlobals.TableObj)
+        Assert.DoesNotContain("NullReference", Errors())
     End Sub
 
     Private Function OpenedTable(key As String) As DataTable
@@ -504,6 +558,24 @@ Public Class PlatinumProHouseTests
         Assert.Equal(1.5F, BitConverter.ToSingle(m_objProgram.StoredBytes(101), 4))
         Assert.InRange(BitConverter.ToSingle(m_objProgram.StoredBytes(WATER_ON_DEMAND), 0), 249.0F, 251.0F)
         Assert.Equal(74 Or (1 << 8) Or (1 << 24), BitConverter.ToInt32(m_objProgram.StoredBytes(WATER_ON_DEMAND), 4))
+    End Sub
+
+    ''' <summary>
+    ''' A house whose water on demand set point names no valve (-1) shows and sends System
+    ''' Parameters; the flush pressure and valve, not edited, go back as read.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemParametersWithNoValveSendsItsUneditedValuesAsRead()
+        Dim bytes As Byte() = BitConverter.GetBytes(1.5F).Concat(BitConverter.GetBytes(-1)).ToArray()
+        m_objProgram.StandIn.Controllers(ID).Tables(WATER_ON_DEMAND).Bytes = bytes.ToArray()
+        FocusOnTheHouse()
+        m_objControl.SetReferenceToRequestedControllerTable("CONTROL", "System Parameters", "System Parameters", New List(Of TableGridEventsHandlerDefinition))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        m_objProgram.FormMember(Of DataTable)("dt_tables").Rows.Cast(Of DataRow)().First(Function(r) r(2).ToString = "Sys_TempCurve_Struct.Offset")(1) = "1.5"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(1.5F, BitConverter.ToSingle(m_objProgram.StoredBytes(101), 4))
+        Assert.Equal(bytes, m_objProgram.StoredBytes(WATER_ON_DEMAND))
     End Sub
 
     ''' <summary>
