@@ -219,6 +219,8 @@ Public Class datagridDisplay
             Dim newCell As DataGridViewCell
             If value Is Nothing Then
                 newCell = New DataGridViewTextBoxCell
+            ElseIf TypeOf value Is DataGridViewCheckBoxCell Then
+                newCell = New FlagCheckBoxCell
             ElseIf TypeOf value Is DataGridViewCell Then
                 newCell = value
             Else
@@ -242,6 +244,20 @@ Public Class datagridDisplay
             End If
         End Set
     End Property
+
+    ''' <summary>
+    ''' A check box whose value reads as a flag: the bound table's column holds text ("True",
+    ''' "False", or a number that is a check when not 0), and Mono's check box draws a check only
+    ''' for a Boolean value, whether set at the replacement or arriving later.
+    ''' </summary>
+    Private Class FlagCheckBoxCell
+        Inherits DataGridViewCheckBoxCell
+        Protected Overrides Function GetValue(ByVal rowIndex As Integer) As Object
+            Dim value As Object = MyBase.GetValue(rowIndex)
+            If TypeOf value Is String AndAlso (IsNumeric(value) OrElse Boolean.TryParse(value, Nothing)) Then Return CBool(value)
+            Return value
+        End Function
+    End Class
 
     Public Sub SetCellPresentation(ByVal rownum As Integer, ByVal colnum As Integer, ByVal value As Object)
         CellPresentation(rownum, colnum) = value
