@@ -284,7 +284,7 @@ Public Class clsSaveAndLoad
         ' from the configuration, not from the farm name passed to the Show methods.
         Try
             m_objSiteElement = New XElement("Site")
-            m_objSiteElement.SetAttributeValue("FarmName", config_set.global_set.CurrentFarmName)
+            m_objSiteElement.SetAttributeValue("FarmName", config_set.global_set.FarmName(config_set.comm_set.conn_type))
             m_objSiteElement.SetAttributeValue("SaveDate", Format(Now, "MM_dd_yy"))
             Return True
 

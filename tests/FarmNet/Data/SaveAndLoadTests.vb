@@ -97,6 +97,7 @@ Public Class SaveAndLoadTests
 
             ' Download: house 1 to "Saved.set" in the folder given.
             Dim folder As String = Path.Combine(Path.GetTempPath(), "farmnet_set_" & Guid.NewGuid().ToString("N"))
+            FarmNet.modGlobals.config_set.global_set(FarmNet.modGlobals.config_set.comm_set.conn_type) = "North"
             CType(program.FormMember(Of Object)("btnDownloadSettings"), ToolStripItem).PerformClick()
             Dim save As Form = ProgramFarm.OpenForm("frmNewSaveSetting")
             Dim houseList As CheckedListBox = CType(save.Controls.Find("clbHouses", True)(0), CheckedListBox)
@@ -108,6 +109,8 @@ Public Class SaveAndLoadTests
             Assert.NotNull(ProgramFarm.WaitFor(Function() If(save.Controls.Find("lblTableInProcess", True)(0).Text = "Done", "", Nothing), 60))
             Dim file As String = Path.Combine(folder, "Saved.set")
             Assert.Contains("<Table TableName=""Feeding"" TableCommand=""17""", IO.File.ReadAllText(file))
+            ' The file names the farm.
+            Assert.Contains("FarmName=""North""", IO.File.ReadAllText(file))
             save.Close()
 
             ' Upload: the file's house 1 into house 2.
