@@ -92,13 +92,13 @@ Friend Class clsCollectExcelFilesManager
     End Function
 
     ''' <summary>
-    ''' When the file does not exist, DataForSaving stays empty and only the collected tables are
-    ''' written. Row 1 of each sheet holds the column names.
+    ''' When the file does not exist or is empty, DataForSaving stays empty and only the collected
+    ''' tables are written. Row 1 of each sheet holds the column names.
     ''' </summary>
     Private Sub LoadDataFromExcel(ByRef CollectResult As cEXCELCollectResult)
         CollectResult.DataForSaving = New DataSet()
 
-        If File.Exists(CollectResult.CollectTargetEXCELFile) Then
+        If File.Exists(CollectResult.CollectTargetEXCELFile) AndAlso FileLen(CollectResult.CollectTargetEXCELFile) > 0 Then
             Try
                 Dim xcelData As SLDocument = New SLDocument(CollectResult.CollectTargetEXCELFile)
                 For Each sheet As String In xcelData.GetSheetNames()

@@ -63,8 +63,9 @@ Public Class clsMail
             MailSenderName = "noreply@mailer.example"
             m_objMailMessage.From = New System.Net.Mail.MailAddress(MailSenderName)
             m_objSMTPClient.Send(m_objMailMessage)
-            m_objMailMessage.Attachments.RemoveAt(0)
-            m_objAttachment.Dispose()
+            ' Each attachment holds its file open until it is disposed (a collect's next save of it failed).
+            m_objMailMessage.Attachments.Dispose()
+            m_objMailMessage.Attachments.Clear()
             m_objAttachment = Nothing
             Return True
         Catch ex As Exception

@@ -8,6 +8,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Globalization;
+using System.IO;
 using System.Linq;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
@@ -165,10 +166,13 @@ namespace SpreadsheetLight
             return true;
         }
 
-        /// <summary>Writes the workbook to a new .xlsx file, replacing any file of that name.</summary>
+        /// <summary>Writes the workbook to a new .xlsx file, replacing any file of that name. The workbook is made
+        /// in memory and written whole; a file another handle holds is refused as it is (Mono's FileMode.Create
+        /// empties the file before its sharing check, which Windows does not).</summary>
         public void SaveAs(string fileName)
         {
-            using (var doc = SpreadsheetDocument.Create(fileName, SpreadsheetDocumentType.Workbook))
+            var stream = new MemoryStream();
+            using (var doc = SpreadsheetDocument.Create(stream, SpreadsheetDocumentType.Workbook))
             {
                 var wbPart = doc.AddWorkbookPart();
                 wbPart.Workbook = new Workbook();
@@ -236,6 +240,11 @@ namespace SpreadsheetLight
                 var stylesPart = wbPart.AddNewPart<WorkbookStylesPart>();
                 stylesPart.Stylesheet = BuildStylesheet(formats);
                 wbPart.Workbook.Save();
+            }
+            using (var file = new FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.None))
+            {
+                stream.WriteTo(file);
+                file.SetLength(stream.Length);
             }
         }
 

@@ -137,6 +137,15 @@ Public Class CollectExcelTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptyWorkbookIsWrittenAgainWholeAndReportedSaved()
+        CreateHouseDB("Daily")
+        File.WriteAllBytes(ExcelFile(), {})
+
+        Assert.Equal("OK", SaveCollect(HistoryTable("Daily", 21.5)))
+        Assert.Equal({"Day", "1"}, ReadWorkbook(Nothing)("Daily").Select(Function(s) s.Split(";"c)(0)).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub SaveFailsWhereTheHouseFolderHoldsNoCollectDB()
         ' The collect DB is looked for in the folder above EXCEL_Files; here there is none.
         Dim strStatus As String = SaveCollect(HistoryTable("Daily", 20))

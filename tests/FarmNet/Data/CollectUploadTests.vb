@@ -53,6 +53,19 @@ Public Class CollectUploadTests
                 Assert.Contains("farmer@example.com", strMail)
                 Assert.Contains("Flock1_0House_1.xlsx", strMail)
                 Assert.Contains("Flock1_0House_2.xlsx", strMail)
+                ' The mail lets go of both workbooks, so that the next collect can save them again.
+                For Each h As Integer In {1, 2}
+                    Dim strBook As String = Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0", "House_" & h, "EXCEL_Files", "Flock1_0House_" & h & ".xlsx")
+                    Assert.NotNull(ProgramFarm.WaitFor(Function()
+                                                           Try
+                                                               Using New FileStream(strBook, FileMode.Open, FileAccess.Write, FileShare.None)
+                                                               End Using
+                                                               Return ""
+                                                           Catch ex As IOException
+                                                               Return Nothing
+                                                           End Try
+                                                       End Function, 10))
+                Next
 
                 Dim dtTags As DataTable = objSensors.Store.Table("Tags")
                 Assert.True(ProgramFarm.WaitFor(Function() If(dtTags.Rows.Count >= 3, "", Nothing), 60) IsNot Nothing, "tags " & farm.Logs())
