@@ -99,7 +99,11 @@ Partial Class clsSite
                         ' While a send is in progress the read is skipped and the state stays
                         ' READ_MAIN_SCREEN_TABLE, so the read is retried on the next pass.
                         If Not m_boolSendToInProcess Then
-                            m_enumMainScreenProcessState = CurrentControllerInMainScreenProcess.Value.ReadAndDisplayMainScreenData()
+                            ' Every house fills the site's one parameters manager, and a main-screen thread
+                            ' started by a later Main Screen can run beside this one: one read at a time.
+                            SyncLock m_objMainScreenParametersManager
+                                m_enumMainScreenProcessState = CurrentControllerInMainScreenProcess.Value.ReadAndDisplayMainScreenData()
+                            End SyncLock
                         End If
                         CurrentControllerInMainScreenProcess.Value.ClearMainScreenReadErrorFromStatusBar(m_enumMainScreenProcessState)
                     Case MainScreenTableReadProcessStates.SEND_IN_PROGRESS
