@@ -45,7 +45,8 @@ Public Class HK_Light_XA
 
     Public Overrides Sub SetRowsAndColsNum()
 
-        m_intTableTotalColumns = NofRelays
+        ' The base's four columns (light, relay, target, current), a row a relay.
+        m_intTableTotalColumns = 4
         m_intTableTotalRows = NofRelays
 
     End Sub
