@@ -1164,7 +1164,9 @@ Public Class frmNewHistoryBrowser
                     TableColumnLanguage.Remove("No")
                 End If
 
-                For i = 0 To TableColumnLanguage.Count - 1
+                ' A table may list a name more than the collected table has columns (the RSW2
+                ' histories name their record index too): the names past its columns are left out.
+                For i = 0 To Math.Min(TableColumnLanguage.Count, m_objDTSelectedTable.Columns.Count) - 1
                     ' An empty entry keeps the column's original name. Renaming to a name that
                     ' already exists throws, which leaves the later columns unrenamed.
                     If Not TableColumnLanguage(i) = "" Then
