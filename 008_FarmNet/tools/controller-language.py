@@ -2,8 +2,9 @@
 """Writes a controller's language file (LanguageFiles/LANGUAGE_*.CSV, tab separated): the menu rows
 clsControllerMenu reads (header: key, the language columns, attributes in columns 26-36; one
 Menu_Item row a menu and a table, English the key the controller class selects by) up to
-END_OF_MENU_ITEMS, then the texts cController.ReadCSV loads: every key the controller's tables ask
-of Language(...), a key built by appending a number with the numbers 0-15."""
+END_OF_MENU_ITEMS, then the texts cController.ReadCSV loads: every key the controller, its tables and
+the classes they use from other parts ask of Language(...) (m_objLanguageControl), a key built by
+appending a number with the numbers 0-15 (or as below), one built from an enum member with each member."""
 import re, glob, os, sys
 # the language columns by their Lang values (1-17): the program selects the ten first and Arabic to
 # Italian (modMain takes ALL as Arabic; clsXML gives French for English)
@@ -12,14 +13,21 @@ LANGS = ["english", "spanish", "polish", "chinese", "hebrew", "russian", "portug
 ATTRS = ["menuid", "parentmenuid", "menulevel", "menuorder", "orderforversion", "orderformode",
          "controllerversion", "controllermode", "iconid", "andup", "controllertype"]
 WIDTH = 37
+OUT = ''
 # the texts written from their callers of keys that would read as the key and a number (texts.tsv)
 TEXTS = {}
 for line in open(os.path.join(os.path.dirname(os.path.abspath(__file__)), 'texts.tsv'), encoding='utf-8'):
     k, e, where = (line.rstrip('\n').split('\t') + ['', ''])[:3]
     if not line.startswith('#') and where in ('', 'controllers'): TEXTS[k] = e
+    # where a file's name: that file's text of the key (the Pro's curve columns are not the 2.23's)
+    if not line.startswith('#') and where.endswith('.CSV'): TEXTS[where, k] = e
 
 def english(k):
+    if (OUT, k) in TEXTS: return TEXTS[OUT, k]
     if k in TEXTS: return TEXTS[k]
+    if k in NAMED: return NAMED[k]
+    # a column header named by its column (SiloEventColumnHeader_EventCode)
+    if re.match(r'\w+ColumnHeader_\w+$', k): return member_words(k.split('ColumnHeader_')[1])
     # 0 is Off / No and 1 On / Yes, whatever the key's word order (DalnoMex ON_OFF, YES_NO); the
     # AC2000's Ac2_Yes_No0 is its Yes (Configuration shows it for an empty house of 1)
     m = re.match(r'.*_(OFF_ON|NO_YES|ON_OFF|YES_NO)(\d+)$', k, re.I)
@@ -61,8 +69,90 @@ def widen(path):
     eol = '\r\n' if '\r\n' in text else '\n'
     open(path, 'w', encoding='utf-8', newline='').write(eol.join(','.join(r) for r in rows) + eol)
 
-def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCollection)', devices=()):
-    rows = []
+ROOT = os.path.join(os.path.dirname(os.path.abspath(__file__)), '..', '..')
+read = lambda f: open(f, encoding='utf-8-sig', errors='replace').read()
+# each part's namespace (its project's RootNamespace) and project-wide Imports (aliases included)
+NS, IMPORTS = {}, {}
+for proj in glob.glob(os.path.join(ROOT, '0*', 'src', '*.vbproj')):
+    part, p = proj.split(os.sep)[-3], read(proj)
+    NS[re.search(r'<RootNamespace>(\w*)', p).group(1)] = part
+    IMPORTS[part] = re.findall(r'<Import Include="([^"]+)"', p)
+def part_of(f):
+    return os.path.relpath(f, ROOT).split(os.sep)[0]
+def blocks(t):
+    # the top-level Class/Structure/Module blocks of a file: [(name, text)]
+    out, depth, start = [], 0, None
+    for m in re.finditer(r'^[ \t]*(?:(?:Public|Friend|Private|Protected|Partial|MustInherit|NotInheritable|Shadows)\s+)*(Class|Structure|Module)\s+(\w+)|^[ \t]*End (?:Class|Structure|Module)\b', t, re.M):
+        if m.group(1):
+            if depth == 0: start = m
+            depth += 1
+        elif depth:
+            depth -= 1
+            if depth == 0: out.append((start.group(2), t[start.start():m.end()]))
+    return out
+TYPES, ENUMS = {}, {}
+for f in glob.glob(os.path.join(ROOT, '0*', 'src', '**', '*.vb'), recursive=True):
+    t, p = read(f), part_of(f)
+    imports = re.findall(r'^Imports\s+([^\n\']+?)\s*$', t, re.M) + IMPORTS.get(p, [])
+    # the table parts' classes (the program's, configuration's and charts' texts are Language.csv's)
+    for name, body in blocks(t) if p[:3] in ('001', '002', '003', '004', '005', '010', '013', '015', '017', '018', '019', '021', '022', '025', '027') else ():
+        TYPES.setdefault((p, name), []).append((body, p, imports, f))
+    for name, body in re.findall(r'\bEnum\s+(\w+)[^\n]*\n(.*?)\n\s*End Enum', t, re.S):
+        ENUMS.setdefault((p, name), re.findall(r'^[ \t]*([A-Za-z]\w*)', re.sub(r"'.*", '', body), re.M))
+
+def used(sources):
+    """The classes of other parts the sources make or inherit (New X, Inherits X; Ns.X or an Imports
+    alias names the part, else the source's own part and the ones it imports), and theirs in turn:
+    their texts are asked of the same language file (the Ralsator and SolnoLio tables a family uses)."""
+    own = {os.path.abspath(f) for f in sources}
+    todo = [(read(f), part_of(f), re.findall(r'^Imports\s+([^\n\']+?)\s*$', read(f), re.M) + IMPORTS.get(part_of(f), []), f) for f in sources]
+    seen, out = set(), []
+    while todo:
+        t, p, imports, _ = todo.pop()
+        alias = dict(re.match(r'(\w+)\s*=\s*([\w.]+)$', i).groups() for i in imports if '=' in i)
+        for q, n in re.findall(r'\b(?:Inherits|New)\s+(?:(\w+)\.)?(\w+)\b', t):
+            q, n = alias[n].rsplit('.', 1) if not q and n in alias and '.' in alias[n] else (q, n)
+            for c in [NS[q]] if q in NS else [p] + [NS[i] for i in imports if i in NS]:
+                if (c, n) in TYPES:
+                    if (c, n) not in seen:
+                        seen.add((c, n))
+                        todo += TYPES[(c, n)]
+                        out += [(c, b) for b, _, _, f in TYPES[(c, n)] if os.path.abspath(f) not in own]
+                    break
+    return out
+
+def member_words(m):
+    # an enum member in plain English: CenterHigh -> Center High, VARIABLE_SPEED_1 -> Variable Speed 1
+    # (an event's _EVNT dropped: the silo events' Event column)
+    s = ' '.join(w.capitalize() if w.isupper() and w.isalpha() else w for w in re.sub(r'_EVNT$', '', m).split('_') if w)
+    return re.sub(r'(?<=[a-z])(?=[A-Z][a-z0-9]|[0-9])|(?<=[A-Z0-9])(?=[A-Z][a-z])', ' ', s).strip()
+
+def enum_of(expr, t, p):
+    # the member names a built key's part gives: CType(x, E).ToString, E.Member.ToString, a name
+    # declared As E .ToString
+    enum = lambda e: ENUMS.get((p, e)) or next((v for (q, n), v in ENUMS.items() if n == e), None)
+    end = r'\.ToString(?:\(\))?\s*(?:\)|&)'
+    m = re.match(r'\s*CType\([^,]+,\s*(?:\w+\.)*(\w+)\)' + end, expr)
+    if m: return enum(m.group(1))
+    m = re.match(r'\s*(?:\w+(?:\([^()]*\))?\.)*?(?:(\w+)\.)?(\w+)(?:\([^()]*\))?' + end, expr)
+    if not m: return None
+    if m.group(1) and m.group(2) in (enum(m.group(1)) or []): return [m.group(2)]
+    d = re.search(r'\b' + m.group(2) + r'\s+As\s+(?:\w+\.)*(\w+)', t)
+    return enum(d.group(1)) if d else None
+
+NAMED = {}
+
+def numbers(k, expr, t, end='', at=None):
+    given = {int(x[len(k):len(x) - len(end)]) for x in (x if isinstance(x, str) else x[1] for x in TEXTS if isinstance(x, str) or x[0] == OUT)
+             if x.startswith(k) and x.endswith(end) and x[len(k):len(x) - len(end)].isdigit()}
+    name = re.match(r'\s*(?:CStr\(|CInt\()?(\w+)\)?\s*(?:\)|&\s*"\w+"\s*\))', expr)
+    # (the last For of that name before the key: its bound, where a number)
+    loop = name and (re.findall(r'\bFor\s+' + name.group(1) + r'(?:\s+As\s+\w+)?\s*=\s*\w+\s+To\s+(\S+)', t[:at]) or [''])[-1]
+    return given | set(range(int(loop) + 1)) if loop and loop.isdigit() else given or range(16)
+
+def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangCollection|m_objLanguageControl)', devices=()):
+    global OUT
+    OUT, rows = os.path.basename(out), []
     head = ['key'] + LANGS + [''] * (26 - 1 - len(LANGS)) + ATTRS
     rows.append(head)
     menuid = 0
@@ -83,12 +173,21 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
     if devices:
         rows += [['START_OF_DEVICE_GROUP']] + [[k] + [english(k)] * 19 for k in devices] + [['END_OF_DEVICE_GROUP']]
     keys = {}
-    for f in sources:
-        t = open(f, encoding='utf-8-sig', errors='replace').read()
-        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_. ]+)"\s*\)', t): keys[k] = None
-        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*[&+]', t):
-            if not k.startswith('Alarm_List_'):
-                for i in range(16): keys[k + str(i)] = None
+    for f in sources + used(sources):
+        p, t = f if isinstance(f, tuple) else (part_of(f), read(f))
+        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([^"\t]+)"\s*\)', t): keys[k] = None
+        for at, k, expr in ((m.start(), *m.groups()) for m in re.finditer(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*[&+]([^\n]*)', t)):
+            # a key ending in an enum member's name (.ToString) takes each member, its text the member's
+            members = enum_of(expr, t, p)
+            for m in members or []:
+                keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
+            if not k.startswith('Alarm_List_') and not members:
+                # the numbers 0-15, or up to the bound of the For loop of the name appended; where
+                # texts.tsv writes the prefix's numbers (the values its caller shows), those; a
+                # literal after the number ends the key ("Ac2_Config_Row" & i & "_Ver3")
+                end = re.match(r'\s*\w+\s*&\s*"(\w+)"\s*\)', expr)
+                end = end.group(1) if end else ''
+                for i in numbers(k, expr, t, end, at): keys[k + str(i) + end] = None
         # the keys of a list of literals whose items are asked for (Language.Item(list.Item(i)))
         for var, body in re.findall(r'\b(\w+)\s+As\s+New\s+List\(Of\s+String\)\(New\s+String\(\)\s*\{(.*?)\}', t, re.S):
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'(?:\.Item)?\(', t):
@@ -96,13 +195,18 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?:Language|LangCo
         # a key built from a name that holds a literal (Dim s_col As String = "..._Col": Language(s_col & i))
         for var, k in re.findall(r'\b(\w+)(?:\s+As\s+String)?\s*=\s*"([A-Za-z0-9_]+)"', t):
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*&', t):
-                for i in range(16): keys[k + str(i)] = None
+                for i in numbers(k, '', t): keys[k + str(i)] = None
         for k in re.findall(r'"(HK_[A-Za-z0-9_]+)"', t): keys[k] = None
+        # a key named by an enum member: a parsed or cast one (Language(CType(x, E).ToString)), each
+        for e in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*(?:\[Enum\]\.Parse\(GetType\(|CType\([^,()]+(?:\([^()]*\))?,\s*)(\w+)\)', t):
+            for m in enum_of('CType(x, %s).ToString)' % e, t, p) or []: keys[m] = None; NAMED.setdefault(m, member_words(m))
         # a key named by an enum member (Language(Vent_Mode.MinimumVent.ToString))
         for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*[A-Z]\w*\.([A-Z]\w*)\.ToString(?:\(\))?\s*\)', t): keys[k] = None
         # the hot key captions the controller lists (m_listStrHotHeysCaptionKeys)
         for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"(\w+)"\)', t): keys[k] = None
     for k in extra: keys[k] = None
+    # the keys texts.tsv writes for this file (built in parts the scan does not follow: PPE_Min_Max0_1)
+    for k in [x[1] for x in TEXTS if isinstance(x, tuple) and x[0] == OUT]: keys[k] = None
     for k in sorted(keys):
         rows.append([k] + [english(k)] * 19)
     open(out, 'w', encoding='utf-8').write('\n'.join('\t'.join(r) for r in rows) + '\n')
@@ -172,10 +276,12 @@ if __name__ == '__main__':
     relays = enum_names(os.path.join(ral, 'modConsts.vb'), 'Relays')
     extra = ['RelayCode_' + r for r in relays] + ['RelayCode_AS_RELAY_%d' % i for i in range(1, 49)]
     extra += ['RelayCode_NATURAL', 'RelayCode_TUNNEL', 'RelayCode_SET_TEMPERATURE']
+    # and the 4.0x controllers' relay names (cControl_403-409's GetRelayLanguageString: their modConsts.Relays)
+    extra += ['RelayCode_' + r for p in ('015_Controller403Tables', '001_Controller405Tables', '002_Controller406Tables', '003_Controller408Tables',
+              '004_Controller409Tables') for r in enum_names(os.path.join(root, p, 'src', 'modConsts.vb'), 'Relays')]
     extra += ['AnalogSensor_' + n for n in enum_names(os.path.join(ral, 'modConsts.vb'), 'AnalogSensorsCodes')]
     extra += ['DigitalSensorsCodes_' + n for n in enum_names(os.path.join(ral, 'modConsts.vb'), 'DigitalSensorsCodes')]
     extra += ['PP_Extension_Msg0', 'PP_Extension_Msg1']
-    extra += ['HouseDimention_' + n for n in enum_names(os.path.join(root, '024_DalnoMex', 'src', 'Generic_Types.vb'), 'HouseDimention')]
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language223.CSV'), [
         ('Control', case_keys(c3, 'ControlMenuTables')),
         ('Device', case_keys(c3, 'DeviceMenuTables')),

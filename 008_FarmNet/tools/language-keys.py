@@ -163,10 +163,11 @@ candidates = {}
 for f, text in sources.items():
     # <control>.<Text|ToolTipText> = Language("KEY"): the key's English is the designer's text (the
     # text most of the key's controls carry).
-    for ctl, prop, key in re.findall(r'(\w+)\.(Text|ToolTipText) = (?:CStr\()?Language(?:\.Item)?\("([^"]+)"\)\)?\s*$', text, re.M):
-        if key in texts or ctl == 'Me':
-            continue
+    for ctl, prop, key, more in re.findall(r'(\w+)\.(Text|ToolTipText) = (?:CStr\()?Language(?:\.Item)?\("([^"]+)"\)\)?(\.ToString[^\n]*)?\s*$', text, re.M):
         value = designer.get((form(f), ctl, prop), '')
+        # (a text the caller edits, .ToString.Replace(...): the designer's own text only)
+        if key in texts or ctl == 'Me' or more and not value:
+            continue
         # A designer default ("ToolStripButton3", "Label3") or the control's own name as its text
         # ("lblFTPAddress") or another control's name ("lblPortNumber") says nothing: the control's name does.
         if value in ('', ctl) or re.match(r'^(ToolStrip\w*|Label|Button|CheckBox|GroupBox)\d+$|^(btn|lbl|chk|cmd|txt|grp|frm|opt|mnu)[A-Z]\w*$', value):
@@ -175,6 +176,14 @@ for f, text in sources.items():
             value = re.sub(r'(?<=[a-z])(?=[A-Z])|(?<=[A-Z])(?=[A-Z][a-z])', ' ', name).replace('_', ' ').strip()
         candidates.setdefault(key, []).append(value.replace('&&', '&').replace('&', ''))
 texts.update((k, max(v, key=v.count)) for k, v in candidates.items())
+# A table the program hands its own collection (If TypeOf TableObj Is AlarmReset Then
+# TableObj.LangCollection = Language): the literal keys of that class in the parts the file imports.
+for f, text in sources.items():
+    for obj, cls in re.findall(r'TypeOf (\w+) Is (\w+) Then\s*\n\s*\1\.LangCollection = Language\b', text):
+        for ns in re.findall(r'^Imports (\w+)\s*$', text, re.M):
+            for g in glob.glob(os.path.join(src, '..', '..', '0*_' + ns, 'src', '*.vb')):
+                for body in re.findall(r'^Public Class ' + cls + r'\b(.*?)^End Class', parts.get(g, ''), re.M | re.S):
+                    keys['Language'].update(re.findall(r'\bLanguage(?:\.Item)?\(\s*"([^"]+)"\s*\)', body))
 # The sensors server's answers: Language("COMMON_WCF_" & error code name) (frmSensorsDBServiceRegister).
 codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsSensorDBManager.8.vb'), encoding='utf-8-sig').read()
 keys['Language'].update('COMMON_WCF_' + c for c in re.findall(r'^\s*(Err_\w+) = -', codes, re.M))
