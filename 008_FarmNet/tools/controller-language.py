@@ -27,7 +27,7 @@ def english(k):
     if k in TEXTS: return TEXTS[k]
     if k in NAMED: return NAMED[k]
     # a column header named by its column (SiloEventColumnHeader_EventCode)
-    if re.match(r'\w+ColumnHeader_\w+$', k): return member_words(k.split('ColumnHeader_')[1])
+    if re.match(r'\w+ColumnHeader_[A-Za-z]\w*$', k): return member_words(k.split('ColumnHeader_')[1])
     # 0 is Off / No and 1 On / Yes, whatever the key's word order (DalnoMex ON_OFF, YES_NO); the
     # AC2000's Ac2_Yes_No0 is its Yes (Configuration shows it for an empty house of 1)
     m = re.match(r'.*_(OFF_ON|NO_YES|ON_OFF|YES_NO)(\d+)$', k, re.I)
@@ -179,6 +179,9 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
         for at, k, expr in ((m.start(), *m.groups()) for m in re.finditer(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*[&+]([^\n]*)', t)):
             # a key ending in an enum member's name (.ToString) takes each member, its text the member's
             members = enum_of(expr, t, p)
+            # or an item of a list of literals (m_strListDBTableColumnsNames.AddRange({...}): the column names)
+            lst = re.match(r'\s*(\w+)\(\w+\)\)', expr)
+            members = members or lst and [x for b in re.findall(r'\b' + lst.group(1) + r'\.AddRange\(\s*\{(.*?)\}', t, re.S) for x in re.findall(r'"(\w+)"', b)] or None
             for m in members or []:
                 keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
             if not k.startswith('Alarm_List_') and not members:
