@@ -124,7 +124,9 @@ def used(sources):
 def member_words(m):
     # an enum member in plain English: CenterHigh -> Center High, VARIABLE_SPEED_1 -> Variable Speed 1
     # (an event's _EVNT dropped: the silo events' Event column)
-    s = ' '.join(w.capitalize() if w.isupper() and w.isalpha() else w for w in re.sub(r'_EVNT$', '', m).split('_') if w)
+    # (an all-capitals word capitalized, its number apart: FAN7 -> Fan 7; two letters kept but for a word: AO, Of)
+    s = ' '.join(re.sub(r'^([A-Z]{3,}|OF|IS|AT|TO|IN|ON|OR|BY|NO|UP|IF|AS|AN)(\d*)$', lambda x: x.group(1).capitalize() + ' ' + x.group(2), w).strip()
+                 for w in re.sub(r'_EVNT$', '', m).split('_') if w)
     return re.sub(r'(?<=[a-z])(?=[A-Z][a-z0-9]|[0-9])|(?<=[A-Z0-9])(?=[A-Z][a-z])', ' ', s).strip()
 
 def enum_of(expr, t, p):
