@@ -20,7 +20,6 @@ Public Enum RelayTestStaus As Integer
     Success = READ_OK
     Lable_Updated = READ_OK
     Show = READ_OK
-    LoadedAndNotTransmitted = READ_OK
     timerRelayTestTick_finished = READ_OK
     ReadingRelaysTestDataFailed = READ_FAILED
     NoData = READ_FAILED
@@ -30,4 +29,5 @@ Public Enum RelayTestStaus As Integer
     Retry = READ_TABLE
     Read = READ_TABLE
     Wiat_To_Do_Get_Table = READ_TABLE
+    LoadedAndNotTransmitted = READ_TABLE
 End Enum

@@ -136,12 +136,14 @@ Partial Public MustInherit Class cTable
 				Return True
 			End If
 			Dim objMessageAssembly As Object = m_objTableInitSet.CommunicationMessageAssembly
-			For Each objBlock As Object In BlocksOf(objMessageAssembly, TableSize)
+			Dim objBlocks As Object = BlocksOf(objMessageAssembly, TableSize)
+			For Each objBlock As Object In objBlocks
 				Dim bytBlock(objBlock.BlockSize - 1) As Byte
 				Array.Copy(buffer, 1 + objBlock.BlockOffset, bytBlock, 0, objBlock.BlockSize)
 				If Not objMessageAssembly.ProtocolObj.TransmitMessage(bytBlock, Primary, TableCommand, CUShort(objBlock.BlockSize), Offset + objBlock.BlockOffset, CByte(TableVersion)) Then Return False
 			Next
-			Return True
+			' A table with no size writes nothing: that is no send.
+			Return objBlocks.Length > 0
 		Catch ex As Exception
 			WriteErrorToFile("cTable", "TransmitData", Primary, TableCommand, ex.ToString)
 			Return False
