@@ -94,7 +94,7 @@ Public Class LevelsOfVentilation
 	End Sub
 
 	Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
-		Const datalen As Integer = 17
+		Dim datalen As Integer = 17
 
 		Dim LevelDiffTemperature As Single
 		If data_direction = DataDirection.FromControllerToScreen Then
