@@ -1,0 +1,119 @@
+Imports System.IO
+Imports System.Reflection
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' Every table a 2.82 house opens from its Setting menu (Language282.CSV, as the house builds its
+''' menu) and from its Hot Keys list finds its size and layout in the shipped ControllersCommands.DB.
+''' </summary>
+<Collection("WinForms")>
+Public Class MenuTablesSizes282Tests
+    Implements IDisposable
+
+    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "m282_" & Guid.NewGuid().ToString("N")) & "\"
+    Private ReadOnly m_frmMain As Form
+
+    Public Sub New()
+        modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
+        modConsts.SettingFolder = m_strFolder & "Setting\"
+        modConsts.DBFolder = m_strFolder & "DB\"
+        modConsts.LogsFolder = m_strFolder & "Logs\"
+        Directory.CreateDirectory(modConsts.SettingFolder)
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        For Each strDir As String In {"LanguageFiles", "DB", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
+            Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
+            For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
+                File.Copy(strFile, Path.Combine(m_strFolder, strDir, Path.GetFileName(strFile)))
+            Next
+        Next
+        m_frmMain = CType(Activator.CreateInstance(GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")), Form)
+        m_frmMain.Show()
+        modConsts.SkinFolder = m_strFolder & "Skins"
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
+        m_frmMain.Dispose()
+        Try
+            Directory.Delete(m_strFolder, True)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>The table and the tables it reads with (its related tables, and theirs).</summary>
+    Private Shared Sub AddWithRelated(table As SolnoLio.cTable, tables As List(Of SolnoLio.cTable))
+        If table Is Nothing OrElse tables.Contains(table) Then Return
+        tables.Add(table)
+        If table.RelatedObjects IsNot Nothing Then
+            For Each related As Object In table.RelatedObjects
+                If TypeOf related Is SolnoLio.cTable Then AddWithRelated(CType(related, SolnoLio.cTable), tables)
+            Next
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub EveryMenuAndHotKeyTableHasItsSize()
+        ' The house as the site loads a 2.82.5: its version, the commands set of the shipped DB, its language.
+        Dim control As New FarmNet.cControl2_82(Nothing)
+        control.ControlType = ControllerType.Platinum3_082_AC2000CO2
+        control.CtrlVerMajor = 2
+        control.CtrlVerMinor = 82
+        control.CtrlVerRevision = 5
+        control.InitTablePreferencesBasicData()
+        Dim commands As XElement = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        control.CommandsData = commands
+        control.LoadControlLanguageFromCSV()
+        control.InitiateTablePreferences()
+        control.InitControlerSpecailMembers()
+        Assert.True(control.BuildMenu())
+        Dim menus As SolnoLio.clsControllerMenu = CType(GetType(FarmNet.cController).GetField("m_objControllerMenus", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(control), SolnoLio.clsControllerMenu)
+        ' The menus SetReferenceToRequestedControllerTable hands a key to (History reads by records: its tables size them).
+        Dim creators As New Dictionary(Of String, String) From {{"CONTROL", "ControlMenuTables"}, {"DEVICE", "DeviceMenuTables"}, {"MANAGEMENT", "ManageMenuTables"},
+            {"SCALE", "ScaleMenuTables"}, {"TEST", "TestMenuTables"}, {"SERVICE", "ServiceMenuTables"}, {"INSTALLATION", "InstallMenuTables"}}
+        Dim clearRelated As MethodInfo = GetType(FarmNet.cController).GetMethod("ClearTableRelatedObjectsList", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim missing As New List(Of String)
+        Dim opened As Integer = 0
+        For i As Integer = 0 To menus.NumberOfMenuItems("Main Menu") - 1
+            Dim menu As String = menus.MainMenuItemKey(CByte(i))
+            If Not creators.ContainsKey(menu.ToUpper) Then Continue For
+            For j As Integer = 0 To menus.NumberOfMenuItems(menu) - 1
+                Dim key As String = menus.MenuItemKey(menu, CByte(j))
+                FarmNet.modGlobals.TableObj = Nothing
+                FarmNet.modGlobals.g_objRelaysTest = Nothing
+                clearRelated.Invoke(control, Nothing)
+                GetType(FarmNet.cControl2_82).GetMethod(creators(menu.ToUpper), BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {key})
+                Dim tables As New List(Of SolnoLio.cTable)
+                If FarmNet.modGlobals.TableObj IsNot Nothing Then
+                    control.InitializeRequestedTableObject(FarmNet.modGlobals.TableObj, key)
+                    AddWithRelated(FarmNet.modGlobals.TableObj, tables)
+                ElseIf FarmNet.modGlobals.g_objRelaysTest IsNot Nothing Then
+                    ' Test > Switches And Relays: the relay test.
+                    FarmNet.modGlobals.ApplicationTimersClassObj.relaysTableTimer.Stop()
+                    control.CloseRelayTestForm()
+                    AddWithRelated(CType(FarmNet.modGlobals.g_objRelaysTest, SolnoLio.cTable), tables)
+                End If
+                Assert.True(tables.Count > 0, menu & " > " & key & " opens no table")
+                opened += 1
+                ' A table of command 0 reads nothing itself (its related tables do).
+                For Each table As SolnoLio.cTable In tables.Where(Function(t) t.TableCmd <> 0)
+                    If commands.Element("Command_" & table.TableCmd) Is Nothing Then missing.Add(menu & " > " & key & ": " & table.GetType.Name & " " & table.TableCmd)
+                Next
+            Next
+        Next
+        Assert.True(opened > 60, opened & " items")
+        ' The hot keys list.
+        Dim hotKeys = CType(GetType(FarmNet.cController).GetField("m_listStrHotHeysCaptionKeys", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(control), SortedList(Of Integer, String))
+        For Each hotKey As Byte In hotKeys.Keys
+            Dim args As Object() = {hotKey, Nothing}
+            GetType(FarmNet.cControl2_82).GetMethod("CreateRequestedHotKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, args)
+            Dim tables As New List(Of SolnoLio.cTable)
+            AddWithRelated(CType(args(1), SolnoLio.cTable), tables)
+            For Each table As SolnoLio.cTable In tables.Where(Function(t) t.TableCmd <> 0)
+                If commands.Element("Command_" & table.TableCmd) Is Nothing Then missing.Add("Hot key " & hotKey & ": " & table.GetType.Name & " " & table.TableCmd)
+            Next
+        Next
+        Assert.True(missing.Count = 0, String.Join(vbLf, missing.Distinct()))
+    End Sub
+
+End Class
