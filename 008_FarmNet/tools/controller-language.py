@@ -49,6 +49,18 @@ def enum_names(f, name):
     body = re.search(r'Enum\s+' + name + r'\b.*?\n(.*?)\n\s*End Enum', t, re.S).group(1)
     return [m for m in re.findall(r"^\s*(\w+)", re.sub(r"'.*", '', body), re.M)]
 
+def enum_values(f, name):
+    # each value of an enum with the first member that has it (a member takes its given value, a
+    # sum of members and the file's Const numbers, or the last plus one)
+    t = open(f, encoding='utf-8-sig', errors='replace').read()
+    known = {k: int(v) for k, v in re.findall(r'\bConst\s+(\w+)\s+As\s+\w+\s*=\s*(\d+)', t)}
+    body = re.search(r'Enum\s+' + name + r'\b.*?\n(.*?)\n\s*End Enum', t, re.S).group(1)
+    values, last = {}, -1
+    for m, v in re.findall(r'^\s*(\w+)(?:\s*=\s*([^\n]+))?', re.sub(r"'.*", '', body), re.M):
+        last = known[m] = eval(re.sub(r'\b[A-Za-z_]\w*\b', lambda x: str(known[x.group(0)]), v)) if v.strip() else last + 1
+        values.setdefault(last, m)
+    return values
+
 def case_keys(f, sub):
     # the table keys a menu method selects by (its Case "..." labels), in order
     t = open(f, encoding='utf-8-sig', errors='replace').read()
@@ -252,6 +264,10 @@ if __name__ == '__main__':
     # names.
     rfs6 = os.path.join(fn, 'cControl_RFS6.vb')
     p282 = os.path.join(fn, 'cControl2_82.vb')
+    # the relay test names a relay by its code (RelaysTest.RelayName: PPE_Relay_Test and the code):
+    # the name of the relay of that code
+    relays282 = enum_values(os.path.join(root, '022_Belrirel', 'src', 'modConsts.vb'), 'Relays')
+    for v, m in relays282.items(): NAMED['PPE_Relay_Test%d' % v] = english('RelayCode_' + m)
     write(os.path.join(here, '..', 'src', 'LanguageFiles', 'Language282.CSV'), [
         ('Control', case_keys(rfs6, 'ControlMenuTables')),
         ('Management', case_keys(rfs6, 'ManagmentMenuTables')),
@@ -269,7 +285,7 @@ if __name__ == '__main__':
        # the relay names cControl2_82.GetRelayLanguageString asks for: a Belrirel.modConsts.Relays
        # member's, or AS_RELAY_1 to 40 (codes 146-185)
        ['RelayCode_' + r for r in enum_names(os.path.join(root, '022_Belrirel', 'src', 'modConsts.vb'), 'Relays')] +
-       ['RelayCode_AS_RELAY_%d' % i for i in range(1, 41)],
+       ['RelayCode_AS_RELAY_%d' % i for i in range(1, 41)] + ['PPE_Relay_Test%d' % v for v in relays282],
        ctype='5', words=anywords)
 
     # Language223.CSV: the Platinum 2.23 family (and the 4.0x/4.09/Pigs classes built on cControl2_23):
