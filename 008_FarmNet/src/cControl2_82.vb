@@ -1098,6 +1098,12 @@ Public Class cControl2_82
                 Case "INSTALLATION"
                     InstallMenuTables(RequestedTableKey)
             End Select
+            ' The relay test opens its own window, and a table refused with a message (Static
+            ' Pressure in inches of water) opens nothing: no table takes the screen.
+            If TableObj Is Nothing Then
+                g_frmMainForm.ClearSettingTablesTabPage()
+                Exit Sub
+            End If
             InitializeRequestedTableObject(TableObj, RequestedTableLangaugeName)
 
             TableObj.RegisterForGridEvents(GridEventsRequest)
