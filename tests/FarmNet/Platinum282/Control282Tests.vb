@@ -68,6 +68,7 @@ Public Class Control282Tests
                     <Table Command="132" Size="24"/>
                     <Table Command="60" Size="82"/>
                     <Table Command="65" Size="80"/>
+                    <Table Command="21" Size="8"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -265,6 +266,40 @@ Public Class Control282Tests
             FarmNet.modGlobals.ApplicationTimersClassObj.m_timerRefreshTables.Stop()
             Pumped(Function() FarmNet.modGlobals.testTablesThread Is Nothing OrElse Not FarmNet.modGlobals.testTablesThread.IsAlive)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Test > Switches And Relays as the menu opens it, with the shipped DB and language: the relay
+    ''' test reads the relays' names and states, and follows a state the controller changes.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayTestShowsAndFollowsTheRelays()
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
+        File.Copy(Path.Combine(strProgram, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        ' Relay 1 (its layout record's first byte) is the first heater, on the first card, closed.
+        tables(60).Bytes(2) = Belrirel.modConsts.Relays.HEAT1
+        tables(21).Bytes(0) = RelayCardType.BIPOLAR_TYPE1
+        tables(MAIN_SCREEN).Bytes(33) = RelayStatus.CLOSED
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+
+        control.SetReferenceToRequestedControllerTable("TEST", "Switches And Relays", "Switches And Relays", New List(Of TableGridEventsHandlerDefinition))
+        Dim card As Control = Nothing
+        Assert.True(Pumped(Function()
+                               Dim relays As Form = Application.OpenForms.OfType(Of FarmNet.frmRelays)().FirstOrDefault()
+                               If relays Is Nothing OrElse Not relays.Visible Then Return False
+                               card = relays.Controls("MainPanel").Controls("GroupBox1")
+                               Return card.Controls("lblName1").Text = "HEAT1"
+                           End Function), "status " & control.RelayTestStatus.ToString)
+        Assert.True(card.Controls("PB1").Visible)
+        ' The relay's state is no more known: its picture goes.
+        tables(MAIN_SCREEN).Bytes(33) = RelayStatus.NOT_EXIST
+        Assert.True(Pumped(Function() Not card.Controls("PB1").Visible))
+        control.CloseRelayTestForm()
     End Sub
 
     ''' <summary>
