@@ -1,0 +1,67 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' Every table that a 4.0x house's menus (Language223.CSV, as BuildMenu reads it for the version)
+''' and its hot-key list open has its size and layout in ControllersCommands.DB for that version:
+''' each item is opened as the tables menu opens it (SetReferenceToRequestedControllerTable, until
+''' its read ends), each hot key as the Hot Keys list makes it (CreateHotKey). A table the DB does
+''' not give reads 0 bytes and opens empty.
+''' </summary>
+<Collection("WinForms")>
+Public Class MenuTablesSizes40xTests
+    Inherits PlatinumHouseRun
+
+    <Theory>
+    <InlineData(3)>
+    <InlineData(5)>
+    <InlineData(6)>
+    <InlineData(8)>
+    <InlineData(9)>
+    Public Sub EveryTableTheMenusAndHotKeysOpenHasItsSize(minor As Integer)
+        Start(ControllerType.Classic_Platinum_23, {4, minor, 1})
+        Dim commands As XElement = CType(GetType(FarmNet.cController).GetField("m_objControllerCommandsData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Control), XElement)
+        Dim missing As New List(Of String)
+        Dim check As Action(Of String, Object) = Sub(item, table)
+                                                     ' System Parameters reads none of its own: it reads and sends its Sys_ tables.
+                                                     If TypeOf table Is Controller_403_Tables.SystemParameters Then Return
+                                                     If commands.Element("Command_" & CInt(table.TableCmd)) Is Nothing Then missing.Add(item & ": " & table.GetType().FullName & " " & CInt(table.TableCmd))
+                                                 End Sub
+        Dim related As FieldInfo = GetType(FarmNet.cController).GetField("_TableRelatedObjectList", BindingFlags.Instance Or BindingFlags.NonPublic)
+        ' A table refused for the house's layout says so in a message box: closed, as a user would.
+        Dim closer As New Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
+                                        f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        For intMain As Integer = 0 To Control.NumberOfMainMenuItems - 1
+            Dim menu As String = Control.MainMenuItemKey(CByte(intMain))
+            ' The history tables are read record by record by the history manager, not by a size.
+            If menu.ToUpper = "HISTORY" Then Continue For
+            For intItem As Integer = 0 To Control.NumberOfMenuItems(menu) - 1
+                Dim key As String = Control.MenuItemKey(menu, CByte(intItem))
+                FarmNet.modGlobals.TableObj = Nothing
+                Control.SetReferenceToRequestedControllerTable(menu, key, key, New List(Of TableGridEventsHandlerDefinition))
+                RunUntil(Function() Not FarmNet.modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+                If FarmNet.modGlobals.TableObj Is Nothing Then Continue For
+                check(menu & "/" & key, FarmNet.modGlobals.TableObj)
+                For Each table As Object In CType(related.GetValue(Control), List(Of Object))
+                    check(menu & "/" & key & " (related)", table)
+                Next
+            Next
+        Next
+        closer.Stop()
+        FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
+        Dim hotKeys As IList(Of Integer) = CType(GetType(FarmNet.cController).GetField("m_listStrHotHeysCaptionKeys", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Control), SortedList(Of Integer, String)).Keys
+        For Each key As Integer In hotKeys.ToList()
+            Dim table As Object = Control.CreateHotKey(CByte(key), Sub(data) Return, Sub(data) Return, Sub(data) Return)
+            check("hot key " & key, table)
+            Control.RemoveHotKeyTable(table.ToString, CONTROLLER_ID, CByte(key))
+        Next
+        Assert.True(missing.Count = 0, "4." & minor.ToString("00") & " tables without a size: " & String.Join("; ", missing.Distinct()))
+    End Sub
+End Class
