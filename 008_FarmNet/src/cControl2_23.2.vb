@@ -157,8 +157,9 @@ Partial Public Class cControl2_23
             End If
         Next
 
-        ' The list is cleared before filling, so repeated reads do not duplicate slots.
-        m_objTablesConfigurator.EmergencyCardSlotLocation.Clear()
+        ' A new list before filling (the configurator has none until then), so repeated reads do
+        ' not duplicate slots.
+        m_objTablesConfigurator.EmergencyCardSlotLocation = New List(Of Integer)
 
         ' Slot numbers are one above the card index. Card 6 gives slot 7, and card 7 gives slot 8.
         If structRelaysCard.RelayCard(6) Then m_objTablesConfigurator.EmergencyCardSlotLocation.Add(7)

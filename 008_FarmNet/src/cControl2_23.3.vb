@@ -58,6 +58,13 @@ Partial Public Class cControl2_23
                     InstallMenuTables(RequestedTableKey)
             End Select
 
+            ' A table the menu refused (its message shown) is not opened; the screen keeps no
+            ' other table in its place.
+            If TableObj Is Nothing Then
+                g_frmMainForm.ClearSettingTablesTabPage()
+                Exit Sub
+            End If
+
             InitializeRequestedTableObject(TableObj, RequestedTableLangaugeName)
 
             TableObj.RegisterForGridEvents(GridEventsRequest)

@@ -1,0 +1,87 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DalnoMex
+Imports Xunit
+
+''' <summary>
+''' Every table that a 2.23 house's Setting menu (Language223.CSV, as BuildMenu reads it for the
+''' house) and its hot-key list open has its size and layout version in the commands set the site
+''' hands the house from DB\ControllersCommands.DB: each item goes through the controller's own menu
+''' method (as SetReferenceToRequestedControllerTable routes it) and InitializeRequestedTableObject,
+''' each hot key through CreateRequestedHotKey, in each vent mode and on either side of firmware 3.01.
+''' </summary>
+<Collection("WinForms")>
+Public Class MenuTablesSizes223Tests
+    Inherits PlatinumHouseRun
+
+    <Fact>
+    Public Sub EveryTableOfTheMenuAndTheHotKeysHasItsSize()
+        Start(ControllerType.Classic_Platinum_23, {3, 23, 1})
+        Assert.Equal("cControl2_23", Control.GetType().Name)
+        Dim missing As List(Of String) = MenuTablesWalk.TablesWithoutSize(Control, {0, 1, 2, 3, 4, 5})
+        Assert.True(missing.Count = 0, String.Join(Environment.NewLine, missing))
+    End Sub
+
+End Class
+
+''' <summary>
+''' Walks a 2.23-family house's menu and hot keys, as the program opens them, and names each table
+''' whose command the house's commands set does not hold.
+''' </summary>
+Friend Module MenuTablesWalk
+
+    Private ReadOnly MenuMethods As New Dictionary(Of String, String) From {
+        {"CONTROL", "ControlMenuTables"}, {"DEVICE", "DeviceMenuTables"}, {"MANAGEMENT", "ManageMenuTables"},
+        {"SCALE", "ScaleMenuTables"}, {"TEST", "TestMenuTables"}, {"SERVICE", "ServiceMenuTables"},
+        {"INSTALLATION", "InstallMenuTables"}}
+    Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+
+    Public Function TablesWithoutSize(control As FarmNet.cController, hotKeys As Byte()) As List(Of String)
+        Dim missing As New SortedSet(Of String)
+        Dim field = Function(name As String) GetType(FarmNet.cController).Assembly.GetTypes().Select(Function(c) c.GetField(name, ANY)).First(Function(f) f IsNot Nothing)
+        Dim commands As XElement = CType(field("m_objControllerCommandsData").GetValue(control), XElement)
+        Dim configurator As SolnoLio.TablesPreferencesInitiator = CType(field("m_objTablesConfigurator").GetValue(control), SolnoLio.TablesPreferencesInitiator)
+        ' A plain cEmptyTable is a command with no bytes (Bird Inventory's add); command 0 is a
+        ' display of other tables, 1 the version table that the site reads by itself.
+        Dim check = Sub(item As String, table As SolnoLio.cTable)
+                        For Each t In {CObj(table)}.Concat(If(table.RelatedObjects, New List(Of Object)))
+                            If t.GetType() IsNot GetType(SolnoLio.cEmptyTable) AndAlso t.TableCmd > 1 AndAlso commands.Element(CStr("Command_" & t.TableCmd)) Is Nothing Then missing.Add(item & ": " & t.GetType().FullName & " " & t.TableCmd)
+                        Next
+                    End Sub
+        configurator.EmergencyCardSlotLocation = New List(Of Integer) From {1}
+        field("m_boolVentAndCurtainTableCanOpen").SetValue(control, True)
+        ' A refused table's message is closed as the user closes it.
+        Using closer As New Timer With {.Interval = 50}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+            closer.Start()
+            For Each mode In {VentMode.PRECISION, VentMode.STANDARD, VentMode.Relay}
+                For Each from301 In {False, True}
+                    field("m_enumVentMode").SetValue(control, mode)
+                    field("m_boolControllerVersion301AndUp").SetValue(control, from301)
+                    For i As Byte = 0 To CByte(control.NumberOfMainMenuItems - 1)
+                        Dim menu As String = control.MainMenuItemKey(i)
+                        If Not MenuMethods.ContainsKey(menu.ToUpper) Then Continue For
+                        For j As Byte = 0 To CByte(control.NumberOfMenuItems(menu) - 1)
+                            Dim key As String = control.MenuItemKey(menu, j)
+                            ' These two open the relay test window, not a table.
+                            If key = "Switches And Relays" OrElse key = "Relays Extension" Then Continue For
+                            FarmNet.modGlobals.TableObj = Nothing
+                            control.GetType().GetMethod("ClearTableRelatedObjectsList", ANY).Invoke(control, Nothing)
+                            control.GetType().GetMethod(MenuMethods(menu.ToUpper), ANY).Invoke(control, {key})
+                            If FarmNet.modGlobals.TableObj Is Nothing Then Continue For
+                            control.InitializeRequestedTableObject(FarmNet.modGlobals.TableObj, key)
+                            check(menu & " / " & key, FarmNet.modGlobals.TableObj)
+                        Next
+                    Next
+                    For Each hotKey As Byte In hotKeys
+                        Dim args As Object() = {hotKey, Nothing}
+                        control.GetType().GetMethod("CreateRequestedHotKey", ANY).Invoke(control, args)
+                        check("hot key " & hotKey, CType(args(1), SolnoLio.cTable))
+                    Next
+                Next
+            Next
+        End Using
+        Return missing.ToList()
+    End Function
+
+End Module
