@@ -312,7 +312,7 @@ Public Class ScaleHistory
         ' a record count on entry. On the first pass, when _BytesToRead is 0, the recalculation
         ' below resets _Offset to 0 anyway.
         _Offset = _Offset * struct_size
-        For scale_device = Sexed_Devices.Scale_1 To Sexed_Devices.Scale_2
+        For scale_device = Sexed_Devices.Scale_1 To Sexed_Devices.Average
             If _BytesToRead = 0 Then
                 ' With zero records in the database, _Offset comes out negative and is reset to 0.
                 ' Each device then reads one 800-byte block, or only m_intGrowthDay * struct_size
@@ -328,7 +328,7 @@ Public Class ScaleHistory
                 Return False
             End If
             ' Each device owns one 800-byte block in the controller buffer. After Scale_2, two
-            ' more blocks are skipped, so a second pass would start past a four-block stride.
+            ' more blocks are skipped: the average is the fifth block.
             _Offset += DEVICE_SIZE_IN_BUFFER
             If scale_device = Sexed_Devices.Scale_2 Then
                 _Offset += 2 * DEVICE_SIZE_IN_BUFFER
@@ -350,7 +350,7 @@ Public Class ScaleHistory
         Dim scale_device As Sexed_Devices
         Dim dummy As New ScaleHistory_Struct
 
-        For scale_device = Sexed_Devices.Scale_1 To Sexed_Devices.Scale_2
+        For scale_device = Sexed_Devices.Scale_1 To Sexed_Devices.Average
             Dim tmp_buf() As Byte = _scaleSexedHistoryData.GetItemBuffer(scale_device)
             offset = 1
             ' One record per struct_size bytes. The field order C_V, Unif, Count, S_D, Weight must

@@ -452,4 +452,31 @@ Public Class Control282Tests
         window.Close()
     End Sub
 
+    ''' <summary>
+    ''' Scale > Feed Conversion as the menu opens it, with the shipped DB's sizes, on a sexed scale: a
+    ''' day's average weight (the fifth block of scale history 97), its feed (86) over its birds (89).
+    ''' </summary>
+    <Fact>
+    Public Sub FeedConversionShowsTheAverageWeights()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        For Each size As Integer() In {({97, 4000}), ({133, 5}), ({86, 960}), ({89, 2880})}
+            tables(size(0)) = New ControllerStandIn.Table With {.Command = size(0), .Bytes = New Byte(size(1) - 1) {}}
+        Next
+        BitConverter.GetBytes(2.5F).CopyTo(tables(97).Bytes, 3206)
+        BitConverter.GetBytes(10.0F).CopyTo(tables(86).Bytes, 0)
+        BitConverter.GetBytes(4).CopyTo(tables(89).Bytes, 24)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        control.GrowthDay = 2
+        control.InitiateTablePreferences()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+
+        control.SetReferenceToRequestedControllerTable("SCALE", "Feed Conversion", "Feed Conversion", New List(Of TableGridEventsHandlerDefinition))
+        Dim dt_tables As DataTable = CType(MainFormField("dt_tables"), DataTable)
+        Assert.True(Pumped(Function() dt_tables.Rows.Count = 2 AndAlso Not IsDBNull(dt_tables.Rows(0)(3))), "state " & control.ReadingTableProcessState().ToString)
+        Assert.Equal({"1", "2.50", "10", "1.00"}, dt_tables.Rows(0).ItemArray.Select(Function(o) CStr(o)))
+    End Sub
+
 End Class
