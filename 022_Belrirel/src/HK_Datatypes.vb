@@ -331,9 +331,10 @@ Public Enum Mixed_Devices As Integer
     Male_2
     Average
     ''' <summary>
-    ''' The last of the four sex scales: ScaleHistory reads and writes Female_1 to these.
+    ''' The last block ScaleHistory's mixed read takes from Female_1 on: the four sex scales, then
+    ''' their average (the fifth block); Female_3 ends its write.
     ''' </summary>
-    Scale_4_Sex = Male_2
+    Scale_4_Sex = Average
     Female_3 = Male_2
 End Enum
 
