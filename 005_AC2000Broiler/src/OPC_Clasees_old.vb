@@ -438,8 +438,9 @@ Partial Public Class ManagementAlarmTest
 
         ' Time comes first in the buffer, then duration, and each is an Int16. Changing the order
         ' changes the layout the device expects.
-        ElementConverter(conv_buf, m_intTime, data_direction, 1, IsBigEndian)
-        ElementConverter(conv_buf, m_intDuration, data_direction, 1, IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, m_intTime, data_direction, index, IsBigEndian)
+        ElementConverter(conv_buf, m_intDuration, data_direction, index, IsBigEndian)
 
     End Sub
 
