@@ -41,15 +41,9 @@ Public Class MenuTablesSizesAC2000Tests
     End Sub
 
     ''' <summary>
-    ''' A house found by the site (clsSite's steps), its menu built from LANGUAGE_AC.CSV; each menu
-    ''' item opened as the tables menu opens it. The history manager's items (the History menu and
-    ''' the management tables kept in history) are handed to the controller as the manager hands
-    ''' them on.
+    ''' A house found by the site (clsSite's steps), its menu built from LANGUAGE_AC.CSV, in focus.
     ''' </summary>
-    <Theory>
-    <InlineData(ControllerType.AC2000_BROILER, 13)>
-    <InlineData(ControllerType.AC2000_BREEDER, 10)>
-    Public Sub EveryMenuTableHasItsSize(type As ControllerType, minor As Integer)
+    Private Function Connected(type As ControllerType, minor As Integer) As FarmNet.cController
         Dim controller = <Controller ID="1" Type=<%= CInt(type) %> ProtocolVersion="1" SubType="0" BigEndian="false"/>
         For command As Integer = 1 To 90
             controller.Add(<Table Command=<%= command %> Size="2048"/>)
@@ -76,6 +70,19 @@ Public Class MenuTablesSizesAC2000Tests
         control.InitiateTablePreferences()
         Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
         site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
+        Return control
+    End Function
+
+    ''' <summary>
+    ''' Each menu item opened as the tables menu opens it. The history manager's items (the History
+    ''' menu and the management tables kept in history) are handed to the controller as the manager
+    ''' hands them on.
+    ''' </summary>
+    <Theory>
+    <InlineData(ControllerType.AC2000_BROILER, 13)>
+    <InlineData(ControllerType.AC2000_BREEDER, 10)>
+    Public Sub EveryMenuTableHasItsSize(type As ControllerType, minor As Integer)
+        Dim control As FarmNet.cController = Connected(type, minor)
         Dim history As Object = GetType(FarmNet.cController).GetField("m_objHistoryDBManager", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(control)
 
         Dim unsized As New List(Of String)
@@ -110,6 +117,25 @@ Public Class MenuTablesSizesAC2000Tests
             Next
         Next
         Assert.True(unsized.Count = 0, String.Join(vbLf, unsized))
+    End Sub
+
+    ''' <summary>
+    ''' A table the DB gives no size (here the breeder's Temperature, its entry taken out) writes
+    ''' nothing: its send ends failed, not done ("Transmit Table OK").
+    ''' </summary>
+    <Fact>
+    Public Sub SendOfATableWithNoSizeFails()
+        Dim db As XElement = XElement.Load(modConsts.DBFolder & "ControllersCommands.DB")
+        db.<AC2000_BREEDER>.Elements().Elements("Command_11").Remove()
+        db.Save(modConsts.DBFolder & "ControllersCommands.DB")
+        Dim control As FarmNet.cController = Connected(ControllerType.AC2000_BREEDER, 10)
+        control.SetReferenceToRequestedControllerTable("CONTROL", "Temperature", "Temperature", Nothing)
+        FarmNet.modGlobals.g_objPortCommThread.Join(10000)
+        FarmNet.modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Stop()
+        Assert.IsType(Of AC2000_Broiler.ControlTemperature)(FarmNet.modGlobals.TableObj)
+        ' The send's thread (TransmitAll's), on the table as the grid left it.
+        control.TransmitDataToController()
+        Assert.Equal(ReadWriteTablesStates.TRANSMITING_DATA_FAILED, control.ReadingTableProcessState())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
