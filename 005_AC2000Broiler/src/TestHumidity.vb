@@ -78,7 +78,7 @@ Public Class TestHumidity
 		dg_display.ColumnFormat(0) = "{0.0}"
 		dg_display.ColumnFormat(1) = "{0.0}"
 
-		For i As Integer = 0 To 3
+		For i As Integer = 0 To Me.m_intTableTotalRows - 1
 			dg_display.Item(i, 0) = (i + 1).ToString
 		Next
 
@@ -98,7 +98,7 @@ Public Class TestHumidity
 		dg_display.ColumnFormat(0) = "{0.0}"
 		dg_display.ColumnFormat(1) = "{0.0}"
 
-		For i As Integer = 0 To 3
+		For i As Integer = 0 To Me.m_intTableTotalRows - 1
 			dg_display.Item(i, 0) = (i + 1).ToString
 		Next
 

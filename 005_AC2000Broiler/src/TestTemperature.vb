@@ -80,7 +80,7 @@ Public Class TestTemperature
 		dg_display.ColumnFormat(1) = CStr("{0:0.0}")
 		dg_display.ColumnFormat(2) = CStr("{0:0.0}")
 
-		For i As Integer = 0 To 6
+		For i As Integer = 0 To Me.m_intTableTotalRows - 1
 			dg_display.Item(i, 0) = (i + 1).ToString
 		Next
 
