@@ -166,9 +166,6 @@ Public Class WindChillControl
         For i As Integer = 0 To m_intTableTotalColumns - 1
             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
         Next
-        For i As Integer = 0 To m_intTableTotalRows - 1
-            dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
-        Next
         ' Row 0 is the enable flag, shown as a Yes/No combo.
         dg_display.CellPresentation(0, 1) = New System.Windows.Forms.DataGridViewComboBoxCell()
         For i As Integer = 0 To 1
