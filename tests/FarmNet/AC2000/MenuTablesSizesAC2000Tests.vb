@@ -133,7 +133,7 @@ Public Class MenuTablesSizesAC2000Tests
         FarmNet.modGlobals.g_objPortCommThread.Join(10000)
         FarmNet.modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Stop()
         Assert.IsType(Of AC2000_Broiler.ControlTemperature)(FarmNet.modGlobals.TableObj)
-        ' The send's thread (TransmitAll's), on the table as the grid left it.
+        ' The send's thread (the one TransmitAll starts), on the table as read.
         control.TransmitDataToController()
         Assert.Equal(ReadWriteTablesStates.TRANSMITING_DATA_FAILED, control.ReadingTableProcessState())
     End Sub
