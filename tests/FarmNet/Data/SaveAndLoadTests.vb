@@ -15,22 +15,6 @@ Public Class SaveAndLoadTests
 
     Private Const FEEDING As Integer = 17
 
-    Private Shared ReadOnly Property CommandsSet As XElement
-        Get
-            Return <Version_08.13>
-                       <Command_2><Size>12</Size><Version>1</Version></Command_2>
-                       <Command_17><Size>80</Size><Version>1</Version></Command_17>
-                       <Command_18><Size>31</Size><Version>4</Version></Command_18>
-                       <Command_21><Size>56</Size><Version>1</Version></Command_21>
-                       <Command_23><Size>224</Size><Version>2</Version></Command_23>
-                       <Command_25><Size>1</Size><Version>1</Version></Command_25>
-                       <Command_50><Size>60</Size><Version>5</Version></Command_50>
-                       <Command_52><Size>2</Size><Version>2</Version></Command_52>
-                       <Command_56><Size>4</Size><Version>1</Version></Command_56>
-                   </Version_08.13>
-        End Get
-    End Property
-
     ''' <summary>
     ''' The AC2000 language file (LANGUAGE_AC.CSV, not in the repository yet) as the program reads
     ''' it: the CONTROL menu with the tables the family saves, then the words.
@@ -81,7 +65,10 @@ Public Class SaveAndLoadTests
                 control.ControlType = ControllerType.AC2000Broiler
                 Assert.True(control.SetControllerVersion(False))
                 control.InitTablePreferencesBasicData()
-                control.CommandsData = CommandsSet
+                ' clsSite.LoadControllerCommandsData: the sizes DB\ControllersCommands.DB gives an 8.13 broiler.
+                Dim commands As New XElement("CommandsSet")
+                Utilities.GetControllerCommandsData(commands, ControllerType.AC2000Broiler, 8, 13, 0, 0)
+                control.CommandsData = commands
                 control.CreateMainScreenObject()
                 control.ReceiveOnce()
                 control.LoadControlLanguageFromCSV()
@@ -89,7 +76,7 @@ Public Class SaveAndLoadTests
                 Assert.True(control.BuildMenu())
                 houses.AddLast(control)
             Next
-            ' Feeding (17): 80 bytes in the commands set the house has.
+            ' Feeding (17): 80 bytes.
             Dim saved As Byte() = program.StandIn.Controllers(1).Tables(FEEDING).Bytes
             For i As Integer = 0 To 79
                 saved(i) = CByte(i + 1)
