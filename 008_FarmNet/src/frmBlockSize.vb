@@ -35,7 +35,7 @@ Public Class frmBlockSize
     End Sub
 
 
-    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click, btnCancel2.Click
         Me.Close()
 
         If chkReConnect.Checked Then

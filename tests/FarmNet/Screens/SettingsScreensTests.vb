@@ -143,6 +143,27 @@ Public Class SettingsScreensTests
     End Sub
 
     ''' <summary>
+    ''' Set Block Size while the farm is connected shows its disconnect prompt; its Cancel closes
+    ''' the form as the block size editor's Cancel does (the form is not modal, so a button's
+    ''' DialogResult alone closes nothing).
+    ''' </summary>
+    <Fact>
+    Public Sub TheDisconnectPromptsCancelClosesSetBlockSize()
+        Using program As New ProgramWindow
+            ProgramWindow.WhenShown("frmPassword", Sub(pwd)
+                                                       ProgramWindow.Find(Of TextBox)(pwd, "txtPassword").Text = "farmnet1969"
+                                                       ProgramWindow.Find(Of Button)(pwd, "btnOK").PerformClick()
+                                                   End Sub)
+            program.Click("SetBlockSizeToolStripMenuItem")
+            Dim frm As Form = ProgramWindow.OpenForm("frmBlockSize")
+            ProgramWindow.Find(Of GroupBox)(frm, "grpBlockValue").Visible = False
+            ProgramWindow.Find(Of GroupBox)(frm, "grpDisconnect").Visible = True
+            ProgramWindow.Find(Of Button)(frm, "btnCancel2").PerformClick()
+            Assert.True(frm.IsDisposed)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Fonts And Colors: the main screen font picked in the font dialog is kept for the
     ''' connection in use and the main screen takes it.
     ''' </summary>
