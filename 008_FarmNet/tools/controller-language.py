@@ -157,10 +157,17 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
     OUT, rows = os.path.basename(out), []
     head = ['key'] + LANGS + [''] * (26 - 1 - len(LANGS)) + ATTRS
     rows.append(head)
+    # Scale History is an item of the Scale menu where there is one (of the same type): the collect
+    # names it from there but for the AC types (cController.GetTablesNamesAndKeys), and the
+    # controllers route its request to HISTORY whatever the menu
+    menus = [list(m) for m in menus]
+    for h, s in ((h, s) for h in menus for s in menus if h[0] == 'History' and s[0] == 'Scale' and h[2:] == s[2:]):
+        s[1] = list(s[1]) + [i for i in h[1] if (i[0] if isinstance(i, tuple) else i) == 'Scale History']
+        h[1] = [i for i in h[1] if (i[0] if isinstance(i, tuple) else i) != 'Scale History']
     menuid = 0
     for order, menu in enumerate(menus, 1):
         # a menu given as (name, items, type) is offered, with its items, to that controller type only
-        menu, items, mtype = menu if len(menu) == 3 else menu + (ctype,)
+        menu, items, mtype = menu if len(menu) == 3 else menu + [ctype]
         menuid += 1; parent = menuid
         rows.append(['Menu_Item_%d' % parent] + [menu] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
                     [str(parent), '0', '0', str(order), '0', '0', 'ALL', 'ALL', '0', '', mtype])
