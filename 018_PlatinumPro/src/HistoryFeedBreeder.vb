@@ -177,9 +177,6 @@ Public Class HistoryFeedBreeder
         ' The first language column is the day; the feed headers follow it.
         m_strListLanguageColumnsNames.Add(Language("PP_Day"))
         Dim i As Integer
-        For i = 1 To m_strListDBTableColumnsNames.Count - 2
-            m_strListLanguageColumnsNames.Add(Language("FeedHistoryColumnsHeader" & i))
-        Next
         Select Case Table_Version
             Case 1, 2
 

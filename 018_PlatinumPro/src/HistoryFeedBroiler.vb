@@ -295,12 +295,6 @@ Public Class HistoryFeedBroiler
         m_strListLanguageColumnsNames.Add(Language("PP_Day"))
 
 
-        ' adding the columns names from the list of db table columns
-        For i = 1 To m_strListDBTableColumnsNames.Count - 2
-            m_strListLanguageColumnsNames.Add(Language("FeedHistoryColumnsHeader" & CStr(i)))
-        Next
-
-
         Select Case Me.Table_Version
             Case 1, 2
                 ' adding the columns names from the list of db table columns
@@ -314,7 +308,7 @@ Public Class HistoryFeedBroiler
                 m_strListLanguageColumnsNames.Add(Language("FeedHistoryColumnsHeader23"))
 
                 For i = 2 To m_strListDBTableColumnsNames.Count - 2
-                    m_strListLanguageColumnsNames.Add(Language("FeedHistoryColumnsHeader" & CStr(i)))
+                    m_strListLanguageColumnsNames.Add(Language("FeedHistoryColumnsHeader" & CStr(i - 1)))
                 Next
 
         End Select
