@@ -188,9 +188,9 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
         for at, k, expr in ((m.start(), *m.groups()) for m in re.finditer(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*[&+]([^\n]*)', t)):
             # a key ending in an enum member's name (.ToString) takes each member, its text the member's
             members = enum_of(expr, t, p)
-            # or an item of a list of literals (m_strListDBTableColumnsNames.AddRange({...}): the column names)
+            # or an item of a list of literals (m_strListDBTableColumnsNames.AddRange({...}) or AddRange(New String() {...}): the column names)
             lst = re.match(r'\s*(\w+)\(\w+\)\)', expr)
-            members = members or lst and [x for b in re.findall(r'\b' + lst.group(1) + r'\.AddRange\(\s*\{(.*?)\}', t, re.S) for x in re.findall(r'"(\w+)"', b)] or None
+            members = members or lst and [x for b in re.findall(r'\b' + lst.group(1) + r'\.AddRange\(\s*(?:New\s+String\(\)\s*)?\{(.*?)\}', t, re.S) for x in re.findall(r'"(\w+)"', b)] or None
             for m in members or []:
                 keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
             if not k.startswith('Alarm_List_') and not members:
