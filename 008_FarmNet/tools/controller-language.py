@@ -169,10 +169,17 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
     OUT, rows = os.path.basename(out), []
     head = ['key'] + LANGS + [''] * (26 - 1 - len(LANGS)) + ATTRS
     rows.append(head)
+    # Scale History is an item of the Scale menu where there is one (of the same type): the collect
+    # names it from there but for the AC types (cController.GetTablesNamesAndKeys), and the
+    # controllers route its request to HISTORY whatever the menu
+    menus = [list(m) for m in menus]
+    for h, s in ((h, s) for h in menus for s in menus if h[0] == 'History' and s[0] == 'Scale' and h[2:] == s[2:]):
+        s[1] = list(s[1]) + [i for i in h[1] if (i[0] if isinstance(i, tuple) else i) == 'Scale History']
+        h[1] = [i for i in h[1] if (i[0] if isinstance(i, tuple) else i) != 'Scale History']
     menuid = 0
     for order, menu in enumerate(menus, 1):
         # a menu given as (name, items, type) is offered, with its items, to that controller type only
-        menu, items, mtype = menu if len(menu) == 3 else menu + (ctype,)
+        menu, items, mtype = menu if len(menu) == 3 else menu + [ctype]
         menuid += 1; parent = menuid
         rows.append(['Menu_Item_%d' % parent] + [menu] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
                     [str(parent), '0', '0', str(order), '0', '0', 'ALL', 'ALL', '0', '', mtype])
@@ -193,9 +200,9 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
         for at, k, expr in ((m.start(), *m.groups()) for m in re.finditer(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*[&+]([^\n]*)', t)):
             # a key ending in an enum member's name (.ToString) takes each member, its text the member's
             members = enum_of(expr, t, p)
-            # or an item of a list of literals (m_strListDBTableColumnsNames.AddRange({...}): the column names)
+            # or an item of a list of literals (m_strListDBTableColumnsNames.AddRange({...}) or AddRange(New String() {...}): the column names)
             lst = re.match(r'\s*(\w+)\(\w+\)\)', expr)
-            members = members or lst and [x for b in re.findall(r'\b' + lst.group(1) + r'\.AddRange\(\s*\{(.*?)\}', t, re.S) for x in re.findall(r'"(\w+)"', b)] or None
+            members = members or lst and [x for b in re.findall(r'\b' + lst.group(1) + r'\.AddRange\(\s*(?:New\s+String\(\)\s*)?\{(.*?)\}', t, re.S) for x in re.findall(r'"(\w+)"', b)] or None
             for m in members or []:
                 keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
             if not k.startswith('Alarm_List_') and not members:
