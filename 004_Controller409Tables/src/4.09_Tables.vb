@@ -12,7 +12,7 @@ Public Class Sys_CO2
     Inherits cPlatinumTable
 
     Private Ventilation_Compensation As Short
-    Private m_intCO2Treatment As Byte
+    Public m_intCO2Treatment As Byte
     Private m_ListEnumFanCombo As New List(Of Relays)
     Private m_strComboList As New Dictionary(Of Int16, String)
     Private m_intComboList As New Dictionary(Of Int16, Int16)

@@ -242,10 +242,8 @@ Public Class SystemParameters
                 ' The treatment combo lists entries 0 to TotalComboItems - 1. Each entry is
                 ' resolved through ComboIntItem and ComboListItem.
                 Utilities.define_grid_cell_combo(Utilities.increase(row_num), CInt(m_objSys_Humidity.TotalComboItems - 1), "Hum_Treatment_By", combo_rows, Nothing, Nothing)
-                ' Whenever the humidity table is at version 4 or above, m_objSys_CO2New is
-                ' dereferenced here. It must therefore have been supplied among the related
-                ' objects.
-                If m_objSys_CO2New.Table_Version >= 5 Then  ' 409 table new card
+                ' The house gives Sys_CO2New (its new card) or Sys_CO2 (the rows below).
+                If m_objSys_CO2New IsNot Nothing AndAlso m_objSys_CO2New.Table_Version >= 5 Then  ' 409 table new card
                     dg_table.AddRow()
                     header_rows_list.Insert(Utilities.increase(header_row_index), row_num)
                     .item(row_num, 0, -1) = Language.Item("Sys_Param_CO2_Header").ToString().ToUpper()
@@ -349,5 +347,25 @@ Public Class SystemParameters
             End With
 
         End If
+        ' The soft level rows, as the 4.06 shows them: the send reads them back into
+        ' Sys_SoftMinMaxLevel, which this table reads and sends with the others.
+        With dg_table
+            dg_table.AddRow()
+            header_rows_list.Insert(Utilities.increase(header_row_index), row_num)
+            .item(row_num, 0, -1) = Language.Item("Sys_Param_Soft_Level_Header").ToString().ToUpper()
+            .item(Utilities.increase(row_num), 1, -1) = ""
+            dg_table.AddRow()
+            .item(row_num, 0, -1) = Language("Sys_MinMaxLevel_Struct.Soft_Diff")
+            .item(row_num, 1, -1) = DiffToView(m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Soft_Diff)
+            .item(row_num, 2, -1) = "Sys_MinMaxLevel_Struct.Soft_Diff"
+            Decimal_rows.Insert(Utilities.increase(Decimal_row_index), row_num)
+            .item(row_num, 3, -1) = Utilities.increase(row_num)
+            dg_table.AddRow()
+            .item(row_num, 0, -1) = Language("Sys_MinMaxLevel_Struct.Temp_Choice")
+            .item(row_num, 1, -1) = m_listStrInOutAtticText(m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Temp_Choice)
+            .item(row_num, 2, -1) = "Sys_MinMaxLevel_Struct.Temp_Choice"
+            .item(row_num, 3, -1) = row_num
+            Utilities.define_grid_cell_combo(Utilities.increase(row_num), 2, "PP_Out_In", combo_rows, Nothing, Nothing)
+        End With
     End Sub
 End Class
