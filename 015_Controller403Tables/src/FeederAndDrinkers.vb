@@ -56,11 +56,11 @@ Public Class FeederAndDrinkers
         Dim scale_mode As Integer = 1
 
         For i = 0 To ARRAY_SIZE - 1
-            ElementConverter(conv_buf, feeder_drinkers(i).day, data_direction, scale_mode)
-            ElementConverter(conv_buf, feeder_drinkers(i).feeder, data_direction, scale_mode)
-            ElementConverter(conv_buf, feeder_drinkers(i).dummy, data_direction, scale_mode)
-            ElementConverter(conv_buf, feeder_drinkers(i).drinker, data_direction, scale_mode)
-            ElementConverter(conv_buf, feeder_drinkers(i).feed_line, data_direction, scale_mode)
+            ElementConverter(conv_buf, feeder_drinkers(i).day, data_direction, scale_mode, IsBigEndian)
+            ElementConverter(conv_buf, feeder_drinkers(i).feeder, data_direction, scale_mode, IsBigEndian)
+            ElementConverter(conv_buf, feeder_drinkers(i).dummy, data_direction, scale_mode, IsBigEndian)
+            ElementConverter(conv_buf, feeder_drinkers(i).drinker, data_direction, scale_mode, IsBigEndian)
+            ElementConverter(conv_buf, feeder_drinkers(i).feed_line, data_direction, scale_mode, IsBigEndian)
         Next
 
     End Sub
