@@ -376,10 +376,8 @@ Public Class TablesPreferencesInitiator : Implements IDisposable
     Public RainUnit As Object
     ''' <summary>
     ''' The controllers' settings that the tables take by name (SetPreferencesValues): each controller
-    ''' class sets those its tables read. FeedInventory starts with the two feed bins every controller
-    ''' has; the controllers with more add theirs.
+    ''' class sets those its tables read (FeedInventory: each controller's settings class has its own).
     ''' </summary>
-    Public FeedInventory As New List(Of Single)(New Single() {0, 0})
     Public ACType As Object
     Public AdvanceFeed As Object
     Public AllowNatural As Object
