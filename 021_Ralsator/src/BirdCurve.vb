@@ -11,7 +11,9 @@ Public Class BirdCurve
     ''' </summary>
     Private bird_curve(29) As BirdCurve_Struct 'Ver1
     Private m_objWeightReference As ReferenceWeight
-    Private m_objGeneralSetting As GlobalSetting
+    ' The 2.23's GlobalSetting (132) or the 4.0x's (the 4.03 tables' GlobalSetting, 58): both give
+    ' ScaleMode and CurveSelector.
+    Private m_objGeneralSetting As Object
     Private m_objTime As Time
     Private t_date As String
     Private dd1 As Integer
