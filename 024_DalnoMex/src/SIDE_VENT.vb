@@ -1,5 +1,6 @@
 ''' <summary>
-''' Vent is 0 and the default. Tunnel_Curtain is 1.
+''' Vent is 0 and the default. Tunnel_Curtain is 1. The 4.03's noVent and Tunnel_Inlet and the 4.06's
+''' Off and On name the same two values of the side vent selection (Sys_StaticPressure's first byte).
 ''' </summary>
 Public Enum SIDE_VENT As Integer
     Vent = 0
@@ -7,11 +8,11 @@ Public Enum SIDE_VENT As Integer
     BOTH_CURTAINS_AND_VARIABLE_SPEED_FANS
     Disable
     NO
-    noVent
-    Off
-    [On]
-    SIDE_VENT_VARIABLE_SPEED_FANS
-    Tunnel_Inlet
-    YES
+    noVent = Vent
+    Off = Vent
+    [On] = Tunnel_Curtain
+    SIDE_VENT_VARIABLE_SPEED_FANS = 8
+    Tunnel_Inlet = Tunnel_Curtain
+    YES = 10
     YES_
 End Enum
