@@ -432,6 +432,11 @@ Public Class cControl_AC2000Broiler
                 Case "INSTALLATION"
                     InstallMenuTables(RequestedTableKey)
             End Select
+            ' The relay test opens its own window: no table takes the screen.
+            If TableObj Is Nothing Then
+                g_frmMainForm.ClearSettingTablesTabPage()
+                Exit Sub
+            End If
             ' Runs after the menu builder has filled _TableRelatedObjectList, and before
             ' InitializeTable consumes that list.
             InitiateRelatedTable()
@@ -439,8 +444,6 @@ Public Class cControl_AC2000Broiler
                 m_objTablesConfigurator.AlarmLangCollection = Language_Alarm
             End If
             m_objTablesConfigurator.TableCaption = RequestedTableLangaugeName
-            ' An unrecognised key leaves TableObj as Nothing. The resulting exception is caught
-            ' and logged below, so no table is shown.
             TableObj.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
             g_frmMainForm.btnGraph.Enabled = TableObj.EnableDisableGraph
             CType(TableObj.LangCollection, MyCol).CurrentSelectedLanguage = modGlobals.config_set.global_set.languageIndex
