@@ -32,4 +32,18 @@ Public MustInherit Class HistoryBaseClass
         _BytesToRead = CUShort(m_intNofRecordsInBlock * m_intRecordSize)
     End Sub
 
+    ''' <summary>
+    ''' Adds a day's row: its growth day (also its record index) and its values in column order.
+    ''' </summary>
+    Protected Sub AddDayRecord(ByVal GrowthDay As Short, ByVal ParamArray Values() As Short)
+        m_objTableRecordToAdd = m_dtObjTableDB.NewRow
+        m_objTableRecordToAdd("GrowthDay") = GrowthDay
+        m_objTableRecordToAdd("RecordIndex") = GrowthDay
+        m_intListAddedIndexes.Add(Val(m_objTableRecordToAdd("RecordIndex")))
+        For v As Integer = 0 To Values.Length - 1
+            m_objTableRecordToAdd(v + 2) = Values(v)
+        Next
+        m_dtObjTableDB.Rows.Add(m_objTableRecordToAdd)
+    End Sub
+
 End Class

@@ -37,7 +37,8 @@ Public Class SensorHistory
     '''  overrided by the upper class in order to handle the controller specific data handling
     ''' </summary>
     Protected Overrides Sub AddReceivedRecordToDB()
-        ' do nothing here. We handle a record as part of a group 
+        Dim record As SensorHistoryRecordData = m_objRecordsQueue.Dequeue
+        AddDayRecord(record.GrowthDay, record.MinimumValue, record.AverageValue, record.MaximumValue)
     End Sub
 
     ''' <summary>
@@ -223,7 +224,8 @@ Public Class SensorHistory_Ver8_13
     '''  overrided by the upper class in order to handle the controller specific data handling
     ''' </summary>
     Protected Overrides Sub AddReceivedRecordToDB()
-        ' do nothing here. We handle a record as part of a group 
+        Dim record As SensorHistoryRecordData = m_objRecordsQueue.Dequeue
+        AddDayRecord(record.GrowthDay, record.MinimumValue, record.AverageValue, record.MaximumValue)
     End Sub
 
     ''' <summary>
@@ -407,7 +409,8 @@ Public Class SensorHumidity_Co2_History
     '''  overrided by the upper class in order to handle the controller specific data handling
     ''' </summary>
     Protected Overrides Sub AddReceivedRecordToDB()
-        ' do nothing here. We handle a record as part of a group 
+        Dim record As SensorHistoryRecordData = m_objRecordsQueue.Dequeue
+        AddDayRecord(record.GrowthDay, record.HumMinimumValue, record.HumAverageValue, record.HumMaximumValue, record.CO2MinimumValue, record.CO2AverageValue, record.CO2MaximumValue)
     End Sub
 
     ''' <summary>
