@@ -194,7 +194,10 @@ Public MustInherit Class DailyValuesHistory
                 m_strListDBTableColumnsNames.AddRange(CType(_RelatedObjects(i), DailyValuesHistory).m_strListDBTableColumnsNames.Skip(2))
             End If
         Next
-        If m_listRelatedHistories.Count > 0 Then CreateHistoryDBTable()
+        If m_listRelatedHistories.Count > 0 Then
+            CreateHistoryDBTable()
+            SetLanguageColumnsNames()
+        End If
     End Sub
 
     ''' <summary>
