@@ -133,6 +133,13 @@ Public Class DailyDataHistoryRelaytedClass
         m_intOffset = CInt(m_intCurrentPCIndex * m_intRecordSize)
     End Sub
 
+    ''' <summary>
+    ''' Reads the days the size and offset above name, in one read (not the history blocks).
+    ''' </summary>
+    Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
+        Return ReadData(Primary, CUShort(m_intTotalTableDataSize), CUShort(m_intOffset + offset))
+    End Function
+
 End Class
 
 Public Class MaleMortalityHistory

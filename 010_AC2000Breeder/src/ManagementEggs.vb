@@ -40,6 +40,8 @@ Public Class ManagementEggs
         m_intCurrentPCIndex = CLng(m_intRecordSize * m_intGrowthDay)
         m_ObjRelaytedData.PCTableIndex = m_intCurrentPCIndex
         m_intCurrentPCIndex -= m_intRecordSize
+        ' The records to read were counted from the PC index before this step: only this day's.
+        m_intTotalNofRecordsToComplete = CInt((m_intCurrentControllerIndex - m_intCurrentPCIndex) / m_intRecordSize)
 
     End Sub
 
