@@ -229,6 +229,20 @@ Public Class AC2000ControllerTests
         control.CloseRelayTestForm()
     End Sub
 
+    ''' <summary>
+    ''' Test > Relays opens the relay test in its own window: no table is initialized after it.
+    ''' </summary>
+    <Fact>
+    Public Sub BroilerRelaysFromTheTestMenuOpenNoTable()
+        StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
+        Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
+        control.SetReferenceToRequestedControllerTable("TEST", "Relays", "Relays", Nothing)
+        FarmNet.modGlobals.ApplicationTimersClassObj.relaysTableTimer.Stop()
+        Assert.DoesNotContain(Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories), Function(f) File.ReadAllText(f).Contains("NullReferenceException"))
+    End Sub
+
     Private Function ShownTable() As DataTable
         Return CType(m_frmMain.GetType().GetField("dt_tables", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(m_frmMain), DataTable)
     End Function
@@ -269,6 +283,20 @@ Public Class AC2000ControllerTests
         chart.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' History > Humidity: each day's minimum, average and maximum (three Shorts a day) are shown.
+    ''' </summary>
+    <Fact>
+    Public Sub BroilerHumidityHistoryIsShown()
+        StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
+        Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
+        For day As Integer = 0 To 2
+            BitConverter.GetBytes(CShort(60 + day)).CopyTo(Bytes(AC2000_Broiler.Tablesi.History_Humidity), day * 6 + 2)
+        Next
+        HistoryChart(control, "Humidity").Dispose()
+        Assert.Equal({"60", "61", "62"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(2))).ToArray())
+    End Sub
+
     <Fact>
     Public Sub BreederEggsHistoryIsShownAndCharted()
         StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
@@ -276,10 +304,44 @@ Public Class AC2000ControllerTests
         For day As Integer = 0 To 2                                             ' eggs a day
             BitConverter.GetBytes(CShort(100 + day)).CopyTo(Bytes(EGGS), day * 2)
         Next
+        For day As Integer = 0 To 2                                             ' hatches a day (78)
+            BitConverter.GetBytes(CShort(30 + day)).CopyTo(Bytes(AC2000_Broiler.Tablesi.WeightPointer), day * 2)
+        Next
         Dim chart As Form = HistoryChart(control, "Eggs")
         Assert.Equal({"100", "101", "102"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(1))).ToArray())
+        Assert.Equal({"30", "31", "32"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(3))).ToArray())
         Assert.NotNull(chart)
         chart.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A breeder before 8.13: heater 1's days with heaters 2 to 6 (their own tables) as columns.
+    ''' </summary>
+    <Fact>
+    Public Sub BreederHeatersHistoryIsShown()
+        StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
+        Dim control = Connected(New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly), ControllerType.AC2000Breeder)
+        For day As Integer = 0 To 2
+            BitConverter.GetBytes(CShort(20 + day)).CopyTo(Bytes(AC2000_Broiler.Tablesi.History_Heater2), day * 2)
+        Next
+        HistoryChart(control, "Heaters").Dispose()
+        Assert.Equal({"20", "21", "22"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(2))).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Management > Egg Inventory reads the growth day's eggs only: one record, after it steps back
+    ''' to that day.
+    ''' </summary>
+    <Fact>
+    Public Sub BreederEggInventoryReadsTheGrowthDay()
+        StartStandIn(ControllerType.AC2000_BREEDER, 8, 10)
+        Dim control = Connected(New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly), ControllerType.AC2000Breeder)
+        BitConverter.GetBytes(3S).CopyTo(Bytes(AC2000_Broiler.Tablesi.MainScreen), 9)
+        control.ReadAndDisplayMainScreenData()
+        Dim table As SolnoLio.cTable = Nothing
+        GetType(FarmNet.cController).GetMethod("ClearTableRelatedObjectsList", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(control, Nothing)
+        control.SetReferenceToHistoryCommand(table, "Management Egg Inventory")
+        Assert.Equal(1, CType(table, SolnoLio.cHistoryTable).TotalNofRecordsToComplete)
     End Sub
 
     ''' <summary>
