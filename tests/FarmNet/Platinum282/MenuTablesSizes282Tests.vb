@@ -79,6 +79,8 @@ Public Class MenuTablesSizes282Tests
             If Not creators.ContainsKey(menu.ToUpper) Then Continue For
             For j As Integer = 0 To menus.NumberOfMenuItems(menu) - 1
                 Dim key As String = menus.MenuItemKey(menu, CByte(j))
+                ' Scale History goes to the history menu from any menu (its records size it).
+                If key = "Scale History" Then Continue For
                 FarmNet.modGlobals.TableObj = Nothing
                 FarmNet.modGlobals.g_objRelaysTest = Nothing
                 clearRelated.Invoke(control, Nothing)
