@@ -252,6 +252,7 @@ Partial Public Class cControl2_23
             Case "General Settings"
                 TableObj = New GlobalSetting
             Case "Bird Scale Setting"
+                TableObj = New BirdScaleSetting
                 _TableRelatedObjectList.Add(New BirdScaleSetting_SEXED)
                 _TableRelatedObjectList.Add(New BirdScaleSetting_MIXED)
                 _TableRelatedObjectList.Add(New ReferenceWeight)

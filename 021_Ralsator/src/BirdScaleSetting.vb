@@ -99,7 +99,7 @@ Public Class BirdScaleSetting
             Next
             ' The mode table gets the full related list so it can find its ReferenceWeight and
             ' ScaleTimes tables.
-            _ActiveScaleSettingMode.InitializeTable(Nothing, _RelatedObjects)
+            _ActiveScaleSettingMode.InitializeTable(m_objTableInitSet, _RelatedObjects)
 
             ReadData = True
         Else
