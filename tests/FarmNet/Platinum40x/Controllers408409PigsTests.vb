@@ -497,6 +497,17 @@ Public Class PlatinumPigsHouseTests
         Assert.Equal(20S, BitConverter.ToInt16(Bytes(GROWTH_DAY), 0))
     End Sub
 
+    ''' <summary>
+    ''' Control > System Parameters in the precision vent mode: a row for each of the house's four
+    ''' feed bins (the table took the two-bin list of the preferences' base class after the house's own).
+    ''' </summary>
+    <Fact>
+    Public Sub SystemParametersShowsEveryFeedBinAndSendsAnEdit()
+        OpenTable("CONTROL", "System Parameters")
+        Assert.Contains("Sys_FeedInv_Struct.Total_Feed_In_Bin4", ShownTable.Rows.Cast(Of DataRow)().Select(Function(r) r(2).ToString))
+        EditAndSend(1, 1, "2.5", 101)
+    End Sub
+
     ''' <summary>History / Temperature (cControl_403's, as every 4.0x model): three days.</summary>
     <Fact>
     Public Sub TemperatureHistoryIsShownAndCharted()
