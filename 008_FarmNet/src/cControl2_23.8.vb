@@ -10,6 +10,10 @@ Partial Public Class cControl2_23
     Public Class PP2_23TablesPreferencesInitiatorObj
         Inherits TablesPreferencesInitiator
 
+        ''' <summary>
+        ''' New Single(1) has upper bound 1, so the list starts with two entries, both 0.
+        ''' </summary>
+        Public FeedInventory As List(Of Single) = New List(Of Single)(New Single(1) {})
         Public NofAnalogInputCards
         Public PlatinumVersion301AndUp
         Public PressureCardFailed As DalnoMex.YES_NO
