@@ -214,7 +214,7 @@ Public Class LevelsOfVentilation
         For i = 1 To MAX_LEVEL
 
             j = 0
-            If data_direction = DataDirection.FromBufferToTable Then
+            If data_direction = DataDirection.ViewToData Then
                 m_structLevelCompleteInfo = New LevelData_Struct(m_intNOFExistExhs + m_intNOFExistTunnels)
             Else
                 m_structLevelCompleteInfo = Me.m_objListAllLevelsData(i - 1)
@@ -228,7 +228,7 @@ Public Class LevelsOfVentilation
             ElementConverterA(conv_buf, m_structLevelCompleteInfo.LevelExhaustTotalMode, data_direction, size)
             ElementConverterA(conv_buf, intDiff, data_direction, size)
 
-            If data_direction = DataDirection.FromBufferToTable Then
+            If data_direction = DataDirection.ViewToData Then
                 m_structLevelCompleteInfo.LevelDiffTemperature = DiffToView(intDiff)
                 ' Levels are numbered from 1 here, so FirstTunnelLevel is a level number, not a
                 ' list index.

@@ -68,7 +68,7 @@ Public Class StirFanLevels
             ' m_objListAllLevelsData must already hold all 30 levels.
             For intLevels = 1 To 30
                 Dim intDevicesCount As Integer = 0
-                If data_direction = DalnoMex.DataDirection.FromBufferToTable Then
+                If data_direction = DalnoMex.DataDirection.BuildStruct Then
                     m_structLevelCompleteInfo = New LevelData_Struct(m_ListboolExistVarSpeedFan.Count - 1, m_listEnumStirFans.Count - 1)
                 Else
                     m_structLevelCompleteInfo = m_objListAllLevelsData(intLevels - 1)
@@ -83,7 +83,7 @@ Public Class StirFanLevels
 
                 Utilities.ElementConverterA(conv_buf, m_structLevelCompleteInfo.LevelStirFanTotalMode, data_direction, intIndex)
 
-                If data_direction = DalnoMex.DataDirection.FromBufferToTable Then
+                If data_direction = DalnoMex.DataDirection.BuildStruct Then
                     SetLevelDevicesData(m_structLevelCompleteInfo)
                     m_objListAllLevelsData.Add(m_structLevelCompleteInfo)
 
