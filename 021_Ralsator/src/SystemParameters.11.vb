@@ -9,20 +9,20 @@ Partial Public Class SystemParameters
     ''' </summary>
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
-        ' The version 5 precision (P) and standard grids have different row layouts, so each has
+        ' The version 5 pressure and non-pressure grids have different row layouts, so each has
         ' its own reader.
         If (MyBase.Table_Version = 5) Then
-            If m_enumVentMode = VentMode.PRECISION Then
+            If m_enumVentMode = VentMode.PRESSURE Then
                 UpdateStructVer5P(dg_table, dg_display)
             Else
                 UpdateStructVer5S(dg_table, dg_display)
             End If
         ElseIf (MyBase.Table_Version = 6) Then
 
-            ' A version 6 table in the standard mode is read by the version 5 standard
-            ' reader. Its grid must therefore keep the version 5 standard row order, even if
-            ' the version 6 precision layout changes.
-            If m_enumVentMode = VentMode.PRECISION Then
+            ' A version 6 table without pressure ventilation is read by the version 5 non-pressure
+            ' reader. Its grid must therefore keep the version 5 non-pressure row order, even if
+            ' the version 6 pressure layout changes.
+            If m_enumVentMode = VentMode.PRESSURE Then
                 UpdateStructVer6P(dg_table, dg_display)
             Else
                 'Note that we reuse "S" UpdateStruct!
@@ -32,7 +32,7 @@ Partial Public Class SystemParameters
 
             ' Every version from 7 upward uses the version 7 readers. A later version with a
             ' different layout needs its own branch ahead of this one.
-            If m_enumVentMode = VentMode.PRECISION Then
+            If m_enumVentMode = VentMode.PRESSURE Then
                 UpdateStructVer7P(dg_table, dg_display)
             Else
                 UpdateStructVer7S(dg_table, dg_display)

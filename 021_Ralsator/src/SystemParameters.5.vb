@@ -15,14 +15,14 @@ Partial Public Class SystemParameters
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
 
         If Table_Version = 5 Then
-            If m_enumVentMode = VentMode.PRECISION Then
+            If m_enumVentMode = VentMode.PUSH_PULL Then
                 Return DisplayDataGridVer5P(dg_display)
             Else
                 Return DisplayDataGridVer5S(dg_display)
             End If
 
         ElseIf Table_Version = 6 Then
-            If m_enumVentMode = VentMode.PRECISION Then
+            If m_enumVentMode = VentMode.PUSH_PULL Then
                 Return DisplayDataGridVer6P(dg_display)
             Else
                 Return DisplayDataGridVer5S(dg_display)
@@ -371,11 +371,11 @@ Partial Public Class SystemParameters
         m_intTableTotalColumns = 5   ' scale
         m_intNumberOFColumnsToDisplay = 2
 
-        ' Base row count is 66, or 79 for push-pull (the precision mode, 0), and each version
-        ' adds rows on top. For example, version 9 gives 66 + 4 = 70 in the standard mode, and
-        ' version 11 in mode 0 gives 79 + 8 + 1. Versions not listed keep the base count.
+        ' Base row count is 66, or 79 for push-pull, and each version adds rows on top. For
+        ' example, version 9 gives 66 + 4 = 70 when the mode is neither push-pull nor 0, and
+        ' version 11 in mode 0 gives base + 8 + 1. Versions not listed keep the base count.
         m_intTableTotalRows = 66
-        If m_enumVentMode = VentMode.PRECISION Then
+        If m_enumVentMode = VentMode.PUSH_PULL Then
             m_intTableTotalRows = 79
         End If
         Select Case Table_Version
@@ -384,7 +384,8 @@ Partial Public Class SystemParameters
                 m_intTableTotalRows += 3
             Case 7
                 m_intTableTotalRows += 3
-                ' Mode 0 adds rows beyond the push-pull base.
+                ' Mode 0 adds rows beyond the push-pull base only where this test succeeds. It
+                ' compares the raw enum value, not a named mode.
                 If m_enumVentMode = 0 Then
                     m_intTableTotalRows += 2
                 End If
@@ -413,7 +414,7 @@ Partial Public Class SystemParameters
             'we kept the routine for the 1st column and added relevant code for the 2nd column
 
 
-            If m_enumVentMode = VentMode.PRECISION Then
+            If m_enumVentMode = VentMode.PUSH_PULL Then
                 UpdateDataGridVer5P(dg_table)
             Else
                 UpdateDataGridVer5S(dg_table)
