@@ -1781,7 +1781,7 @@ Public Enum DataDirection
     ToView = DATA_TO_PC
     TransferFromRotem = DATA_TO_PC
     VIEW = DATA_TO_PC
-    BuildStruct = DATA_TO_CONTROLLER
+    BuildStruct = DATA_TO_PC
     dat_transmit = DATA_TO_CONTROLLER
     DataSending = DATA_TO_CONTROLLER
     DataToDevise = DATA_TO_CONTROLLER
@@ -1790,7 +1790,7 @@ Public Enum DataDirection
     ENCODE = DATA_TO_CONTROLLER
     Farenheit_to_struct = DATA_TO_CONTROLLER
     FormToStruct = DATA_TO_CONTROLLER
-    FROM_ELEMENT_TO_BUFFER = DATA_TO_CONTROLLER
+    FROM_ELEMENT_TO_BUFFER = DATA_TO_PC
     FROM_VARIABLE_TO_PC = DATA_TO_CONTROLLER
     FromClassToByteArray = DATA_TO_CONTROLLER
     FromDataGrid = DATA_TO_CONTROLLER
@@ -1856,7 +1856,7 @@ Public Enum DataDirection
     VariablesToController = DATA_TO_CONTROLLER
     VariableToByteArray = DATA_TO_CONTROLLER
     VelvonoStructToByteArray = DATA_TO_CONTROLLER
-    ViewToData = DATA_TO_CONTROLLER
+    ViewToData = DATA_TO_PC
     WindowsToController = DATA_TO_CONTROLLER
     WindowsToDevice = DATA_TO_CONTROLLER
     WindowsToTable = DATA_TO_CONTROLLER

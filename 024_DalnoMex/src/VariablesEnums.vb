@@ -254,9 +254,7 @@ Public Enum VentMode As Byte
     PCI
     Position
     Positive
-    PRESSURE
     PRESSURE_MODE
-    PUSH_PULL
     Relay
     Sealed
     Side_Vent
@@ -277,6 +275,8 @@ Public Enum VentMode As Byte
     PRECISION_VENT = PRECISION
     PrecisionMode = PRECISION
     PrecisionVentilation = PRECISION
+    PRESSURE = PRECISION
+    PUSH_PULL = PRECISION
     Standard_Mode = STANDARD
     Standard_Vent = STANDARD
     StandardMode = STANDARD
