@@ -102,7 +102,7 @@ def blocks(t):
             depth -= 1
             if depth == 0: out.append((start.group(2), t[start.start():m.end()]))
     return out
-TYPES, ENUMS = {}, {}
+TYPES, ENUMS, ENUMFILES = {}, {}, {}
 for f in glob.glob(os.path.join(ROOT, '0*', 'src', '**', '*.vb'), recursive=True):
     t, p = read(f), part_of(f)
     imports = re.findall(r'^Imports\s+([^\n\']+?)\s*$', t, re.M) + IMPORTS.get(p, [])
@@ -111,6 +111,7 @@ for f in glob.glob(os.path.join(ROOT, '0*', 'src', '**', '*.vb'), recursive=True
         TYPES.setdefault((p, name), []).append((body, p, imports, f))
     for name, body in re.findall(r'\bEnum\s+(\w+)[^\n]*\n(.*?)\n\s*End Enum', t, re.S):
         ENUMS.setdefault((p, name), re.findall(r'^[ \t]*([A-Za-z]\w*)', re.sub(r"'.*", '', body), re.M))
+        ENUMFILES.setdefault((p, name), f)
 
 def used(sources):
     """The classes of other parts the sources make or inherit (New X, Inherits X; Ns.X or an Imports
@@ -141,18 +142,18 @@ def member_words(m):
                  for w in re.sub(r'_EVNT$', '', m).split('_') if w)
     return re.sub(r'(?<=[a-z])(?=[A-Z][a-z0-9]|[0-9])|(?<=[A-Z0-9])(?=[A-Z][a-z])', ' ', s).strip()
 
-def enum_of(expr, t, p):
+def enum_of(expr, t, p, at=None):
     # the member names a built key's part gives: CType(x, E).ToString, E.Member.ToString, a name
-    # declared As E .ToString
+    # declared As E .ToString ((x).ToString too; the name's last declaration before the key)
     enum = lambda e: ENUMS.get((p, e)) or next((v for (q, n), v in ENUMS.items() if n == e), None)
     end = r'\.ToString(?:\(\))?\s*(?:\)|&)'
     m = re.match(r'\s*CType\([^,]+,\s*(?:\w+\.)*(\w+)\)' + end, expr)
     if m: return enum(m.group(1))
-    m = re.match(r'\s*(?:\w+(?:\([^()]*\))?\.)*?(?:(\w+)\.)?(\w+)(?:\([^()]*\))?' + end, expr)
+    m = re.match(r'\s*\(?(?:\w+(?:\([^()]*\))?\.)*?(?:(\w+)\.)?(\w+)(?:\([^()]*\))?\)?' + end, expr)
     if not m: return None
     if m.group(1) and m.group(2) in (enum(m.group(1)) or []): return [m.group(2)]
-    d = re.search(r'\b' + m.group(2) + r'\s+As\s+(?:\w+\.)*(\w+)', t)
-    return enum(d.group(1)) if d else None
+    d = re.findall(r'\b' + m.group(2) + r'\s+As\s+(?:\w+\.)*(\w+)', t[:at]) or re.findall(r'\b' + m.group(2) + r'\s+As\s+(?:\w+\.)*(\w+)', t)[:1]
+    return enum(d[-1]) if d else None
 
 NAMED = {}
 
@@ -197,13 +198,21 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
     for f in sources + used(sources):
         p, t = f if isinstance(f, tuple) else (part_of(f), read(f))
         for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([^"\t]+)"\s*\)', t): keys[k] = None
-        for at, k, expr in ((m.start(), *m.groups()) for m in re.finditer(r'\b' + words + r'(?:\.Item)?\(\s*"([A-Za-z0-9_]+)"\s*[&+]([^\n]*)', t)):
+        for at, k, expr in ((m.start(), *m.groups()) for m in re.finditer(r'\b' + words + r'(?:\.Item)?\(\s*"(\w[\w ]*\w)"\s*[&+]([^\n]*)', t)):
             # a key ending in an enum member's name (.ToString) takes each member, its text the member's
-            members = enum_of(expr, t, p)
+            members = enum_of(expr, t, p, at)
+            # one ending in the number of a name declared As an enum takes each value, its text the member's
+            e = re.match(r'\s*(\w+)\s*\)', expr)
+            e = e and (re.findall(r'\b' + e.group(1) + r'\s+As\s+(\w+)', t[:at]) or [''])[-1]
+            e = (p, e) if (p, e) in ENUMFILES else next((x for x in ENUMFILES if x[1] == e), None)
+            try: e = e and not members and enum_values(ENUMFILES[e], e[1])
+            except (KeyError, SyntaxError, NameError): e = None  # (a value the file can't reckon: the numbers below)
+            for v, m in (e or {}).items():
+                keys[k + str(v)] = None; NAMED.setdefault(k + str(v), member_words(m)); members = True
             # or an item of a list of literals (m_strListDBTableColumnsNames.AddRange({...}) or AddRange(New String() {...}): the column names)
-            lst = re.match(r'\s*(\w+)\(\w+\)\)', expr)
+            lst = re.match(r'\s*(\w+)(?:\.Item)?\(\w+\)\)', expr)
             members = members or lst and [x for b in re.findall(r'\b' + lst.group(1) + r'\.AddRange\(\s*(?:New\s+String\(\)\s*)?\{(.*?)\}', t, re.S) for x in re.findall(r'"(\w+)"', b)] or None
-            for m in members or []:
+            for m in members if isinstance(members, list) else []:
                 keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
             if not k.startswith('Alarm_List_') and not members:
                 # the numbers 0-15, or up to the bound of the For loop of the name appended; where
@@ -216,6 +225,20 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
         for var, body in re.findall(r'\b(\w+)\s+As\s+New\s+List\(Of\s+String\)\(New\s+String\(\)\s*\{(.*?)\}', t, re.S):
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'(?:\.Item)?\(', t):
                 for k in re.findall(r'"([A-Za-z0-9_]+)"', body): keys[k] = None
+        # the items of a list of literals with a number appended (Language(m_listStrKeys(m_enumScaleMode) & i))
+        for var in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*(?:Me\.)?(\w+)\([^()]*\)\s*&', t):
+            for body in re.findall(r'\b' + var + r'\s+As\s+(?:New\s+)?List\(Of\s+String\)[^{\n]*\{(.*?)\}', t, re.S):
+                for k in re.findall(r'"(\w+)"', body):
+                    for i in numbers(k, '', t): keys[k + str(i)] = None
+        # a name set to a literal and a number, then asked for (lang_str = "PPE_Wind_Rain_Program" + i.ToString: Language(lang_str))
+        for var, k in re.findall(r'\b(\w+)\s*=\s*"(\w+)"\s*[&+]\s*\w+(?:\.ToString(?:\(\))?)?\s*$', t, re.M):
+            if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*\)', t):
+                for i in numbers(k, '', t): keys[k + str(i)] = None
+        # the columns a history hands its base (MyBase.New(name, command, day, {"Water", "Feed"}, ...)), where
+        # the base asks for each (For Each column As String In m_strListDBTableColumnsNames...: Language(column))
+        if re.search(r'For Each (\w+) As String In m_strListDBTableColumnsNames\b.*\n\s*.*\b' + words + r'(?:\.Item)?\(\1\)', t):
+            for body in re.findall(r'\bMyBase\.New\([^\n]*?\{([^}]*)\}', t):
+                for k in re.findall(r'"(\w+)"(?!\s*&)', body): keys[k] = None; NAMED.setdefault(k, member_words(k))
         # a key built from a name that holds a literal (Dim s_col As String = "..._Col": Language(s_col & i))
         for var, k in re.findall(r'\b(\w+)(?:\s+As\s+String)?\s*=\s*"([A-Za-z0-9_]+)"', t):
             if re.search(r'\b' + words + r'(?:\.Item)?\(\s*' + var + r'\s*&', t):
