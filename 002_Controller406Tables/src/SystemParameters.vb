@@ -368,6 +368,15 @@ Public Class SystemParameters
             .set_ItemFromTable(row_num, 3, , row_num)
 
             define_grid_cell_combo(increase(row_num), 1, "PP_Yes_No", combo_rows)
+            UpdateSoftLevelSetInGrid(dg_table, row_num, header_row_index, Decimal_row_index)
+
+        End With
+    End Sub
+    ''' <summary>
+    ''' The soft level rows (Sys_SoftMinMaxLevel): a header, the soft difference and the temperature choice.
+    ''' </summary>
+    Protected Sub UpdateSoftLevelSetInGrid(ByRef dg_table As datagridTable, ByRef row_num As Integer, ByRef header_row_index As Integer, ByRef Decimal_row_index As Integer)
+        With dg_table
             dg_table.AddRow()
             header_rows_list.Insert(increase(header_row_index), row_num)
             .set_ItemFromTable(row_num, 0, , Language("Sys_Param_Soft_Level_Header").ToString.ToUpper)
@@ -389,7 +398,6 @@ Public Class SystemParameters
             ' Defined with 2, so PrepareGridForDisplay reads entries 0 to 2 of
             ' m_listStrInOutAtticText. That list needs at least 3 entries.
             define_grid_cell_combo(increase(row_num), 2, "PP_Out_In", combo_rows)
-
         End With
     End Sub
     Protected Sub UpdatePressureSetInGrid(ByRef dg_table As datagridTable, ByRef row_num As Integer, ByRef combo_row_index As Integer, ByRef header_row_index As Integer, ByRef Decimal_row_index As Integer)

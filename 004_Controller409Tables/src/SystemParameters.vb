@@ -349,23 +349,6 @@ Public Class SystemParameters
         End If
         ' The soft level rows, as the 4.06 shows them: the send reads them back into
         ' Sys_SoftMinMaxLevel, which this table reads and sends with the others.
-        With dg_table
-            dg_table.AddRow()
-            header_rows_list.Insert(Utilities.increase(header_row_index), row_num)
-            .item(row_num, 0, -1) = Language.Item("Sys_Param_Soft_Level_Header").ToString().ToUpper()
-            .item(Utilities.increase(row_num), 1, -1) = ""
-            dg_table.AddRow()
-            .item(row_num, 0, -1) = Language("Sys_MinMaxLevel_Struct.Soft_Diff")
-            .item(row_num, 1, -1) = DiffToView(m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Soft_Diff)
-            .item(row_num, 2, -1) = "Sys_MinMaxLevel_Struct.Soft_Diff"
-            Decimal_rows.Insert(Utilities.increase(Decimal_row_index), row_num)
-            .item(row_num, 3, -1) = Utilities.increase(row_num)
-            dg_table.AddRow()
-            .item(row_num, 0, -1) = Language("Sys_MinMaxLevel_Struct.Temp_Choice")
-            .item(row_num, 1, -1) = m_listStrInOutAtticText(m_objSys_SoftMinMaxLevel.m_StructMinMaxLevel.Temp_Choice)
-            .item(row_num, 2, -1) = "Sys_MinMaxLevel_Struct.Temp_Choice"
-            .item(row_num, 3, -1) = row_num
-            Utilities.define_grid_cell_combo(Utilities.increase(row_num), 2, "PP_Out_In", combo_rows, Nothing, Nothing)
-        End With
+        UpdateSoftLevelSetInGrid(dg_table, row_num, header_row_index, Decimal_row_index)
     End Sub
 End Class
