@@ -162,8 +162,9 @@ def numbers(k, expr, t, end='', at=None):
              if x.startswith(k) and x.endswith(end) and x[len(k):len(x) - len(end)].isdigit()}
     name = re.match(r'\s*(?:CStr\(|CInt\()?(\w+)\)?\s*(?:\)|&\s*"\w+"\s*\))', expr)
     # (the last For of that name before the key: its bound, where a number)
-    loop = name and (re.findall(r'\bFor\s+' + name.group(1) + r'(?:\s+As\s+\w+)?\s*=\s*\w+\s+To\s+(\S+)', t[:at]) or [''])[-1]
-    return given | set(range(int(loop) + 1)) if loop and loop.isdigit() else given or range(16)
+    loop = name and (re.findall(r'\bFor\s+' + name.group(1) + r'(?:\s+As\s+\w+)?\s*=\s*(\w+)\s+To\s+(\S+)', t[:at]) or [('', '')])[-1]
+    # (from its start, where a number: For i = 8 To 12 asks 8-12)
+    return given | set(range(int(loop[0]) if loop[0].isdigit() else 0, int(loop[1]) + 1)) if loop and loop[1].isdigit() else given or range(16)
 
 def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangCollection|m_objLanguageControl)', devices=()):
     global OUT
