@@ -163,6 +163,9 @@ def numbers(k, expr, t, end='', at=None):
     name = re.match(r'\s*(?:CStr\(|CInt\()?(\w+)\)?\s*(?:\)|&\s*"\w+"\s*\))', expr)
     # (the last For of that name before the key: its bound, where a number)
     loop = name and (re.findall(r'\bFor\s+' + name.group(1) + r'(?:\s+As\s+\w+)?\s*=\s*\w+\s+To\s+(\S+)', t[:at]) or [''])[-1]
+    # a prefix texts.tsv gives as the key and # for this file takes only the numbers it gives (a key
+    # ending in a name, not a number: "Temp_Def_" & a sensor group's name)
+    if (OUT, k + '#') in TEXTS: return given
     return given | set(range(int(loop) + 1)) if loop and loop.isdigit() else given or range(16)
 
 def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangCollection|m_objLanguageControl)', devices=()):
@@ -253,7 +256,7 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
         for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"(\w+)"\)', t): keys[k] = None
     for k in extra: keys[k] = None
     # the keys texts.tsv writes for this file (built in parts the scan does not follow: PPE_Min_Max0_1)
-    for k in [x[1] for x in TEXTS if isinstance(x, tuple) and x[0] == OUT]: keys[k] = None
+    for k in [x[1] for x in TEXTS if isinstance(x, tuple) and x[0] == OUT and not x[1].endswith('#')]: keys[k] = None
     for k in sorted(keys):
         rows.append([k] + [english(k)] * 19)
     open(out, 'w', encoding='utf-8').write('\n'.join('\t'.join(r) for r in rows) + '\n')
