@@ -66,7 +66,7 @@ Public Class RFS6ControllerTests
                 Dim series As Dundas.Charting.WinControl.Series = chart.Controls.Find("Chart", True).OfType(Of Dundas.Charting.WinControl.Chart)().Single().Series(0)
                 Assert.Equal({100.0, 200.0, 300.0}, series.Points.Take(3).Select(Function(point) point.YValues(0)).ToArray())
                 ' The series is named by the grid's column header (the language file's text).
-                Assert.Equal("His Feed Consumption Col1", series.Name)
+                Assert.Equal("Daily", series.Name)
             Finally
                 chart.Dispose()
             End Try
