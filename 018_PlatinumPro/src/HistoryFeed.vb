@@ -39,6 +39,7 @@ Public Class HistoryFeed
         struct_size = Utilities.sizeof(m_objHistoryRecord)
         Call Utilities.DisposeObject(m_objHistoryRecord)
         Call CreateHistoryDBTable()
+        Call SetLanguageColumns()
         m_intRecordSize = struct_size
     End Sub
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)

@@ -38,6 +38,7 @@ Public Class HistoryFeedBreeder
 
         Utilities.DisposeObject(m_objHistoryRecord)
         CreateHistoryDBTable()
+        SetLanguageColumns()
         m_intRecordSize = struct_size
     End Sub
 

@@ -76,6 +76,7 @@ Public Class HistoryFeedBroiler
         struct_size = Utilities.sizeof(m_objHistoryRecord)
         DisposeObject(m_objHistoryRecord)
         CreateHistoryDBTable()
+        SetLanguageColumns()
 
 
         m_intRecordSize = struct_size

@@ -50,6 +50,7 @@ Public Class HistoryWater
             struct_size -= Utilities.sizeof(DirectCast(m_objHistoryRecord, WaterHistoryRecordData).GeneralData.PerBird)
         End If
         CreateHistoryDBTable()
+        SetLanguageColumns()
         m_intRecordSize = struct_size
         DisposeObject(m_objHistoryRecord)
     End Sub
