@@ -260,6 +260,22 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' The collect names a history table's columns by the table's language columns (the history
+    ''' browser's names): Water and Feed name each of their columns but the record index, as Egg Room does.
+    ''' </summary>
+    <Fact>
+    Public Sub TheWaterFeedAndEggRoomHistoriesNameEachColumnForTheCollect()
+        Dim factory As Object = GetType(cControl_PlatinumPro).GetField("m_objTablesFactory", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl)
+        For Each key As String In {"Water", "Feed", "Egg Room"}
+            Dim table As SolnoLio.cHistoryTable = CType(factory.CreateTable("HISTORY", key), SolnoLio.cHistoryTable)
+            m_objControl.InitializeRequestedTableObject(table, key)
+            Dim names As List(Of String) = table.TableLanguagesColumn(table.TableName)
+            Assert.Equal(table.TableDB.Columns.Count - 1, names.Count)
+            Assert.DoesNotContain("", names)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Control / Temperature Curve and Humidity Treatment and the Curve hot key read and convert
     ''' with the sizes of the shipped DB\ControllersCommands.DB (each table's structure).
     ''' </summary>
