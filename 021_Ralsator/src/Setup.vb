@@ -198,7 +198,7 @@ Public Class Setup : Inherits cPlatinumTable
 
         ' This loop runs once per TempUnits value, so every list filled here gets the same
         ' number of entries (two if F and C are adjacent).
-        For i As Integer = TempUnits.F To TempUnits.C
+        For i As Integer = TempUnits.C To TempUnits.F
             dg_display.ComboCellList(1, 1) = Me.Language("PP_Temp_Unit" & i)
             dg_display.ComboCellList(3, 1) = Me.Language("PP_Capacity_Unit" & i)
             dg_display.ComboCellList(4, 1) = Me.Language("PP_Length_Unit" & i)
