@@ -161,9 +161,9 @@ def numbers(k, expr, t, end='', at=None):
     given = {int(x[len(k):len(x) - len(end)]) for x in (x if isinstance(x, str) else x[1] for x in TEXTS if isinstance(x, str) or x[0] == OUT)
              if x.startswith(k) and x.endswith(end) and x[len(k):len(x) - len(end)].isdigit()}
     name = re.match(r'\s*(?:CStr\(|CInt\()?(\w+)\)?\s*(?:\)|&\s*"\w+"\s*\))', expr)
-    # (the last For of that name before the key: its bound, where a number)
-    loop = name and (re.findall(r'\bFor\s+' + name.group(1) + r'(?:\s+As\s+\w+)?\s*=\s*\w+\s+To\s+(\S+)', t[:at]) or [''])[-1]
-    return given | set(range(int(loop) + 1)) if loop and loop.isdigit() else given or range(16)
+    # (the last For of that name before the key: its start to its bound, where numbers; a loop from 7 to 10 asks no 0-6)
+    loop = name and (re.findall(r'\bFor\s+' + name.group(1) + r'(?:\s+As\s+\w+)?\s*=\s*(\w+)\s+To\s+(\S+)', t[:at]) or [('', '')])[-1]
+    return given | set(range(int(loop[0]) if loop[0].isdigit() else 0, int(loop[1]) + 1)) if loop and loop[1].isdigit() else given or range(16)
 
 def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangCollection|m_objLanguageControl)', devices=()):
     global OUT
@@ -215,7 +215,7 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
             for m in members if isinstance(members, list) else []:
                 keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
             if not k.startswith('Alarm_List_') and not members:
-                # the numbers 0-15, or up to the bound of the For loop of the name appended; where
+                # the numbers 0-15, or the range of the For loop of the name appended; where
                 # texts.tsv writes the prefix's numbers (the values its caller shows), those; a
                 # literal after the number ends the key ("Ac2_Config_Row" & i & "_Ver3")
                 end = re.match(r'\s*\w+\s*&\s*"(\w+)"\s*\)', expr)
