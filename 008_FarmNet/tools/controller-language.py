@@ -219,7 +219,7 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
             for m in members if isinstance(members, list) else []:
                 keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
             if not k.startswith('Alarm_List_') and not members:
-                # the numbers 0-15, or up to the bound of the For loop of the name appended; where
+                # the numbers 0-15, or the range of the For loop of the name appended; where
                 # texts.tsv writes the prefix's numbers (the values its caller shows), those; a
                 # literal after the number ends the key ("Ac2_Config_Row" & i & "_Ver3")
                 end = re.match(r'\s*\w+\s*&\s*"(\w+)"\s*\)', expr)
