@@ -36,6 +36,9 @@ def english(k):
         if not k.startswith('Ac2'): words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
         return words[i] if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
+    # a System Parameters section's header row (Sys_Param_Radiant_Header): the section's name
+    m = re.match(r'Sys_Param_(\w+?)_?(?:Header(?:_\w+)?)?$', k)
+    if m: return member_words(m.group(1))
     # a history item (cPlatinumProHistoryTable), # the sensor's number: Temp # Min, Growth Day
     if k.startswith('HistoryViewItem_') and not k[-1].isdigit():
         s = ' '.join(w.capitalize() if w.isupper() and w.isalpha() else w for w in k[16:].replace('SENSOR', '#').split('_'))
