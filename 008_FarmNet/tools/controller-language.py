@@ -214,7 +214,8 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
             members = members or lst and [x for b in re.findall(r'\b' + lst.group(1) + r'\.AddRange\(\s*(?:New\s+String\(\)\s*)?\{(.*?)\}', t, re.S) for x in re.findall(r'"(\w+)"', b)] or None
             for m in members if isinstance(members, list) else []:
                 keys[k + m] = None; NAMED.setdefault(k + m, member_words(m))
-            if not k.startswith('Alarm_List_') and not members:
+            # (a key with a literal and more after the number, "PPE_Min_Max" & mode & "_" & i: texts.tsv's keys)
+            if not k.startswith('Alarm_List_') and not members and not re.match(r'[^&\n]*&\s*"\w*"\s*&', expr):
                 # the numbers 0-15, or up to the bound of the For loop of the name appended; where
                 # texts.tsv writes the prefix's numbers (the values its caller shows), those; a
                 # literal after the number ends the key ("Ac2_Config_Row" & i & "_Ver3")
