@@ -448,7 +448,7 @@ Public Class Control282Tests
         ' A few reads more.
         Pumped(Function() False, 2)
         Dim grid As DataGridView = CType(window.Controls("datagrid"), DataGridView)
-        Assert.Equal("HK Light Status0", grid.Columns(1).HeaderText)
+        Assert.Equal("Relay", grid.Columns(1).HeaderText)
         window.Close()
     End Sub
 
