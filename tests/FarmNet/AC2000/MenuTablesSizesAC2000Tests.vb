@@ -1,5 +1,3 @@
-Imports System.IO
-Imports System.Windows.Forms
 Imports Communication
 Imports DalnoMex
 Imports Xunit
@@ -14,31 +12,10 @@ Imports Xunit
 Public Class MenuTablesSizesAC2000Tests
     Implements IDisposable
 
-    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ac2000m_" & Guid.NewGuid().ToString("N")) & "\"
+    ' The program's data folders and main window, as a user starts it.
+    Private ReadOnly m_objProgram As New ProgramWindow()
     Private m_objStandIn As ControllerStandIn.StandIn
     Private m_objCommunication As CommunicationManager
-    Private ReadOnly m_frmMain As Form
-
-    Public Sub New()
-        modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
-        modConsts.SettingFolder = m_strFolder & "Setting\"
-        modConsts.DBFolder = m_strFolder & "DB\"
-        modConsts.HistoryFolder = m_strFolder & "History\"
-        modConsts.LogsFolder = m_strFolder & "Logs\"
-        Directory.CreateDirectory(modConsts.SettingFolder)
-        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
-        For Each strDir As String In {"LanguageFiles", "DB"}
-            Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
-            For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
-                File.Copy(strFile, Path.Combine(m_strFolder, strDir, Path.GetFileName(strFile)))
-            Next
-        Next
-        File.WriteAllText(modConsts.SettingFolder & "Config.xml",
-            "<?xml version=""1.0""?><Config><global_set><languageIndex>ENGLISH</languageIndex></global_set></Config>")
-        m_frmMain = CType(Activator.CreateInstance(GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")), Form)
-        m_frmMain.Show()
-        Application.DoEvents()
-    End Sub
 
     ''' <summary>
     ''' A house found by the site (clsSite's steps), its menu built from LANGUAGE_AC.CSV, in focus.
@@ -52,7 +29,7 @@ Public Class MenuTablesSizesAC2000Tests
         BitConverter.GetBytes(CUShort(type << 8)).CopyTo(m_objStandIn.Controllers(1).Tables(1).Bytes, 0)
         BitConverter.GetBytes(CUInt(8 << 16 Or minor << 8)).CopyTo(m_objStandIn.Controllers(1).Tables(1).Bytes, 2)
         m_objStandIn.Start()
-        m_objCommunication = ConnectedToStandIn(m_objStandIn, FarmNet.modGlobals.EventManagerObj, m_strFolder)
+        m_objCommunication = ConnectedToStandIn(m_objStandIn, FarmNet.modGlobals.EventManagerObj, m_objProgram.Folder)
         Dim control As FarmNet.cController = If(type = ControllerType.AC2000_BREEDER,
             New FarmNet.cControl_AC2000Breeder(m_objCommunication.MessageAssembly),
             New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly))
@@ -139,20 +116,11 @@ Public Class MenuTablesSizesAC2000Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
+        m_objProgram.Dispose()
         Try
-            m_frmMain.Hide()
-            m_frmMain.Dispose()
-            For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                frm.Dispose()
-            Next
             If m_objCommunication IsNot Nothing Then m_objCommunication.Disconnect()
         Catch ex As Exception
         End Try
         If m_objStandIn IsNot Nothing Then m_objStandIn.Stop()
-        Try
-            Directory.Delete(m_strFolder, True)
-        Catch ex As IOException
-        End Try
     End Sub
 End Class

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Reflection
 Imports DalnoMex
 Imports Xunit
@@ -11,34 +10,11 @@ Imports Xunit
 Public Class MenuTablesSizes282Tests
     Implements IDisposable
 
-    Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "m282_" & Guid.NewGuid().ToString("N")) & "\"
-    Private ReadOnly m_frmMain As Form
-
-    Public Sub New()
-        modConsts.LanguageFolder = m_strFolder & "LanguageFiles\"
-        modConsts.SettingFolder = m_strFolder & "Setting\"
-        modConsts.DBFolder = m_strFolder & "DB\"
-        modConsts.LogsFolder = m_strFolder & "Logs\"
-        Directory.CreateDirectory(modConsts.SettingFolder)
-        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
-        For Each strDir As String In {"LanguageFiles", "DB", Path.Combine("Skins", "Skin", "Icons"), Path.Combine("Skins", "CommonIcons")}
-            Directory.CreateDirectory(Path.Combine(m_strFolder, strDir))
-            For Each strFile As String In Directory.GetFiles(Path.Combine(strProgram, strDir))
-                File.Copy(strFile, Path.Combine(m_strFolder, strDir, Path.GetFileName(strFile)))
-            Next
-        Next
-        m_frmMain = CType(Activator.CreateInstance(GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")), Form)
-        m_frmMain.Show()
-        modConsts.SkinFolder = m_strFolder & "Skins"
-    End Sub
+    ' The program's data folders and main window, as a user starts it.
+    Private ReadOnly m_objProgram As New ProgramWindow()
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
-        m_frmMain.Dispose()
-        Try
-            Directory.Delete(m_strFolder, True)
-        Catch ex As Exception
-        End Try
+        m_objProgram.Dispose()
     End Sub
 
     ''' <summary>The table and the tables it reads with (its related tables, and theirs).</summary>
