@@ -39,6 +39,9 @@ def english(k):
     # a System Parameters section's header row (Sys_Param_Radiant_Header): the section's name
     m = re.match(r'Sys_Param_(\w+?)_?(?:Header(?:_\w+)?)?$', k)
     if m: return member_words(m.group(1))
+    # an Alarm Setting section's header row (AlarmSetting_WaterOverFlowHeader, AlarmSetting_AugerEmptyAlarm): its name
+    m = re.match(r'AlarmSetting_([A-Za-z]+?)(?:Header)?$', k)
+    if m: return member_words(m.group(1))
     # a history item (cPlatinumProHistoryTable), # the sensor's number: Temp # Min, Growth Day
     if k.startswith('HistoryViewItem_') and not k[-1].isdigit():
         s = ' '.join(w.capitalize() if w.isupper() and w.isalpha() else w for w in k[16:].replace('SENSOR', '#').split('_'))
@@ -204,7 +207,8 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
     keys = {}
     for f in sources + used(sources):
         p, t = f if isinstance(f, tuple) else (part_of(f), read(f))
-        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*"([^"\t]+)"\s*\)', t): keys[k] = None
+        # (an interpolated string with no expression is a literal too: Language($"AlarmSetting_FeedHeader"))
+        for k in re.findall(r'\b' + words + r'(?:\.Item)?\(\s*\$?"([^"\t{]+)"\s*\)', t): keys[k] = None
         for at, k, expr in ((m.start(), *m.groups()) for m in re.finditer(r'\b' + words + r'(?:\.Item)?\(\s*"(\w[\w ]*\w)"\s*[&+]([^\n]*)', t)):
             # a key ending in an enum member's name (.ToString) takes each member, its text the member's
             members = enum_of(expr, t, p, at)

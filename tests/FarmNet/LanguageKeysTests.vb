@@ -36,7 +36,8 @@ Public Class LanguageKeysTests
                 For Each f As String In If(inProgram, Directory.GetFiles(Path.Combine(root, program), source),
                                            Directory.GetFiles(Path.Combine(root, source, "src"), "*.vb", SearchOption.AllDirectories))
                     For Each line As String In IO.File.ReadLines(f).Where(Function(l) Not l.TrimStart().StartsWith("'"))
-                        For Each m As Match In Regex.Matches(line, "(?<![\w.])(?:Me\.|MyBase\.|modGlobals\.)?(?:" & asks & ")(?:\.Item)?\(\s*""([^""]+)""\s*\)")
+                        ' (an interpolated string with no expression is a literal key too: Language($"AlarmSetting_FeedHeader"))
+                        For Each m As Match In Regex.Matches(line, "(?<![\w.])(?:Me\.|MyBase\.|modGlobals\.)?(?:" & asks & ")(?:\.Item)?\(\s*\$?""([^""{]+)""\s*\)")
                             If Not rows.Contains(m.Groups(1).Value) Then missing.Add(file.Key & ": " & m.Groups(1).Value & " (" & Path.GetFileName(f) & ")")
                         Next
                     Next
