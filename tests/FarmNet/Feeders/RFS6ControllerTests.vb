@@ -11,7 +11,7 @@ Public Class RFS6ControllerTests
     ' Receive once: kg, a single line. Feed consumption history: its property table (signatures 7
     ' and 9, the controller at record 3) and three records (date, index, daily, hoppers, total). Main screen: the alarm part, mode 2 (feeding), silo 2500
     ' (a Single at byte 26). Feed time line 1: 06:00 to 07:00, hopper 1 50.
-    Private Shared Function StandIn() As XElement
+    Friend Shared Function StandIn() As XElement
         Dim history As String = String.Concat(Enumerable.Range(1, 3).Select(Function(r) BitConverter.ToString(
             BitConverter.GetBytes(CUShort(22629 + r)).Concat(BitConverter.GetBytes(CUShort(r))).Concat(BitConverter.GetBytes(CShort(100 * r))).
             Concat(New Byte(7) {}).Concat(BitConverter.GetBytes(CUInt(1000 * r))).ToArray()).Replace("-", "")))

@@ -14,7 +14,7 @@ Public Class Rsw2ControllerTests
     ' 06:00 to 18:00. Feed supply
     ' history: its property table (signatures 7 and 9, the controller at record 3) and three records
     ' (date, growth day, index, supply 1 and 2, inventory 1 and 2).
-    Private Shared Function StandIn() As XElement
+    Friend Shared Function StandIn() As XElement
         Dim history As String = String.Concat(Enumerable.Range(1, 3).Select(Function(r) BitConverter.ToString(
             New Short() {CShort(22629 + r), CShort(r), CShort(r), CShort(100 * r), CShort(50 * r), CShort(4000 - 100 * r), 3000}.
             SelectMany(Function(value) BitConverter.GetBytes(value)).ToArray()).Replace("-", "")))

@@ -14,7 +14,7 @@ Public Class SmartControllerTests
     ' (the choice "None"), curtain 1 open 30 and close 45, the clock 12:30, the rest 0. History: its
     ' property table (signatures 7 and 9, the controller at record 3) and three hourly records
     ' (hour, day, humidity, temperatures, water, feed, index).
-    Private Shared Function StandIn() As XElement
+    Friend Shared Function StandIn() As XElement
         Dim none As String = "00FFFF00"
         Dim receiveOnce As String = none & none & "09000000" & String.Concat(Enumerable.Repeat(none, 7)) &
             String.Concat(Enumerable.Range(0, 12).Select(Function(i) If(i = 9, "01000000", "00000000"))) &
