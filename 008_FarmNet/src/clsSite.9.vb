@@ -455,10 +455,14 @@ Partial Friend Class clsSite
 
 
             ShowSendTo()
+        Finally
+            ' The send has ended (all targets, the form closed, or a failure): its results
+            ' refreshed, the wait box closed, the rows cleared, on the window thread.
+            g_frmMainForm.Invoke(New ShowAlarmsDelegate(AddressOf SendTo_Finish))
         End Try
     End Sub
     Public Sub SendTo_Finish()
-        frmNewSendTo.DataGridView1.Refresh()
+        m_frmSendToAll.DataGridView1.Refresh()
         g_frmMainForm.CloseCommunicationInfoForm()
         ' Only the rows are cleared; the House/Result columns remain for the next send.
         m_dtCollectErrors.Clear()

@@ -51,10 +51,11 @@ Public Class frmNewSendTo
     End Sub
 
     ''' <summary>
-    ''' Shows the House/Result table the site fills while it sends.
+    ''' Shows the House/Result rows the site has filled so far (a copy: the site clears its rows
+    ''' when the send ends, SendTo_Finish).
     ''' </summary>
     Public Sub UpdateReportResult(ByVal Results As DataTable)
-        DataGridView1.DataSource = Results
+        DataGridView1.DataSource = Results?.Copy()
     End Sub
 
     Private Class HouseItem

@@ -64,6 +64,42 @@ Public Class Rsw2ControllerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Send To from the open Light table to another RSW2 (house 8): the bytes reach it, its result
+    ''' shows, and the wait box closes when the send ends (it stayed for its own 30 seconds).
+    ''' </summary>
+    <Fact>
+    Public Sub SendToWritesTheOtherHouseAndClosesTheWaitBox()
+        Using program As New ProgramController(StandIn())
+            program.StandIn.Controllers(8) = New ControllerStandIn.Controller With {.ID = 8, .Type = 4, .ProtocolVersion = 515}
+            program.StandIn.Controllers(8).Tables(57) = New ControllerStandIn.Table With {.Command = 57, .Bytes = New Byte(39) {}}
+            Dim control As New cControl_Rsw2(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.RSW2)
+            Dim site As Object = GetType(modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+            site.m_objHouseInFocus = site.controllers_list.AddFirst(control)
+            site.controllers_list.AddLast(New cControl_Rsw2(program.Communication.MessageAssembly) With {.ControlNumber = 8, .NameItem = "8"})
+            program.OpenTable(control, "CONTROL", "Light")
+
+            ' The Send To button, house 8 checked, Send.
+            site.ShowSendTo()
+            Dim sendTo As Form = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmNewSendTo")
+            sendTo.Controls.Find("clbHouses", True).OfType(Of CheckedListBox)().Single().SetItemChecked(0, True)
+            sendTo.Controls.Find("btnSend", True).OfType(Of Button)().Single().PerformClick()
+            Dim results As DataGridView = sendTo.Controls.Find("DataGridView1", True).OfType(Of DataGridView)().Single()
+            Dim waitBox = Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "frmUserMessages")
+            ProgramController.WaitFor(Function() waitBox())
+            Assert.True(waitBox(), "no wait box")
+            ProgramController.WaitFor(Function() results.Rows.Count > 0 AndAlso Not waitBox())
+            Try
+                Assert.Equal("Send To Transmit OK", CStr(results.Rows(0).Cells(1).Value))
+                Assert.False(waitBox(), "the wait box stays")
+                Assert.Equal(program.StoredBytes(57), program.StandIn.Controllers(8).Tables(57).Bytes)
+            Finally
+                sendTo.Dispose()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ShowsTheFeedSupplyHistoryAndItsChart()
         Using program As New ProgramController(StandIn())
