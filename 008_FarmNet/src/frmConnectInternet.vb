@@ -267,11 +267,13 @@ Friend Class frmConnectInternet
         Dim l_objDataGridTable As New datagridTable
         ' The edit mode set by the last add, edit or delete decides which row is selected after
         ' the reload.
+        ' The records go into the table Set_Grid bound and named: a new table would rebind the grid,
+        ' its columns back under the field names and the record ID shown.
         m_objDtForGird.Clear()
         If m_boolInternetMode Then
-            m_objDtForGird = g_objFarmListDBManager.GetActiveListData({clsFarmListDB.enumFieldNames.DirectIP, clsFarmListDB.enumFieldNames.FarmName, clsFarmListDB.enumFieldNames.DirectPort, clsFarmListDB.enumFieldNames.RecordID, clsFarmListDB.enumFieldNames.NewRowIndicator})
+            m_objDtForGird.Merge(g_objFarmListDBManager.GetActiveListData({clsFarmListDB.enumFieldNames.DirectIP, clsFarmListDB.enumFieldNames.FarmName, clsFarmListDB.enumFieldNames.DirectPort, clsFarmListDB.enumFieldNames.RecordID, clsFarmListDB.enumFieldNames.NewRowIndicator}))
         Else
-            m_objDtForGird = g_objFarmListDBManager.GetActiveListData({clsFarmListDB.enumFieldNames.AccountName, clsFarmListDB.enumFieldNames.FarmName, clsFarmListDB.enumFieldNames.iChipSN, clsFarmListDB.enumFieldNames.RecordID, clsFarmListDB.enumFieldNames.NewRowIndicator})
+            m_objDtForGird.Merge(g_objFarmListDBManager.GetActiveListData({clsFarmListDB.enumFieldNames.AccountName, clsFarmListDB.enumFieldNames.FarmName, clsFarmListDB.enumFieldNames.iChipSN, clsFarmListDB.enumFieldNames.RecordID, clsFarmListDB.enumFieldNames.NewRowIndicator}))
         End If
 
         l_objDataGridTable.Initialize(m_objDtForGird)
