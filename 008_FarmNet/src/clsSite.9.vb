@@ -457,8 +457,8 @@ Partial Friend Class clsSite
             ShowSendTo()
         Finally
             ' The send has ended (all targets, the form closed, or a failure): its results
-            ' refreshed, the wait box closed, the rows cleared, on the window thread.
-            g_frmMainForm.Invoke(New ShowAlarmsDelegate(AddressOf SendTo_Finish))
+            ' refreshed, the wait box closed, the rows cleared, on the form's thread as ShowSendTo.
+            If m_frmSendToAll.InvokeRequired Then m_frmSendToAll.Invoke(New ShowAlarmsDelegate(AddressOf SendTo_Finish)) Else SendTo_Finish()
         End Try
     End Sub
     Public Sub SendTo_Finish()
