@@ -106,4 +106,24 @@ Public Class FarmListTests
         Directory.Delete(folder, True)
     End Sub
 
+    ''' <summary>
+    ''' The list reloaded after an add, edit or delete keeps the columns Set_Grid names (IP Address,
+    ''' Farm Name, Port #; the record ID hidden). The list is not shown: Mono's grid makes its
+    ''' columns again when its window is made.
+    ''' </summary>
+    <Fact>
+    Public Sub TheReloadedFarmListKeepsItsColumnNames()
+        Using program As New ProgramWindow(INTERNET_CONFIG)
+            File.WriteAllText(modConsts.DBFolder & "FarmList.DB", "<NewDataSet><DirectInternetList><RecordID>1</RecordID><Farm_Name>North Farm</Farm_Name>" &
+                              "<DirectIP>127.0.0.1</DirectIP><DirectPort>5001</DirectPort><NewRowIndicator>False</NewRowIndicator></DirectInternetList></NewDataSet>")
+            FarmNet.modGlobals.g_objFarmListDBManager.LoadDB()
+            Using list As Form = CType(Activator.CreateInstance(ProgramWindow.ProgramType("frmConnectInternet")), Form)
+                list.GetType().GetMethod("reload_grid", ProgramWindow.FLAGS).Invoke(list, Nothing)
+                Dim grid As DataGridView = ProgramWindow.Find(Of DataGridView)(list, "FarmListGrid")
+                Assert.Equal({"IP Address", "Farm Name", "Port #"}, grid.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).Select(Function(c) c.HeaderText).ToArray())
+                Assert.Equal("North Farm", CStr(grid.Rows(0).Cells(1).Value))
+            End Using
+        End Using
+    End Sub
+
 End Class
