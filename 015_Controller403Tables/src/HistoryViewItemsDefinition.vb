@@ -11,7 +11,7 @@ Imports Ralsator.modFiles
 
 ''' <summary>
 ''' Keeps the controller's history-log choices, one selected flag per HISTORY_VIEW_ITEMS value from
-''' GROWTH_DAY to AIR_INDEX, in step with the device buffer, the grid and the one-row DataTable.
+''' GROWTH_DAY to LEVEL, in step with the device buffer, the grid and the one-row DataTable.
 ''' </summary>
 Public Class HistoryViewItemsDefinition
     'History - Setup
@@ -36,7 +36,7 @@ Public Class HistoryViewItemsDefinition
         m_strTableName = "History Setup"
         m_strListDBTableColumnsNames.Clear()
         ' DB columns are the enum names without BROWSER_ITEMS. Code below indexes this list by
-        ' enum value, so the list index must equal the enum value for every item up to AIR_INDEX.
+        ' enum value, so the list index must equal the enum value for every item up to LEVEL.
         m_strListDBTableColumnsNames.AddRange([Enum].GetNames(GetType(modConsts.HISTORY_VIEW_ITEMS)))
         m_strListDBTableColumnsNames.Remove(modConsts.HISTORY_VIEW_ITEMS.BROWSER_ITEMS.ToString)
         CreateHistoryDBTable()
@@ -150,6 +150,8 @@ Public Class HistoryViewItemsDefinition
 
     Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+        ' No history table: one record, read whole as any table (conv_buf from 1, as it is sent).
+        IsHistoryTable = False
         m_objLanguge = Me.Language
         m_objLanguge.CurrentSelectedLanguage = Lang.English
     End Sub
@@ -177,9 +179,9 @@ Public Class HistoryViewItemsDefinition
         ' present.
         m_objHistoryViewItemsDefinition.Clear()
         Try
-            ' Assumes the enum values from GROWTH_DAY to AIR_INDEX are contiguous, since every
+            ' Assumes the enum values from GROWTH_DAY to LEVEL are contiguous, since every
             ' step reads one buffer pair.
-            For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.AIR_INDEX
+            For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.LEVEL
 
                 m_objHistoryRecord = New HistoryViewItemsDefinition_Struct
 
@@ -235,7 +237,7 @@ Public Class HistoryViewItemsDefinition
 
         Try
             m_boolReadingInProcess = False
-            For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.AIR_INDEX
+            For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.LEVEL
                 ' SortedList.Item throws KeyNotFoundException if no receive or TableDB load has
                 ' filled this key.
                 item_selected = m_objHistoryViewItemsDefinition.Item(CType(Val(obj), modConsts.HISTORY_VIEW_ITEMS)).ItemSelected
@@ -282,9 +284,9 @@ Public Class HistoryViewItemsDefinition
 
 
     Public Overrides Sub SetRowsAndColsNum()
-        ' Rows are indexed directly by enum value, so AIR_INDEX + 1 rows cover indices 0 to
-        ' AIR_INDEX.
-        m_intTableTotalRows = modConsts.HISTORY_VIEW_ITEMS.AIR_INDEX + 1
+        ' Rows are indexed directly by enum value, so LEVEL + 1 rows cover indices 0 to
+        ' LEVEL.
+        m_intTableTotalRows = modConsts.HISTORY_VIEW_ITEMS.LEVEL + 1
         m_intTableTotalColumns = 2
     End Sub
 
@@ -292,14 +294,14 @@ Public Class HistoryViewItemsDefinition
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim obj As modConsts.HISTORY_VIEW_ITEMS
 
-        For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.AIR_INDEX
+        For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.LEVEL
             If obj >= 6 And obj <= 32 Then
                 Dim ItemName = obj.ToString
                 Dim digitsStr = New String(ItemName.Where(AddressOf Char.IsDigit).ToArray())
 
-                ' The suffix length comes from the column list at index obj, which relies on that
-                ' list matching the enum order.
-                dg_table(obj, 0, -1) = Language.Item("HistoryViewItem_" & "TEMP_SENSOR_" & obj.ToString.Substring(m_strListDBTableColumnsNames.Item(obj).ToString.Length - 3)).ToString.Replace("#", digitsStr)
+                ' The suffix is the item name's last three characters (MIN, AVG, MAX); the column
+                ' list is not read here, since the display's dispose has emptied it before a send.
+                dg_table(obj, 0, -1) = Language.Item("HistoryViewItem_" & "TEMP_SENSOR_" & obj.ToString.Substring(obj.ToString.Length - 3)).ToString.Replace("#", digitsStr)
             Else
                 dg_table(obj, 0, -1) = Language.Item("HistoryViewItem_" & obj.ToString)
 
@@ -324,7 +326,7 @@ Public Class HistoryViewItemsDefinition
 
         Try
 
-            For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.AIR_INDEX
+            For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.LEVEL
                 new_record = m_objHistoryViewItemsDefinition.Item(obj)
                 item_selected = new_record.ItemSelected
                 ' Removed before Add because SortedList.Add throws on an existing key.
@@ -379,7 +381,7 @@ Public Class HistoryViewItemsDefinition
         Dim l_newRow As DataRow = m_dtObjTableDB.NewRow
 
         m_dtObjTableDB.Rows.RemoveAt(0)
-        For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.AIR_INDEX
+        For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.LEVEL
             new_record = m_objHistoryViewItemsDefinition.Item(obj)
             l_newRow.Item(obj.ToString) = new_record.ItemSelected.ToString
         Next

@@ -100,8 +100,6 @@ Public Module modConsts
         FEED_CON
         LEVEL
         BROWSER_ITEMS
-        ' The last item the history setup keeps (51 items of two bytes, struct_size 102).
-        AIR_INDEX = LEVEL
     End Enum
     Public Enum DigitalSensorsCodes
         None = 0
