@@ -272,7 +272,7 @@ Public Class HistoryViewItemsDefinition
                 Dim Result As String = New String(Seq.Where(Function(c) Char.IsDigit(c)).ToArray())
                 ' The language key is built from the last three characters of the item name. Any
                 ' "#" in that text is replaced by the digits taken from the item name.
-                dg_table(curr_row, 0) = Language("HistoryViewItem_TEMP_SENSOR_" + curr_row.ToString().Substring(m_strListDBTableColumnsNames(curr_row).ToString().Length - 3)).ToString().Replace("#", Result)
+                dg_table(curr_row, 0) = Language("HistoryViewItem_TEMP_SENSOR_" + curr_row.ToString().Substring(curr_row.ToString().Length - 3)).ToString().Replace("#", Result)
                 dg_table(curr_row, 1) = IIf([Enum].Parse(GetType(YES_NO), m_dtObjTableDB.Rows(0).Item(curr_row)) = YES_NO.Yes, True, False)
             End If
 
@@ -285,7 +285,8 @@ Public Class HistoryViewItemsDefinition
         Dim TheMsg As String = Language("PP_History_Setup_Msg0") + vbCrLf + Language("PP_History_Setup_Msg1")
         Dim TheMsgHeader As String = Language("Menu_Item_57")
         Try
-            For history_item = HISTORY_VIEW_ITEMS.GROWTH_DAY To m_strListDBTableColumnsNames.Count - 1
+            ' The items read (the column list is emptied by the display's dispose before a send).
+            For history_item = HISTORY_VIEW_ITEMS.GROWTH_DAY To m_objHistoryViewItemsDefinition.Count - 1
                 Dim read_data As HistoryViewItemsDefinition_Struct = m_objHistoryViewItemsDefinition.Item(history_item)
                 Dim prev_value As YES_NO = read_data.ItemSelected
                 ' The entry is removed and added again under the same key with the updated
