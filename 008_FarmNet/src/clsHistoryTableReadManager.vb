@@ -35,6 +35,7 @@ Public Class clsHistoryTableReadManager
 	Private m_boolAbortProcess As Boolean
 
 	Private m_boolTableHasMoreThenOneRow As Boolean = False
+	Private m_intStoredTableIndex As Long
 
 #End Region
 
@@ -510,6 +511,16 @@ Public Class clsHistoryTableReadManager
 			If Not CType(m_objTable, cHistoryTable).TableDB.Rows.Count = m_dtObjPCHistoryTableData.Rows.Count Then
 				CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
 			End If
+			' The read starts at the stored table's index, its last record's (a dropped last row is
+			' read again), as the collect's starts at the index it stored: the table takes it before
+			' the controller's index, from which it counts the records to read.
+			If m_intStoredTableIndex > 0 Then
+				With CType(m_objTable, cHistoryTable)
+					.PCTableIndex = m_intStoredTableIndex
+					.TotalNofRecordsToComplete = 0
+					.CurrentControllerTableIndex = m_intControllerIndex
+				End With
+			End If
 		End If
 
 		_NEXT_STATE()
@@ -653,6 +664,7 @@ Public Class clsHistoryTableReadManager
 
 	Private Sub LoadTableData()
 		Try
+			m_intStoredTableIndex = 0
 			If m_dsObjPCHistoryTablesData.Tables.Contains(m_strRequestedHistoryTable) Then
 				m_dtObjPCHistoryTableData = m_dsObjPCHistoryTablesData.Tables(m_strRequestedHistoryTable)
 				m_dsObjPCHistoryTablesData.Tables.Remove(m_strRequestedHistoryTable)
@@ -666,6 +678,7 @@ Public Class clsHistoryTableReadManager
 					' data.
 					If m_dtObjPCHistoryTableData.Rows.Count > 0 Then
 						m_boolTableHasMoreThenOneRow = True
+						m_intStoredTableIndex = m_dtObjPCHistoryTableData.Rows(m_dtObjPCHistoryTableData.Rows.Count - 1)("RecordIndex")
 						' Apart from "History View", "Alarm" and "Event" tables, the last stored
 						' row is dropped before the data is handed to the table object. For
 						' example, 5 stored rows go in as 4.
