@@ -679,11 +679,11 @@ Public Class clsHistoryTableReadManager
 					If m_dtObjPCHistoryTableData.Rows.Count > 0 Then
 						m_boolTableHasMoreThenOneRow = True
 						m_intStoredTableIndex = m_dtObjPCHistoryTableData.Rows(m_dtObjPCHistoryTableData.Rows.Count - 1)("RecordIndex")
-						' Apart from "History View", "Alarm" and "Event" tables, the last stored
-						' row is dropped before the data is handed to the table object. For
-						' example, 5 stored rows go in as 4.
-						If Not m_strRequestedHistoryTable.Contains("History View") And _
-						Not m_strRequestedHistoryTable.Contains("Alarm") And _
+						' Apart from "Alarm" and "Event" tables, which read on after their index,
+						' the last stored row is dropped before the data is handed to the table
+						' object, as its table reads that record again. For example, 5 stored rows
+						' go in as 4.
+						If Not m_strRequestedHistoryTable.Contains("Alarm") And _
 						Not m_strRequestedHistoryTable.Contains("Event") Then
 
 							m_dtObjPCHistoryTableData.Rows.RemoveAt(m_dtObjPCHistoryTableData.Rows.Count - 1)
