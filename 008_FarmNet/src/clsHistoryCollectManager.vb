@@ -241,6 +241,9 @@ Public Class clsHistoryCollectManager
     Protected Overrides Sub LoadDataBaseToTableObject()
 
         CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
+        ' A table the collect DB lacks is made of the whole table (UpdateCollectDB), stored rows and
+        ' all, so its read starts after them as a history opened on screen does.
+        If Not m_objCollectDataBase.TableExist(m_objTable.TableName) Then ReadOnFromStoredTable()
 
         If CType(m_objTable, cHistoryTable).TableLanguagesColumn IsNot Nothing Then
             Call AddTableColumnLanguageNames(CType(m_objTable, cHistoryTable).TableLanguagesColumn)

@@ -374,6 +374,7 @@ Public Class clsHistoryTableReadManager
 
 	Private Sub ProcessHistoryPropertyTableReadResults()
 		m_dtObjPCHistoryTableData = Nothing
+		m_intStoredTableIndex = 0
 		Dim boolRes As Boolean = False
 		' In old-controller mode the state jumps straight to PREPARE_FOR_READ_HISTORY_TABLE. A new
 		' dataset is built only if none is held yet, and its file is named after the "EMPTY"
@@ -511,19 +512,25 @@ Public Class clsHistoryTableReadManager
 			If Not CType(m_objTable, cHistoryTable).TableDB.Rows.Count = m_dtObjPCHistoryTableData.Rows.Count Then
 				CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
 			End If
-			' The read starts at the stored table's index, its last record's (a dropped last row is
-			' read again), as the collect's starts at the index it stored: the table takes it before
-			' the controller's index, from which it counts the records to read.
-			If m_intStoredTableIndex > 0 Then
-				With CType(m_objTable, cHistoryTable)
-					.PCTableIndex = m_intStoredTableIndex
-					.TotalNofRecordsToComplete = 0
-					.CurrentControllerTableIndex = m_intControllerIndex
-				End With
-			End If
+			ReadOnFromStoredTable()
 		End If
 
 		_NEXT_STATE()
+	End Sub
+
+	''' <summary>
+	''' The read starts at the stored table's index, its last record's (a dropped last row is read
+	''' again), as the collect's starts at the index it stored: the table takes it before the
+	''' controller's index, from which it counts the records to read.
+	''' </summary>
+	Protected Sub ReadOnFromStoredTable()
+		If m_intStoredTableIndex > 0 Then
+			With CType(m_objTable, cHistoryTable)
+				.PCTableIndex = m_intStoredTableIndex
+				.TotalNofRecordsToComplete = 0
+				.CurrentControllerTableIndex = m_intControllerIndex
+			End With
+		End If
 	End Sub
 
 	Private Function DBMasterSignatureExist() As Boolean
@@ -664,7 +671,6 @@ Public Class clsHistoryTableReadManager
 
 	Private Sub LoadTableData()
 		Try
-			m_intStoredTableIndex = 0
 			If m_dsObjPCHistoryTablesData.Tables.Contains(m_strRequestedHistoryTable) Then
 				m_dtObjPCHistoryTableData = m_dsObjPCHistoryTablesData.Tables(m_strRequestedHistoryTable)
 				m_dsObjPCHistoryTablesData.Tables.Remove(m_strRequestedHistoryTable)
