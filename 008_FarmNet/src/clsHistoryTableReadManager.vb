@@ -35,6 +35,7 @@ Public Class clsHistoryTableReadManager
 	Private m_boolAbortProcess As Boolean
 
 	Private m_boolTableHasMoreThenOneRow As Boolean = False
+	Private m_intStoredTableIndex As Long
 
 #End Region
 
@@ -373,6 +374,7 @@ Public Class clsHistoryTableReadManager
 
 	Private Sub ProcessHistoryPropertyTableReadResults()
 		m_dtObjPCHistoryTableData = Nothing
+		m_intStoredTableIndex = 0
 		Dim boolRes As Boolean = False
 		' In old-controller mode the state jumps straight to PREPARE_FOR_READ_HISTORY_TABLE. A new
 		' dataset is built only if none is held yet, and its file is named after the "EMPTY"
@@ -510,9 +512,25 @@ Public Class clsHistoryTableReadManager
 			If Not CType(m_objTable, cHistoryTable).TableDB.Rows.Count = m_dtObjPCHistoryTableData.Rows.Count Then
 				CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
 			End If
+			ReadOnFromStoredTable()
 		End If
 
 		_NEXT_STATE()
+	End Sub
+
+	''' <summary>
+	''' The read starts at the stored table's index, its last record's (a dropped last row is read
+	''' again), as the collect's starts at the index it stored: the table takes it before the
+	''' controller's index, from which it counts the records to read.
+	''' </summary>
+	Protected Sub ReadOnFromStoredTable()
+		If m_intStoredTableIndex > 0 Then
+			With CType(m_objTable, cHistoryTable)
+				.PCTableIndex = m_intStoredTableIndex
+				.TotalNofRecordsToComplete = 0
+				.CurrentControllerTableIndex = m_intControllerIndex
+			End With
+		End If
 	End Sub
 
 	Private Function DBMasterSignatureExist() As Boolean
@@ -666,11 +684,12 @@ Public Class clsHistoryTableReadManager
 					' data.
 					If m_dtObjPCHistoryTableData.Rows.Count > 0 Then
 						m_boolTableHasMoreThenOneRow = True
-						' Apart from "History View", "Alarm" and "Event" tables, the last stored
-						' row is dropped before the data is handed to the table object. For
-						' example, 5 stored rows go in as 4.
-						If Not m_strRequestedHistoryTable.Contains("History View") And _
-						Not m_strRequestedHistoryTable.Contains("Alarm") And _
+						m_intStoredTableIndex = m_dtObjPCHistoryTableData.Rows(m_dtObjPCHistoryTableData.Rows.Count - 1)("RecordIndex")
+						' Apart from "Alarm" and "Event" tables, which read on after their index,
+						' the last stored row is dropped before the data is handed to the table
+						' object, as its table reads that record again. For example, 5 stored rows
+						' go in as 4.
+						If Not m_strRequestedHistoryTable.Contains("Alarm") And _
 						Not m_strRequestedHistoryTable.Contains("Event") Then
 
 							m_dtObjPCHistoryTableData.Rows.RemoveAt(m_dtObjPCHistoryTableData.Rows.Count - 1)
