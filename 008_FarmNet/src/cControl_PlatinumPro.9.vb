@@ -131,6 +131,19 @@ Partial Public Class cControl_PlatinumPro
 
     End Sub
 
+    Public Overrides Sub SaveRelayTestFormLayout(ByVal RelayTestLayoutConfig As RelayTestFormLayout)
+        m_ObjRelayTestLayoutManager.Save(RelayTestLayoutConfig)
+    End Sub
+
+    Public Overrides Property RelayTestFormLayout As RelayTestFormLayout
+        Get
+            Return m_ObjRelayTestLayoutManager.FormLayout
+        End Get
+        Set(ByVal value As RelayTestFormLayout)
+            SaveRelayTestFormLayout(value)
+        End Set
+    End Property
+
     Protected Overrides Function GetTotalInstalledDevicesForGroup(DeviceGroupName As String, Optional _TypeOfIO As TypeOfIO = TypeOfIO.Outputs) As Integer
 
         'Get Specipic Device Group Connected Number

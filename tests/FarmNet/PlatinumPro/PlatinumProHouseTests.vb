@@ -403,6 +403,34 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Tools > Relays Test Screen Layout with the house in focus shows the layout of the house's
+    ''' relay test; a saved one is shown again, kept in the file and used by the next relay test
+    ''' (5 relays a row: relay 6 starts the second row).
+    ''' </summary>
+    <Fact>
+    Public Sub TheRelayTestLayoutIsShownSavedAndUsed()
+        FocusOnTheHouse()
+        Dim form As New frmRelayTestLayoutConfig
+        form.Show()
+        Dim rows As Control = form.Controls.Find("cmbNumberOfRows", True)(0)
+        Dim relays As Control = form.Controls.Find("cmbNumberOfRelays", True)(0)
+        Assert.Equal({"4", "10"}, {rows.Text, relays.Text})
+        rows.Text = "2"
+        relays.Text = "5"
+        CType(form.Controls.Find("btnSaveClose", True)(0), Button).PerformClick()
+        form = New frmRelayTestLayoutConfig
+        form.Show()
+        Assert.Equal({"2", "5"}, {form.Controls.Find("cmbNumberOfRows", True)(0).Text, form.Controls.Find("cmbNumberOfRelays", True)(0).Text})
+        form.Close()
+
+        m_objControl.LoadRelayTest(False, False)
+        Dim test As Form = CType(GetType(cController).GetField("m_frmRelaysTestLayout", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), Form)
+        Dim panel As Control = test.Controls.Find("House_" & ID & "_RelayTestPanel", True)(0)
+        Assert.True(panel.Controls("RelayContainer6").Top > panel.Controls("RelayContainer5").Top)
+        test.Close()
+    End Sub
+
+    ''' <summary>
     ''' Installation / Analog Sensors on a house with no analog input card: the message, then no
     ''' table (and no exception opening it).
     ''' </summary>
