@@ -626,10 +626,9 @@ Module modMain
     ''' </summary>
     Public Sub EnableDisableMainScreenMenuButton()
         Dim ControlTypeInFocus As ControllerType
-        If mySite.m_objHouseInFocus IsNot Nothing Then
-            ControlTypeInFocus = mySite.m_objHouseInFocus.Value.ControlType
-        ElseIf mySite.FirstValidControllerInSite IsNot Nothing Then
-            ControlTypeInFocus = mySite.FirstValidControllerInSite.Value.ControlType
+        Dim objHouse As LinkedListNode(Of cController) = If(mySite.m_objHouseInFocus, mySite.FirstValidControllerInSite)
+        If objHouse IsNot Nothing Then
+            ControlTypeInFocus = objHouse.Value.ControlType
         Else
             g_frmMainForm.btnVision.Visible = False
             g_frmMainForm.VisionSetupToolStripMenuItem.Visible = False
@@ -643,7 +642,7 @@ Module modMain
                 g_frmMainForm.btnRelay.Visible = True
                 g_frmMainForm.btnHotKeys.Visible = True
                 ' Vision is offered only to controllers whose major version is below 5.
-                If mySite.m_objHouseInFocus.Value.ControllerInfo.ControllerVersionMajor < 5 Then
+                If objHouse.Value.ControllerInfo.ControllerVersionMajor < 5 Then
                     If config_set.global_set.IsVisionEnable = True Then
                         g_frmMainForm.btnVision.Visible = True
                     End If
@@ -653,7 +652,7 @@ Module modMain
             Case ControllerType.Platinum_TEM, ControllerType.Classic, ControllerType.PlatinumPLUS
                 g_frmMainForm.btnRelay.Visible = True
                 g_frmMainForm.btnHotKeys.Visible = True
-                If mySite.m_objHouseInFocus.Value.ControllerInfo.ControllerVersionMajor < 5 Then
+                If objHouse.Value.ControllerInfo.ControllerVersionMajor < 5 Then
                     If config_set.global_set.IsVisionEnable = True Then
                         g_frmMainForm.btnVision.Visible = True
                     End If

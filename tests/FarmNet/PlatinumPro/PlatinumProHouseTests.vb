@@ -431,6 +431,21 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' The main screen's buttons at its start (clsSite.LoadMainScreen) with no house in focus, as a
+    ''' second connect leaves it (the main screen tab's change clears the focus): the first valid
+    ''' house, the Pro, sets them (its relay test shown).
+    ''' </summary>
+    <Fact>
+    Public Sub TheMainScreenButtonsFollowTheFirstHouseWithNoneInFocus()
+        Dim site As Object = GetType(modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+        CType(site.GetType.GetField("controllers_list").GetValue(site), LinkedList(Of cController)).AddFirst(m_objControl)
+        Dim relay As ToolStripItem = m_objProgram.FormMember(Of ToolStripItem)("btnRelay")
+        relay.Available = False
+        GetType(modGlobals).Assembly.GetType("FarmNet.modMain").GetMethod("EnableDisableMainScreenMenuButton").Invoke(Nothing, Nothing)
+        Assert.True(relay.Available)
+    End Sub
+
+    ''' <summary>
     ''' Installation / Analog Sensors on a house with no analog input card: the message, then no
     ''' table (and no exception opening it).
     ''' </summary>
