@@ -626,9 +626,12 @@ Module modMain
     ''' </summary>
     Public Sub EnableDisableMainScreenMenuButton()
         Dim ControlTypeInFocus As ControllerType
+        ' The house whose type is read: the house in focus, else the first valid one.
         Dim objHouse As LinkedListNode(Of cController) = If(mySite.m_objHouseInFocus, mySite.FirstValidControllerInSite)
-        If objHouse IsNot Nothing Then
-            ControlTypeInFocus = objHouse.Value.ControlType
+        If mySite.m_objHouseInFocus IsNot Nothing Then
+            ControlTypeInFocus = mySite.m_objHouseInFocus.Value.ControlType
+        ElseIf mySite.FirstValidControllerInSite IsNot Nothing Then
+            ControlTypeInFocus = mySite.FirstValidControllerInSite.Value.ControlType
         Else
             g_frmMainForm.btnVision.Visible = False
             g_frmMainForm.VisionSetupToolStripMenuItem.Visible = False
