@@ -156,6 +156,7 @@ Public Class RelayLayout
 			' codes afterwards.
 			convert_relays()
 		ElseIf MyBase.Table_Version = 8 Then
+			CopyDataVer8(data_direction)
 		End If
 	End Sub
 
