@@ -41,11 +41,12 @@ Public Class Sys_RelayLayout
         End Select
     End Sub
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
+        Dim conv_buf_index As Integer = 1
 
         ' Each relay takes one byte in the buffer, in relay order 0 to 4. The buffer layout
         ' depends on this order.
         For index = 0 To 4
-            Utilities.ElementConverterA(conv_buf, NC_Relays(index), data_direction, 1)
+            Utilities.ElementConverterA(conv_buf, NC_Relays(index), data_direction, conv_buf_index)
         Next
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
