@@ -1351,8 +1351,9 @@ Public Class cControl_403
             End If
         End If
         ClearTableRelatedObjectsList()
-        ' The relay test table is created once and reused on later calls.
-        If g_objRelaysTest Is Nothing Then
+        ' The relay test table is made for this house on every load (the 4.05 hands its own in): one
+        ' left by another house reads that house's table.
+        If Not TypeOf Me Is cControl_405 Then
             g_objRelaysTest = New Controller_403_Tables.RelaysTest
         End If
         InitiateRelatedTable()

@@ -723,9 +723,8 @@ Public Class cControl_406
             End If
         End If
         ClearTableRelatedObjectsList()
-        ' The test object is created once and reused. Its related tables are rebuilt on every
-        ' call.
-        If g_objRelaysTest Is Nothing Then g_objRelaysTest = New Controller_405_Tables.RelaysTest
+        ' The test object is made for this house on every load, as the 4.05 does.
+        g_objRelaysTest = New Controller_405_Tables.RelaysTest
         InitiateRelatedTable()
         g_objRelaysTest.InitializeTable(m_objTablesConfigurator, Me._TableRelatedObjectList)
         ' Any previous relay test form is closed before a new one is created.
