@@ -102,9 +102,10 @@ Public Class RelaysTest
 
     Protected Overrides Sub ConvertRawDataToInfoStruct()
         Dim i As Integer = 1
-        Dim AditionalText() As String = {"Low", "High"}
+        Dim AditionalText() As String = {"Low"}
 
-        ' Each relay 1..80 adds a Low and a High entry, giving 160 entries in total.
+        ' Each relay 1..80 adds one entry, from its byte's low nibble (status and NO bit), so relay
+        ' n is entry n - 1 as the base's properties read it.
         For j As Integer = 1 To Me._RelaysData.Length - 1
             ' i restarts at 1 for every relay.
             i = 1
