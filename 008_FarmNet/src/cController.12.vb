@@ -390,15 +390,16 @@ Public Class BasePlatinumController
         m_objTablesConfigurator.FuncCreateReferenceToTableObject = m_objFuncCreateReferenceToTableObject
         'Configure the method that related to the controller to get the table size and version from controller type, # of ventilation levels....
         CType(m_objTablesConfigurator, TablesPreferencesInitiator).GetTableSizeAndVersion = AddressOf GetTableSizeAndVersion
+        ' The version is known here, before the receive once, which takes its 3.01 layout by this
+        ' flag. Both the major and the minor number must pass their own test.
+        If m_intControllerVerMajor >= 3 And m_intControllerVerMinor >= 1 Then
+            m_boolControllerVersion301AndUp = True
+        End If
     End Sub
 #Region "Complete methods"
     Public Overrides Sub InitControlerSpecailMembers()
         'Specific controller initialization
         Try
-            ' Both the major and the minor number must pass their own test.
-            If m_intControllerVerMajor >= 3 And m_intControllerVerMinor >= 1 Then
-                m_boolControllerVersion301AndUp = True
-            End If
             ' The captions are read in this fixed order from the language resources. A missing
             ' key or a failure is logged and leaves the manager unset.
             m_objHotKeyManager = New clsHotKeysManager(New List(Of String) From {CType(m_objLanguageControl("HK_TempAndRHHeader"), String),

@@ -1835,7 +1835,7 @@ Public Enum DataDirection
     StructureToBuffer = DATA_TO_CONTROLLER
     StructureToByteArray = DATA_TO_CONTROLLER
     StructureToDB = DATA_TO_CONTROLLER
-    Table_2_Buffer = DATA_TO_CONTROLLER
+    Table_2_Buffer = DATA_TO_PC
     TableToString = DATA_TO_CONTROLLER
     To_Bord_Data = DATA_TO_CONTROLLER
     TO_BYTES = DATA_TO_CONTROLLER

@@ -15,11 +15,11 @@ Public Enum RelayTestStaus As Integer
     timerRelayTestTick_in_process = READ_TABLE
     relay_test_idle = IDLE
     Is_Off = FINISH
-    Off = FINISH
+    Off = Cancel
     No_Relay_Test = FINISH
     Success = READ_OK
     Lable_Updated = READ_OK
-    Show = READ_OK
+    Show = READ_TABLE
     timerRelayTestTick_finished = READ_OK
     ReadingRelaysTestDataFailed = READ_FAILED
     NoData = READ_FAILED
