@@ -333,14 +333,14 @@ Partial Public Class cControl2_23
 
         ' Side vents use the same tunnel curtain relay, added only once, so the list counts below
         ' stay exact.
-        If m_enumSideVentSelection = SIDE_VENT.Tunnel_Curtain And Not VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
+        If m_enumSideVentSelection = SIDE_VENT.YES And Not VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
             VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1})
         End If
 
-        ' With an empty list, a side vent selection other than Vent (0, none) exits without
-        ' touching m_strVentAndCurtainsMsg.
+        ' With an empty list, any SIDE_VENT value other than NO exits without touching
+        ' m_strVentAndCurtainsMsg.
         If VentAndCurtainRelayList.Count = 0 Then
-            If m_enumSideVentSelection = SIDE_VENT.Vent Then
+            If m_enumSideVentSelection = SIDE_VENT.NO Then
                 m_strVentAndCurtainsMsg = "COMMON_NoVentModeDefine"
             Else
                 Exit Sub
