@@ -370,7 +370,6 @@ Public Enum ControllerType As Integer
     Pigs500PP
     PIGS_PRO_ENVIROLOGGER
     PIGS_PRO_FULL
-    Platinum
     Platinum960
     Platinum9602
     Platinum9606
@@ -655,6 +654,7 @@ Public Enum ControllerType As Integer
     HighLayerPlatinum4_03 = PLATINUM_PRO
     Platinum3_23_AC2000Pigs = PLATINUM_PIGS
     Platinum3_082_AC2000CO2 = PLATINUM_2_82
+    Platinum = PLATINUM_2_82
 End Enum
 ''' <summary>
 ''' No member is 0, so the default value of this type names no point.
