@@ -439,15 +439,15 @@ Public Class cControl2_82
 
         ' Each pair of calls divides one code range between two screen keys by stepping over it;
         ' see count_active_relays.
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentilationStatus1, count_active_relays(Belrirel.modConsts.Relays.VENT_STATUS_1, Belrirel.modConsts.Relays.VENT_STATUS_15, 2), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentilationStatus2, count_active_relays(Belrirel.modConsts.Relays.VENT_STATUS_2, Belrirel.modConsts.Relays.VENT_STATUS_16, 2), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentChanges1, count_active_relays(Belrirel.modConsts.Relays.VENTILATION_CHANGES_1, Belrirel.modConsts.Relays.VENTILATION_CHANGES_22, 3), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentChanges2, count_active_relays(Belrirel.modConsts.Relays.VENTILATION_CHANGES_2, Belrirel.modConsts.Relays.VENTILATION_CHANGES_23, 3), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentStatus1, count_active_relays(Belrirel.modConsts.Relays.VENT_1_1, Belrirel.modConsts.Relays.VENT_1_16), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentStatus2, count_active_relays(Belrirel.modConsts.Relays.VENT_2_1, Belrirel.modConsts.Relays.VENT_2_16), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentStatus3, count_active_relays(Belrirel.modConsts.Relays.VENT_3_1, Belrirel.modConsts.Relays.VENT_3_16), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MinVentLPC, count_active_relays(Belrirel.modConsts.Relays.NATURAL_VENT_1, Belrirel.modConsts.Relays.NATURAL_VENT_4), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TunnelVentFromLPCLPD, count_active_relays(Belrirel.modConsts.Relays.TUNNEL_VENT_1, Belrirel.modConsts.Relays.TUNNEL_VENT_4), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentilationStatus1, count_active_relays(Belrirel.modConsts.Relays.HEAT1, Belrirel.modConsts.Relays.HEAT8, 2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentilationStatus2, count_active_relays(Belrirel.modConsts.Relays.HEAT_HIGH1, Belrirel.modConsts.Relays.HEAT_HIGH8, 2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentChanges1, count_active_relays(Belrirel.modConsts.Relays.RADIANT1LOW, Belrirel.modConsts.Relays.RADIANT8LOW, 3), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentChanges2, count_active_relays(Belrirel.modConsts.Relays.RADIANT1HIGH, Belrirel.modConsts.Relays.RADIANT8HIGH, 3), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentStatus1, count_active_relays(Belrirel.modConsts.Relays.TUN_FAN1, Belrirel.modConsts.Relays.TUN_FAN16), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentStatus2, count_active_relays(Belrirel.modConsts.Relays.EXH_FAN1, Belrirel.modConsts.Relays.EXH_FAN16), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.VentStatus3, count_active_relays(Belrirel.modConsts.Relays.STIRFAN1, Belrirel.modConsts.Relays.STIRFAN16), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MinVentLPC, count_active_relays(Belrirel.modConsts.Relays.COOL_PAD1, Belrirel.modConsts.Relays.COOL_PAD4), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.TunnelVentFromLPCLPD, count_active_relays(Belrirel.modConsts.Relays.FOGGER1, Belrirel.modConsts.Relays.FOGGER4), m_intControllerNumber)
         Dim curtainKey As MainScreenParametersKeys = MainScreenParametersKeys.CurtainsLanguageChannel1
         ' The counter runs 143 to 154, but only its offset is used: Curtains(0) to Curtains(11) go
         ' to twelve consecutive keys starting at CurtainsLanguageChannel1.
@@ -562,11 +562,11 @@ Public Class cControl2_82
             Dim relayStatus As String
             Dim key As MainScreenParametersKeys = MainScreenParametersKeys.LightOnOfSensitiveRelay1
 
-            For relay = Belrirel.modConsts.Relays.LIGHTS_RELAY1 To Belrirel.modConsts.Relays.LIGHTS_RELAY2
+            For relay = Belrirel.modConsts.Relays.LIGHT1 To Belrirel.modConsts.Relays.LIGHT2
                 InfoData = ""
                 ' Subtracting 129 turns the light relay code into an index into light_dimmer, so
                 ' 129 gives AnalogOutput6 and 130 gives AnalogOutput7. The loop only runs from
-                ' LIGHTS_RELAY1 to LIGHTS_RELAY2.
+                ' LIGHT1 to LIGHT2.
                 Dim light_exist As Boolean = m_arrayObjAnalogOutput.Contains(CByte(light_dimmer(relay - 129)))
                 ' The percentage is appended only when that dimmer output is among the configured
                 ' analog outputs and the reported level parses above zero. The result is the relay
@@ -1798,14 +1798,14 @@ Public Class cControl2_82
             g_objVision(VISION_ITEMS.CO2Heat) = CStr(0)
             g_objVision(VISION_ITEMS.PadCooling) = CStr(0)
 
-            UpdateVisionRelaysStatus(VISION_ITEMS.VentilationStatus, Belrirel.modConsts.Relays.VENT_STATUS_1, Belrirel.modConsts.Relays.VENT_STATUS_15, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.StirFanProgram, Belrirel.modConsts.Relays.VENTILATION_CHANGES_1, Belrirel.modConsts.Relays.VENTILATION_CHANGES_22, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.Fan1, Belrirel.modConsts.Relays.VENT_1_1, Belrirel.modConsts.Relays.VENT_1_16, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.Fan21, Belrirel.modConsts.Relays.VENT_2_1, Belrirel.modConsts.Relays.VENT_2_16, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.PadCooling, Belrirel.modConsts.Relays.VENT_3_11, Belrirel.modConsts.Relays.VENT_3_16, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.Tunnel1, Belrirel.modConsts.Relays.TUNNEL_VENT_1, Belrirel.modConsts.Relays.TUNNEL_VENT_4, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.Natural1, Belrirel.modConsts.Relays.NATURAL_VENT_1, Belrirel.modConsts.Relays.NATURAL_VENT_2, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.Natural1, Belrirel.modConsts.Relays.NATURAL_VENT_3, Belrirel.modConsts.Relays.NATURAL_VENT_4, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.VentilationStatus, Belrirel.modConsts.Relays.HEAT1, Belrirel.modConsts.Relays.HEAT8, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.StirFanProgram, Belrirel.modConsts.Relays.RADIANT1LOW, Belrirel.modConsts.Relays.RADIANT8LOW, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.Fan1, Belrirel.modConsts.Relays.TUN_FAN1, Belrirel.modConsts.Relays.TUN_FAN16, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.Fan21, Belrirel.modConsts.Relays.EXH_FAN1, Belrirel.modConsts.Relays.EXH_FAN16, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.PadCooling, Belrirel.modConsts.Relays.STIRFAN11, Belrirel.modConsts.Relays.STIRFAN16, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.Tunnel1, Belrirel.modConsts.Relays.FOGGER1, Belrirel.modConsts.Relays.FOGGER4, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.Natural1, Belrirel.modConsts.Relays.COOL_PAD1, Belrirel.modConsts.Relays.COOL_PAD2, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.Natural1, Belrirel.modConsts.Relays.COOL_PAD3, Belrirel.modConsts.Relays.COOL_PAD4, True)
 
             UpdateVisionLightsStatus()
 
@@ -1857,7 +1857,7 @@ Public Class cControl2_82
     ''' Sends the two light relays to vision.
     ''' </summary>
     Protected Sub UpdateVisionLightsStatus()
-        Dim LightRelay() As Belrirel.modConsts.Relays = New Belrirel.modConsts.Relays() {Belrirel.modConsts.Relays.LIGHTS_RELAY1, Belrirel.modConsts.Relays.LIGHTS_RELAY2}
+        Dim LightRelay() As Belrirel.modConsts.Relays = New Belrirel.modConsts.Relays() {Belrirel.modConsts.Relays.LIGHT1, Belrirel.modConsts.Relays.LIGHT2}
         Dim LightDimmer() As Belrirel.LightDimmer = New Belrirel.LightDimmer() {Belrirel.LightDimmer.AnalogOutput6, Belrirel.LightDimmer.AnalogOutput7}
         Dim VisionIndex As VISION_ITEMS = VISION_ITEMS.Light1OnOffFlag
         Dim relay_index As Integer

@@ -220,10 +220,10 @@ Partial Public Class Light
         'Light Relay
         For index = 1 To 40
             Dim device As Relays = m_objRelayLayout.Relay(index)
-            ' The slot index is device - LIGHT39. It stays within Light_Relay(0 to 1) only while
-            ' LIGHT40 is LIGHT39 + 1.
-            If (device >= Relays.LIGHT39 AndAlso device <= Relays.LIGHT40) Then
-                Light_Relay(m_objRelayLayout.Relay(index) - Relays.LIGHT39) = 1
+            ' The slot index is device - LIGHT1. It stays within Light_Relay(0 to 1) only while
+            ' LIGHT2 is LIGHT1 + 1.
+            If (device >= Relays.LIGHT1 AndAlso device <= Relays.LIGHT2) Then
+                Light_Relay(m_objRelayLayout.Relay(index) - Relays.LIGHT1) = 1
                 m_intTableTotalColumns += 1
             End If
         Next

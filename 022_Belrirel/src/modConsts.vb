@@ -293,37 +293,6 @@ Public Module modConsts
         NATURAL_SET = 252
         TUNNEL_SET
         SET_TEMPERATURE
-
-        ''' <summary>
-        ''' Names FarmNet's main screen and Light use for the relay groups above, walking them in
-        ''' code order: heaters, radiant heaters, tunnel, exhaust and stir fans, cool pads,
-        ''' foggers and lights.
-        ''' </summary>
-        VENT_STATUS_1 = HEAT1
-        VENT_STATUS_2 = HEAT_HIGH1
-        VENT_STATUS_15 = HEAT8
-        VENT_STATUS_16 = HEAT_HIGH8
-        VENTILATION_CHANGES_1 = RADIANT1LOW
-        VENTILATION_CHANGES_2 = RADIANT1HIGH
-        VENTILATION_CHANGES_22 = RADIANT8LOW
-        VENTILATION_CHANGES_23 = RADIANT8HIGH
-        VENT_1_1 = TUN_FAN1
-        VENT_1_16 = TUN_FAN16
-        VENT_2_1 = EXH_FAN1
-        VENT_2_16 = EXH_FAN16
-        VENT_3_1 = STIRFAN1
-        VENT_3_11 = STIRFAN11
-        VENT_3_16 = STIRFAN16
-        NATURAL_VENT_1 = COOL_PAD1
-        NATURAL_VENT_2 = COOL_PAD2
-        NATURAL_VENT_3 = COOL_PAD3
-        NATURAL_VENT_4 = COOL_PAD4
-        TUNNEL_VENT_1 = FOGGER1
-        TUNNEL_VENT_4 = FOGGER4
-        LIGHTS_RELAY1 = LIGHT1
-        LIGHTS_RELAY2 = LIGHT2
-        LIGHT39 = LIGHT1
-        LIGHT40 = LIGHT2
     End Enum
     Public Enum HISTORY_VIEW_ITEMS
         GROWTH_DAY
