@@ -36,6 +36,9 @@ def english(k):
         if not k.startswith('Ac2'): words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
         return words[i] if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
+    # a Curve Status hot key row (HotKeyCurveStatus_TargetTemperature): the row's name
+    m = re.match(r'HotKeyCurveStatus_(\w+)$', k)
+    if m: return member_words(m.group(1))
     # a System Parameters section's header row (Sys_Param_Radiant_Header): the section's name
     m = re.match(r'Sys_Param_(\w+?)_?(?:Header(?:_\w+)?)?$', k)
     if m: return member_words(m.group(1))
