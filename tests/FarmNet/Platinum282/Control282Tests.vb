@@ -479,4 +479,42 @@ Public Class Control282Tests
         Assert.Equal({"1", "2.50", "10", "1.00"}, dt_tables.Rows(0).ItemArray.Select(Function(o) CStr(o)))
     End Sub
 
+    ''' <summary>
+    ''' With the 2.82 in focus (an AC2000 column, say, having hidden them) the main window shows the Relay
+    ''' and Hot Keys buttons: modMain's Platinum case is the 2.82's type.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayAndHotKeysButtonsShowFor282InFocus()
+        FocusOn(Controller282())
+        Dim items As ToolStripItemCollection = CType(m_frmMain.Controls.Find("ToolStrip1", True)(0), ToolStrip).Items
+        items("btnRelay").Visible = False
+        items("btnHotKeys").Visible = False
+        GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.modMain").GetMethod("EnableDisableMainScreenMenuButton", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, Nothing)
+        Assert.True(items("btnRelay").Available AndAlso items("btnHotKeys").Available)
+    End Sub
+
+    ''' <summary>
+    ''' Installation > Relay Layout as the menu opens it, with the shipped DB's sizes and language file: a
+    ''' relay's function is its code's own name (relay 1 HEAT1, relay 2 TUN_FAN1).
+    ''' </summary>
+    <Fact>
+    Public Sub RelayLayoutNamesTheRelaysByTheirCodes()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        tables(59) = New ControllerStandIn.Table With {.Command = 59, .Bytes = New Byte(12) {}}
+        tables(60).Bytes(2) = 1
+        tables(60).Bytes(4) = 41
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+
+        control.SetReferenceToRequestedControllerTable("INSTALLATION", "Relay Layout", "Relay Layout", New List(Of TableGridEventsHandlerDefinition))
+        Dim dt_tables As DataTable = CType(MainFormField("dt_tables"), DataTable)
+        Assert.True(Pumped(Function() dt_tables.Rows.Count > 1 AndAlso Not IsDBNull(dt_tables.Rows(1)(1))), "state " & control.ReadingTableProcessState().ToString)
+        Assert.Equal({"HEAT1", "TUN FAN1"}, {CStr(dt_tables.Rows(0)(1)), CStr(dt_tables.Rows(1)(1))})
+    End Sub
+
 End Class
