@@ -1614,7 +1614,6 @@ Public Enum DataGridViewEvents
     CellValidating
     CellValueChanged
     CurrentCellDirtyStateChanged
-    DataCellChanged
     DataError
     DataGridEnter
     DataGridLeave
@@ -1628,6 +1627,8 @@ Public Enum DataGridViewEvents
     Click = CellClick
     OnMouseClick = CellClick
     CellMouseClick = CellClick
+    ' The 2.23 family's Levels Of Ventilation changes a fan's mode on a click in its cell.
+    DataCellChanged = CellClick
 End Enum
 Public Enum CountdownEventsID
     NONE
