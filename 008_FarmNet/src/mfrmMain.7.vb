@@ -318,11 +318,13 @@ Partial Friend Class mfrmMain
                                     ActionColumnselement = m_objListSettingTablesGridEventRequest(intIndex).ActionColumns(row)
 
 
-                                    ' Image cells are replaced by the cell object from ActionData,
+                                    ' Image cells take the image of the cell object from ActionData,
                                     ' which must be a DataGridViewCell. Other cells only get their
                                     ' Value set.
                                     If TypeOf (dogGrid.Rows(ActionRowselement).Cells(ActionColumnselement)) Is DataGridViewImageCell Then
-                                        dogGrid.Rows(ActionRowselement).Cells(ActionColumnselement) = CType(m_objListSettingTablesGridEventRequest(intIndex).ActionData(row), DataGridViewCell)
+                                        ' The new cell's image goes into the cell in place: Mono's cell collection inserts a
+                                        ' cell set by its index, which moved the row's later cells one column on.
+                                        dogGrid.Rows(ActionRowselement).Cells(ActionColumnselement).Value = CType(m_objListSettingTablesGridEventRequest(intIndex).ActionData(row), DataGridViewCell).Value
                                     Else
                                         dogGrid.Rows(ActionRowselement).Cells(ActionColumnselement).Value = m_objListSettingTablesGridEventRequest(intIndex).ActionData(row)
 
