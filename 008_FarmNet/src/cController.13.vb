@@ -23,6 +23,9 @@ Partial Public MustInherit Class cController
 
     Public Sub SetCollectManagerObject(ByVal CollectManager As clsHistoryCollectManager)
         m_objCollectManager = CollectManager
+        ' The collect's tables, made next with these preferences, save through the collect manager,
+        ' not through the screen's manager a history opened on screen left here (its data is freed).
+        CType(m_objTablesConfigurator, SolnoLio.TablesPreferencesInitiator).SaveHistoryTableDatabaseFunction = AddressOf m_objCollectManager.SaveHistoryDB
     End Sub
 
 End Class
