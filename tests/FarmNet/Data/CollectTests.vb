@@ -149,6 +149,28 @@ Public Class CollectTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A history opened on screen, then a collect: the collect's tables save through the collect
+    ''' manager (the screen's has freed its data once shown), so the house's history file takes the
+    ''' day the collect read.
+    ''' </summary>
+    <Fact>
+    Public Sub ACollectAfterAHistoryOpenedOnScreenWritesTheHistoryFile()
+        Using farm As New ProgramFarm()
+            SetTemperatureHistory(farm, 1, 21.5F, 22.5F)
+            farm.Connect()
+            Dim house As FarmNet.cController = farm.Houses()(0)
+            house.SetReferenceToRequestedControllerTable("HISTORY", "Temperature", "Temperature", New List(Of DalnoMex.TableGridEventsHandlerDefinition))
+            Assert.True(ProgramFarm.WaitFor(Function() If(house.HistoryProcessState = 0, "", Nothing), 60) IsNot Nothing, "history shown")
+            farm.ToolButton("btnMainScreen").PerformClick()
+            SetTemperatureHistory(farm, 1, 21.5F, 22.5F, 23.5F)
+            Collect(farm, True)
+
+            Assert.Contains("24.5", File.ReadAllText(Path.Combine(DalnoMex.modConsts.HistoryFolder, "StandIn", "EMPTY.xml")))
+            Assert.Empty(farm.LogText().Split(ChrW(10)).Where(Function(line) line.Contains("SaveHistoryDB") AndAlso line.Contains("Exception")))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ACollectWithNoHouseChosenIsRefused()
         Using farm As New ProgramFarm()
