@@ -312,6 +312,9 @@ Public Class cControl_RFS6
 
             For index = 0 To ListCollectTables.Count - 1
                 InitiateRelatedTable()
+                ' Each table keeps its own name (the configurator's is the last table opened), as
+                ' the other families' collects set it.
+                m_objTablesConfigurator.TableName = ListCollectTables(index).TableName
                 ListCollectTables(index).InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
             Next
 

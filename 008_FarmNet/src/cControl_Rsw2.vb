@@ -656,6 +656,7 @@ Public Class cControl_Rsw2
             ' own related objects list. The list is cleared once all tables are initialized.
             For i As Integer = 0 To ListCollectTables.Count - 1
                 InitiateRelatedTable()
+                m_objTablesConfigurator.TableName = ListCollectTables(i).TableName
                 ListCollectTables(i).InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
             Next
             If _TableRelatedObjectList IsNot Nothing Then

@@ -518,6 +518,7 @@ Public Class cControl_Smart
                 ' Each table gets its own fresh related-object list. The shared list is
                 ' cleared afterwards.
                 InitiateRelatedTable()
+                m_objTablesConfigurator.TableName = ListCollectTables(x).TableName
                 ListCollectTables(x).InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)
             Next
             If _TableRelatedObjectList IsNot Nothing Then _TableRelatedObjectList.Clear()
