@@ -73,4 +73,27 @@ Public Class RFS6ControllerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The collect's tables made after a history was opened on screen: each keeps its own name (the
+    ''' preferences hold the screen's) and saves through the collect manager the site hands the house.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCollectTablesAfterAHistoryOnScreenKeepTheirNamesAndTheCollectsSave()
+        Using program As New ProgramController(StandIn())
+            Dim control As New cControl_RFS6(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.RFS6)
+            control.SetReferenceToRequestedControllerTable("HISTORY", "Feed Consumption", "Feed Consumption", New List(Of TableGridEventsHandlerDefinition))
+            ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
+
+            ' clsSite's collect of the house: its collect manager, then its chosen tables.
+            Dim collect As New clsHistoryCollectManager(False)
+            control.SetCollectManagerObject(collect)
+            control.ForSensorDBUpload = True
+            control.SetTableForCollectList(New List(Of String) From {"Feed Consumption", "Alarms"})
+            Dim tables As List(Of Object) = control.GetCollectHistoryTablesList()
+            Assert.Equal({"Alarms", "Feed Consumption"}, tables.Select(Function(table) CStr(table.TableName)).ToArray())
+            Assert.All(tables, Sub(table) Assert.Same(collect, CType(table, SolnoLio.cHistoryTable).SaveHistoryTableDatabaseFunction.Target))
+        End Using
+    End Sub
+
 End Class
