@@ -40,16 +40,19 @@ Public Class HistoryHopperConsumption
         ' The GrowthDay column comes from the base column list, and this table does not store
         ' it.
         m_strListDBTableColumnsNames.Remove("GrowthDay")
+        ' Every record is stored with its date, whatever the line count (0 where the controller's
+        ' version reads none).
+        m_strListDBTableColumnsNames.Add("Date")
 
         Select Case m_ByteRFS6LineQty
             Case 1
-                m_strListDBTableColumnsNames.AddRange(New String() {"Date", "Hopper1"})
+                m_strListDBTableColumnsNames.AddRange(New String() {"Hopper1"})
             Case 2
-                m_strListDBTableColumnsNames.AddRange(New String() {"Date", "Hopper1", "Hopper2"})
+                m_strListDBTableColumnsNames.AddRange(New String() {"Hopper1", "Hopper2"})
             Case 3
-                m_strListDBTableColumnsNames.AddRange(New String() {"Date", "Hopper1", "Hopper2", "Hopper3"})
+                m_strListDBTableColumnsNames.AddRange(New String() {"Hopper1", "Hopper2", "Hopper3"})
             Case 4
-                m_strListDBTableColumnsNames.AddRange(New String() {"Date", "Hopper1", "Hopper2", "Hopper3", "Hopper4"})
+                m_strListDBTableColumnsNames.AddRange(New String() {"Hopper1", "Hopper2", "Hopper3", "Hopper4"})
         End Select
 
         ' The column list is settled here, so SetLanguageColumns below creates one label per
