@@ -96,4 +96,23 @@ Public Class RFS6ControllerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A 5.1 controller gives no line count (ReceiveOnce is read from 5.2): History > Hoppers
+    ''' Consumption shows its records by their dates.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowsTheHoppersConsumptionOfAControllerWithNoLineCount()
+        Dim settings As XElement = StandIn()
+        settings...<Table>.First(Function(table) table.@Command = "1").@Data = "000000010500"
+        Using program As New ProgramController(settings)
+            Dim control As New cControl_RFS6(program.Communication.MessageAssembly)
+            program.Load(control, ControllerType.RFS6)
+
+            control.SetReferenceToRequestedControllerTable("HISTORY", "Hoppers Consumption", "Hoppers Consumption", New List(Of TableGridEventsHandlerDefinition))
+            ProgramController.WaitFor(Function() program.FormMember(Of DataTable)("dt_tables").Rows.Count = 3 AndAlso control.HistoryProcessState = 0)
+            Dim table As DataTable = program.FormMember(Of DataTable)("dt_tables")
+            Assert.Equal({New Date(2024, 3, 6), New Date(2024, 3, 8)}.Select(Function(day) day.ToShortDateString()).ToArray(), {CStr(table.Rows(0)("Date")), CStr(table.Rows(2)("Date"))})
+        End Using
+    End Sub
+
 End Class
