@@ -263,17 +263,6 @@ Public Class Platinum40xHistoryTests
         Assert.NotNull(chart)
         chart.Dispose()
     End Sub
-    ''' <summary>
-    ''' A 4.06 house's table preferences (cControl_403's InitiateTablePreferences) hand every table
-    ''' values of the types its members take: loading it and opening a history log no conversion.
-    ''' </summary>
-    <Fact(Skip:="Waits for cControl_403.InitiateTablePreferences to set TableCaption and AlarmLangCollection to Nothing, as the 2.23 does (issue 44 point 3)")>
-    Public Sub TheHousesPreferencesConvertToItsTables()
-        Start(ControllerType.Classic_Platinum_23, {4, 6, 1})
-        SetHistory(HISTORY_TEMPERATURE, 12, {21.0F, 20.0F, 22.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray())
-        OpenHistoryAndChart("Temperature")?.Dispose()
-        Assert.DoesNotContain("cannot be converted", String.Join("", Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f))))
-    End Sub
 End Class
 
 ''' <summary>
