@@ -25,8 +25,8 @@ Public Class MenuTablesSizes223Tests
 End Class
 
 ''' <summary>
-''' Walks a 2.23-family house's menu and hot keys, as the program opens them, and names each table
-''' whose command the house's commands set does not hold.
+''' Walks a 2.23-family house's menu and hot keys, as the program opens them: names each table
+''' whose command the house's commands set does not hold, or hands each table to a rule.
 ''' </summary>
 Friend Module MenuTablesWalk
 
@@ -38,26 +38,46 @@ Friend Module MenuTablesWalk
 
     Public Function TablesWithoutSize(control As FarmNet.cController, hotKeys As Byte()) As List(Of String)
         Dim missing As New SortedSet(Of String)
-        Dim field = Function(name As String) GetType(FarmNet.cController).Assembly.GetTypes().Select(Function(c) c.GetField(name, ANY)).First(Function(f) f IsNot Nothing)
-        Dim commands As XElement = CType(field("m_objControllerCommandsData").GetValue(control), XElement)
-        Dim configurator As SolnoLio.TablesPreferencesInitiator = CType(field("m_objTablesConfigurator").GetValue(control), SolnoLio.TablesPreferencesInitiator)
+        Dim commands As XElement = CType(Field("m_objControllerCommandsData").GetValue(control), XElement)
         ' A plain cEmptyTable is a command with no bytes (Bird Inventory's add); command 0 is a
         ' display of other tables, 1 the version table that the site reads by itself.
-        Dim check = Sub(item As String, table As SolnoLio.cTable)
-                        For Each t In {CObj(table)}.Concat(If(table.RelatedObjects, New List(Of Object)))
-                            If t.GetType() IsNot GetType(SolnoLio.cEmptyTable) AndAlso t.TableCmd > 1 AndAlso commands.Element(CStr("Command_" & t.TableCmd)) Is Nothing Then missing.Add(item & ": " & t.GetType().FullName & " " & t.TableCmd)
+        ForEachTable(control, hotKeys, Sub(item, t, again)
+                                           If t.GetType() IsNot GetType(SolnoLio.cEmptyTable) AndAlso t.TableCmd > 1 AndAlso commands.Element(CStr("Command_" & t.TableCmd)) Is Nothing Then missing.Add(item & ": " & t.GetType().FullName & " " & t.TableCmd)
+                                       End Sub)
+        Return missing.ToList()
+    End Function
+
+    Public Function Field(name As String) As FieldInfo
+        Return GetType(FarmNet.cController).Assembly.GetTypes().Select(Function(c) c.GetField(name, ANY)).First(Function(f) f IsNot Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Opens each item of the house's menus (but the relay test's) and each hot key, in each vent
+    ''' mode and on either side of firmware 3.01, and hands each table it makes, and the tables
+    ''' read with it, to visit, with a function that opens the item again and gives that table anew.
+    ''' </summary>
+    Public Sub ForEachTable(control As FarmNet.cController, hotKeys As IEnumerable(Of Byte), visit As Action(Of String, SolnoLio.cTable, Func(Of SolnoLio.cTable)))
+        Dim configurator As SolnoLio.TablesPreferencesInitiator = CType(Field("m_objTablesConfigurator").GetValue(control), SolnoLio.TablesPreferencesInitiator)
+        Dim tables = Function(front As SolnoLio.cTable) {CObj(front)}.Concat(If(front.RelatedObjects, New List(Of Object))).OfType(Of SolnoLio.cTable)().ToList()
+        Dim check = Sub(item As String, open As Func(Of SolnoLio.cTable))
+                        Dim table As SolnoLio.cTable = open()
+                        If table Is Nothing Then Return
+                        Dim opened As List(Of SolnoLio.cTable) = tables(table)
+                        For i As Integer = 0 To opened.Count - 1
+                            Dim index As Integer = i
+                            visit(item, opened(i), Function() tables(open())(index))
                         Next
                     End Sub
         configurator.EmergencyCardSlotLocation = New List(Of Integer) From {1}
-        field("m_boolVentAndCurtainTableCanOpen").SetValue(control, True)
+        Field("m_boolVentAndCurtainTableCanOpen").SetValue(control, True)
         ' A refused table's message is closed as the user closes it.
         Using closer As New Timer With {.Interval = 50}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
             closer.Start()
             For Each mode In {VentMode.PRECISION, VentMode.STANDARD, VentMode.Relay}
                 For Each from301 In {False, True}
-                    field("m_enumVentMode").SetValue(control, mode)
-                    field("m_boolControllerVersion301AndUp").SetValue(control, from301)
+                    Field("m_enumVentMode").SetValue(control, mode)
+                    Field("m_boolControllerVersion301AndUp").SetValue(control, from301)
                     For i As Byte = 0 To CByte(control.NumberOfMainMenuItems - 1)
                         Dim menu As String = control.MainMenuItemKey(i)
                         If Not MenuMethods.ContainsKey(menu.ToUpper) Then Continue For
@@ -65,23 +85,26 @@ Friend Module MenuTablesWalk
                             Dim key As String = control.MenuItemKey(menu, j)
                             ' These two open the relay test window, not a table.
                             If key = "Switches And Relays" OrElse key = "Relays Extension" Then Continue For
-                            FarmNet.modGlobals.TableObj = Nothing
-                            control.GetType().GetMethod("ClearTableRelatedObjectsList", ANY).Invoke(control, Nothing)
-                            control.GetType().GetMethod(MenuMethods(menu.ToUpper), ANY).Invoke(control, {key})
-                            If FarmNet.modGlobals.TableObj Is Nothing Then Continue For
-                            control.InitializeRequestedTableObject(FarmNet.modGlobals.TableObj, key)
-                            check(menu & " / " & key, FarmNet.modGlobals.TableObj)
+                            Dim open = Function() As SolnoLio.cTable
+                                           FarmNet.modGlobals.TableObj = Nothing
+                                           control.GetType().GetMethod("ClearTableRelatedObjectsList", ANY).Invoke(control, Nothing)
+                                           control.GetType().GetMethod(MenuMethods(menu.ToUpper), ANY).Invoke(control, {key})
+                                           If FarmNet.modGlobals.TableObj IsNot Nothing Then control.InitializeRequestedTableObject(FarmNet.modGlobals.TableObj, key)
+                                           Return FarmNet.modGlobals.TableObj
+                                       End Function
+                            check(menu & " / " & key, open)
                         Next
                     Next
                     For Each hotKey As Byte In hotKeys
-                        Dim args As Object() = {hotKey, Nothing}
-                        control.GetType().GetMethod("CreateRequestedHotKey", ANY).Invoke(control, args)
-                        check("hot key " & hotKey, CType(args(1), SolnoLio.cTable))
+                        check("hot key " & hotKey, Function()
+                                                      Dim args As Object() = {hotKey, Nothing}
+                                                      control.GetType().GetMethod("CreateRequestedHotKey", ANY).Invoke(control, args)
+                                                      Return CType(args(1), SolnoLio.cTable)
+                                                  End Function)
                     Next
                 Next
             Next
         End Using
-        Return missing.ToList()
-    End Function
+    End Sub
 
 End Module
