@@ -6,17 +6,18 @@ Public Class AnalogOutput
         ' name.
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' Linear mode offers only outputs 11 and 12; every other mode offers 1 to 4 and 9 to
-        ' 12.
+        ' 12, each under the 4.05's name (an output the base already offers is renamed, not
+        ' added twice).
         If Me.m_enumVentMode = DalnoMex.VentMode.Linear Then
             For j As modConsts.Analog_Outputs = CType(11, modConsts.Analog_Outputs) To CType(12, modConsts.Analog_Outputs)
-                Me.m_listStrAnalogOutput.Add(j, Me.Language.Item("PP_AnalogOutput" & j.ToString))
+                Me.m_listStrAnalogOutput(j) = Me.Language.Item("PP_AnalogOutput" & j.ToString)
             Next
         Else
             For j As modConsts.Analog_Outputs = CType(1, modConsts.Analog_Outputs) To CType(4, modConsts.Analog_Outputs)
-                Me.m_listStrAnalogOutput.Add(j, Me.Language.Item("PP_AnalogOutput" & j.ToString))
+                Me.m_listStrAnalogOutput(j) = Me.Language.Item("PP_AnalogOutput" & j.ToString)
             Next j
             For j As modConsts.Analog_Outputs = CType(9, modConsts.Analog_Outputs) To CType(12, modConsts.Analog_Outputs)
-                Me.m_listStrAnalogOutput.Add(j, Me.Language.Item("PP_AnalogOutput" & j.ToString))
+                Me.m_listStrAnalogOutput(j) = Me.Language.Item("PP_AnalogOutput" & j.ToString)
             Next j
         End If
     End Sub
