@@ -419,6 +419,13 @@ Public Class cControl_408
                     ' Setting 255 marks the key as handled, so the base call leaves
                     ' HotKeyTable as set here.
                     hot_key = 255
+                Case Controller_406_Tables.HotKeysValues.Light
+                    If m_objTablesConfigurator.ArmControllerType Then
+                        HotKeyTable = New Controller_408_Tables.HK_Light
+                    Else
+                        HotKeyTable = New Controller_408_Tables.HK_Light_XA
+                    End If
+                    hot_key = 255
             End Select
 
             MyBase.CreateRequestedHotKey(hot_key, HotKeyTable)
