@@ -80,33 +80,33 @@ Partial Public Class cControl2_23
         Try
 
             ' Controllers at version 3.01 and up have wider relay ranges, so every range end is
-            ' raised when the flag is set, for example R8 to R16 and R38 to R62.
-            Dim sngRelaysNumber As Relays = Relays.R8
+            ' raised when the flag is set, for example HEAT8 to HEAT16 and RADIANT8LOW to RADIANT16LOW.
+            Dim sngRelaysNumber As Relays = Relays.HEAT8
 
-            If Me.m_boolControllerVersion301AndUp Then sngRelaysNumber = Relays.R16
+            If Me.m_boolControllerVersion301AndUp Then sngRelaysNumber = Relays.HEAT16
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarms, Me.count_active_relays(Relays.R1, sngRelaysNumber, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarms, Me.count_active_relays(Relays.HEAT1, sngRelaysNumber, 1, False), m_intControllerNumber)
 
-            sngRelaysNumber = Relays.R38
+            sngRelaysNumber = Relays.RADIANT8LOW
 
-            If Me.m_boolControllerVersion301AndUp Then sngRelaysNumber = Relays.R62
+            If Me.m_boolControllerVersion301AndUp Then sngRelaysNumber = Relays.RADIANT16LOW
 
             ' These counts use 3 as the third argument where the other ranges use 1, and the two
-            ' ranges start one relay apart, at R17 and R18.
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ActiveAlarms, Me.count_active_relays(Relays.R17, sngRelaysNumber, 3, False), m_intControllerNumber)
+            ' ranges start one relay apart, at RADIANT1LOW and RADIANT1HIGH.
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ActiveAlarms, Me.count_active_relays(Relays.RADIANT1LOW, sngRelaysNumber, 3, False), m_intControllerNumber)
 
-            sngRelaysNumber = Relays.R39
+            sngRelaysNumber = Relays.RADIANT8HIGH
 
-            If Me.m_boolControllerVersion301AndUp Then sngRelaysNumber = Relays.R63
+            If Me.m_boolControllerVersion301AndUp Then sngRelaysNumber = Relays.RADIANT16HIGH
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ActiveAverageAlarms, Me.count_active_relays(Relays.R18, sngRelaysNumber, 3, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ActiveAverageAlarms, Me.count_active_relays(Relays.RADIANT1HIGH, sngRelaysNumber, 3, False), m_intControllerNumber)
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StatusH, Me.count_active_relays(Relays.R65, Relays.R84, 1, False), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StatusL, Me.count_active_relays(Relays.R85, Relays.R94, 1, False), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StatusD, Me.count_active_relays(Relays.R95, Relays.R109, 1, False), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Status340, Me.count_active_relays(Relays.R110, Relays.R113, 1, False), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Status310, Me.count_active_relays(Relays.R114, Relays.R117, 1, False), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Status350, Me.count_active_relays(Relays.R118, Relays.R121, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StatusH, Me.count_active_relays(Relays.TUN_FAN1, Relays.TUN_FAN20, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StatusL, Me.count_active_relays(Relays.EXH_FAN1, Relays.EXH_FAN10, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StatusD, Me.count_active_relays(Relays.STIRFAN1, Relays.STIRFAN15, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Status340, Me.count_active_relays(Relays.COOL1, Relays.COOL4, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Status310, Me.count_active_relays(Relays.COOL_PAD1, Relays.COOL_PAD4, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Status350, Me.count_active_relays(Relays.FOGGER1, Relays.FOGGER4, 1, False), m_intControllerNumber)
 
             Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CurtainInside, Me.m_objMainScreen.CurtainPosition(0), m_intControllerNumber)
             Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CurtainOutside, Me.m_objMainScreen.CurtainPosition(1), m_intControllerNumber)
@@ -117,22 +117,22 @@ Partial Public Class cControl2_23
             Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.NorthCurtainPos, Me.m_objMainScreen.CurtainPosition(6), m_intControllerNumber)
             Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.NorthCurtainNeg, Me.m_objMainScreen.CurtainPosition(7), m_intControllerNumber)
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ALARM_FILTER, Me.count_active_relays(Relays.R130, Relays.R130, 1, True), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ALARM_CO2, Me.count_active_relays(Relays.R131, Relays.R131, 1, True), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MAX_TEMP_ALARM, Me.count_active_relays(Relays.R132, Relays.R132, 1, True), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.NOT_ENOUGH_FOOD_ALARM, Me.count_active_relays(Relays.R133, Relays.R133, 1, True), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ALARM_FILTER, Me.count_active_relays(Relays.EXT_SYS1, Relays.EXT_SYS1, 1, True), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.ALARM_CO2, Me.count_active_relays(Relays.EXT_SYS2, Relays.EXT_SYS2, 1, True), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MAX_TEMP_ALARM, Me.count_active_relays(Relays.EXT_SYS3, Relays.EXT_SYS3, 1, True), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.NOT_ENOUGH_FOOD_ALARM, Me.count_active_relays(Relays.EXT_SYS4, Relays.EXT_SYS4, 1, True), m_intControllerNumber)
 
             Me.SetLightsDisplayStatusesOnMainScreen()
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatingStatus1, Me.count_active_relays(Relays.R140, Relays.R141, 1, False), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatingStatus2, Me.count_active_relays(Relays.R142, Relays.R143, 1, False), m_intControllerNumber)
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatingPumpStatus, Me.count_active_relays(Relays.R148, Relays.R149, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatingStatus1, Me.count_active_relays(Relays.WATER1, Relays.WATER2, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatingStatus2, Me.count_active_relays(Relays.FEED1, Relays.FEED2, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatingPumpStatus, Me.count_active_relays(Relays.AUGER1, Relays.AUGER2, 1, False), m_intControllerNumber)
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.NOT_ENOUGH_DRINK_ALARM, Me.count_active_relays(Relays.R157, Relays.R157, 1, True), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.NOT_ENOUGH_DRINK_ALARM, Me.count_active_relays(Relays.WATER_MAIN, Relays.WATER_MAIN, 1, True), m_intControllerNumber)
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FeederStatus, Me.count_active_relays(Relays.R158, Relays.R158, 1, True), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.FeederStatus, Me.count_active_relays(Relays.WATER_BYPASS, Relays.WATER_BYPASS, 1, True), m_intControllerNumber)
 
-            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.EmergencyStatus, Me.count_active_relays(Relays.R159, Relays.R168, 1, False), m_intControllerNumber)
+            Me.m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.EmergencyStatus, Me.count_active_relays(Relays.WATER_LINE1, Relays.WATER_LINE10, 1, False), m_intControllerNumber)
 
         Catch ex As Exception
 
@@ -154,12 +154,12 @@ Partial Public Class cControl2_23
             Dim AnalogOutput As Analog_Outputs
             Dim sngLightString As String
 
-            ' Each light relay is paired with an analog output by offset, so R144 to R147 map to
+            ' Each light relay is paired with an analog output by offset, so LIGHT1 to LIGHT4 map to
             ' analog outputs 5 to 8; this relies on both enums being numbered consecutively.
-            For _sngLightRelayNumber As Relays = Relays.R144 To Relays.R147
+            For _sngLightRelayNumber As Relays = Relays.LIGHT1 To Relays.LIGHT4
 
                 sLightValue = ""
-                AnalogOutput = CType(_sngLightRelayNumber - Relays.R144 + 5, Analog_Outputs)
+                AnalogOutput = CType(_sngLightRelayNumber - Relays.LIGHT1 + 5, Analog_Outputs)
 
                 ' The percentage is added only when that analog output is configured on the
                 ' controller and its reported level is above zero; otherwise just the relay count

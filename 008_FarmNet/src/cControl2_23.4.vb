@@ -320,21 +320,21 @@ Partial Public Class cControl2_23
         Dim VentAndCurtainRelayList As New List(Of Ralsator.modConsts.Relays)
 
         If m_objTablesConfigurator.MinimumVentilation = YES_NO.YES Then
-            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.MIN_VENT_ZONE_1, Ralsator.modConsts.Relays.MIN_VENT_ZONE_2, Ralsator.modConsts.Relays.MIN_VENT_ZONE_3})
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.INLET_OP, Ralsator.modConsts.Relays.INLET_OP_2, Ralsator.modConsts.Relays.MIN_VENT_ZONE_3})
         End If
 
         If m_objTablesConfigurator.NaturalVentilation = YES_NO.YES Then
-            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURTAIN_NATURAL_UP_1, Ralsator.modConsts.Relays.CURTAIN_NATURAL_DOWN_1, Ralsator.modConsts.Relays.CURTAIN_NATURAL_UP_2, Ralsator.modConsts.Relays.CURTAIN_NATURAL_DOWN_2})
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURT1_Op, Ralsator.modConsts.Relays.CURT1_Cl, Ralsator.modConsts.Relays.CURT2_Op, Ralsator.modConsts.Relays.CURT2_Cl})
         End If
 
         If m_objTablesConfigurator.TunnelVentilation = YES_NO.YES Then
-            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1})
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.TUNNEL_OP})
         End If
 
         ' Side vents use the same tunnel curtain relay, added only once, so the list counts below
         ' stay exact.
-        If m_enumSideVentSelection = SIDE_VENT.YES And Not VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
-            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1})
+        If m_enumSideVentSelection = SIDE_VENT.YES And Not VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.TUNNEL_OP) Then
+            VentAndCurtainRelayList.AddRange({Ralsator.modConsts.Relays.TUNNEL_OP})
         End If
 
         ' With an empty list, any SIDE_VENT value other than NO exits without touching
@@ -366,7 +366,7 @@ Partial Public Class cControl2_23
                     Case Is = 3
                         m_strVentAndCurtainsMsg = "COMMON_NoInletDefine"
                     Case Is = 4
-                        If VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.CURTAIN_TUNNEL_UP_1) Then
+                        If VentAndCurtainRelayList.Contains(Ralsator.modConsts.Relays.TUNNEL_OP) Then
                             m_strVentAndCurtainsMsg = "COMMON_NoTunnelInletDefine"
                         Else
                             m_strVentAndCurtainsMsg = "COMMON_NoCurtainsDefine"

@@ -226,12 +226,12 @@ Partial Public Class cControl2_23
         g_objVision(VISION_ITEMS.breeder_max_heat) = 0
         g_objVision(VISION_ITEMS.Dehumidifier_run) = 0
 
-        Dim HeatersEndRelays As Relays = Relays.Heaters8
-        ' With two analog input cards the heater range runs to Heaters16 instead of Heaters8.
+        Dim HeatersEndRelays As Relays = Relays.HEAT8
+        ' With two analog input cards the heater range runs to HEAT16 instead of HEAT8.
         If m_objTablesConfigurator.NofAnalogInputCards = 2 Then
-            HeatersEndRelays = Relays.Heaters16
+            HeatersEndRelays = Relays.HEAT16
         End If
-        UpdateVisionRelaysStatus(VISION_ITEMS.heaters, Relays.Heaters1, HeatersEndRelays)
+        UpdateVisionRelaysStatus(VISION_ITEMS.heaters, Relays.HEAT1, HeatersEndRelays)
         UpdateVisionRelaysStatus(VISION_ITEMS.breeder_max_heat_15sec, Relays.Fan_1_inlet_1, Relays.CO2)
         UpdateVisionRelaysStatus(VISION_ITEMS.fan_1, Relays.Venti_1_off_change_over, Relays.Primer_terminal_2)
         UpdateVisionRelaysStatus(VISION_ITEMS.cooling_1, Relays.Cooling_1, Relays.Cooling_10)

@@ -1384,7 +1384,7 @@ Public Class cControl_403
         If m_objTablesConfigurator.NofAnalogInputCards = 2 Then
             ActiveFanEnd = Relays.Relative_Humidity_Extraction_Fan8A
         End If
-        UpdateVisionRelaysStatus(VISION_ITEMS.Active_Fan, Ralsator.modConsts.Relays.Culing_Fans, ActiveFanEnd)
+        UpdateVisionRelaysStatus(VISION_ITEMS.Active_Fan, Ralsator.modConsts.Relays.HEAT1, ActiveFanEnd)
         UpdateVisionRelaysStatus(VISION_ITEMS.Heaters, CType(17, Relays), Relays.Relative_Humidity_Extraction_Fan8)
         UpdateVisionRelaysStatus(VISION_ITEMS.Inlet, Relays.Vent_Level1, CType(84, Relays))
         UpdateVisionRelaysStatus(CType(20, VISION_ITEMS), CType(85, Relays), Relays.Vent_Level30)

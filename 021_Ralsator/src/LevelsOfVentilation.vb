@@ -815,7 +815,7 @@ Public Class LevelsOfVentilation
 
         ' The relay enum ranges are walked in order, so the list order decides both the column
         ' order and the device array index.
-        For ItrrRelayIndex = modConsts.Relays.EXH_FAN1 To modConsts.Relays.EXH_FAN_SUP
+        For ItrrRelayIndex = modConsts.Relays.EXH_FAN1 To modConsts.Relays.EXH_FAN10
             If RelayExist(Me._RelaysLayout, ItrrRelayIndex) Then
                 m_listEnumExhausts.Add(ItrrRelayIndex)
             End If

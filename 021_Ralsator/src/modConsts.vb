@@ -476,10 +476,6 @@ Public Module modConsts
         EXH_FAN8
         EXH_FAN9
         EXH_FAN10
-        ''' <summary>
-        ''' The last exhaust fan (94); STIRFAN1 still follows EXH_FAN10.
-        ''' </summary>
-        EXH_FAN_SUP = EXH_FAN10
         STIRFAN1
         STIRFAN2
         STIRFAN3
@@ -560,60 +556,6 @@ Public Module modConsts
         FAIL_SAFE
         AS_RELAY_1
         AS_RELAY_80 = 220
-
-        ' Relay codes as the 2.23 main screen counts them (R1 is code 1 ... R168 is code 168).
-        R1 = 1
-        R8 = 8
-        R16 = 16
-        R17 = 17
-        R18 = 18
-        R38 = 38
-        R39 = 39
-        R62 = 62
-        R63 = 63
-        R65 = 65
-        R84 = 84
-        R85 = 85
-        R94 = 94
-        R95 = 95
-        R109 = 109
-        R110 = 110
-        R113 = 113
-        R114 = 114
-        R117 = 117
-        R118 = 118
-        R121 = 121
-        R130 = 130
-        R131 = 131
-        R132 = 132
-        R133 = 133
-        R140 = 140
-        R141 = 141
-        R142 = 142
-        R143 = 143
-        R144 = 144
-        R147 = 147
-        R148 = 148
-        R149 = 149
-        R157 = 157
-        R158 = 158
-        R159 = 159
-        R168 = 168
-
-        ' Other names of the members above that FarmNet's 2.23 controller uses.
-        Heaters1 = HEAT1
-        Heaters8 = HEAT8
-        Heaters16 = HEAT16
-        MIN_VENT_ZONE_1 = INLET_OP
-        MIN_VENT_ZONE_2 = INLET_OP_2
-        CURTAIN_NATURAL_UP_1 = CURT1_Op
-        CURTAIN_NATURAL_DOWN_1 = CURT1_Cl
-        CURTAIN_NATURAL_UP_2 = CURT2_Op
-        CURTAIN_NATURAL_DOWN_2 = CURT2_Cl
-        CURTAIN_TUNNEL_UP_1 = TUNNEL_OP
-        ' The first of 4.03's active fans, where its vision range starts (code 1, as the 2.23's
-        ' heater range starts at Heaters1).
-        Culing_Fans = HEAT1
 
         ''' <summary>
         ''' Relays FarmNet's 2.23 controller asks for that this table gives no code for. They

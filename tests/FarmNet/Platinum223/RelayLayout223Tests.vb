@@ -12,10 +12,10 @@ Public Class RelayLayout223Tests
     <Fact>
     Public Sub RelayLayoutOpensOnAHouseWithNoRelayCard()
         Start(ControllerType.Classic_Platinum_23, {3, 23, 1})
-        ' Relay 1 (layout 8: a Short function, a Short mode a relay, from relay 0) is heater 2.
-        SetBytes(50, {0, 0, 0, 0, 2, 0, 0, 0})
+        ' Relay 1 (layout 8: a Short function, a Short mode a relay, from relay 0) is heater 1.
+        SetBytes(50, {0, 0, 0, 0, 1, 0, 0, 0})
         OpenTable("INSTALLATION", "Relay Layout")
         Assert.Equal(80, ShownTable.Rows.Count)
-        Assert.Equal("HEAT2", CStr(ShownTable.Rows(0)(1)))
+        Assert.Equal("HEAT1", CStr(ShownTable.Rows(0)(1)))
     End Sub
 End Class
