@@ -94,7 +94,7 @@ Public Class cControl_403
     End Property
 
     ''' <summary>
-    ''' When the flag is set, only slots whose code is below MinVentCloseRelay are kept. As with the
+    ''' When the flag is set, only slots whose code is below INLET_OP are kept. As with the
     ''' plain property, Nothing is returned when no slot matches.
     ''' </summary>
     Public Overrides ReadOnly Property RelaysTable(ByVal temperature_relayted_relays_only As Boolean) As Object()
@@ -117,12 +117,12 @@ Public Class cControl_403
     End Property
 
     ''' <summary>
-    ''' A code below MinVentCloseRelay counts as temperature-related. Any exception while reading
+    ''' A code below INLET_OP counts as temperature-related. Any exception while reading
     ''' the slot gives False.
     ''' </summary>
     Protected Overrides Function IsTemperatureRelaytedRelay(index As Integer) As Boolean
         Try
-            If _RelaysLayout(index) < Relays.MinVentCloseRelay Then
+            If _RelaysLayout(index) < Relays.INLET_OP Then
                 IsTemperatureRelaytedRelay = True
             Else
                 Return False
@@ -157,16 +157,16 @@ Public Class cControl_403
     Protected Overrides Sub ShowRelaysParametersValuesInMainScreen()
         Try
             Dim dummy_relay_code As Relays
-            dummy_relay_code = Relays.Culing_Fans
+            dummy_relay_code = Relays.HEAT16
             'CULINGfanText
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.CULINGfan, count_active_relays(1, dummy_relay_code, 1), m_intControllerNumber)
 
             'mixingfanText
-            dummy_relay_code = Relays.Relative_Humidity_Extraction_Fan8
+            dummy_relay_code = Relays.RADIANT16LOW
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MixingFan, count_active_relays(17, dummy_relay_code, 3), m_intControllerNumber)
 
             'HeaterText
-            dummy_relay_code = Relays.Heater8
+            dummy_relay_code = Relays.RADIANT16HIGH
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Heaters, count_active_relays(18, 63, 3), m_intControllerNumber)
 
             'VentText
@@ -242,11 +242,11 @@ Public Class cControl_403
             Dim current_num_of_active_relays As String
             main_screen_key = MainScreenParametersKeys.light1
             Dim dimmer_device_code() As Ralsator.modConsts.Analog_Outputs = {Ralsator.modConsts.Analog_Outputs.light1, Ralsator.modConsts.Analog_Outputs.light2, Ralsator.modConsts.Analog_Outputs.light3, Ralsator.modConsts.Analog_Outputs.light4}
-            For light_relay_code = Relays.lights1 To Relays.lights4
+            For light_relay_code = Relays.LIGHT1 To Relays.LIGHT4
                 light_dt_text = ""
-                ' The dimmer index is the relay code minus 146, so Relays.lights1 to lights4 must
+                ' The dimmer index is the relay code minus 146, so Relays.LIGHT1 to LIGHT4 must
                 ' stay 146 to 149 (the same IDs as in the constructor's light map). For example,
-                ' lights3 (148) gives index 2, which is Analog_Outputs.light3. The test is True
+                ' LIGHT3 (148) gives index 2, which is Analog_Outputs.light3. The test is True
                 ' only when the configured analog outputs include that light's dimmer.
                 If m_arrayObjAnalogOutput.FirstOrDefault(Function(x) x = dimmer_device_code(light_relay_code - 146)) Then
                     light_dt_text = "  " & m_objMainScreen.LightStatus(number_of_current_light) & "%"
@@ -261,8 +261,8 @@ Public Class cControl_403
                     m_objMainScreenParametersManager.UpdateItemValueByKey(main_screen_key, current_num_of_active_relays, m_intControllerNumber)
                 End If
                 ' Moving to the next screen key by adding 1 relies on light1 to light4 being
-                ' consecutive values in MainScreenParametersKeys, in the same order as lights1 to
-                ' lights4.
+                ' consecutive values in MainScreenParametersKeys, in the same order as LIGHT1 to
+                ' LIGHT4.
                 main_screen_key += 1
                 number_of_current_light += 1
             Next
@@ -522,18 +522,18 @@ Public Class cControl_403
     End Sub
 
     ''' <summary>
-    ''' Codes below Smart_Mix_Eco1, and codes above 254, use the enum name as the key. A code with
+    ''' Codes below AS_RELAY_1, and codes above 254, use the enum name as the key. A code with
     ''' no enum member gives its number, because Enum.ToString returns the number in that case.
-    ''' Codes from Smart_Mix_Eco1 to 254 are numbered from 1, so Smart_Mix_Eco1 + 4 gives
+    ''' Codes from AS_RELAY_1 to 254 are numbered from 1, so AS_RELAY_1 + 4 gives
     ''' "RelayCode_AS_RELAY_5".
     ''' </summary>
     Protected Overrides Function GetRelayLanguageString(RelayCode As Integer) As String
         Dim relay_name As Relays
-        If RelayCode < Relays.Smart_Mix_Eco1 Then
+        If RelayCode < Relays.AS_RELAY_1 Then
             relay_name = CType(RelayCode, Relays)
             Return CStr(m_objRelaysLanguage("RelayCode_" & CType(relay_name, Relays).ToString))
         ElseIf RelayCode <= 254 Then
-            Return CStr(m_objRelaysLanguage("RelayCode_AS_RELAY_" & (RelayCode - Relays.Smart_Mix_Eco1 + 1)))
+            Return CStr(m_objRelaysLanguage("RelayCode_AS_RELAY_" & (RelayCode - Relays.AS_RELAY_1 + 1)))
         ElseIf RelayCode > 254 Then
             relay_name = CType(RelayCode, Relays)
             Return CStr(m_objRelaysLanguage("RelayCode_" & CType(relay_name, Relays).ToString))
@@ -545,11 +545,11 @@ Public Class cControl_403
     ''' </summary>
     Private Function GetRelayLanguageStringForTestForm(RelayCode As Integer) As String
         Dim relay_name As Relays
-        If RelayCode < Relays.Smart_Mix_Eco1 Then
+        If RelayCode < Relays.AS_RELAY_1 Then
             relay_name = CType(RelayCode, Relays)
             Return CStr(m_objRelaysLanguage("RelayCode_" & CType(relay_name, Relays).ToString))
         ElseIf RelayCode <= 254 Then
-            Return CStr(m_objRelaysLanguage("RelayCode_AS_RELAY_" & (RelayCode - Relays.Smart_Mix_Eco1 + 1)))
+            Return CStr(m_objRelaysLanguage("RelayCode_AS_RELAY_" & (RelayCode - Relays.AS_RELAY_1 + 1)))
         ElseIf RelayCode > 254 Then
             relay_name = CType(RelayCode, Relays)
             Return CStr(m_objRelaysLanguage("RelayCode_" & CType(relay_name, Relays).ToString))
@@ -1302,21 +1302,21 @@ Public Class cControl_403
             Case RelayGruop.LevelsOfVentilation
                 ' Levels of ventilation only counts matches here. The decision is made by the
                 ' shared found > 0 check below.
-                For currrlay As Relays = Relays.Vent_Level1 To Relays.Vent_Level30
+                For currrlay As Relays = Relays.TUN_FAN1 To Relays.EXH_FAN10
                     If RelayExist(_RelaysLayout, currrlay) Then
                         found += 1
                     End If
                 Next
 
             Case RelayGruop.Recirculation
-                For currrlay As Relays = Relays.Recirculation_Fan_1 To Relays.Recirculation_Fan_15
+                For currrlay As Relays = Relays.STIRFAN1 To Relays.STIRFAN15
                     If RelayExist(_RelaysLayout, currrlay) Then
                         Return RelayGroupExistingStatus.RelayGroupExist
                     End If
                 Next
 
             Case RelayGruop.WaterAndFeed
-                For currrlay As Relays = Relays.From_Water_Meter_Feed To Relays.SiloFeedMotor8
+                For currrlay As Relays = Relays.WATER1 To Relays.AUGER2
                     If RelayExist(_RelaysLayout, currrlay) Then
                         Return RelayGroupExistingStatus.RelayGroupExist
                     End If
@@ -1380,17 +1380,17 @@ Public Class cControl_403
         g_objVision.Status(VISION_ITEMS.snow) = 0
         Dim ActiveFanEnd As Relays = CType(8, Relays)
         ' With two analog input cards, the active-fan range ends at
-        ' Relative_Humidity_Extraction_Fan8A; otherwise it ends at code 8.
+        ' HEAT16; otherwise it ends at code 8.
         If m_objTablesConfigurator.NofAnalogInputCards = 2 Then
-            ActiveFanEnd = Relays.Relative_Humidity_Extraction_Fan8A
+            ActiveFanEnd = Relays.HEAT16
         End If
         UpdateVisionRelaysStatus(VISION_ITEMS.Active_Fan, Ralsator.modConsts.Relays.Culing_Fans, ActiveFanEnd)
-        UpdateVisionRelaysStatus(VISION_ITEMS.Heaters, CType(17, Relays), Relays.Relative_Humidity_Extraction_Fan8)
-        UpdateVisionRelaysStatus(VISION_ITEMS.Inlet, Relays.Vent_Level1, CType(84, Relays))
-        UpdateVisionRelaysStatus(CType(20, VISION_ITEMS), CType(85, Relays), Relays.Vent_Level30)
-        UpdateVisionRelaysStatus(CType(40, VISION_ITEMS), Relays.Recirculation_Fan_1, Relays.Recirculation_Fan_15)
+        UpdateVisionRelaysStatus(VISION_ITEMS.Heaters, CType(17, Relays), Relays.RADIANT16LOW)
+        UpdateVisionRelaysStatus(VISION_ITEMS.Inlet, Relays.TUN_FAN1, CType(84, Relays))
+        UpdateVisionRelaysStatus(CType(20, VISION_ITEMS), CType(85, Relays), Relays.EXH_FAN10)
+        UpdateVisionRelaysStatus(CType(40, VISION_ITEMS), Relays.STIRFAN1, Relays.STIRFAN15)
         UpdateVisionRelaysStatus(VISION_ITEMS.Outlet, CType(110, Relays), CType(113, Relays))
-        UpdateVisionRelaysStatus(VISION_ITEMS.Outlet, Relays.Outlet_1, Relays.Outlet_4)
+        UpdateVisionRelaysStatus(VISION_ITEMS.Outlet, Relays.FOGGER1, Relays.FOGGER4)
         UpdateVisionRelaysStatus(VISION_ITEMS.Tunnel, CType(114, Relays), CType(115, Relays))
         UpdateVisionRelaysStatus(VISION_ITEMS.Tunnel, CType(116, Relays), CType(117, Relays))
         update_vision_lights()
@@ -1398,7 +1398,7 @@ Public Class cControl_403
 
     Protected Overrides Sub update_vision_lights()
         Try
-            Dim light_relay_code() As Relays = {Relays.Lights1, Relays.Lights2, Relays.Lights3, Relays.Lights4}
+            Dim light_relay_code() As Relays = {Relays.LIGHT1, Relays.LIGHT2, Relays.LIGHT3, Relays.LIGHT4}
             Dim dimmer_device_code() As Ralsator.modConsts.Analog_Outputs = {Ralsator.modConsts.Analog_Outputs.light1, Ralsator.modConsts.Analog_Outputs.light2, Ralsator.modConsts.Analog_Outputs.light3, Ralsator.modConsts.Analog_Outputs.light4}
             Dim vision_index As VISION_ITEMS = VISION_ITEMS.Light1
             Dim current_relay_index As Integer
@@ -1432,19 +1432,19 @@ Public Class cControl_403
         m_boolVentAndCurtainTableCanOpen = False
         Dim relayListForTest As New List(Of Relays)
         If m_objTablesConfigurator.MinimumVentilation = DalnoMex.YES_NO.yes Then
-            relayListForTest.AddRange(New Relays() {Relays.MinVentCloseRelay, Relays.MinVentAbsoluteMax, Relays.Smart_Mix_Vent_Gate})
+            relayListForTest.AddRange(New Relays() {Relays.INLET_OP, Relays.INLET_OP_2, Relays.ATTIC_OP})
         End If
         If m_objTablesConfigurator.NaturalVentilation = DalnoMex.YES_NO.yes Then
-            relayListForTest.AddRange(New Relays() {Relays.InletRoofNV, Relays.OutletMainNV, Relays.OutletInletNV, Relays.CrossVentFan})
+            relayListForTest.AddRange(New Relays() {Relays.CURT1_Op, Relays.CURT2_Op, Relays.CURT3_Op, Relays.CURT4_OP})
         End If
         If m_objTablesConfigurator.TunnelVentilation = DalnoMex.YES_NO.yes Then
-            relayListForTest.AddRange(New Relays() {Relays.TunnelOpen})
+            relayListForTest.AddRange(New Relays() {Relays.TUNNEL_OP})
         End If
         ' A Tunnel_Inlet side vent needs the tunnel relay even when tunnel ventilation is off. The
-        ' Contains check stops TunnelOpen from being added twice, which would change the list-size
+        ' Contains check stops TUNNEL_OP from being added twice, which would change the list-size
         ' messages below.
-        If m_enumSideVentSelection = SIDE_VENT.Tunnel_Inlet And Not relayListForTest.Contains(Relays.TunnelOpen) Then
-            relayListForTest.AddRange(New Relays() {Relays.TunnelOpen})
+        If m_enumSideVentSelection = SIDE_VENT.Tunnel_Inlet And Not relayListForTest.Contains(Relays.TUNNEL_OP) Then
+            relayListForTest.AddRange(New Relays() {Relays.TUNNEL_OP})
         End If
         ' With no candidate relays, the message changes only when the side vent selection is
         ' noVent. Otherwise m_strVentAndCurtainsMsg keeps whatever value it had before.
@@ -1462,8 +1462,8 @@ Public Class cControl_403
             m_strVentAndCurtainsMsg = "COMMON_NoCurtainDeviceDefine"
             If m_boolVentAndCurtainTableCanOpen = False Then
                 ' The size of the candidate list shows which vent modes added relays. 1 means only
-                ' the tunnel relay. 3 means only minimum ventilation. 4 with TunnelOpen means
-                ' minimum ventilation plus the tunnel. 4 without TunnelOpen means only natural
+                ' the tunnel relay. 3 means only minimum ventilation. 4 with TUNNEL_OP means
+                ' minimum ventilation plus the tunnel. 4 without TUNNEL_OP means only natural
                 ' ventilation. Every other size keeps the general "no curtain device" message.
                 Select Case CShort(relayListForTest.Count)
                     Case 1
@@ -1471,7 +1471,7 @@ Public Class cControl_403
                     Case 3
                         m_strVentAndCurtainsMsg = "COMMON_NoInletDefine"
                     Case 4
-                        If relayListForTest.Contains(Relays.TunnelOpen) Then
+                        If relayListForTest.Contains(Relays.TUNNEL_OP) Then
                             m_strVentAndCurtainsMsg = "COMMON_NoTunnelInletDefine"
                         Else
                             m_strVentAndCurtainsMsg = "COMMON_NoCurtainsDefine"

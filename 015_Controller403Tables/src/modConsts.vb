@@ -386,34 +386,6 @@ Public Module modConsts
         NATURAL
         TUNNEL
         SET_TEMPERATURE
-        ' The 4.03 names FarmNet's cControl_403 uses, on the codes its main screen counts
-        ' (1-16, 17-62 step 3, 18-63 step 3, 65-94, 95-109, 118-121, 140-151, lights 146-149),
-        ' and on the devices VentAndCurtainLevels takes for each vent mode.
-        Culing_Fans = HEAT16
-        Relative_Humidity_Extraction_Fan8A = HEAT16
-        Relative_Humidity_Extraction_Fan8 = RADIANT16LOW
-        Heater8 = RADIANT16HIGH
-        Vent_Level1 = TUN_FAN1
-        Vent_Level30 = EXH_FAN10
-        Recirculation_Fan_1 = STIRFAN1
-        Recirculation_Fan_15 = STIRFAN15
-        Outlet_1 = FOGGER1
-        Outlet_4 = FOGGER4
-        Lights1 = LIGHT1
-        Lights2 = LIGHT2
-        Lights3 = LIGHT3
-        Lights4 = LIGHT4
-        From_Water_Meter_Feed = WATER1
-        SiloFeedMotor8 = AUGER2
-        MinVentCloseRelay = INLET_OP
-        MinVentAbsoluteMax = INLET_OP_2
-        Smart_Mix_Vent_Gate = ATTIC_OP
-        InletRoofNV = CURT1_Op
-        OutletMainNV = CURT2_Op
-        OutletInletNV = CURT3_Op
-        CrossVentFan = CURT4_OP
-        TunnelOpen = TUNNEL_OP
-        Smart_Mix_Eco1 = AS_RELAY_1
         ' The by-weight min/max relays: no 4.03 table names their codes.
         ByWaight_Min1 = SET_TEMPERATURE + 1
         ByWaight_Max1
