@@ -32,7 +32,7 @@ Public Class StirFanLevels
         Dim i As Relays
 
         ' Fans are added in enum order, and only those present in the layout.
-        For i = Relays.STIRFAN1 To Relays.LAST_STIRFAN
+        For i = Relays.STIRFAN1 To Relays.VARIABLE_STIR_FAN_4
             'PREV_replaced frm&array size  'using relays layout 
             If Utilities.RelayExist(Me._RelaysLayout, i) Then
                 Me.m_listEnumStirFans.Add(i)

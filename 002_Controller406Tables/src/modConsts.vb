@@ -5,7 +5,7 @@
 ''' HK_AnalogOutoput adds VARIABLE_HEAT_1 to VARIABLE_STIR_FAN_4; StirFanLevels looks for the
 ''' fan outputs FAN_VENT_28_AO to JET_AO.
 ''' Relays: the 4.06 layout as the tables walk it: TRICKL right before STIRFAN1 (StirFanLevels
-''' counts fan modes from TRICKL), STIRFAN1 to LAST_STIRFAN 15 codes (HK_StirFan's 15 FanModes,
+''' counts fan modes from TRICKL), STIRFAN1 to VARIABLE_STIR_FAN_4 15 codes (HK_StirFan's 15 FanModes,
 ''' the last four the variable stir fans), TUN_FAN1 to Watering_Fan the fans, LIGHT1 to
 ''' AIR_HEADER_2 the NofRelays light relays, LIGHT1 to END_FEED the timed outputs and NATURAL to
 ''' CIRC_PAD the stages TempTimerSettings offers.
@@ -144,7 +144,6 @@ Public Module modConsts
         VARIABLE_STIR_FAN_2
         VARIABLE_STIR_FAN_3
         VARIABLE_STIR_FAN_4
-        LAST_STIRFAN = VARIABLE_STIR_FAN_4
         Watering_Fan
 
         COOL1
@@ -260,49 +259,6 @@ Public Module modConsts
         HEATER6
         LP
         EXTRACTION_OP
-
-        ' FarmNet's cControl_406 names these codes. The feeder, drinker and selector pairs are the
-        ' pairs FeederAndDrinkers looks for, the vent setpoints the devices VentAndCurtainLevels
-        ' lists for each vent mode, the twelve water and feed relays the ones WaterAndFeed lists,
-        ' the light range the four lights, the fan range the fans and the vent range the stir fans.
-        RELAY_AS_RELAY_1 = AS_RELAY_1
-        RELAY_AS_RELAY_80 = AS_RELAY_80
-        FEEDER_STOP = FEED_LINE_UP
-        FEEDER_START = FEED_LINE_DN
-        DRINKER_STOP = DRINK_LINE_UP
-        DRINKER_START = DRINK_LINE_DN
-        F_E_SELECTOR_START = FEEDER_WIN_OP
-        F_E_SELECTOR_STOP = FEEDER_WIN_CL
-        INLET_14_VENT_SETPOINT = INLET_OP
-        INLET_13_VENT_SETPOINT = INLET_OP_2
-        INLET_12_VENT_SETPOINT = ATTIC_OP
-        INLET_1_VENT_SETPOINT = CURT1_Op
-        INLET_2_VENT_SETPOINT = CURT2_Op
-        INLET_3_VENT_SETPOINT = CURT3_Op
-        INLET_4_VENT_SETPOINT = CURT4_OP
-        INLET_OPEN_TUNNEL_VENT_SETPOINT = TUNNEL_OP
-        LINE_1 = WATER1
-        LINE_2 = WATER2
-        LINE_3 = WATER3
-        LINE_4 = WATER4
-        WATER_MIX_RELAY = FEED1
-        Water_Method = FEED2
-        FEED_STOP_ALL_MIX1_2_2 = FEED3
-        FOGGER_DEFROST = FEED4
-        DRI_STOP_AL_MIX1_2_2 = AUGER1
-        DRI_STOP_ALL_MIX1_2_1B = AUGER2
-        FOG_RAC_CLOSE = AUGER3
-        RELAY_155 = AUGER4
-        LIGHT_UP1 = LIGHT1
-        LIGHT_DOWN2 = LIGHT2
-        LIGHT_5OFF = LIGHT4
-        FAN_UP1 = TUN_FAN1
-        FAN_8OFF = Watering_Fan
-        HALF_SPD_IN_F2 = STIRFAN1
-        FULL_SPD_IN_F2 = LAST_STIRFAN
-        ' The vision items from 41 are Heat1 to Heat16, then Fogger1 to Fogger4 up to item 60.
-        DBL_X = HEAT16
-        Alarm_Relay_Override = 20
     End Enum
 
     ''' <summary>

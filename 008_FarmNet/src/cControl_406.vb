@@ -191,11 +191,11 @@ Public Class cControl_406
             Dim lightKey As DalnoMex.MainScreenParametersKeys = DalnoMex.MainScreenParametersKeys.LightFirstGroupStatus
             Dim lightAnalogOutputs() As Analog_Outputs = {Analog_Outputs.LIGHT_UP, Analog_Outputs.LIGHT_DOWN, Analog_Outputs.LIGHT_BREEDING, Analog_Outputs.Lignt5}
             ' Each pass moves to the next status key and the next analog channel.
-            ' lightAnalogOutputs is indexed by the code's offset from LIGHT_UP1, so this range may
+            ' lightAnalogOutputs is indexed by the code's offset from LIGHT1, so this range may
             ' span at most four codes. Any more ends in the Catch.
-            For currentLightCode As Relays = Relays.LIGHT_UP1 To Relays.LIGHT_5OFF
+            For currentLightCode As Relays = Relays.LIGHT1 To Relays.LIGHT4
                 Dim analogValue As String = ""
-                If (m_arrayObjAnalogOutput.FirstOrDefault(Function(x) x = lightAnalogOutputs(currentLightCode - Relays.LIGHT_UP1))) Then
+                If (m_arrayObjAnalogOutput.FirstOrDefault(Function(x) x = lightAnalogOutputs(currentLightCode - Relays.LIGHT1))) Then
                     analogValue = "  " & m_objMainScreen.LightStatus(AnalaogChannelOfLight) & "%"
                 End If
                 Dim relayValue As String = count_active_relays(currentLightCode, currentLightCode, 1, True)
@@ -259,19 +259,19 @@ Public Class cControl_406
 
     End Function
     ''' <summary>
-    ''' Codes fall into three bands. Below RELAY_AS_RELAY_1 the key is the enum name.
-    ''' RELAY_AS_RELAY_1 to 80 are numbered by offset from 1, so RELAY_AS_RELAY_1 + 4 gives
+    ''' Codes fall into three bands. Below AS_RELAY_1 the key is the enum name.
+    ''' AS_RELAY_1 to 80 are numbered by offset from 1, so AS_RELAY_1 + 4 gives
     ''' "RelayCode_AS_RELAY_5". Above that the enum name is used again, and a code with no name
     ''' becomes its number.
     ''' </summary>
     Protected Overrides Function GetRelayLanguageString(ByVal RelayCode As Integer) As String
 
-        If RelayCode < Relays.RELAY_AS_RELAY_1 Then
+        If RelayCode < Relays.AS_RELAY_1 Then
             Dim relay As Relays = RelayCode
             Return m_objRelaysLanguage("RelayCode_" & relay.ToString)
-        ElseIf RelayCode <= Relays.RELAY_AS_RELAY_80 Then
-            Return m_objRelaysLanguage("RelayCode_AS_RELAY_" & (RelayCode - Relays.RELAY_AS_RELAY_1 + 1))
-        ElseIf RelayCode > Relays.RELAY_AS_RELAY_80 Then
+        ElseIf RelayCode <= Relays.AS_RELAY_80 Then
+            Return m_objRelaysLanguage("RelayCode_AS_RELAY_" & (RelayCode - Relays.AS_RELAY_1 + 1))
+        ElseIf RelayCode > Relays.AS_RELAY_80 Then
             Dim relay As Relays = RelayCode
             Return m_objRelaysLanguage("RelayCode_" & relay.ToString)
         End If
@@ -657,9 +657,9 @@ Public Class cControl_406
         Dim intCounter As Integer = 0
         Select Case Relay_Group
             Case DalnoMex.RelayGruop.FeedersAndDrinkers
-                Dim arrayRelays(,) As Relays = {{Relays.FEEDER_STOP, Relays.FEEDER_START}, _
-                                                {Relays.DRINKER_STOP, Relays.DRINKER_START}, _
-                                                {Relays.F_E_SELECTOR_START, Relays.F_E_SELECTOR_STOP}}
+                Dim arrayRelays(,) As Relays = {{Relays.FEED_LINE_UP, Relays.FEED_LINE_DN}, _
+                                                {Relays.DRINK_LINE_UP, Relays.DRINK_LINE_DN}, _
+                                                {Relays.FEEDER_WIN_OP, Relays.FEEDER_WIN_CL}}
                 For i As Integer = 0 To 2
                     intCounter = 0
                     For j As Integer = 0 To 1
@@ -673,21 +673,21 @@ Public Class cControl_406
                 Next
                 Return DalnoMex.RelayGroupExistingStatus.NotExists
             Case DalnoMex.RelayGruop.Fans
-                For i As Relays = Relays.FAN_UP1 To Relays.FAN_8OFF
+                For i As Relays = Relays.TUN_FAN1 To Relays.Watering_Fan
                     If RelayExist(_RelaysLayout, i) Then
                         intCounter += 1
                     End If
                 Next
             Case DalnoMex.RelayGruop.Vent
-                For i As Relays = Relays.HALF_SPD_IN_F2 To Relays.FULL_SPD_IN_F2
+                For i As Relays = Relays.STIRFAN1 To Relays.VARIABLE_STIR_FAN_4
                     If RelayExist(_RelaysLayout, i) Then
                         Return DalnoMex.RelayGroupExistingStatus.Exists
                     End If
                 Next
             Case DalnoMex.RelayGruop.WaterAndFeed
-                Dim arrayRelays(,) As Relays = {{Relays.LINE_1, Relays.LINE_2, Relays.LINE_3, Relays.LINE_4}, _
-                                                {Relays.WATER_MIX_RELAY, Relays.Water_Method, Relays.FEED_STOP_ALL_MIX1_2_2, Relays.FOGGER_DEFROST}, _
-                                                {Relays.DRI_STOP_AL_MIX1_2_2, Relays.DRI_STOP_ALL_MIX1_2_1B, Relays.RELAY_155, Relays.FOG_RAC_CLOSE}}
+                Dim arrayRelays(,) As Relays = {{Relays.WATER1, Relays.WATER2, Relays.WATER3, Relays.WATER4}, _
+                                                {Relays.FEED1, Relays.FEED2, Relays.FEED3, Relays.FEED4}, _
+                                                {Relays.AUGER1, Relays.AUGER2, Relays.AUGER4, Relays.AUGER3}}
 
                 For index1 As Integer = 0 To 2
                     For index2 As Integer = 0 To 3
@@ -749,10 +749,10 @@ Public Class cControl_406
         g_objVision(DalnoMex.VISION_ITEMS.DEFROST_STATUS_1_2) = 0
         g_objVision(DalnoMex.VISION_ITEMS.DEFROST_STATUS_3_4) = 0
         g_objVision(DalnoMex.VISION_ITEMS.HUMIDITY_STATUS_5_6) = 0
-        Dim last_relay As Relays = Relays.DBL_X
-        ' With two analog input cards the first range extends up to Alarm_Relay_Override.
+        Dim last_relay As Relays = Relays.HEAT16
+        ' With two analog input cards the first range extends up to RADIANT2LOW (code 20).
         If m_objTablesConfigurator.NofAnalogInputCards = 2 Then
-            last_relay = Relays.Alarm_Relay_Override
+            last_relay = Relays.RADIANT2LOW
         End If
         UpdateVisionRelaysStatus(41, 1, last_relay, True)
         UpdateVisionRelaysStatus(61, 17, 62, True)
@@ -772,7 +772,7 @@ Public Class cControl_406
         ' Errors here are ignored without logging.
         Try
             Dim j As Integer
-            Dim lightRelayCodes() As Relays = {Relays.LIGHT_UP1, Relays.LIGHT_DOWN2, Relays.LIGHT_5OFF}
+            Dim lightRelayCodes() As Relays = {Relays.LIGHT1, Relays.LIGHT2, Relays.LIGHT4}
             Dim lightAnalogOutputs() As Analog_Outputs = {Analog_Outputs.LIGHT_UP, Analog_Outputs.LIGHT_DOWN, Analog_Outputs.LIGHT_BREEDING, Analog_Outputs.Lignt5}
 
             ' Vision items run from 99 upward, one per entry in lightRelayCodes: 99, 100 and 101.
@@ -786,7 +786,7 @@ Public Class cControl_406
 
                     If m_objMainScreen.is_relay_status_on(j) Then
                         ' An on light shows its percentage. It is then replaced by 1 when that
-                        ' light has no analog output. For example, LIGHT_DOWN2 on without
+                        ' light has no analog output. For example, LIGHT2 on without
                         ' LIGHT_DOWN gives item 100 = 1.
                         g_objVision(current_vision_item + lightObjectCounter) = m_objMainScreen.LightStatus(lightObjectCounter)
                         If Not m_arrayObjAnalogOutput.Contains(lightAnalogOutputs(lightObjectCounter)) Then
@@ -810,19 +810,19 @@ Public Class cControl_406
         m_boolVentAndCurtainTableCanOpen = False
         Dim list_of_relays As New List(Of Relays)
         If m_objTablesConfigurator.MinimumVentilation = DalnoMex.YES_NO.Yes Then
-            list_of_relays.AddRange(New Relays() {Relays.INLET_14_VENT_SETPOINT, Relays.INLET_13_VENT_SETPOINT, Relays.INLET_12_VENT_SETPOINT})
+            list_of_relays.AddRange(New Relays() {Relays.INLET_OP, Relays.INLET_OP_2, Relays.ATTIC_OP})
         End If
         If m_objTablesConfigurator.NaturalVentilation = DalnoMex.YES_NO.Yes Then
-            list_of_relays.AddRange(New Relays() {Relays.INLET_4_VENT_SETPOINT, Relays.INLET_3_VENT_SETPOINT, Relays.INLET_2_VENT_SETPOINT, Relays.INLET_1_VENT_SETPOINT})
+            list_of_relays.AddRange(New Relays() {Relays.CURT4_OP, Relays.CURT3_Op, Relays.CURT2_Op, Relays.CURT1_Op})
         End If
         ' added 05/01/2025 for loading  ( Tunnel Fans 1&2 , Tunnel Curtain 1&2 )
         If m_objTablesConfigurator.TunnelVentilation = DalnoMex.YES_NO.Yes Then
-            list_of_relays.AddRange(New Relays() {Relays.INLET_OPEN_TUNNEL_VENT_SETPOINT})
+            list_of_relays.AddRange(New Relays() {Relays.TUNNEL_OP})
         End If
         ' The tunnel setpoint relay is added only once, even when tunnel ventilation and side vent
         ' are both on.
-        If m_enumSideVentSelection = SIDE_VENT.On And Not list_of_relays.Contains(Relays.INLET_OPEN_TUNNEL_VENT_SETPOINT) Then
-            list_of_relays.AddRange(New Relays() {Relays.INLET_OPEN_TUNNEL_VENT_SETPOINT})
+        If m_enumSideVentSelection = SIDE_VENT.On And Not list_of_relays.Contains(Relays.TUNNEL_OP) Then
+            list_of_relays.AddRange(New Relays() {Relays.TUNNEL_OP})
         End If
 
         If list_of_relays.Count = 0 Then
@@ -848,7 +848,7 @@ Public Class cControl_406
                     Case 3
                         m_strVentAndCurtainsMsg = "COMMON_NoInletDefine"
                     Case 4
-                        If list_of_relays.Contains(Relays.INLET_OPEN_TUNNEL_VENT_SETPOINT) Then
+                        If list_of_relays.Contains(Relays.TUNNEL_OP) Then
                             't&i
                             m_strVentAndCurtainsMsg = "COMMON_NoTunnelInletDefine"
                         Else
