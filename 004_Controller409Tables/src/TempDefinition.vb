@@ -41,9 +41,9 @@ Public Class TempDefinition
         Next
     End Sub
     ''' <summary>
-    ''' sensor_num is left as passed in when the value is outside 1 to EXT_REL_MAX or its name holds
+    ''' sensor_num is left as passed in when the value is outside 1 to VALVE or its name holds
     ''' no digit. Otherwise it is the name from its first digit on, lower-cased, with "low" and
-    ''' "_op" removed. For a value in range named CL_PAD1_LOW_BIT, it would be "1__bit".
+    ''' "_op" removed. For a value in range named RADIANT1LOW, it would be "1".
     ''' </summary>
     Protected Overrides Function GetSensorGroup(sensor As Short, Optional ByRef sensor_num As String = "") As String
         Dim nums As Char() = {"1"c, "2"c, "3"c, "4"c, "5"c, "6"c, "7"c, "8"c, "9"c, "0"c}
@@ -52,7 +52,7 @@ Public Class TempDefinition
         Dim ind As Integer
 
         Dim temp As Relays = sensor
-        If temp > 0 And temp <= Relays.EXT_REL_MAX Then
+        If temp > 0 And temp <= Relays.VALVE Then
             ind = temp.ToString.IndexOfAny(nums)
             If ind > -1 Then sensor_num = temp.ToString.Substring(ind)
         End If
@@ -62,25 +62,25 @@ Public Class TempDefinition
         ' Select Case takes the first matching range, so where ranges overlap the earlier group
         ' wins.
         Select Case temp
-            Case Relays.__FIRST_HEATER To Relays.__LAST_HEATER
+            Case Relays.HEAT1 To Relays.HEAT16
                 result = Temp_Sensors_Groups.Heaters.ToString
-            Case Relays.__FIRST_RAD_HEATER To Relays.__LAST_RAD_HEATER
+            Case Relays.RADIANT1LOW To Relays.RADIANT16IGNITION
                 result = Temp_Sensors_Groups.Rad_Heaters.ToString
-            Case Relays.__FIRST_TUNNEL To Relays.__LAST_TUNNEL
+            Case Relays.TUN_FAN1 To Relays.TUN_FAN20
                 result = Temp_Sensors_Groups.Tunnels.ToString
-            Case Relays.__FIRST_EXHAUST_FAN To Relays.__LAST_EXHAUST_FAN
+            Case Relays.EXH_FAN1 To Relays.EXH_FAN10
                 result = Temp_Sensors_Groups.Exh_Fan.ToString
-            Case Relays.__FIRST_STIR_FAN To Relays.__LAST_STIR_FAN
+            Case Relays.STIRFAN1 To Relays.STIRFAN15
                 result = Temp_Sensors_Groups.Stir_Fan.ToString
-            Case Relays.FIRST_CL_PAD To Relays.LAST_CL_PAD
+            Case Relays.COOL1 To Relays.COOL4
                 result = Temp_Sensors_Groups.Cool.ToString
-            Case Relays.CL_PAD1_LOW_BIT To Relays.CL_PAD4_LOW_BIT
+            Case Relays.COOL_PAD1 To Relays.COOL_PAD4
                 result = Temp_Sensors_Groups.Cool_Pad.ToString
-            Case Relays.__FIRST_FOGGER To Relays.__LAST_FOGGER
+            Case Relays.FOGGER1 To Relays.FOGGER4
                 result = Temp_Sensors_Groups.Foggers.ToString
-            Case Relays._FIRST_CURTAIN To Relays._LAST_CURTAIN
+            Case Relays.CURT1_Op To Relays.CURT4_CL
                 result = Temp_Sensors_Groups.Curtains.ToString
-            Case Relays.EXT_SYSTEM_1 To Relays.EXT_SYSTEM_4
+            Case Relays.EXT_SYS1 To Relays.EXT_SYS4
                 result = Temp_Sensors_Groups.Ext_Sys.ToString
             Case Relays.TUNNEL_OP, Relays.TUNNEL_CL
                 result = Temp_Sensors_Groups.Tunnel_Curtain.ToString

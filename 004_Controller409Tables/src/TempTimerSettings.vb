@@ -40,8 +40,8 @@ Public Class TempTimerSettings
                 dg_display.TheDataGrid.Rows(row).Cells(2).Style.BackColor = Color.LightGray
                 dg_display.TheDataGrid.Rows(row).Cells(3).Style.BackColor = Color.LightGray
             ElseIf (aRelay >= 1 AndAlso aRelay <= 16) OrElse _
-               aRelay = CInt(Relays.T_MAX_HIGH) OrElse _
-               aRelay = CInt(Relays.T_MAX_LOW) OrElse _
+               aRelay = CInt(Relays.TUNNEL) OrElse _
+               aRelay = CInt(Relays.NATURAL) OrElse _
                (aRelay >= 17 AndAlso aRelay <= 63) OrElse _
                (aRelay >= 118 AndAlso aRelay <= 121) Then
                 ' Relays 1 to 63, 118 to 121 and both T_MAX rows have no timer.
@@ -159,11 +159,11 @@ Public Class TempTimerSettings
                 m_intSetTemperature = CSng(dg_table(row, 1))
                 dg_table.AddData("", row, 2)
                 dg_table.AddData("", row, 3)
-            ElseIf aRelay = CInt(Relays.T_MAX_LOW) Then
+            ElseIf aRelay = CInt(Relays.NATURAL) Then
                 dg_table(row, 0) += " " & Language.Item("Setting").ToString.ToUpper
                 dg_table.AddData(Me.TempToView(Me.P_Set(row).Off), row, 2)
                 dg_table.AddData("", row, 3)
-            ElseIf aRelay = CInt(Relays.T_MAX_HIGH) Then
+            ElseIf aRelay = CInt(Relays.TUNNEL) Then
                 dg_table(row, 0) += " " & Language.Item("Setting").ToString.ToUpper
                 dg_table.AddData(Me.TempToView(Me.P_Set(row).Off), row, 2)
                 dg_table.AddData("", row, 3)
@@ -205,10 +205,10 @@ Public Class TempTimerSettings
         For row = 0 To m_intTableTotalRows - 1
             Try
                 Dim aRelay As Relays = Me.Stage(row)
-                If aRelay = CInt(Relays.T_MAX_LOW) Then
+                If aRelay = CInt(Relays.NATURAL) Then
                     Stt.Natural_On = DiffToTransmit(CSng(dg_table(row, 1)) - temp)
                     Stt.Natural_Off = DiffToTransmit(CSng(dg_table(row, 2)) - temp)
-                ElseIf aRelay = CInt(Relays.T_MAX_HIGH) Then
+                ElseIf aRelay = CInt(Relays.TUNNEL) Then
                     Stt.Tunnel_On = DiffToTransmit(CSng(dg_table(row, 1)) - temp)
                     Stt.Tunnel_Off = DiffToTransmit(CSng(dg_table(row, 2)) - temp)
                 ElseIf aRelay = CInt(Relays.SET_TEMPERATURE) Then

@@ -49,19 +49,19 @@ Public Class cControl_409
             Dim LastRelay As Controller_409_Tables.modConsts.Relays = CType(16, Controller_409_Tables.modConsts.Relays)
             ' Each count_active_relays call below turns a relay code range into the text for one
             ' main-screen key.
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_number_fans, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_INLET, LastRelay, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_number_fans, count_active_relays(Controller_409_Tables.modConsts.Relays.HEAT1, LastRelay, 1), m_intControllerNumber)
             LastRelay = CType(62, Controller_409_Tables.modConsts.Relays)
-            ' Step 3 visits every third code from RELAY_A_STRIR_FAN up to 62.
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_stir_fans_investigated, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_A_STRIR_FAN, LastRelay, index_step:=3), m_intControllerNumber)
-            LastRelay = Controller_409_Tables.modConsts.Relays.RELAY_H_MIX_FAN
+            ' Step 3 visits every third code from RADIANT1LOW up to 62.
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_stir_fans_investigated, count_active_relays(Controller_409_Tables.modConsts.Relays.RADIANT1LOW, LastRelay, index_step:=3), m_intControllerNumber)
+            LastRelay = Controller_409_Tables.modConsts.Relays.RADIANT16HIGH
             ' Also step 3, from the first mix fan code to the last.
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_stir_fans_working, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_A_MIX_FAN, Controller_409_Tables.modConsts.Relays.RELAY_H_MIX_FAN, index_step:=3), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_fogger_pumps_limit, count_active_relays(65, Controller_409_Tables.modConsts.Relays.RELAY_FOGGING_IV, 1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_vent_exhaust, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_VENT_EXHAUST, Controller_409_Tables.modConsts.Relays.RELAY_VENT_EXHAUST_XX, 1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_ventex_fans_tunnel, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_VENTEX_FANS_TUNNEL1, Controller_409_Tables.modConsts.Relays.RELAY_VENTEX_FANS_TUNNEL15, 1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_tunnel_tempering_level, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_FIRST_FAN_STEP, Controller_409_Tables.modConsts.Relays.RELAY_GAMMA1_LOW, 1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_cooling_pressure_pumps_limit, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_COOLING_PUMP_ECO, Controller_409_Tables.modConsts.Relays.RELAY_COOLING_PRESSURE_PUMP, 1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_adiabatic_fogging_speed, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_FOGS, Controller_409_Tables.modConsts.Relays.RELAY_FOGS_SPEED_2, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_stir_fans_working, count_active_relays(Controller_409_Tables.modConsts.Relays.RADIANT1HIGH, Controller_409_Tables.modConsts.Relays.RADIANT16HIGH, index_step:=3), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_fogger_pumps_limit, count_active_relays(65, Controller_409_Tables.modConsts.Relays.TUN_FAN20, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_vent_exhaust, count_active_relays(Controller_409_Tables.modConsts.Relays.EXH_FAN1, Controller_409_Tables.modConsts.Relays.EXH_FAN10, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_ventex_fans_tunnel, count_active_relays(Controller_409_Tables.modConsts.Relays.STIRFAN1, Controller_409_Tables.modConsts.Relays.STIRFAN15, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_tunnel_tempering_level, count_active_relays(Controller_409_Tables.modConsts.Relays.COOL1, Controller_409_Tables.modConsts.Relays.COOL4, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_cooling_pressure_pumps_limit, count_active_relays(Controller_409_Tables.modConsts.Relays.COOL_PAD1, Controller_409_Tables.modConsts.Relays.COOL_PAD4, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_adiabatic_fogging_speed, count_active_relays(Controller_409_Tables.modConsts.Relays.FOGGER1, Controller_409_Tables.modConsts.Relays.FOGGER4, 1), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_curtain1_position, m_objMainScreen.CurtainPosition(0), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_curtain2_position, m_objMainScreen.CurtainPosition(1), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_curtain3_position, m_objMainScreen.CurtainPosition(2), m_intControllerNumber)
@@ -72,14 +72,14 @@ Public Class cControl_409
             m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_curtain8_position, m_objMainScreen.CurtainPosition(7), m_intControllerNumber)
             ' Single-code ranges with the last argument True show on or off text instead of a
             ' count.
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_after_dark, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL1, Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL1, 1, True), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_halogen, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL2, Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL2, 1, True), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_incandescent, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL3, Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL3, 1, True), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_blue, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL4, Controller_409_Tables.modConsts.Relays.RELAY_TIMER_CHANNEL4, 1, True), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_after_dark, count_active_relays(Controller_409_Tables.modConsts.Relays.EXT_SYS1, Controller_409_Tables.modConsts.Relays.EXT_SYS1, 1, True), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_halogen, count_active_relays(Controller_409_Tables.modConsts.Relays.EXT_SYS2, Controller_409_Tables.modConsts.Relays.EXT_SYS2, 1, True), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_incandescent, count_active_relays(Controller_409_Tables.modConsts.Relays.EXT_SYS3, Controller_409_Tables.modConsts.Relays.EXT_SYS3, 1, True), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_light_timer_blue, count_active_relays(Controller_409_Tables.modConsts.Relays.EXT_SYS4, Controller_409_Tables.modConsts.Relays.EXT_SYS4, 1, True), m_intControllerNumber)
             SetLightsDisplayStatusesOnMainScreen()
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_emitter_status1, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_EMITTER_STATUS1, Controller_409_Tables.modConsts.Relays.RELAY_EMITTER_STATUS4, 1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_emitter_status2, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_EMITTER_STATUS5, Controller_409_Tables.modConsts.Relays.RELAY_EMITTER_STATUS8, 1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_h_emitter_status1, count_active_relays(Controller_409_Tables.modConsts.Relays.RELAY_H_EMITTER_STATUS1, Controller_409_Tables.modConsts.Relays.RELAY_H_EMITTER_STATUS4, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_emitter_status1, count_active_relays(Controller_409_Tables.modConsts.Relays.WATER1, Controller_409_Tables.modConsts.Relays.WATER4, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_emitter_status2, count_active_relays(Controller_409_Tables.modConsts.Relays.FEED1, Controller_409_Tables.modConsts.Relays.FEED4, 1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(DalnoMex.MainScreenParametersKeys.pp_h_emitter_status1, count_active_relays(Controller_409_Tables.modConsts.Relays.AUGER1, Controller_409_Tables.modConsts.Relays.AUGER4, 1), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(CType(189, DalnoMex.MainScreenParametersKeys), count_active_relays(188, 188, 1, True), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(CType(185, DalnoMex.MainScreenParametersKeys), count_active_relays(163, 163, 1, True), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(CType(186, DalnoMex.MainScreenParametersKeys), count_active_relays(164, 164, 1, True), m_intControllerNumber)
@@ -99,7 +99,7 @@ Public Class cControl_409
 
     Protected Overrides Sub SetLightsDisplayStatusesOnMainScreen()
         Try
-            Dim relay = Controller_409_Tables.modConsts.Relays.RELAY_LIGHT1
+            Dim relay = Controller_409_Tables.modConsts.Relays.LIGHT1
             Dim curr_iw As Controller_409_Tables.modConsts.Analog_Outputs() = {CType(5, Controller_409_Tables.modConsts.Analog_Outputs), CType(6, Controller_409_Tables.modConsts.Analog_Outputs), CType(7, Controller_409_Tables.modConsts.Analog_Outputs), CType(8, Controller_409_Tables.modConsts.Analog_Outputs)}
             Dim idx As Short
             Dim lightStatus As String
@@ -110,10 +110,10 @@ Public Class cControl_409
                 ' converts the result to Boolean, so a match counts only when its value is
                 ' non-zero.
                 If m_arrayObjAnalogOutput.FirstOrDefault(Function(x)
-                                                             ' relay - RELAY_LIGHT1 runs from 0 to 3 over the
+                                                             ' relay - LIGHT1 runs from 0 to 3 over the
                                                              ' four keys and picks the analog output paired with
                                                              ' that light.
-                                                             Return x = curr_iw(relay - Controller_409_Tables.modConsts.Relays.RELAY_LIGHT1)
+                                                             Return x = curr_iw(relay - Controller_409_Tables.modConsts.Relays.LIGHT1)
                                                          End Function) Then
                     lightStatus = "  " & m_objMainScreen.LightStatus(idx) & "%"
                 End If
