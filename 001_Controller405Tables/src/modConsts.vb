@@ -279,47 +279,6 @@ Public Module modConsts
         FANS_MODE_TEMP2_ALAM_CNL
         FANS_MODE3_GNRL_CNL
         FANS_MODE3_ALAM_CNL
-
-        ''' <summary>
-        ''' The names cControl_405 gives the last code of each main screen relay group, for the
-        ''' same codes as above.
-        ''' </summary>
-        Silo4_Alarm_Dig_OUT = HEAT16
-        AUGER3_A = RADIANT16LOW
-        VAC_A_WF_MOT_ = RADIANT16HIGH
-        F3_LOADER_2_ROT = TUN_FAN20
-        MEDICATION_MIXER = EXH_FAN10
-        F1_RELEAY_9 = STIRFAN15
-        FILL_2 = COOL4
-        FILL_6 = COOL_PAD4
-        SPECIAL_4 = FOGGER4
-        MISTER = EXT_SYS1
-        AIR_WASH = EXT_SYS2
-        PC_SYSTEM = EXT_SYS3
-        Q_COOLER_VENT = EXT_SYS4
-        M_C_L_2 = WATER4
-        Fan_15 = FEED4
-        PAD_4 = AUGER4
-        ''' <summary>
-        ''' The feed-day and no-feed-day light programs, in the order of LIGHT1..LIGHT4.
-        ''' </summary>
-        CF_LIGHT_PROGRAM_1 = LIGHT1
-        CF_LIGHT_PROGRAM_2 = LIGHT2
-        NFF_LIGHT_PROGRAM_1 = LIGHT3
-        NFF_LIGHT_PROGRAM_2 = LIGHT4
-
-        ''' <summary>
-        ''' Not relay codes: indices of MainScreen.CurtainPosition (Curtains 0 to 7), the four
-        ''' curtains and then the four inlets.
-        ''' </summary>
-        Vent_Stat = 0
-        CURTAIN2_STAT = 1
-        CURTAIN3_STAT = 2
-        CURTAIN4_STAT = 3
-        INLET_1 = 4
-        INLET_2 = 5
-        INLET_3 = 6
-        INLET_4 = 7
     End Enum
 
     ''' <summary>

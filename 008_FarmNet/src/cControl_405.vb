@@ -38,10 +38,10 @@ Public Class cControl_405
         ' A new map replaces whatever the base built; the light keys 1..4 map to the two feed-day
         ' and two no-feed-day light relays, in that order.
         m_listLightMainScreenKeyToLightDeviceID = New Dictionary(Of MainScreenParametersKeys, Short)()
-        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_1, Controller_405_Tables.modConsts.Relays.CF_LIGHT_PROGRAM_1)
-        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_2, Controller_405_Tables.modConsts.Relays.CF_LIGHT_PROGRAM_2)
-        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_3, Controller_405_Tables.modConsts.Relays.NFF_LIGHT_PROGRAM_1)
-        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_4, Controller_405_Tables.modConsts.Relays.NFF_LIGHT_PROGRAM_2)
+        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_1, Controller_405_Tables.modConsts.Relays.LIGHT1)
+        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_2, Controller_405_Tables.modConsts.Relays.LIGHT2)
+        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_3, Controller_405_Tables.modConsts.Relays.LIGHT3)
+        m_listLightMainScreenKeyToLightDeviceID.Add(MainScreenParametersKeys.Light_Program_4, Controller_405_Tables.modConsts.Relays.LIGHT4)
 
         control = Nothing
     End Sub
@@ -170,74 +170,74 @@ Public Class cControl_405
         Try
 
             '### Active Vent
-            Dim LastIndex As Controller_405_Tables.modConsts.Relays = Controller_405_Tables.modConsts.Relays.Silo4_Alarm_Dig_OUT
+            Dim LastIndex As Controller_405_Tables.modConsts.Relays = Controller_405_Tables.modConsts.Relays.HEAT16
             ' Start codes below are literal numbers while end codes are enum members; if the enum
             ' is renumbered, both must be updated together.
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Active_Vent, _
                                                                count_active_relays(1, CShort(LastIndex), 1), m_intControllerNumber)
 
             '### Equipment Control
-            LastIndex = Controller_405_Tables.modConsts.Relays.AUGER3_A
-            ' Step 3 counts every third code: 17, 20, 23 ... up to AUGER3_A. return_on_off_string
+            LastIndex = Controller_405_Tables.modConsts.Relays.RADIANT16LOW
+            ' Step 3 counts every third code: 17, 20, 23 ... up to RADIANT16LOW. return_on_off_string
             ' False shows the count rather than On.
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Equipment_control, _
                                                                count_active_relays(17, CShort(LastIndex), index_step:=3, return_on_off_string:=False), m_intControllerNumber)
 
             '### Water Feed On Pig
-            LastIndex = Controller_405_Tables.modConsts.Relays.VAC_A_WF_MOT_
+            LastIndex = Controller_405_Tables.modConsts.Relays.RADIANT16HIGH
             ' Starts at 18 with step 3, so it reads the codes lying between those of the equipment
             ' group: 18, 21, 24 ...
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Wet_feed_on_pig, _
                                                                count_active_relays(18, CShort(LastIndex), 3), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Milk_replac_slop_feed, _
-                                                               count_active_relays(65, CShort(Controller_405_Tables.modConsts.Relays.F3_LOADER_2_ROT), index_step:=1, return_on_off_string:=False), m_intControllerNumber)
+                                                               count_active_relays(65, CShort(Controller_405_Tables.modConsts.Relays.TUN_FAN20), index_step:=1, return_on_off_string:=False), m_intControllerNumber)
 
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Medication_Mixer, _
-                                                              count_active_relays(85, CShort(Controller_405_Tables.modConsts.Relays.MEDICATION_MIXER), 1), m_intControllerNumber)
+                                                              count_active_relays(85, CShort(Controller_405_Tables.modConsts.Relays.EXH_FAN10), 1), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Service_Relays, _
-                                                               count_active_relays(95, CShort(Controller_405_Tables.modConsts.Relays.F1_RELEAY_9), 1), m_intControllerNumber)
+                                                               count_active_relays(95, CShort(Controller_405_Tables.modConsts.Relays.STIRFAN15), 1), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Feed_Status, _
-                                                               count_active_relays(110, CShort(Controller_405_Tables.modConsts.Relays.FILL_2), 1), m_intControllerNumber)
+                                                               count_active_relays(110, CShort(Controller_405_Tables.modConsts.Relays.COOL4), 1), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Water_Status, _
-                                                               count_active_relays(114, CShort(Controller_405_Tables.modConsts.Relays.FILL_6), 1), m_intControllerNumber)
+                                                               count_active_relays(114, CShort(Controller_405_Tables.modConsts.Relays.COOL_PAD4), 1), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Special_Status, _
-                                                              count_active_relays(118, CShort(Controller_405_Tables.modConsts.Relays.SPECIAL_4), 1), m_intControllerNumber)
+                                                              count_active_relays(118, CShort(Controller_405_Tables.modConsts.Relays.FOGGER4), 1), m_intControllerNumber)
 
             '### Curtain Position
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_1, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.Vent_Stat), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_2, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.CURTAIN2_STAT), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_3, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.CURTAIN3_STAT), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_4, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.CURTAIN4_STAT), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_1, m_objMainScreen.CurtainPosition(0), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_2, m_objMainScreen.CurtainPosition(1), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_3, m_objMainScreen.CurtainPosition(2), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Curtain_Position_4, m_objMainScreen.CurtainPosition(3), m_intControllerNumber)
 
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet1, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.INLET_1), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet2, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.INLET_2), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet3, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.INLET_3), m_intControllerNumber)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet4, m_objMainScreen.CurtainPosition(Controller_405_Tables.modConsts.Relays.INLET_4), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet1, m_objMainScreen.CurtainPosition(4), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet2, m_objMainScreen.CurtainPosition(5), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet3, m_objMainScreen.CurtainPosition(6), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Inlet4, m_objMainScreen.CurtainPosition(7), m_intControllerNumber)
 
             SetLightsDisplayStatusesOnMainScreen()
             '### Medication Control
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Medication_Control, _
-                                                               count_active_relays(140, CShort(Controller_405_Tables.modConsts.Relays.M_C_L_2), 1), m_intControllerNumber)
+                                                               count_active_relays(140, CShort(Controller_405_Tables.modConsts.Relays.WATER4), 1), m_intControllerNumber)
 
             '### Fan 4
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Fan4, _
-                                                               count_active_relays(144, CShort(Controller_405_Tables.modConsts.Relays.Fan_15), 1), m_intControllerNumber)
+                                                               count_active_relays(144, CShort(Controller_405_Tables.modConsts.Relays.FEED4), 1), m_intControllerNumber)
 
             '### Cooling
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Evaporative_Process, _
-                                                               count_active_relays(152, CShort(Controller_405_Tables.modConsts.Relays.PAD_4), 1), m_intControllerNumber)
+                                                               count_active_relays(152, CShort(Controller_405_Tables.modConsts.Relays.AUGER4), 1), m_intControllerNumber)
 
             ' True shows On or Off instead of a count.
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Mister_Fog, _
-                                                                count_active_relays(130, CShort(Controller_405_Tables.modConsts.Relays.MISTER), 1, True), m_intControllerNumber)
+                                                                count_active_relays(130, CShort(Controller_405_Tables.modConsts.Relays.EXT_SYS1), 1, True), m_intControllerNumber)
 
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Air_Wash, _
-                                                                count_active_relays(131, CShort(Controller_405_Tables.modConsts.Relays.AIR_WASH), 1, True), m_intControllerNumber)
+                                                                count_active_relays(131, CShort(Controller_405_Tables.modConsts.Relays.EXT_SYS2), 1, True), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.P_C_System, _
-                                                                count_active_relays(132, CShort(Controller_405_Tables.modConsts.Relays.PC_SYSTEM), 1, True), m_intControllerNumber)
+                                                                count_active_relays(132, CShort(Controller_405_Tables.modConsts.Relays.EXT_SYS3), 1, True), m_intControllerNumber)
 
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Q_Cooler, _
-                                                                count_active_relays(133, CShort(Controller_405_Tables.modConsts.Relays.Q_COOLER_VENT), 1, True), m_intControllerNumber)
+                                                                count_active_relays(133, CShort(Controller_405_Tables.modConsts.Relays.EXT_SYS4), 1, True), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Fans_Mode_Temp_sub_program, count_active_relays(CShort(Controller_405_Tables.modConsts.Relays.FANS_MODE_TEMP1_GNRL_CNL), CShort(Controller_405_Tables.modConsts.Relays.FANS_MODE_TEMP2_ALAM_CNL), 1, True), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Fans_Mode_Temp_sub_program_3, count_active_relays(CShort(Controller_405_Tables.modConsts.Relays.FANS_MODE3_GNRL_CNL), CShort(Controller_405_Tables.modConsts.Relays.FANS_MODE3_ALAM_CNL), 1, True), m_intControllerNumber)
 
@@ -256,18 +256,18 @@ Public Class cControl_405
             Dim _KeyList() As Ralsator.modConsts.Analog_Outputs = New Ralsator.modConsts.Analog_Outputs() {Ralsator.modConsts.Analog_Outputs.Light_A, Ralsator.modConsts.Analog_Outputs.Light_B, Ralsator.modConsts.Analog_Outputs.Light_S,
                                                                                                              Ralsator.modConsts.Analog_Outputs.Light_D}
             Dim _ParameterKey As Int32 = MainScreenParametersKeys.Light_Program_1
-            ' Relies on CF_LIGHT_PROGRAM_1 to NFF_LIGHT_PROGRAM_2 being four consecutive codes.
+            ' Relies on LIGHT1 to LIGHT4 being four consecutive codes.
             ' _RelayIndex runs 0..3 into _KeyList, and a fifth code would index past it; the
             ' exception is caught below and ends the loop.
-            For i As Controller_405_Tables.modConsts.Relays = Controller_405_Tables.modConsts.Relays.CF_LIGHT_PROGRAM_1 To Controller_405_Tables.modConsts.Relays.NFF_LIGHT_PROGRAM_2
+            For i As Controller_405_Tables.modConsts.Relays = Controller_405_Tables.modConsts.Relays.LIGHT1 To Controller_405_Tables.modConsts.Relays.LIGHT4
                 _strConcat = ""
-                Dim _RelayIndex As Int16 = i - Controller_405_Tables.modConsts.Relays.CF_LIGHT_PROGRAM_1
+                Dim _RelayIndex As Int16 = i - Controller_405_Tables.modConsts.Relays.LIGHT1
                 ' The suffix depends on whether the analog output at the same position (A, B, S,
                 ' D) is configured.
                 If m_arrayObjAnalogOutput.Contains(_KeyList(_RelayIndex)) Then
                     _strConcat = "  " & m_objMainScreen.LightStatus(_RelayIndex) & "%"
                 End If
-                If m_arrayObjAnalogOutput.Where(Function(x) x = _KeyList(i - Controller_405_Tables.modConsts.Relays.CF_LIGHT_PROGRAM_1)).FirstOrDefault Then
+                If m_arrayObjAnalogOutput.Where(Function(x) x = _KeyList(i - Controller_405_Tables.modConsts.Relays.LIGHT1)).FirstOrDefault Then
                     _strConcat = "  " & m_objMainScreen.LightStatus(_RelayIndex) & "%"
                 End If
 
