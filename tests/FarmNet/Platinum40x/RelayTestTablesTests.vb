@@ -92,6 +92,23 @@ Public Class RelayTestTablesTests
         Control.CloseRelayTestForm()
     End Sub
 
+    ''' <summary>
+    ''' A relay is named by its code's name in its family's Relays enum (GetRelayLanguageString's
+    ''' ToString), so no code there has a second name: ToString would show either one.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(Ralsator.modConsts.Relays))>
+    <InlineData(GetType(Controller_403_Tables.modConsts.Relays))>
+    <InlineData(GetType(Controller_405_Tables.modConsts.Relays))>
+    <InlineData(GetType(Controller_406_Tables.modConsts.Relays))>
+    <InlineData(GetType(Controller_408_Tables.modConsts.Relays))>
+    <InlineData(GetType(Controller_409_Tables.modConsts.Relays))>
+    <InlineData(GetType(Belrirel.modConsts.Relays))>
+    Public Sub EachRelayCodeHasOneName(relays As Type)
+        Dim named = [Enum].GetNames(relays).GroupBy(Function(n) Convert.ToInt32([Enum].Parse(relays, n))).Where(Function(g) g.Count() > 1)
+        Assert.True(Not named.Any(), String.Join("; ", named.Select(Function(g) g.Key & ": " & String.Join(", ", g))))
+    End Sub
+
     Private Shared Function Field(name As String) As FieldInfo
         Return GetType(FarmNet.cController).Assembly.GetTypes().Select(Function(c) c.GetField(name, ANY)).First(Function(f) f IsNot Nothing)
     End Function
