@@ -494,9 +494,9 @@ Public Class TestDisplayVersion
 
         ' Row 0 holds the label in column 0 and the version text in column 1, the centred column.
         dg_table.Item(0, 0) = LangCollection.Item("RSW2_Version0")
-        ' Example: bytes 3, 4, 5 = 2, 5, 7 give "2.05r07". The "00" format pads to two digits;
-        ' values over 99 show three.
-        dg_table.Item(0, 1) = CStr(cVersion(3)) & "." & Format(cVersion(4), "00") & "r" & Format(cVersion(5), "00")
+        ' Example: bytes 4, 3, 2 (major, minor, revision) = 7, 2, 5 give "7.02r05". The "00" format
+        ' pads to two digits; values over 99 show three.
+        dg_table.Item(0, 1) = CStr(cVersion(4)) & "." & Format(cVersion(3), "00") & "r" & Format(cVersion(2), "00")
     End Sub
 
 End Class

@@ -41,6 +41,7 @@ Public Class RSW2TablesTests
         m_objStandIn = New ControllerStandIn.StandIn(
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="4" ProtocolVersion="515" SubType="0" BigEndian="false">
+                    <Table Command="1" Size="6" Data="000005020700"/>
                     <Table Command="56" Size="60" Data="6801A401050A"/>
                     <Table Command="20" Size="4" Data="0000003F"/>
                     <Table Command="79" Size="40" Data=<%= BreederSystemBytes() %>/>
@@ -116,6 +117,17 @@ Public Class RSW2TablesTests
         Assert.Equal({150.0F, 80.0F, 4000.0F, 3000.0F}, {table.DailyFeed1, table.DailyFeed2, CSng(table.Silo1), CSng(table.Silo2)})
         Assert.True(table.Feed_By_Qty)
         Assert.True(table.RSW2Feed_Cycle)
+    End Sub
+
+    <Fact>
+    Public Sub TestVersionReadsMajorMinorAndRevisionAsTheConnectDoes()
+        ' Bytes 4, 3, 2 of the version table: 7, 2, 5 (the house's tab reads 7.02 from the same bytes).
+        Dim table As New TestDisplayVersion()
+        table.InitializeTable(Preferences(6))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromController)
+        Dim dg_display As datagridDisplay = Nothing
+        Assert.Equal("7.02r05", CStr(ShowTable(table, dg_display)(0, 1)))
     End Sub
 
     <Fact>
