@@ -238,6 +238,44 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>
+    ''' Control > System Parameters opened after another table (whose layout gave the grid the table
+    ''' font), with the shipped DB and language: the first section's title, in the grid's first row
+    ''' (it has a top border where the column headers are hidden), is drawn.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemParametersDrawsItsFirstTitleAfterAnotherTable()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        For Each size As Integer() In {({40, 162}), ({131, 8}), ({52, 4})}
+            tables(size(0)) = New ControllerStandIn.Table With {.Command = size(0), .Bytes = New Byte(size(1) - 1) {}}
+        Next
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
+        File.Copy(Path.Combine(strProgram, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+        Dim dogGrid As DataGridView = CType(MainFormField("_dogGrid"), DataGridView)
+        For Each key As String In {"Temperature Curve", "System Parameters"}
+            control.SetReferenceToRequestedControllerTable("CONTROL", key, key, New List(Of TableGridEventsHandlerDefinition))
+            Assert.True(Pumped(Function() FarmNet.modGlobals.TableObj.GetType().Name = key.Replace(" ", "") AndAlso CBool(MainFormField("m_boolFinishLoadTable")) AndAlso
+                                   dogGrid.Visible AndAlso dogGrid.Rows.Count > 0 AndAlso dogGrid.Rows.Count = FarmNet.modGlobals.TableObj.TableTotalRows), key & " state " & control.ReadingTableProcessState().ToString)
+        Next
+        ' Inside the title cell's borders: more colours than its background's are the text.
+        Dim cell As Drawing.Rectangle = dogGrid.GetCellDisplayRectangle(0, 0, False)
+        Dim colours As New HashSet(Of Integer)
+        Using bmp As New Drawing.Bitmap(dogGrid.Width, dogGrid.Height)
+            dogGrid.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, dogGrid.Width, dogGrid.Height))
+            For x As Integer = cell.Left + 3 To cell.Right - 3
+                For y As Integer = cell.Top + 3 To cell.Bottom - 3
+                    colours.Add(bmp.GetPixel(x, y).ToArgb())
+                Next
+            Next
+        End Using
+        Assert.True(colours.Count > 1, "'" & CStr(dogGrid.Rows(0).Cells(0).Value) & "' is not drawn")
+    End Sub
+
+    ''' <summary>
     ''' Test > Analog Sensors as the menu opens it, with the sizes the program's DB gives: the two
     ''' cards' readings fill the table grid, and the refresh timer shows the next reading.
     ''' </summary>
