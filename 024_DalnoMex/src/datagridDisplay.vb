@@ -316,12 +316,13 @@ Public Class datagridDisplay
 
     ''' <summary>
     ''' Shows the row as a section title: read-only, with the title cell in bold and in the
-    ''' colours of the column headers.
+    ''' colours of the column headers. The bold is of the font the cell draws in: under Mono the
+    ''' grid's Font (the table font the layout sets) does not reach the cells.
     ''' </summary>
     Public Sub SetRowAsHeader(ByVal vertical_rows As Integer, Optional ByVal horizonta_columns As Integer = 0)
         Dim cell As DataGridViewCell = grid.Rows(vertical_rows).Cells(horizonta_columns)
         grid.Rows(vertical_rows).ReadOnly = True
-        cell.Style.Font = New Font(grid.Font, FontStyle.Bold)
+        cell.Style.Font = New Font(cell.InheritedStyle.Font, FontStyle.Bold)
         cell.Style.BackColor = grid.ColumnHeadersDefaultCellStyle.BackColor
         cell.Style.ForeColor = grid.ColumnHeadersDefaultCellStyle.ForeColor
     End Sub
