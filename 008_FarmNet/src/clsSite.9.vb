@@ -339,7 +339,9 @@ Partial Friend Class clsSite
 #End Region
     Public Sub ShowSendTo()
         If m_frmSendToAll.InvokeRequired Then
-            Call m_frmSendToAll.Invoke(New ShowAlarmsDelegate(AddressOf ShowSendTo))
+            ' A form closed during a send (its window gone) stays closed: the send stops before
+            ' the next house.
+            If Not m_frmSendToAll.kill_form Then Call m_frmSendToAll.Invoke(New ShowAlarmsDelegate(AddressOf ShowSendTo))
         Else
             Try
 
@@ -457,8 +459,9 @@ Partial Friend Class clsSite
             ShowSendTo()
         Finally
             ' The send has ended (all targets, the form closed, or a failure): its results
-            ' refreshed, the wait box closed, the rows cleared, on the form's thread as ShowSendTo.
-            If m_frmSendToAll.InvokeRequired Then m_frmSendToAll.Invoke(New ShowAlarmsDelegate(AddressOf SendTo_Finish)) Else SendTo_Finish()
+            ' refreshed, the wait box closed, the rows cleared: on the form's thread as ShowSendTo,
+            ' or on this one where the form was closed during the send.
+            If m_frmSendToAll.InvokeRequired AndAlso Not m_frmSendToAll.kill_form Then m_frmSendToAll.Invoke(New ShowAlarmsDelegate(AddressOf SendTo_Finish)) Else SendTo_Finish()
         End Try
     End Sub
     Public Sub SendTo_Finish()
