@@ -231,6 +231,9 @@ Partial Friend Class clsSite
             End If
         End If
 
+        ' The collect has ended and its result is shown: the site is idle again, so the Collect
+        ' button (after the Setting view too) and the auto collect start a collect again.
+        Call _COLLECT_STATE_IDLE()
         Call HandleMainScreenCollectUpdate()
 
         Call DisposeObject(m_objCollect)
