@@ -1,0 +1,91 @@
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports FarmNet
+Imports Xunit
+
+''' <summary>
+''' The ends of the site's Send To and collect as a user meets them: the Send To window closed
+''' during a send, and the Collect button after a collect and the Setting view.
+''' </summary>
+<Collection("WinForms")>
+Public Class SendToAndCollectEndTests
+
+    Private Shared Function OpenSendTo(site As Object) As Form
+        site.ShowSendTo()
+        Return Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmNewSendTo")
+    End Function
+
+    Private Shared Sub Click(form As Form, name As String)
+        form.Controls.Find(name, True).OfType(Of Button)().Single().PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' An RSW2's Light sent to houses 8 and 9; the Send To window closed while the stand-in holds
+    ''' house 8's write: the program goes on, house 8 keeps the bytes, house 9 is not written, the
+    ''' wait box closes, and Send To opens and sends again.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosingSendToDuringASendStopsOnlyTheHousesNotYetSent()
+        Using program As New ProgramController(Rsw2ControllerTests.StandIn())
+            Dim control As New cControl_Rsw2(program.Communication.MessageAssembly)
+            program.Load(control, DalnoMex.ControllerType.RSW2)
+            Dim site As Object = GetType(modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+            site.m_objHouseInFocus = site.controllers_list.AddFirst(control)
+            For Each id As Integer In {8, 9}
+                program.StandIn.Controllers(id) = New ControllerStandIn.Controller With {.ID = id, .Type = 4, .ProtocolVersion = 515}
+                program.StandIn.Controllers(id).Tables(57) = New ControllerStandIn.Table With {.Command = 57, .Bytes = New Byte(39) {}}
+                site.controllers_list.AddLast(New cControl_Rsw2(program.Communication.MessageAssembly) With {.ControlNumber = id, .NameItem = CStr(id)})
+            Next
+            program.OpenTable(control, "CONTROL", "Light")
+            Dim sendEnded = Function() Not CType(site.sendToThread, Thread).IsAlive AndAlso
+                                       Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "frmUserMessages")
+
+            Dim sendTo As Form = OpenSendTo(site)
+            Dim houses As CheckedListBox = sendTo.Controls.Find("clbHouses", True).OfType(Of CheckedListBox)().Single()
+            houses.SetItemChecked(0, True)
+            houses.SetItemChecked(1, True)
+            ' The stand-in answers nothing while its store is held: house 8's write waits there.
+            Dim store As Object = GetType(ControllerStandIn.StandIn).GetField("m_objLock", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(program.StandIn)
+            Monitor.Enter(store)
+            Try
+                Click(sendTo, "btnSend")
+                Thread.Sleep(1000)
+                Click(sendTo, "btnClose")
+            Finally
+                Monitor.Exit(store)
+            End Try
+            ProgramController.WaitFor(sendEnded)
+            Assert.True(sendEnded(), "the send goes on, or the wait box stays")
+            Assert.Equal(program.StoredBytes(57), program.StandIn.Controllers(8).Tables(57).Bytes)
+            Assert.Equal(New Byte(39) {}, program.StandIn.Controllers(9).Tables(57).Bytes)
+            Assert.DoesNotContain("Cannot call Invoke", program.LoggedText())
+
+            sendTo = OpenSendTo(site)
+            Try
+                sendTo.Controls.Find("clbHouses", True).OfType(Of CheckedListBox)().Single().SetItemChecked(1, True)
+                Click(sendTo, "btnSend")
+                ProgramController.WaitFor(Function() program.StandIn.Controllers(9).Tables(57).Bytes.SequenceEqual(program.StoredBytes(57)) AndAlso sendEnded())
+                Assert.Equal(program.StoredBytes(57), program.StandIn.Controllers(9).Tables(57).Bytes)
+            Finally
+                sendTo.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' After a collect, Setting and back to Main Screen: the Collect button is enabled and collects.
+    ''' </summary>
+    <Fact>
+    Public Sub AfterACollectTheSettingViewLeavesTheCollectButtonEnabled()
+        Using farm As New ProgramFarm()
+            CollectTests.SetTemperatureHistory(farm, 1, 21.5F, 22.5F)
+            farm.Connect()
+            CollectTests.Collect(farm, True)
+            farm.ToolButton("btnSetting").PerformClick()
+            farm.ToolButton("btnMainScreen").PerformClick()
+            Assert.True(farm.ToolButton("btnCollect").Enabled)
+            CollectTests.Collect(farm, True)
+        End Using
+    End Sub
+End Class
