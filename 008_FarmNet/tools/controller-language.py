@@ -45,6 +45,9 @@ def english(k):
     # an Alarm Setting section's header row (AlarmSetting_WaterOverFlowHeader, AlarmSetting_AugerEmptyAlarm): its name
     m = re.match(r'AlarmSetting_([A-Za-z]+?)(?:Header)?$', k)
     if m: return member_words(m.group(1))
+    # a Pro event (HistoryAlarms from memory version 24: PP_H_EventNew and the event's source code): Event and the code
+    m = re.match(r'PP_H_EventNew(\d+)$', k)
+    if m: return 'Event ' + m.group(1)
     # a history item (cPlatinumProHistoryTable), # the sensor's number: Temp # Min, Growth Day
     if k.startswith('HistoryViewItem_') and not k[-1].isdigit():
         s = ' '.join(w.capitalize() if w.isupper() and w.isalpha() else w for w in k[16:].replace('SENSOR', '#').split('_'))

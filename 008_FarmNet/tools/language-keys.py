@@ -189,6 +189,8 @@ codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsS
 keys['Language'].update('COMMON_WCF_' + c for c in re.findall(r'^\s*(Err_\w+) = -', codes, re.M))
 # The alarm texts: "Alarm_List_" & (alarm code And 255) (histories, active alarms, the alarm upload).
 keys['Language_Alarm'].update('Alarm_List_%d' % n for n in range(256))
+# (no list names a code's alarm: its text is Alarm and the code)
+texts.update(('Alarm_List_%d' % n, 'Alarm %d' % n) for n in range(256))
 # the texts written from their callers of keys that would read as the key and a number (texts.tsv)
 for line in open(os.path.join(here, 'texts.tsv'), encoding='utf-8'):
     k, e, where = (line.rstrip('\n').split('\t') + ['', ''])[:3]

@@ -32,10 +32,10 @@ Public Class HistoryStoredRowsTests
     Public Sub AHistoryOpenedAgainShowsEachRecordOnce()
         SetRecords({21.0F, 22.0F, 23.0F}, 2)
         Assert.Equal("1 20.0 21.0;2 21.0 22.0;3 22.0 23.0", Shown("Temperature"))
-        Assert.Equal("1 Alarm List 3 5;2 Alarm List 4 6", Shown("Alarms"))
+        Assert.Equal("1 Alarm 3 5;2 Alarm 4 6", Shown("Alarms"))
 
         SetRecords({21.0F, 22.0F, 23.5F, 24.0F}, 3)
         Assert.Equal("1 20.0 21.0;2 21.0 22.0;3 22.5 23.5;4 23.0 24.0", Shown("Temperature"))
-        Assert.Equal("1 Alarm List 3 5;2 Alarm List 4 6;3 Alarm List 5 7", Shown("Alarms"))
+        Assert.Equal("1 Alarm 3 5;2 Alarm 4 6;3 Alarm 5 7", Shown("Alarms"))
     End Sub
 End Class

@@ -387,7 +387,7 @@ Public Class Controller408HouseTests
         Dim chart As Form = OpenHistoryAndChart("Alarms")
         Assert.Equal(2, ShownTable.Rows.Count)
         Assert.Equal("6", CStr(ShownTable.Rows(1)(2)))
-        Assert.Equal("Alarm List 4", CStr(ShownTable.Rows(1)(1)))
+        Assert.Equal("Alarm 4", CStr(ShownTable.Rows(1)(1)))
         If chart IsNot Nothing Then chart.Dispose()
     End Sub
 End Class
