@@ -15,6 +15,11 @@ Public Class frmCollectMainScreen
 
     Private chkCollect As New CheckBox
     Private cmbResolution As New ComboBox
+    ''' <summary>
+    ''' The resolutions in cmbResolution's order: an item shows its value's text, the selected
+    ''' index picks the value.
+    ''' </summary>
+    Private m_listResolutions As New List(Of COLLECT_RESULOTION)
     Private txtFolder As New TextBox
     Private WithEvents btnFolder As New Button
     Private chkTitle As New CheckBox
@@ -31,7 +36,7 @@ Public Class frmCollectMainScreen
         cmbResolution.DropDownStyle = ComboBoxStyle.DropDownList
         cmbResolution.SetBounds(12, 38, 200, 21)
         For Each res As COLLECT_RESULOTION In [Enum].GetValues(GetType(COLLECT_RESULOTION))
-            If Not cmbResolution.Items.Contains(res) Then cmbResolution.Items.Add(res)
+            If Not m_listResolutions.Contains(res) Then m_listResolutions.Add(res)
         Next
         txtFolder.SetBounds(12, 66, 300, 20)
         btnFolder.SetBounds(318, 65, 50, 22)
@@ -50,15 +55,18 @@ Public Class frmCollectMainScreen
         chkTitle.Text = Language("COMMON_Collect_With_Title")
         btnOk.Text = Language("COMMON_OK")
         btnCancel.Text = Language("COMMON_Cancel")
+        For Each res As COLLECT_RESULOTION In m_listResolutions
+            cmbResolution.Items.Add(Language("COMMON_CollectResulotion_" & res.ToString))
+        Next
         If CollectSiloEvents Then
             chkCollect.Checked = config_set.DebugSet.CollectSiloEvents
-            cmbResolution.SelectedItem = config_set.DebugSet.SiloEventsCollectResolution
+            cmbResolution.SelectedIndex = m_listResolutions.IndexOf(config_set.DebugSet.SiloEventsCollectResolution)
             txtFolder.Visible = False
             btnFolder.Visible = False
             chkTitle.Visible = False
         Else
             chkCollect.Checked = config_set.main_screen_set.DoCollect
-            cmbResolution.SelectedItem = config_set.main_screen_set.CollectResolution
+            cmbResolution.SelectedIndex = m_listResolutions.IndexOf(config_set.main_screen_set.CollectResolution)
             txtFolder.Text = config_set.main_screen_set.CollectDir
             chkTitle.Checked = config_set.main_screen_set.CollectWithTitle
         End If
@@ -74,10 +82,10 @@ Public Class frmCollectMainScreen
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
         If CollectSiloEvents Then
             config_set.DebugSet.CollectSiloEvents = chkCollect.Checked
-            If cmbResolution.SelectedItem IsNot Nothing Then config_set.DebugSet.SiloEventsCollectResolution = CType(cmbResolution.SelectedItem, COLLECT_RESULOTION)
+            If cmbResolution.SelectedIndex >= 0 Then config_set.DebugSet.SiloEventsCollectResolution = m_listResolutions(cmbResolution.SelectedIndex)
         Else
             config_set.main_screen_set.DoCollect = chkCollect.Checked
-            If cmbResolution.SelectedItem IsNot Nothing Then config_set.main_screen_set.CollectResolution = CType(cmbResolution.SelectedItem, COLLECT_RESULOTION)
+            If cmbResolution.SelectedIndex >= 0 Then config_set.main_screen_set.CollectResolution = m_listResolutions(cmbResolution.SelectedIndex)
             If txtFolder.Text.Trim <> "" Then config_set.main_screen_set.CollectDir = txtFolder.Text.Trim
             config_set.main_screen_set.CollectWithTitle = chkTitle.Checked
         End If

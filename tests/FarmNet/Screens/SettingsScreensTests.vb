@@ -56,6 +56,25 @@ Public Class SettingsScreensTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Setup > Collect Main Screen names each resolution by its text (COMMON_CollectResulotion_ and
+    ''' the value's name), not by the enum's name, shows the one set and keeps the one chosen.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCollectMainScreenResolutionIsNamedAndKept()
+        Using program As New ProgramWindow
+            program.Click("CollectMainScreenToolStripMenuItem")
+            Dim frm As Form = ProgramWindow.OpenForm("frmCollectMainScreen")
+            Dim cmb As ComboBox = frm.Controls.OfType(Of ComboBox)().First()
+            Assert.Equal("One Hour", cmb.Text)
+            Assert.All(cmb.Items.Cast(Of String)(), Sub(text) Assert.DoesNotMatch("_|[A-Z]{2}|^$", text))
+            cmb.SelectedItem = "Two Hours"
+            frm.AcceptButton.PerformClick()
+            Assert.Equal(COLLECT_RESULOTION.Two_Hours, ProgramWindow.Restart().main_screen_set.CollectResolution)
+            Assert.Equal("Two_Hours", XElement.Load(modConsts.SettingFolder & "Config.xml").<main_screen_set>.<CollectResolution>.Value)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheNetworkSetupIsKept()
         Using program As New ProgramWindow(LOCAL_CONFIG)
