@@ -152,6 +152,8 @@ Public Class HistoryViewItemsDefinition
         ' This runs after the base initialisation, which supplies Table_Version and
         ' _RelatedObjects. Setting the version rebuilds the column list and the table.
         HistoryViewTableVersion = Table_Version
+        ' No history table: one record, read whole as any table (its size from the commands set).
+        IsHistoryTable = False
 
         For I As Integer = 0 To _RelatedObjects.Count - 1
             Select Case _RelatedObjects(I).GetType.Name
