@@ -28,6 +28,7 @@ Partial Public MustInherit Class cPlatinumHistoryBaseClass
     End Sub
 
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
+        If Not IsHistoryTable Then Return MyBase.ReadData(Primary, offset)
         m_intControllerID = Primary
 
         If AllRecordsReceived() Then
