@@ -1073,16 +1073,17 @@ Public Class clsHistoryCollectManager
 
             EventManagerObj.Raise_Event(Events.Collect_ProgressBarStartCollectToExcel, "ASCII")
 
-            ' For an existing file, the last line is dropped and rewriting starts from that row.
-            ' This works only if file line k+1 holds table row k, with exactly one header line.
+            ' For an existing file, the last data line is dropped and rewriting starts from that
+            ' row. This works only if file line k+1 holds table row k, with exactly one header line.
             ' Example: header plus 10 data lines gives 11 lines; after the removal 10 remain,
-            ' lastLine is 9, and table rows 9 onward are written again.
+            ' lastLine is 9, and table rows 9 onward are written again. The file of a table with no
+            ' rows holds its header alone, which stays: rows from 0 on are written after it.
             If boolFileExist Then
                 ' The file is read and rewritten with the encoding of the current language, so a
                 ' file first written under the other language setting is reread in a different
                 ' encoding.
                 List.AddRange(File.ReadAllLines(FilePath, SaveFileEncoding))
-                List.RemoveAt(List.Count - 1)
+                If List.Count > 1 Then List.RemoveAt(List.Count - 1)
                 lastLine = List.Count - 1
             End If
             If lastLine < 0 Then lastLine = 0
