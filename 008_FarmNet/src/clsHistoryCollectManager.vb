@@ -240,6 +240,15 @@ Public Class clsHistoryCollectManager
 
     Protected Overrides Sub LoadDataBaseToTableObject()
 
+        ' A table the collect DB holds is read on from the index the DB stored (set in
+        ' UpdateCollectedTablesObjectsWithDBIndexes), so the stored rows after the DB's last ones
+        ' (read on screen since) are read again: the table takes the stored rows before them.
+        If m_objCollectDataBase.TableExist(m_objTable.TableName) AndAlso m_dtObjPCHistoryTableData IsNot Nothing Then
+            Dim dblLastCollected As Double = m_objCollectDataBase.GetOneColumnDataFromTable(m_objTable.TableName, "RecordIndex", 0, 0, True).Select(Function(v) Val(v)).DefaultIfEmpty(0).Max()
+            For Each drStored As DataRow In m_dtObjPCHistoryTableData.Rows.Cast(Of DataRow)().Where(Function(r) Val(r("RecordIndex")) > dblLastCollected).ToList()
+                m_dtObjPCHistoryTableData.Rows.Remove(drStored)
+            Next
+        End If
         CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
         ' A table the collect DB lacks is made of the whole table (UpdateCollectDB), stored rows and
         ' all, so its read starts after them as a history opened on screen does.
