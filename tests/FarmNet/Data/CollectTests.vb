@@ -28,13 +28,13 @@ Public Class CollectTests
         Next
     End Sub
 
-    ''' <summary>Collect button, the houses' Temperature (and the tables named) checked (or none), Start; waits for the end.</summary>
+    ''' <summary>Collect button, the houses' Temperature (and the tables named) checked where they have them (or none), Start; waits for the end.</summary>
     Friend Shared Sub Collect(farm As ProgramFarm, chooseHouses As Boolean, ParamArray moreTables As String())
         farm.ToolButton("btnCollect").PerformClick()
         Dim form As Form = ProgramFarm.OpenForm("frmNewCollect")
         For Each house As TreeNode In CType(form.Controls.Find("tvHouses", True)(0), TreeView).Nodes
             house.Checked = chooseHouses
-            For Each table As String In {"Temperature"}.Concat(moreTables)
+            For Each table As String In {"Temperature"}.Concat(moreTables).Where(Function(t) house.Nodes.ContainsKey(t))
                 house.Nodes(table).Checked = chooseHouses
             Next
         Next
@@ -168,6 +168,80 @@ Public Class CollectTests
 
             Assert.Contains("24.5", File.ReadAllText(Path.Combine(DalnoMex.modConsts.HistoryFolder, "StandIn", "EMPTY.xml")))
             Assert.Empty(farm.LogText().Split(ChrW(10)).Where(Function(line) line.Contains("SaveHistoryDB") AndAlso line.Contains("Exception")))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Two AC2000 broiler 8.13 houses collected at day 3, then at day 5: the collect DB reads back
+    ''' the tables it wrote (Water's column "Feed" and Mortality's "Mortality" bear table names), so
+    ''' the second collect adds days 4 and 5 once to each file; the Alarms, with no record, keep their
+    ''' header line.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAC2000CollectedAgainAddsEachNewDayOnceAndAnEmptyTableKeepsItsHeader()
+        Using farm As New ProgramFarm()
+            For Each id As Integer In {1, 2}
+                Dim house As New ControllerStandIn.Controller With {.ID = id, .Type = DalnoMex.ControllerType.AC2000_BROILER, .ProtocolVersion = 1}
+                For Each command As Integer In [Enum].GetValues(GetType(AC2000_Broiler.Tablesi)).Cast(Of AC2000_Broiler.Tablesi).Select(Function(c) CInt(c))
+                    house.Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = New Byte(2047) {}}
+                Next
+                ' Version 8.13 (the type in the high byte); each day's feed, water and feed, mortality.
+                BitConverter.GetBytes(CUShort(house.Type << 8)).CopyTo(house.Tables(1).Bytes, 0)
+                BitConverter.GetBytes(CUInt(8 << 16 Or 13 << 8)).CopyTo(house.Tables(1).Bytes, 2)
+                For day As Short = 1 To 5
+                    BitConverter.GetBytes(day).Concat(BitConverter.GetBytes(1.5F * day)).ToArray().CopyTo(house.Tables(AC2000_Broiler.Tablesi.History_Feed).Bytes, (day - 1) * 6)
+                    BitConverter.GetBytes(day).Concat(BitConverter.GetBytes(day)).Concat(BitConverter.GetBytes(2.5F * day)).ToArray().CopyTo(house.Tables(AC2000_Broiler.Tablesi.History_Water).Bytes, (day - 1) * 8)
+                    BitConverter.GetBytes(day).CopyTo(house.Tables(AC2000_Broiler.Tablesi.History_Mortality).Bytes, (day - 1) * 4)
+                Next
+                BitConverter.GetBytes(3S).CopyTo(house.Tables(AC2000_Broiler.Tablesi.ManagementGrowthDay).Bytes, 0)
+                farm.StandIn.Controllers(id) = house
+            Next
+            farm.Connect()
+            Collect(farm, True, "Feed", "Water", "Mortality", "Alarms")
+            BitConverter.GetBytes(5S).CopyTo(farm.StandIn.Controllers(2).Tables(AC2000_Broiler.Tablesi.ManagementGrowthDay).Bytes, 0)
+            Collect(farm, True, "Feed", "Water", "Mortality", "Alarms")
+
+            Dim folder As String = Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0", "House_2", "TEXT_Files")
+            For Each table As String In {"Feed", "Water", "Mortality"}
+                Assert.Equal({"1", "2", "3", "4", "5"}, File.ReadAllLines(Path.Combine(folder, table & ".txt")).Skip(1).Select(Function(line) line.Split(","c)(0).Trim()).ToArray())
+            Next
+            Assert.Equal({"Num,GrowthDay,Time,Message,"}, File.ReadAllLines(Path.Combine(folder, "Alarms.txt")))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' An RSW2 (house 2) collected, its Feed Supply opened on screen after two more records came,
+    ''' then collected with one more: the history file holds each record once, and the collect's
+    ''' file each record too.
+    ''' </summary>
+    <Fact>
+    Public Sub AnRsw2CollectAfterItsHistoryWasOpenedOnScreenWritesEachRecordOnce()
+        Using farm As New ProgramFarm()
+            SetTemperatureHistory(farm, 1, 21.5F)
+            Dim rsw2 As ControllerStandIn.Controller = New ControllerStandIn.StandIn(Rsw2ControllerTests.StandIn()).Controllers(7)
+            rsw2.ID = 2
+            farm.StandIn.Controllers(2) = rsw2
+            ' Record r (date, growth day, index, supplies, inventories) and the controller's index.
+            Dim addRecord = Sub(r As Short)
+                                Dim values As Short() = {22629 + r, r, r, 100 * r, 50 * r, 4000 - 100 * r, 3000}
+                                values.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray().CopyTo(rsw2.Tables(34).Bytes, (r - 1) * 14)
+                                BitConverter.GetBytes(CInt(r)).CopyTo(rsw2.Tables(30).Bytes, 8)
+                            End Sub
+            farm.Connect()
+            Collect(farm, True, "Feed Supply")
+            addRecord(4)
+            addRecord(5)
+            Dim house As FarmNet.cController = farm.Houses()(1)
+            house.SetReferenceToRequestedControllerTable("HISTORY", "Feed Supply", "Feed Supply", New List(Of DalnoMex.TableGridEventsHandlerDefinition))
+            Assert.True(ProgramFarm.WaitFor(Function() If(house.HistoryProcessState = 0, "", Nothing), 60) IsNot Nothing, "history shown")
+            farm.ToolButton("btnMainScreen").PerformClick()
+            addRecord(6)
+            Collect(farm, True, "Feed Supply")
+
+            Dim history As New DataSet
+            history.ReadXml(Directory.GetFiles(Path.Combine(DalnoMex.modConsts.HistoryFolder, "StandIn")).Single(Function(f) File.ReadAllText(f).Contains("<Feed_x0020_Supply>")))
+            Assert.Equal({"1", "2", "3", "4", "5", "6"}, history.Tables("Feed Supply").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("RecordIndex"))).ToArray())
+            Assert.Equal(7, File.ReadAllLines(Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0", "House_2", "TEXT_Files", "Feed Supply.txt")).Length)
         End Using
     End Sub
 
