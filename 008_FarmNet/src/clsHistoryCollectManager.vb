@@ -240,6 +240,15 @@ Public Class clsHistoryCollectManager
 
     Protected Overrides Sub LoadDataBaseToTableObject()
 
+        ' A table the collect DB holds is read on from the index the DB stored (set in
+        ' UpdateCollectedTablesObjectsWithDBIndexes), so the stored rows after the DB's last ones
+        ' (read on screen since) are read again: the table takes the stored rows before them.
+        If m_objCollectDataBase.TableExist(m_objTable.TableName) AndAlso m_dtObjPCHistoryTableData IsNot Nothing Then
+            Dim dblLastCollected As Double = m_objCollectDataBase.GetOneColumnDataFromTable(m_objTable.TableName, "RecordIndex", 0, 0, True).Select(Function(v) Val(v)).DefaultIfEmpty(0).Max()
+            For Each drStored As DataRow In m_dtObjPCHistoryTableData.Rows.Cast(Of DataRow)().Where(Function(r) Val(r("RecordIndex")) > dblLastCollected).ToList()
+                m_dtObjPCHistoryTableData.Rows.Remove(drStored)
+            Next
+        End If
         CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
         ' A table the collect DB lacks is made of the whole table (UpdateCollectDB), stored rows and
         ' all, so its read starts after them as a history opened on screen does.
@@ -1073,16 +1082,17 @@ Public Class clsHistoryCollectManager
 
             EventManagerObj.Raise_Event(Events.Collect_ProgressBarStartCollectToExcel, "ASCII")
 
-            ' For an existing file, the last line is dropped and rewriting starts from that row.
-            ' This works only if file line k+1 holds table row k, with exactly one header line.
+            ' For an existing file, the last data line is dropped and rewriting starts from that
+            ' row. This works only if file line k+1 holds table row k, with exactly one header line.
             ' Example: header plus 10 data lines gives 11 lines; after the removal 10 remain,
-            ' lastLine is 9, and table rows 9 onward are written again.
+            ' lastLine is 9, and table rows 9 onward are written again. The file of a table with no
+            ' rows holds its header alone, which stays: rows from 0 on are written after it.
             If boolFileExist Then
                 ' The file is read and rewritten with the encoding of the current language, so a
                 ' file first written under the other language setting is reread in a different
                 ' encoding.
                 List.AddRange(File.ReadAllLines(FilePath, SaveFileEncoding))
-                List.RemoveAt(List.Count - 1)
+                If List.Count > 1 Then List.RemoveAt(List.Count - 1)
                 lastLine = List.Count - 1
             End If
             If lastLine < 0 Then lastLine = 0
