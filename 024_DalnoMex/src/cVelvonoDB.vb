@@ -113,11 +113,11 @@ Public Class cVelvonoDB
     End Sub
 
     ''' <summary>
-    ''' The data is written without a schema, so after reload every column is read back as a string.
-    ''' A table with no rows leaves no element in the file, so it is absent after reload.
+    ''' The data is written with its schema, so a reload gives back each table with its columns and
+    ''' their types (a column named as another table is no nested table), also a table with no rows.
     ''' </summary>
     Private Sub Save()
-        m_objDSCollectDB.WriteXml(m_strDBFullName)
+        m_objDSCollectDB.WriteXml(m_strDBFullName, XmlWriteMode.WriteSchema)
     End Sub
 
     'Public functions
@@ -256,8 +256,8 @@ Public Class cVelvonoDB
 
             SetWorkingTable(TableName)
 
-            ' Criteria uses DataTable.Select filter syntax, e.g. "Id = '5'". Loaded columns are
-            ' strings, so the values compare as text.
+            ' Criteria uses DataTable.Select filter syntax, e.g. "Id = '5'". Columns added by name
+            ' are strings, so their values compare as text.
             m_arrayDRTable = m_dtWorkingTable.Select(Criteria)
             ' No matching row gives False, the same result as a missing table.
             If m_arrayDRTable.Length = 0 Then Return False
