@@ -6,8 +6,23 @@ Public Class LightForFeedDaysVer24
     Private m_IntDimmerValue As Byte
     Private m_intTotalDimmers As Short
     Private m_intTotalLight As Short
+
+    ''' <summary>
+    ''' The light of feed days; LightForNoFeedDaysVer24 sets its own command after this.
+    ''' </summary>
+    Public Sub New()
+        m_intTableCommandID = CommandIDRelatedToTables.LightFeedDays
+    End Sub
+
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
+
+        ' The light and light dimmer groups, whose connected outputs the record holds (dimmers of
+        ' the converter cards join the analog outputs' in CreateColumnsTemplates).
+        m_listStrTableDevicesGroup.AddRange({"Light", "LightDimmer"})
+        m_listenumTableDevicesGroup.AddRange({COLUMN_TYPE.LIGHT, COLUMN_TYPE.LIGHT_DIMMER})
+        m_listenumTableGroupsTypeOfIO.AddRange({TypeOfIO.DOutType, TypeOfIO.DOutType})
+        m_listenumTableGroupsCardsKind.AddRange({CARD_KIND.ALL, CARD_KIND.ANALOG_OUT_CARD})
 
 
         m_intTotalDimmers = m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("LightDimmer", TypeOfIO.DOutType)

@@ -27,6 +27,11 @@ Partial Public Class WaterAndFeedVer24
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
         'Specific Initialization Done in this class:
+        ' The water and feed groups, whose connected outputs the record holds.
+        m_listStrTableDevicesGroup.AddRange({"Water", "Feed"})
+        m_listenumTableDevicesGroup.AddRange({COLUMN_TYPE.WATER, COLUMN_TYPE.FEED})
+        m_listenumTableGroupsTypeOfIO.AddRange({TypeOfIO.Output, TypeOfIO.Output})
+        m_listenumTableGroupsCardsKind.AddRange({CARD_KIND.ALL, CARD_KIND.ALL})
         'Total connected Water
         m_intTotalWater = m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("Water", TypeOfIO.Output)
         ' Water and feed counts are connected outputs in both layouts. Only the third group (silo

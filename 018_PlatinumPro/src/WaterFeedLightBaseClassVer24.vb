@@ -47,24 +47,24 @@ Public Class WaterFeedLightBaseClassVer24
     End Enum
 
     Protected m_intEndTimeColumn As Byte
-    Protected m_listRowsData As Dictionary(Of Short, RowLayout)
-    Protected m_listStruct_DeviceData As Dictionary(Of Short, RowLayout)
+    Protected m_listRowsData As New Dictionary(Of Short, RowLayout)
+    Protected m_listStruct_DeviceData As New Dictionary(Of Short, RowLayout)
     Protected m_structRowLayout As RowLayout
-    Protected m_strDayTimeColumnsHeaders As List(Of String)
+    Protected m_strDayTimeColumnsHeaders As New List(Of String)
     Protected m_enumDeviceByColumn As SortedList(Of Short, UInteger)
     Protected m_intTableTotalDevices As Short
     Protected m_listTableConnectedDevices As Dictionary(Of String, List(Of Short))
     Protected m_listGroupConnectedDevices As List(Of Short)
     Protected m_structColumnTemplate As ColumnTemplate
-    Protected m_listColumnTemplate As Dictionary(Of Short, ColumnTemplate)
-    Protected m_listStrTableDevicesGroup As List(Of String)
-    Protected m_listenumTableDevicesGroup As List(Of COLUMN_TYPE)
-    Protected m_listenumTableGroupsTypeOfIO As List(Of TypeOfIO)
-    Protected m_listenumTableGroupsCardsKind As List(Of CARD_KIND)
+    Protected m_listColumnTemplate As New Dictionary(Of Short, ColumnTemplate)
+    Protected m_listStrTableDevicesGroup As New List(Of String)
+    Protected m_listenumTableDevicesGroup As New List(Of COLUMN_TYPE)
+    Protected m_listenumTableGroupsTypeOfIO As New List(Of TypeOfIO)
+    Protected m_listenumTableGroupsCardsKind As New List(Of CARD_KIND)
     Protected m_intIndex As Short
     Protected m_listDevicesValues As Object
 
-    Private m_listStrColumnsForamt As Dictionary(Of COLUMN_TYPE, String)
+    Private m_listStrColumnsForamt As New Dictionary(Of COLUMN_TYPE, String)
 
     Protected m_structDeviceData As structDeviceData
     Protected m_intTotalConectedDevices As Short
@@ -104,6 +104,17 @@ Public Class WaterFeedLightBaseClassVer24
         Else
             m_strDayTimeColumnsHeaders.AddRange({Language("PP_Day"), Language("PP_FromTime"), Language("PP_ToTime")})
         End If
+
+        ' The group lists start with the day and start time columns, before the TO_TIME column
+        ' and the device groups each table adds; the day and the devices' values show as whole
+        ' numbers.
+        m_listStrTableDevicesGroup.AddRange({"DAY", "FROM_TIME"})
+        m_listenumTableDevicesGroup.AddRange({COLUMN_TYPE.DAY, COLUMN_TYPE.FROM_TIME})
+        m_listenumTableGroupsTypeOfIO.AddRange({TypeOfIO.None, TypeOfIO.None})
+        m_listenumTableGroupsCardsKind.AddRange({CARD_KIND.ABS_NO_CARD, CARD_KIND.ABS_NO_CARD})
+        For Each enumColumnType As COLUMN_TYPE In {COLUMN_TYPE.DAY, COLUMN_TYPE.WATER, COLUMN_TYPE.FEED, COLUMN_TYPE.AUGER, COLUMN_TYPE.LIGHT, COLUMN_TYPE.SILO, COLUMN_TYPE.LIGHT_DIMMER}
+            m_listStrColumnsForamt.Add(enumColumnType, "{0:0}")
+        Next
     End Sub
 
     ''' <summary>
@@ -219,6 +230,17 @@ Public Class WaterFeedLightBaseClassVer24
         Return True
     End Function
 
+    ''' <summary>
+    ''' Takes the grid's values into the rows' columns, which CopyDataForTransmit sends.
+    ''' </summary>
+    Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
+        For intRowIndex As Integer = 0 To m_listRowsData.Count - 1
+            For Each intColIndex As Short In m_listRowsData(CShort(intRowIndex)).mRowColumnsData.Keys.ToList
+                m_listRowsData(CShort(intRowIndex)).UpdateColumnValue(intColIndex, dg_table(intRowIndex, intColIndex))
+            Next
+        Next
+    End Sub
+
     Public Overrides Sub SetRowsAndColsNum()
         ' Both transfer directions always cover exactly this many rows.
         m_intTableTotalRows = TABLE_TOTAL_ROWS
@@ -326,11 +348,12 @@ Public Class WaterFeedLightBaseClassVer24
 
         intDeviceNoFromList = 1
         m_intIndex = 1
-        ' These three class names have no TO_TIME column, so device columns start one key earlier.
+        ' These three class names have no TO_TIME column, nor has any table without feed by
+        ' quantity, so device columns start one key earlier.
         ' With intDeviceNoFromList left at 1 the first device is at key 2; raised to 2 it is at
         ' key 3. Renaming any of these classes changes this silently, and CopyDataForReceive tests
-        ' the same names.
-        If Me.GetType.Name <> "LightForFeedDaysVer24" And Me.GetType.Name <> "LightForNoFeedDaysVer24" And Me.GetType.Name <> "WaterAndFeedVer24" Then
+        ' the same names and feed by quantity.
+        If m_objProgramSetup.FeedByQuantity <> 0 And Me.GetType.Name <> "LightForFeedDaysVer24" And Me.GetType.Name <> "LightForNoFeedDaysVer24" And Me.GetType.Name <> "WaterAndFeedVer24" Then
             Select Case m_enumPlatinumType
                 Case ControllerType.PX3, ControllerType.PX3_Plus, ControllerType.PX3_Lite
                     m_structDeviceData.EndTime = CInt(FromTimeHHMMSS_ToNumNew(CStr(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn))))
