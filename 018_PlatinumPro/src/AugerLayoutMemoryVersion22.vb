@@ -119,17 +119,15 @@ Public Class AugerLayoutMemoryVersion22
 #Region "Display Table"
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
-        dg_display.ColumnAlignment(0) = DataGridViewContentAlignment.MiddleCenter
-        dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
-        dg_display.ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
-
         ' Silo numbers are fixed by the controller and are not edited here.
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
+        ' Column 2, the gender, is there only where SetRowsAndColsNum counts it.
         For i As Integer = 0 To m_intTableTotalColumns - 1
+            dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
             dg_display.TheDataGrid.Columns(i).HeaderText = Language("PP_AugerTable" & i)
         Next
         dg_display.ColumnPresentation(1) = New DataGridViewComboBoxCell
-        dg_display.ColumnPresentation(2) = New DataGridViewComboBoxCell
+        If m_intTableTotalColumns > 2 Then dg_display.ColumnPresentation(2) = New DataGridViewComboBoxCell
 
         ' PP_NONE is always the first auger entry, so combo index 0 means no auger and index k
         ' means m_intComboList(k - 1).
@@ -141,9 +139,11 @@ Public Class AugerLayoutMemoryVersion22
 
             ' Type order NONE, Female, Male, Both gives mType values 0 to 3.
             ' ConvertDataFromStructureToDataTable indexes m_listStrType with mType.
-            For k = 0 To m_listStrType.Count - 1
-                dg_display.ComboCellList(j, 2) = m_listStrType(k)
-            Next
+            If m_intTableTotalColumns > 2 Then
+                For k = 0 To m_listStrType.Count - 1
+                    dg_display.ComboCellList(j, 2) = m_listStrType(k)
+                Next
+            End If
         Next
 
         Return True
