@@ -180,12 +180,14 @@ Public Class HardwareCheckList
         Return True
     End Function
     Public Overrides Sub SetRowsAndColsNum()
-        ' Row count is 5 plus the card totals of seven kinds. For example, 2 analog input
-        ' cards and 1 card of each other kind give 5 + 2 + 6 = 13.
-        m_intTableTotalRows = 5 + m_objConfigurator.TotalCards(CARD_KIND.ANALOG_INPUT) + _
-            m_objConfigurator.TotalCards(CARD_KIND.DIGITAL_INPUT_CONTROL_BOARD) + m_objConfigurator.TotalCards(CARD_KIND.ANALOG_OUTPUT_CONTROL_BOARD) + _
-            m_objConfigurator.TotalCards(CARD_KIND.SCALES) + m_objConfigurator.TotalCards(CARD_KIND.PressureCard) + m_objConfigurator.TotalCards(CARD_KIND.ALARM_CARD) + _
-            m_objConfigurator.TotalCards(CARD_KIND.RLED)
+        ' The rows ConvertDataFromStructureToDataTable writes: a row a card of six kinds (one
+        ' unnumbered row for a kind with none), the six card group rows and, from memory version
+        ' 22, the RLED row. For example, 2 analog input cards and none of the other kinds give
+        ' 2 + 5 + 6 + 1 = 14.
+        m_intTableTotalRows = 6 + Math.Max(1, m_objConfigurator.TotalCards(CARD_KIND.ANALOG_INPUT)) + _
+            Math.Max(1, m_objConfigurator.TotalCards(CARD_KIND.DIGITAL_INPUT_CONTROL_BOARD)) + Math.Max(1, m_objConfigurator.TotalCards(CARD_KIND.ANALOG_OUTPUT_CONTROL_BOARD)) + _
+            Math.Max(1, m_objConfigurator.TotalCards(CARD_KIND.SCALES)) + Math.Max(1, m_objConfigurator.TotalCards(CARD_KIND.PressureCard)) + Math.Max(1, m_objConfigurator.TotalCards(CARD_KIND.ALARM_CARD)) + _
+            If(m_intMemoryVersion >= 22, 1, 0)
         ' Column 0 holds the name, column 1 the status or card count, and column 2 the channel
         ' count.
         m_intTableTotalColumns = 3
@@ -353,6 +355,7 @@ Public Class HardwareCheckList
         dg_table.AddData(CradExistString(m_objConfigurator.CardExist(CARD_KIND.JALBERA)), row, 1)
         ' This channel total is taken as is, not multiplied by a per-card count.
         dg_table.AddData(m_objConfigurator.TotalJalberaDriveChannels, row, 2)
+        row = row + 1
 
         ' RLED is shown only from memory version 22. Its column 2 has " CH" appended, so it is
         ' text rather than a number.
