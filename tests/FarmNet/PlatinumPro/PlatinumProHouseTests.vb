@@ -378,6 +378,41 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Tables whose own code kept them from opening: the water, feed and light schedules (their
+    ''' lists never made), Water On Demand (records read in the send's direction), Silo/Auger
+    ''' Layout and Hardware Checklist (grid columns and rows they do not count) show the
+    ''' controller's values; a schedule sends its edit (day 4 from 06:00 in each first record).
+    ''' </summary>
+    <Fact>
+    Public Sub TheSchedulesSiloAugerLayoutAndHardwareChecklistOpen()
+        For Each command As Integer In {165, 206, 207, 216}
+            Dim bytes(1023) As Byte
+            BitConverter.GetBytes(4S).CopyTo(bytes, 0)
+            BitConverter.GetBytes(360).CopyTo(bytes, 2)
+            m_objProgram.StandIn.Controllers(ID).Tables(command).Bytes = bytes
+        Next
+        FocusOnTheHouse()
+        Dim open As Func(Of String, String, DataTable) = Function(menu, key)
+                                                             m_objControl.SetReferenceToRequestedControllerTable(menu, key, key, New List(Of TableGridEventsHandlerDefinition))
+                                                             ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+                                                             Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
+                                                             Return m_objProgram.FormMember(Of DataTable)("dt_tables")
+                                                         End Function
+        Dim table As DataTable = Nothing
+        For Each key As String In {"Water On Demand", "LightForNoFeedDays", "Water And Feed Quantity", "Light"}
+            table = open("DEVICE", key)
+            Assert.Equal({"4", "06:00"}, {table.Rows(0)(0).ToString, table.Rows(0)(1).ToString})
+        Next
+        table.Rows(0)(0) = "9"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(9S, BitConverter.ToInt16(m_objProgram.StoredBytes(207), 0))
+        Assert.Equal(4, open("SCALE", "Silo/Auger Layout").Rows.Count)
+        ' The six card kinds' rows, the card groups' and the RLED row (memory version 22 up).
+        Dim checklist As DataTable = open("TEST", "Hardware Checklist")
+        Assert.Equal({"13", "RLED"}, {checklist.Rows.Count.ToString, checklist.Rows(12)(0).ToString})
+    End Sub
+
+    ''' <summary>
     ''' Installation / Setup names its rows (version 3, wind speed and growing zones).
     ''' </summary>
     <Fact>
