@@ -3,7 +3,7 @@ Imports Ralsator
 Imports ZalviNo
 Imports Controller_403_Tables
 Public Class HistoryFeed
-    Inherits Controller_403_Tables.HistoryFeed
+    Inherits SolnoLio.cHistoryTable
 
     Private Structure FeedHistoryRecordData
         Dim GrowthDay As Short
@@ -22,6 +22,7 @@ Public Class HistoryFeed
 
     Public Sub New()
         MyBase.New()
+        _ShowColumnsHeader = True
         m_strTableName = "Feed"
         m_objHistoryRecord = New FeedHistoryRecordData
         struct_size = sizeof(m_objHistoryRecord)
@@ -32,7 +33,9 @@ Public Class HistoryFeed
 
         CreateHistoryDBTable()
 
+        select_last_row = True
         m_intRecordSize = struct_size
+        m_intTableCommandID = 85
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
@@ -82,11 +85,11 @@ Public Class HistoryFeed
 
             ' The raw value is divided by 10 before unit conversion. For example, 12345 becomes
             ' 1234.5, is converted, then rounded to 0 decimals.
-            m_objTableRecordToAdd("FeederTotal") = RoundNumber(WeightToViewNoFormat(m_objQueueRecord.FeederTotal / 10), 0)
-            m_objTableRecordToAdd("Feeder_1") = RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_1 / 10), 0)
-            m_objTableRecordToAdd("Feeder_2") = RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_2 / 10), 0)
-            m_objTableRecordToAdd("Feeder_3") = RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_3 / 10), 0)
-            m_objTableRecordToAdd("Feeder_4") = RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_4 / 10), 0)
+            m_objTableRecordToAdd("FeederTotal") = Fix(RoundNumber(WeightToViewNoFormat(m_objQueueRecord.FeederTotal / 10), 0))
+            m_objTableRecordToAdd("Feeder_1") = Fix(RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_1 / 10), 0))
+            m_objTableRecordToAdd("Feeder_2") = Fix(RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_2 / 10), 0))
+            m_objTableRecordToAdd("Feeder_3") = Fix(RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_3 / 10), 0))
+            m_objTableRecordToAdd("Feeder_4") = Fix(RoundNumber(WeightToViewNoFormat(m_objQueueRecord.Feeder_4 / 10), 0))
 
             m_dtObjTableDB.Rows.Add(m_objTableRecordToAdd)
             DisposeObject(m_objQueueRecord)
@@ -96,6 +99,31 @@ Public Class HistoryFeed
             DisposeObject(m_objTableRecordToAdd)
             WriteErrorToFile("HistoryFeed", "AddReceivedRecordToDB", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False)
         End Try
+    End Sub
+
+    Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
+        Try
+            For Column As Integer = 0 To m_intTableTotalColumns - 1
+                dg_display.TheDataGrid.Columns.Item(Column).HeaderText = m_strListLanguageColumnsNames.Item(Column)
+                dg_display.ColumnAlignment(Column) = DataGridViewContentAlignment.MiddleCenter
+            Next
+            dg_display.TheDataGrid.ReadOnly = True
+            dg_display.TheDataGrid.Columns.Item(0).Frozen = True
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Protected Overrides Sub SetLanguageColumns()
+        m_strListLanguageColumnsNames.Clear()
+        m_strKeyListLanguageColumnsNames.Clear()
+        m_strListLanguageColumnsNames.Add(Language("PP_Day"))
+        ' A header for each column but the day and the record index.
+        For i As Integer = 1 To m_strListDBTableColumnsNames.Count - 2
+            m_strListLanguageColumnsNames.Add(Language("FeedHistoryColumnsHeader" & i))
+        Next
+        m_strKeyListLanguageColumnsNames.Add(m_strTableName, m_strListLanguageColumnsNames)
     End Sub
 
 End Class
