@@ -18,7 +18,7 @@ Public Class MenuTablesSizes282Tests
     End Sub
 
     ''' <summary>The table and the tables it reads with (its related tables, and theirs).</summary>
-    Private Shared Sub AddWithRelated(table As SolnoLio.cTable, tables As List(Of SolnoLio.cTable))
+    Friend Shared Sub AddWithRelated(table As SolnoLio.cTable, tables As List(Of SolnoLio.cTable))
         If table Is Nothing OrElse tables.Contains(table) Then Return
         tables.Add(table)
         If table.RelatedObjects IsNot Nothing Then

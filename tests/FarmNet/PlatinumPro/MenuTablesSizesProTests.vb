@@ -12,17 +12,6 @@ Imports Xunit
 ''' </summary>
 Partial Public Class PlatinumProHouseTests
 
-    ''' <summary>The table and the tables it reads with (its related tables, and theirs).</summary>
-    Private Shared Sub AddWithRelated(table As Object, tables As List(Of SolnoLio.cTable))
-        If Not TypeOf table Is SolnoLio.cTable OrElse tables.Contains(CType(table, SolnoLio.cTable)) Then Return
-        tables.Add(CType(table, SolnoLio.cTable))
-        If CType(table, SolnoLio.cTable).RelatedObjects IsNot Nothing Then
-            For Each related As Object In CType(table, SolnoLio.cTable).RelatedObjects
-                AddWithRelated(related, tables)
-            Next
-        End If
-    End Sub
-
     <Fact>
     Public Sub EveryTableTheMenusRelayTestAndHotKeysOpenHasItsSize()
         FocusOnTheHouse()
@@ -57,9 +46,9 @@ Partial Public Class PlatinumProHouseTests
                 ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
                 Dim tables As New List(Of SolnoLio.cTable)
                 ' A table refused for a card this house lacks: the one the factory makes for a house with it.
-                AddWithRelated(If(modGlobals.TableObj, factory.CreateTable(menu, key)), tables)
+                MenuTablesSizes282Tests.AddWithRelated(TryCast(If(modGlobals.TableObj, factory.CreateTable(menu, key)), SolnoLio.cTable), tables)
                 For Each table As Object In CType(related.GetValue(m_objControl), List(Of Object))
-                    AddWithRelated(table, tables)
+                    MenuTablesSizes282Tests.AddWithRelated(TryCast(table, SolnoLio.cTable), tables)
                 Next
                 If tables.Count > 0 Then opened += 1
                 check(menu & "/" & key, tables)
@@ -70,7 +59,7 @@ Partial Public Class PlatinumProHouseTests
         ' The Relay button: the house's relay test.
         m_objControl.LoadRelayTest(False, False)
         Dim relayTest As New List(Of SolnoLio.cTable)
-        AddWithRelated(modGlobals.g_objRelaysTest, relayTest)
+        MenuTablesSizes282Tests.AddWithRelated(TryCast(modGlobals.g_objRelaysTest, SolnoLio.cTable), relayTest)
         check("relay test", relayTest)
         modGlobals.ApplicationTimersClassObj.StopAllTimers()
         m_objControl.CloseRelayTestForm()
@@ -79,7 +68,7 @@ Partial Public Class PlatinumProHouseTests
             Dim args As Object() = {CByte(hotKey), Nothing}
             GetType(cControl_PlatinumPro).GetMethod("CreateRequestedHotKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(m_objControl, args)
             Dim tables As New List(Of SolnoLio.cTable)
-            AddWithRelated(args(1), tables)
+            MenuTablesSizes282Tests.AddWithRelated(TryCast(args(1), SolnoLio.cTable), tables)
             check("hot key " & hotKey, tables)
         Next
         Assert.True(hotKeys.Count > 5, hotKeys.Count & " hot keys")
