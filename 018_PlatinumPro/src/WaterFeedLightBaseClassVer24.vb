@@ -411,6 +411,7 @@ Public Class WaterFeedLightBaseClassVer24
                     m_structDeviceData.Value = CShort(m_structRowLayout.mRowColumnsData(CShort(intDeviceNoFromList + intDeviceIndex)).mValue)
                 End If
 
+                m_structDeviceData.DeviceInfo = m_structRowLayout.mRowColumnsData(CShort(intDeviceNoFromList + intDeviceIndex)).mDeviceID
                 ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.FromMatrixToCard, m_intIndex)
                 ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.FromMatrixToCard, m_intIndex)
 

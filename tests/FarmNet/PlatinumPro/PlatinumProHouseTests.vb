@@ -413,6 +413,75 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Device / LightForNoFeedDays with two lights and a light dimmer: the edited day, time, light and
+    ''' dimmer go out with each pair's own device ID (a record: day, from, to, then an ID and a value
+    ''' a device), and the table opened again shows what was sent.
+    ''' </summary>
+    <Fact>
+    Public Sub TheLightScheduleSendsEachDeviceWithItsOwnID()
+        Dim ids As Integer() = ConnectTheWaterFeedAndLightDevices()
+        m_objProgram.StandIn.Controllers(ID).Tables(206).Bytes = Schedule({ids(0), ids(1), ids(2)}, {0S, 0S, 50S})
+        Dim table As DataTable = OpenedTable("LightForNoFeedDays", "DEVICE")
+        Assert.Equal("4,06:00,0,0,50", String.Join(",", table.Rows(0).ItemArray.Take(5)))
+        table.Rows(0)(0) = "6"
+        table.Rows(0)(1) = "21:45"
+        table.Rows(0)(2) = "1"
+        table.Rows(0)(4) = "70"
+        m_objProgram.SendTable(m_objControl)
+        Dim bytes As Byte() = m_objProgram.StoredBytes(206)
+        Assert.Equal({ids(0), 1, ids(1), 0, ids(2), 70}, {BitConverter.ToInt32(bytes, 10), BitConverter.ToInt16(bytes, 14), BitConverter.ToInt32(bytes, 16), BitConverter.ToInt16(bytes, 20), BitConverter.ToInt32(bytes, 22), BitConverter.ToInt16(bytes, 26)})
+        Assert.Equal("6,21:45,1,0,70", String.Join(",", OpenedTable("LightForNoFeedDays", "DEVICE").Rows(0).ItemArray.Take(5)))
+    End Sub
+
+    ''' <summary>
+    ''' The house's lights 1-2 (relays 2-3), light dimmer 1 (the analog output card's first channel),
+    ''' water 1 (relay 4), feed 1-2 (relays 5-6) and augers 1-2 (relays 7-8) and their groups (Auger
+    ''' 1, Feed 26 and Water 72 beside the constructor's), read again as after the controller's
+    ''' change (new hardware and IO map signatures): their IDs in that order.
+    ''' </summary>
+    Private Function ConnectTheWaterFeedAndLightDevices() As Integer()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        tables(4).Bytes = {0, &H50, &HA1, &H58, 2, 0, 0, 0, &H20, &H50, &HA1, &H58}
+        tables(33).Bytes = tables(33).Bytes.Concat(New Byte() {1, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 26, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY, 72, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY}).ToArray()
+        Dim map As New List(Of Byte)(tables(28).Bytes)
+        Dim ids As New List(Of Integer)
+        For Each device As Integer() In {({LIGHT, 0, 2}), ({LIGHT, 1, 3}), ({LIGHT_DIMMER, 0, 17}), ({72, 0, 4}), ({26, 0, 5}), ({26, 1, 6}), ({1, 0, 7}), ({1, 1, 8})}
+            Dim analog As Boolean = device(0) = LIGHT_DIMMER
+            ids.Add(device(0) Or (device(1) << 8) Or (CInt(If(analog, DeviceIOType.AnalogOutput, DeviceIOType.Relay)) << 24))
+            map.AddRange(BitConverter.GetBytes(ids.Last))
+            For Each value As Short In {CShort(device(2)), If(analog, 2S, 0S), If(analog, 3S, 1S), 0S}
+                map.AddRange(BitConverter.GetBytes(value))
+            Next
+            map.AddRange({CByte(RelayCardType.MULTI_RELAY), CByte(If(analog, CARD_KIND.ANALOG_OUT_CARD, CARD_KIND.RELAY_CARD))})
+            map.AddRange(New Byte(7) {})
+        Next
+        tables(28).Bytes = map.ToArray()
+        Assert.True(m_objControl.GetControllerSignature(True), Errors())
+        Assert.True(m_objControl.LoadDevicesGroupDefinition(), Errors())
+        Assert.True(m_objControl.LoadIOMap(), Errors())
+        m_objControl.LoadControlLanguageFromCSV()
+        Return ids.ToArray()
+    End Function
+
+    ''' <summary>
+    ''' A water, feed or light schedule's 50 records (day, from, to, then an ID and a value a device):
+    ''' the first day 4 from 06:00 with these values, the others 0, each with the devices' IDs.
+    ''' </summary>
+    Private Shared Function Schedule(ids As Integer(), values As Short()) As Byte()
+        Dim bytes As New List(Of Byte)
+        For record As Integer = 0 To 49
+            bytes.AddRange(BitConverter.GetBytes(If(record = 0, 4S, 0S)))
+            bytes.AddRange(BitConverter.GetBytes(If(record = 0, 360, 0)))
+            bytes.AddRange(BitConverter.GetBytes(0))
+            For i As Integer = 0 To ids.Length - 1
+                bytes.AddRange(BitConverter.GetBytes(ids(i)))
+                bytes.AddRange(BitConverter.GetBytes(If(record = 0, values(i), 0S)))
+            Next
+        Next
+        Return bytes.ToArray()
+    End Function
+
+    ''' <summary>
     ''' Installation / Setup names its rows (version 3, wind speed and growing zones).
     ''' </summary>
     <Fact>
@@ -503,9 +572,9 @@ Public Class PlatinumProHouseTests
         Assert.DoesNotContain("NullReference", Errors())
     End Sub
 
-    Private Function OpenedTable(key As String) As DataTable
+    Private Function OpenedTable(key As String, Optional menu As String = "INSTALLATION") As DataTable
         FocusOnTheHouse()
-        m_objControl.SetReferenceToRequestedControllerTable("INSTALLATION", key, key, New List(Of TableGridEventsHandlerDefinition))
+        m_objControl.SetReferenceToRequestedControllerTable(menu, key, key, New List(Of TableGridEventsHandlerDefinition))
         ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
         Return m_objProgram.FormMember(Of DataTable)("dt_tables")
