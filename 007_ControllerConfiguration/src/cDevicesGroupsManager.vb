@@ -414,10 +414,12 @@ Namespace Global.DevicesGroupsManager
 
         ''' <summary>
         ''' The group's device numbers on that card kind, ascending: the connected ones, or with
-        ''' ConnectedOnly False every number up to the group's maximum.
+        ''' ConnectedOnly False every number up to the group's maximum. ABS_FEED_CARD (the auger column of
+        ''' Water And Feed, Ver24) is the relay card the augers sit on, as Silo/Auger Layout takes them.
         ''' </summary>
         Public Function GroupDevicesNumbers(ByVal GroupName As String, ByVal CardKind As CARD_KIND, Optional ByVal ConnectedOnly As Boolean = True) As List(Of Short)
             Dim objGroup As GroupData = FindGroup(GroupName, TypeOfIO.AllIO)
+            If CardKind = CARD_KIND.ABS_FEED_CARD Then CardKind = CARD_KIND.RELAY_CARD
             If Not ConnectedOnly Then
                 If objGroup Is Nothing Then Return New List(Of Short)
                 Return Enumerable.Range(1, objGroup.MaxDevices).Select(Function(x) CShort(x)).ToList

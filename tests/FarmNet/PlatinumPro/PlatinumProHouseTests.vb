@@ -434,6 +434,21 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Device / Water And Feed Quantity (feed by weight) in a house whose augers sit on a relay card:
+    ''' the water, feed and auger columns show the record's values and an edited auger is sent.
+    ''' </summary>
+    <Fact>
+    Public Sub WaterAndFeedQuantityShowsAndSendsTheAugers()
+        Dim ids As Integer() = ConnectTheWaterFeedAndLightDevices()
+        m_objProgram.StandIn.Controllers(ID).Tables(216).Bytes = Schedule(ids.Skip(3).ToArray(), {1S, 2S, 3S, 4S, 5S})
+        Dim table As DataTable = OpenedTable("Water And Feed Quantity", "DEVICE")
+        Assert.Equal("4,06:00,1,2,3,4,5", String.Join(",", table.Rows(0).ItemArray.Take(7)))
+        table.Rows(0)(6) = "9"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal({ids(7), 9}, {BitConverter.ToInt32(m_objProgram.StoredBytes(216), 34), BitConverter.ToInt16(m_objProgram.StoredBytes(216), 38)})
+    End Sub
+
+    ''' <summary>
     ''' The house's lights 1-2 (relays 2-3), light dimmer 1 (the analog output card's first channel),
     ''' water 1 (relay 4), feed 1-2 (relays 5-6) and augers 1-2 (relays 7-8) and their groups (Auger
     ''' 1, Feed 26 and Water 72 beside the constructor's), read again as after the controller's
