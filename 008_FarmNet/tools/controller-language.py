@@ -45,6 +45,10 @@ def english(k):
     # an Alarm Setting section's header row (AlarmSetting_WaterOverFlowHeader, AlarmSetting_AugerEmptyAlarm): its name
     m = re.match(r'AlarmSetting_([A-Za-z]+?)(?:Header)?$', k)
     if m: return member_words(m.group(1))
+    # a 2.82 event (NewHistoryEvent: PPE_Event_list and the event's source; GetEventMessage puts " #" and the
+    # record's number for the #): Event, the source and its number
+    m = re.match(r'PPE_Event_list(\d+)$', k)
+    if m: return 'Event %s#' % m.group(1)
     # a Pro event (HistoryAlarms from memory version 24: PP_H_EventNew and the event's source code): Event and the code
     m = re.match(r'PP_H_EventNew(\d+)$', k)
     if m: return 'Event ' + m.group(1)
@@ -333,7 +337,9 @@ if __name__ == '__main__':
        # the relay names cControl2_82.GetRelayLanguageString asks for: a Belrirel.modConsts.Relays
        # member's, or AS_RELAY_1 to 40 (codes 146-185)
        ['RelayCode_' + r for r in enum_names(os.path.join(root, '022_Belrirel', 'src', 'modConsts.vb'), 'Relays')] +
-       ['RelayCode_AS_RELAY_%d' % i for i in range(1, 41)] + ['PPE_Relay_Test%d' % v for v in relays282],
+       ['RelayCode_AS_RELAY_%d' % i for i in range(1, 41)] + ['PPE_Relay_Test%d' % v for v in relays282] +
+       # the event messages NewHistoryEvent asks by its record's source (a byte), as the Alarm_List_ rows
+       ['PPE_Event_list%d' % i for i in range(256)],
        ctype='5', words=anywords)
 
     # Language223.CSV: the Platinum 2.23 family (and the 4.0x/4.09/Pigs classes built on cControl2_23):

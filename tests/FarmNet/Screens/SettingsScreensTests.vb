@@ -57,6 +57,56 @@ Public Class SettingsScreensTests
     End Sub
 
     ''' <summary>
+    ''' A 2.82 history table as the house makes it: the house loaded as the site loads it (its
+    ''' version's commands set, its language file), the history's key requested (its index table,
+    ''' as the history manager asks first), the table initialized.
+    ''' </summary>
+    Private Shared Function History282(Of T As SolnoLio.cHistoryTable)(table As T, key As String) As T
+        Dim control As New FarmNet.cControl2_82(Nothing)
+        control.ControlType = ControllerType.Platinum3_082_AC2000CO2
+        control.InitTablePreferencesBasicData()
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        control.LoadControlLanguageFromCSV()
+        control.InitiateTablePreferences()
+        Dim index As SolnoLio.cTable = Nothing
+        control.SetReferenceToHistoryDBPropertyCommand(index, key)
+        control.InitializeRequestedTableObject(table, key)
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The 2.82's History > Alarms and Table Of Events name their columns (their header keys had
+    ''' no row in Language282.CSV: blank, KeyNotFound logged) and an event's message reads Event,
+    ''' its source and the record's number (events 42 and 43 give it as high.low): it was empty.
+    ''' </summary>
+    <Fact>
+    Public Sub The282AlarmsAndEventsNameTheirColumnsAndEvents()
+        Using program As New ProgramWindow
+            Dim alarms As Belrirel.NewHistoryAlarm = History282(New Belrirel.NewHistoryAlarm, "Alarms")
+            Dim events As Belrirel.NewHistoryEvent = History282(New Belrirel.NewHistoryEvent, "Table Of Events")
+            Assert.Equal({"", "Message", "On Day", "On Time", "Off Day", "Off Time"}, alarms.TableLanguagesColumn.Values(0))
+            Assert.Equal({"", "Message", "Day", "Time"}, events.TableLanguagesColumn.Values(0))
+            Dim message As Reflection.MethodInfo = GetType(SolnoLio.PlatinumHistoryMessages).GetMethod("GetEventMessage", ProgramWindow.FLAGS)
+            Assert.Equal("Event 42 #3.5", message.Invoke(events, {42, "53", "PPE_Event_list"}))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The 2.82's History > Heaters (as Radiant Heaters, on the same base) and Digital Counters name
+    ''' each column: a heater's low and high with its number, each counter's daily and total, not the
+    ''' key spelled out ("Rad Heaters Column Header Low1") nor one name twice ("Counter Daily").
+    ''' </summary>
+    <Fact>
+    Public Sub The282HeatersAndDigitalCountersNameEachColumn()
+        Using program As New ProgramWindow
+            Dim heaters As Belrirel.NewHistoryHeaters = History282(New Belrirel.NewHistoryHeaters, "Heaters")
+            Dim counters As Belrirel.NewHistoryDigitalCounters = History282(New Belrirel.NewHistoryDigitalCounters, "Digital Counters")
+            Assert.Equal({"Day", "Low 1", "High 1", "Low 2"}, heaters.TableLanguagesColumn.Values(0).Take(4))
+            Assert.Equal({"Day", "Counter 1 Daily", "Counter 1 Total", "Counter 2 Daily", "Counter 2 Total"}, counters.TableLanguagesColumn.Values(0))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Setup > Collect Main Screen names each resolution by its text (COMMON_CollectResulotion_ and
     ''' the value's name), not by the enum's name, shows the one set and keeps the one chosen.
     ''' </summary>
