@@ -36,6 +36,11 @@ def english(k):
         if not k.startswith('Ac2'): words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
         return words[i] if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
+    # a devices group (the Pro's DeviceGroup_ rows, by the group's name the code asks the devices groups
+    # manager about): the device's name, which the tables show with a device's number (Auger1) and compare
+    # with the Relay_layout_ texts and the Jalbera drive's fan types; its words kept as written (STIR_FAN
+    # apart from StirFan: a group is looked up by its name)
+    if k.startswith('DeviceGroup_'): return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', k[12:].replace('_', ' '))
     # a Curve Status hot key row (HotKeyCurveStatus_TargetTemperature): the row's name
     m = re.match(r'HotKeyCurveStatus_(\w+)$', k)
     if m: return member_words(m.group(1))
