@@ -213,7 +213,10 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
             menuid += 1
             # an item given as (name, type) is offered to that controller type only
             item, itype = item if isinstance(item, tuple) else (item, mtype)
-            rows.append(['Menu_Item_%d' % menuid] + [item] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
+            # (English is the key the controller selects by; a key of joined words, LightForNoFeedDays, shows
+            # its words in the languages shown)
+            shown = member_words(item) if re.fullmatch(r'(?:[A-Z][a-z]+){2,}', item) else item
+            rows.append(['Menu_Item_%d' % menuid, item] + [shown] * (len(LANGS) - 1) + [''] * (26 - 1 - len(LANGS)) +
                         [str(menuid), str(parent), '1', str(sub), '0', '0', 'ALL', 'ALL', '0', '', itype])
     rows.append(['END_OF_MENU_ITEMS'])
     # the AC family's device names (relay functions by code) stand between these marks

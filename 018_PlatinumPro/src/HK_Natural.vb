@@ -85,6 +85,9 @@ Public Class HK_Natural
     ''' </summary>
     Public Sub New()
         m_intTableCommandID = 223
+        ' The upper grid's labels stand in its cells, as the other label and value hot keys lay
+        ' them out (Temperature And Humidity, Air Status): no column headers.
+        _ShowColumnsHeader = False
         m_boolShowDownGrid = True
         m_objDtForDownGrid = New DataTable
     End Sub

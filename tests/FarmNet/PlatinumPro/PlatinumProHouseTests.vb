@@ -450,6 +450,25 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Texts that read as their key: the Device menu's Light For No Feed Days (the item's key in
+    ''' English), the Temperature And Humidity hot key's rows, System Parameters' and Hardware
+    ''' Checklist's; the Natural hot key's labels stand in its cells, with no column headers
+    ''' (Column1-Column4).
+    ''' </summary>
+    <Fact>
+    Public Sub TheProsTextsReadAsEnglishNotAsTheirKeys()
+        Dim menus As SolnoLio.clsControllerMenu = CType(GetType(cController).GetField("m_objControllerMenus", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), SolnoLio.clsControllerMenu)
+        Assert.Equal("Light For No Feed Days", menus.MenuItemName("Device", "LightForNoFeedDays", modGlobals.config_set.global_set.languageIndex))
+        Dim words As LanguageCollection = CType(GetType(cController).GetField("m_objLanguageControl", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl), LanguageCollection)
+        Assert.Equal({"Ammonia", "1st Brood Temperature", "RH Effect", "Proximity To Edge", "CO2 By Heater", "Low Wind Speed With Rain", "Wind And Rain", "Exists"},
+                     {"HK_TempAndRHAmmonia", "HK_TempAndRH1stBroodTemperature", "Sys_VentLevels_Struct.RHEffect", "Sys_structCurtainCalibration.Prox2Edge",
+                      "Sys_CO2_New.CO2ByHeater", "SetNatural.LowWindSpeedwithRain", "SetNatural.HeaderWindRain", "CARD_STATUS_EXIST"}.Select(Function(k) CStr(words(k))))
+        Dim args As Object() = {CByte(modEnums.HotKey_E.Natural), Nothing}
+        GetType(cControl_PlatinumPro).GetMethod("CreateRequestedHotKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(m_objControl, args)
+        Assert.False(CType(args(1), SolnoLio.cTable).ShowColumnsHeader)
+    End Sub
+
+    ''' <summary>
     ''' Installation / Setup names its rows (version 3, wind speed and growing zones).
     ''' </summary>
     <Fact>
