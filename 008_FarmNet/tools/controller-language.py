@@ -36,6 +36,11 @@ def english(k):
         if not k.startswith('Ac2'): words = ['Off', 'On'] if 'ON' in m.group(1).upper() else ['No', 'Yes']
         return words[i] if i < 2 else ''
     if k.startswith('RelayCode_'): return k[10:].replace('_', ' ')
+    # a devices group (the Pro's DeviceGroup_ rows, by the group's name the code asks the devices groups
+    # manager about): the device's name, which the tables show with a device's number (Auger1) and compare
+    # with the Relay_layout_ texts and the Jalbera drive's fan types; its words kept as written (STIR_FAN
+    # apart from StirFan: a group is looked up by its name)
+    if k.startswith('DeviceGroup_'): return re.sub(r'(?<=[a-z])(?=[A-Z])', ' ', k[12:].replace('_', ' '))
     # a Curve Status hot key row (HotKeyCurveStatus_TargetTemperature): the row's name
     m = re.match(r'HotKeyCurveStatus_(\w+)$', k)
     if m: return member_words(m.group(1))
@@ -45,6 +50,10 @@ def english(k):
     # an Alarm Setting section's header row (AlarmSetting_WaterOverFlowHeader, AlarmSetting_AugerEmptyAlarm): its name
     m = re.match(r'AlarmSetting_([A-Za-z]+?)(?:Header)?$', k)
     if m: return member_words(m.group(1))
+    # a 2.82 event (NewHistoryEvent: PPE_Event_list and the event's source; GetEventMessage puts " #" and the
+    # record's number for the #): Event, the source and its number
+    m = re.match(r'PPE_Event_list(\d+)$', k)
+    if m: return 'Event %s#' % m.group(1)
     # a Pro event (HistoryAlarms from memory version 24: PP_H_EventNew and the event's source code): Event and the code
     m = re.match(r'PP_H_EventNew(\d+)$', k)
     if m: return 'Event ' + m.group(1)
@@ -204,7 +213,10 @@ def write(out, menus, sources, extra=(), ctype='ALL', words=r'(?i:Language|LangC
             menuid += 1
             # an item given as (name, type) is offered to that controller type only
             item, itype = item if isinstance(item, tuple) else (item, mtype)
-            rows.append(['Menu_Item_%d' % menuid] + [item] * len(LANGS) + [''] * (26 - 1 - len(LANGS)) +
+            # (English is the key the controller selects by; a key of joined words, LightForNoFeedDays, shows
+            # its words in the languages shown)
+            shown = member_words(item) if re.fullmatch(r'(?:[A-Z][a-z]+){2,}', item) else item
+            rows.append(['Menu_Item_%d' % menuid, item] + [shown] * (len(LANGS) - 1) + [''] * (26 - 1 - len(LANGS)) +
                         [str(menuid), str(parent), '1', str(sub), '0', '0', 'ALL', 'ALL', '0', '', itype])
     rows.append(['END_OF_MENU_ITEMS'])
     # the AC family's device names (relay functions by code) stand between these marks
@@ -333,7 +345,9 @@ if __name__ == '__main__':
        # the relay names cControl2_82.GetRelayLanguageString asks for: a Belrirel.modConsts.Relays
        # member's, or AS_RELAY_1 to 40 (codes 146-185)
        ['RelayCode_' + r for r in enum_names(os.path.join(root, '022_Belrirel', 'src', 'modConsts.vb'), 'Relays')] +
-       ['RelayCode_AS_RELAY_%d' % i for i in range(1, 41)] + ['PPE_Relay_Test%d' % v for v in relays282],
+       ['RelayCode_AS_RELAY_%d' % i for i in range(1, 41)] + ['PPE_Relay_Test%d' % v for v in relays282] +
+       # the event messages NewHistoryEvent asks by its record's source (a byte), as the Alarm_List_ rows
+       ['PPE_Event_list%d' % i for i in range(256)],
        ctype='5', words=anywords)
 
     # Language223.CSV: the Platinum 2.23 family (and the 4.0x/4.09/Pigs classes built on cControl2_23):
