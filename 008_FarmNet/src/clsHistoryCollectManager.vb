@@ -68,7 +68,7 @@ Public Class clsHistoryCollectManager
     End Sub
 
     ''' <summary>
-    ''' The error list is cleared at each StartCollecting that has tables to collect.
+    ''' The error list is the whole collect's (every house's): the site makes a manager a collect.
     ''' </summary>
     Public ReadOnly Property ErrorExist() As Boolean
         Get
@@ -81,7 +81,7 @@ Public Class clsHistoryCollectManager
     End Property
 
     ''' <summary>
-    ''' The live list is returned, not a copy, and it is cleared on the next start.
+    ''' The live list is returned, not a copy.
     ''' </summary>
     Public ReadOnly Property Errors() As List(Of HistoryErrorObject)
         Get
@@ -118,11 +118,10 @@ Public Class clsHistoryCollectManager
 
         m_listObjCollectTables = CollectTableList
 
-        ' With an empty list nothing starts: errors are not cleared, no thread runs and
+        ' With an empty list nothing starts: no thread runs and
         ' CollectDone is not raised. StartProcess also depends on item 0 existing.
         If m_listObjCollectTables.Count = 0 Then Exit Sub
 
-        m_listObjErrors.Clear()
         m_boolAbortCollectProcess = False
 
         Call _START_PROCESS()

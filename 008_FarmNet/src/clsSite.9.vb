@@ -245,7 +245,7 @@ Partial Friend Class clsSite
         objError = New DalnoMex.HistoryErrorObject
         Dim Drow As DataRow
 
-        ' With no errors, m_dtCollectErrors stays Nothing.
+        ' With no errors, m_dtCollectErrors is left as it is.
         If m_objCollect.Errors.Count > 0 Then
             Dim i As Integer
             Call InitCollectErrorTable()
@@ -269,10 +269,14 @@ Partial Friend Class clsSite
     Public Sub ShowCollectErrorScreen()
 
         Try
-            If m_dtCollectErrors Is Nothing Then
+            ' Built from this collect's errors each time it is shown; the field then goes back to the
+            ' Send To's House/Result table (or Nothing), so neither window shows the other's rows.
+            If m_objCollect IsNot Nothing Then
+                Dim dtSendToResults As DataTable = m_dtCollectErrors
                 Call GetCollectError()
+                frmNewCollect_Errors.DefInstance.dgvErrorsList.DataSource = m_dtCollectErrors
+                m_dtCollectErrors = dtSendToResults
             End If
-            frmNewCollect_Errors.DefInstance.dgvErrorsList.DataSource = m_dtCollectErrors
             frmNewCollect_Errors.DefInstance.Show()
         Catch ex As Exception
             WriteErrorToFile("clsSite", "ShowCollectErrorScreen", ERROR_RETURN_CODES.NONE, 0, ex.ToString, 0, False, "", False)
@@ -381,9 +385,8 @@ Partial Friend Class clsSite
         Try
 
 
-            ' This replaces the collect error table with a two-column House/Result table. Any
-            ' collect errors not yet shown are lost, and ShowCollectErrorScreen will later show
-            ' this send-to table instead, because it only rebuilds when the field is Nothing.
+            ' The send's two-column House/Result table; a collect's error screen builds its own
+            ' table from the collect's errors and leaves this one here.
             m_dtCollectErrors = New DataTable()
 
             m_dtCollectErrors.Columns.Add("House")

@@ -245,6 +245,34 @@ Public Class CollectTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Temperature history left out of the stand-in (its read refused) in both houses, then in house
+    ''' 1 alone: the Collect Errors list shows each erring house's rows of that collect, and only them,
+    ''' and the Send To window none of them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCollectErrorsListShowsEveryErringHouseOfThatCollectOnly()
+        Using farm As New ProgramFarm()
+            SetTemperatureHistory(farm, 1, 21.5F)
+            SetTemperatureHistory(farm, 2, 21.5F)
+            farm.Connect()
+            Dim errorHouses = Function() CType(ProgramFarm.OpenForm("frmNewCollect_Errors").Controls.Find("dgvErrorsList", True).OfType(Of DataGridView)().Single().DataSource, DataTable).
+                                  Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(1))).Distinct().ToArray()
+            Dim history As ControllerStandIn.Table = farm.StandIn.Controllers(2).Tables(ProgramFarm.TEMPERATURE_HISTORY)
+            farm.StandIn.Controllers(1).Tables.Remove(ProgramFarm.TEMPERATURE_HISTORY)
+            farm.StandIn.Controllers(2).Tables.Remove(ProgramFarm.TEMPERATURE_HISTORY)
+            Collect(farm, True)
+            Assert.Equal({"1", "2"}, errorHouses())
+            ' The Send To window opened then holds no result (its House/Result table), not the collect's rows.
+            farm.Site.ShowSendTo()
+            Assert.Null(ProgramFarm.OpenForm("frmNewSendTo").Controls.Find("DataGridView1", True).OfType(Of DataGridView)().Single().DataSource)
+
+            farm.StandIn.Controllers(2).Tables(ProgramFarm.TEMPERATURE_HISTORY) = history
+            Collect(farm, True)
+            Assert.Equal({"1"}, errorHouses())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ACollectWithNoHouseChosenIsRefused()
         Using farm As New ProgramFarm()
