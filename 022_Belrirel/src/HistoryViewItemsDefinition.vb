@@ -147,6 +147,8 @@ Public Class HistoryViewItemsDefinition
         ' Runs after the base initialisation because Table_Version is read from it. Setting it
         ' rebuilds the column list and the table.
         HistoryViewTableVersion = MyBase.Table_Version
+        ' No history table: one record, read whole as any table.
+        IsHistoryTable = False
         struct_size = 126
         m_intTotalTableDataSize = struct_size
         m_intRecordSize = struct_size

@@ -367,6 +367,31 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>
+    ''' History > History View as the menu opens it: its History Setup (55) is read whole with it, and
+    ''' the view shows a column for each item ticked there (growth day, time, target temperature), with
+    ''' the controller's records (82: a Short an item, the first one's day its index, in Shorts).
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryViewShowsTheColumnsItsHistorySetupTicks()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        Dim setup(125) As Byte
+        setup(0) = 1 : setup(2) = 1 : setup(6) = 1
+        tables(55) = New ControllerStandIn.Table With {.Command = 55, .Bytes = setup}
+        tables(82) = New ControllerStandIn.Table With {.Command = 82, .Bytes = {6S, 660S, 201S, 7S, 720S, 202S}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray()}
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        FocusOn(control)
+        Dim shown As Func(Of DataTable) = Function() CType(MainFormField("dt_tables"), DataTable)
+        ' A refused read's message is closed: the view is then not shown.
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList().ForEach(Sub(f) f.Close())
+            closer.Start()
+            control.SetReferenceToRequestedControllerTable("HISTORY", "History View", "History View", New List(Of TableGridEventsHandlerDefinition))
+            Assert.True(Pumped(Function() shown().Columns.Count = 3 AndAlso shown().Rows.Count = 2), "columns " & shown().Columns.Count & ", rows " & shown().Rows.Count)
+        End Using
+        Assert.Equal({"007", "12:00", "20.2"}, shown().Rows(0).ItemArray.Select(Function(v) v.ToString()))
+    End Sub
+
+    ''' <summary>
     ''' The index of a day history (temperature, humidity...) is the controller's growth day: on the
     ''' 2.82 that is table 13, while its table 11 holds the run time.
     ''' </summary>
