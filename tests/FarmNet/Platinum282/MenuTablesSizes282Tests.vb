@@ -4,7 +4,9 @@ Imports Xunit
 
 ''' <summary>
 ''' Every table a 2.82 house opens from its Setting menu (Language282.CSV, as the house builds its
-''' menu) and from its Hot Keys list finds its size and layout in the shipped ControllersCommands.DB.
+''' menu; History's as the history manager makes them) and from its Hot Keys list finds its size and
+''' layout in the shipped ControllersCommands.DB (without one a table keeps the layout version the table
+''' opened before it left: History Setup lost its CO2 items after Bird Scale Setting).
 ''' </summary>
 <Collection("WinForms")>
 Public Class MenuTablesSizes282Tests
@@ -44,10 +46,12 @@ Public Class MenuTablesSizes282Tests
         control.InitControlerSpecailMembers()
         Assert.True(control.BuildMenu())
         Dim menus As SolnoLio.clsControllerMenu = CType(GetType(FarmNet.cController).GetField("m_objControllerMenus", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(control), SolnoLio.clsControllerMenu)
-        ' The menus SetReferenceToRequestedControllerTable hands a key to (History reads by records: its tables size them).
+        ' The menus SetReferenceToRequestedControllerTable hands a key to; History (and Scale History from
+        ' any menu) goes to the history manager, which makes its tables by SetReferenceToHistoryCommand.
         Dim creators As New Dictionary(Of String, String) From {{"CONTROL", "ControlMenuTables"}, {"DEVICE", "DeviceMenuTables"}, {"MANAGEMENT", "ManageMenuTables"},
-            {"SCALE", "ScaleMenuTables"}, {"TEST", "TestMenuTables"}, {"SERVICE", "ServiceMenuTables"}, {"INSTALLATION", "InstallMenuTables"}}
+            {"SCALE", "ScaleMenuTables"}, {"TEST", "TestMenuTables"}, {"SERVICE", "ServiceMenuTables"}, {"INSTALLATION", "InstallMenuTables"}, {"HISTORY", "SetReferenceToHistoryCommand"}}
         Dim clearRelated As MethodInfo = GetType(FarmNet.cController).GetMethod("ClearTableRelatedObjectsList", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim requestedKey As FieldInfo = GetType(FarmNet.cController).GetField("m_strHistoryTableRequestedKey", BindingFlags.Instance Or BindingFlags.NonPublic)
         Dim missing As New List(Of String)
         Dim opened As Integer = 0
         For i As Integer = 0 To menus.NumberOfMenuItems("Main Menu") - 1
@@ -55,15 +59,19 @@ Public Class MenuTablesSizes282Tests
             If Not creators.ContainsKey(menu.ToUpper) Then Continue For
             For j As Integer = 0 To menus.NumberOfMenuItems(menu) - 1
                 Dim key As String = menus.MenuItemKey(menu, CByte(j))
-                ' Scale History goes to the history menu from any menu (its records size it).
-                If key = "Scale History" Then Continue For
                 FarmNet.modGlobals.TableObj = Nothing
                 FarmNet.modGlobals.g_objRelaysTest = Nothing
                 clearRelated.Invoke(control, Nothing)
-                GetType(FarmNet.cControl2_82).GetMethod(creators(menu.ToUpper), BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {key})
+                If menu.ToUpper = "HISTORY" OrElse key = "Scale History" Then
+                    ' The key the menu's click keeps for the history manager, which names the table by it.
+                    requestedKey.SetValue(control, key)
+                    control.SetReferenceToHistoryCommand(FarmNet.modGlobals.TableObj, key)
+                Else
+                    GetType(FarmNet.cControl2_82).GetMethod(creators(menu.ToUpper), BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {key})
+                    If FarmNet.modGlobals.TableObj IsNot Nothing Then control.InitializeRequestedTableObject(FarmNet.modGlobals.TableObj, key)
+                End If
                 Dim tables As New List(Of SolnoLio.cTable)
                 If FarmNet.modGlobals.TableObj IsNot Nothing Then
-                    control.InitializeRequestedTableObject(FarmNet.modGlobals.TableObj, key)
                     AddWithRelated(FarmNet.modGlobals.TableObj, tables)
                 ElseIf FarmNet.modGlobals.g_objRelaysTest IsNot Nothing Then
                     ' Test > Switches And Relays: the relay test.
