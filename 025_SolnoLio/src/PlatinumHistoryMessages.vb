@@ -91,6 +91,17 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
         End Set
     End Property
 
+    ''' <summary>
+    ''' The table starts with its record count (a Short) and its records follow it: a read from offset
+    ''' 0 takes the count with the records (CopyData starts after it), a later one starts at its
+    ''' record, after the count.
+    ''' </summary>
+    Protected Overrides Sub CalculateOffsetAndByteToRead()
+        MyBase.CalculateOffsetAndByteToRead()
+        If _BytesToRead = 0 Then Return
+        If m_intOffset = 0 Then _BytesToRead += 2US Else m_intOffset += 2
+    End Sub
+
     Public Overrides Property AlarmLangCollection As MyCol
         Get
             Return m_objAlarmLanguage

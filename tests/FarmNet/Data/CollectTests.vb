@@ -245,6 +245,68 @@ Public Class CollectTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The farm's two houses made Platinum 2.82.5 houses: the version table, net alarms (2) and every
+    ''' table the shipped DB sizes for the 2.82, empty, the growth day (13) 1; house 2's tables.
+    ''' </summary>
+    Private Shared Function Farm282(farm As ProgramFarm) As Dictionary(Of Integer, ControllerStandIn.Table)
+        Dim commands As New XElement("CommandsSet")
+        DalnoMex.Utilities.GetControllerCommandsData(commands, DalnoMex.ControllerType.Platinum3_082_AC2000CO2, 2, 82, 5, -1)
+        For Each id As Integer In {1, 2}
+            Dim house As New ControllerStandIn.Controller With {.ID = id, .Type = DalnoMex.ControllerType.Platinum3_082_AC2000CO2, .ProtocolVersion = 515}
+            For Each command As XElement In commands.Elements()
+                Dim number As Integer = CInt(command.Name.LocalName.Replace("Command_", ""))
+                house.Tables(number) = New ControllerStandIn.Table With {.Command = number, .Bytes = New Byte(CInt(command.<Size>.Value) - 1) {}}
+            Next
+            house.Tables(2) = New ControllerStandIn.Table With {.Command = 2, .Bytes = New Byte(11) {}}
+            house.Tables(1).Bytes = {0, 0, 5, &H52, 2, 0}
+            house.Tables(13).Bytes(0) = 1
+            farm.StandIn.Controllers(id) = house
+        Next
+        Return farm.StandIn.Controllers(2).Tables
+    End Function
+
+    ''' <summary>The first columns of a house 2 text file's lines after the header.</summary>
+    Private Shared Function TextLines(farm As ProgramFarm, table As String, columns As Integer) As String()
+        Return File.ReadAllLines(Path.Combine(farm.CollectFolder, "StandIn", "Flock1_0", "House_2", "TEXT_Files", table & ".txt")).Skip(1).
+            Select(Function(line) String.Join(" ", line.Split(","c).Take(columns).Select(Function(v) v.Trim())).Trim()).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' A 2.82's Alarms, Table Of Events and History View collected, then again after the controller
+    ''' added a record to each: the alarms' and events' tables count their records in their first Short
+    ''' (records of 16 and 8 bytes after it); the History View's records (a Short an item its History
+    ''' Setup ticks) are counted in Shorts by their own first Short. Each file holds each record once,
+    ''' with its own values: the first collect reads from the table's start, the second from the index
+    ''' the first one stored.
+    ''' </summary>
+    <Fact>
+    Public Sub A282sAlarmsEventsAndHistoryViewCollectedTwiceHoldEachRecordOnce()
+        Using farm As New ProgramFarm()
+            Dim tables As Dictionary(Of Integer, ControllerStandIn.Table) = Farm282(farm)
+            ' History Setup: the growth day, the time and the target temperature ticked.
+            tables(55).Bytes(0) = 1 : tables(55).Bytes(2) = 1 : tables(55).Bytes(6) = 1
+            Dim setRecords = Sub(count As Short)
+                                 Dim records = Enumerable.Range(1, count)
+                                 ' An alarm: two bytes, its source, day and off day, its on and off time.
+                                 tables(88).Bytes = BitConverter.GetBytes(count).Concat(records.SelectMany(Function(i) New Byte() {0, 0}.Concat(BitConverter.GetBytes(CShort(4 + i))).Concat(BitConverter.GetBytes(CShort(i))).Concat(BitConverter.GetBytes(0S)).Concat(BitConverter.GetBytes(60.0F * i)).Concat(BitConverter.GetBytes(-1.0F)))).ToArray()
+                                 ' An event: its source and number, its day and time.
+                                 tables(92).Bytes = BitConverter.GetBytes(count).Concat(records.SelectMany(Function(i) New Byte() {CByte(2 + i), 0}.Concat(BitConverter.GetBytes(CShort(i))).Concat(BitConverter.GetBytes(60.0F * i)))).ToArray()
+                                 ' A view's record: its day (the first one's is the index), time and target temperature.
+                                 tables(82).Bytes = records.SelectMany(Function(i) {If(i = 1, CShort(3 * count), CShort(10 + i)), CShort(600 + 60 * i), CShort(200 + i)}).SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray()
+                             End Sub
+            setRecords(2)
+            farm.Connect()
+            Collect(farm, True, "Alarms", "Table Of Events", "History View")
+            setRecords(3)
+            Collect(farm, True, "Alarms", "Table Of Events", "History View")
+
+            Assert.Equal({"Alarm 5 1", "Alarm 6 2", "Alarm 7 3"}, TextLines(farm, "Alarms", 2))
+            Assert.Equal({"1 01:00:00", "2 02:00:00", "3 03:00:00"}, TextLines(farm, "Table Of Events", 3))
+            Assert.Equal({"006 11:00 20.1", "012 12:00 20.2", "013 13:00 20.3"}, TextLines(farm, "History View", 3).OrderBy(Function(line) line))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ACollectWithNoHouseChosenIsRefused()
         Using farm As New ProgramFarm()
