@@ -62,6 +62,7 @@ Public Class NewHistoryDigitalCounters : Inherits cPlatinumHistoryBaseClass
         Utilities.DisposeObject(m_objHistoryRecord)
 
         m_strListDBTableColumnsNames.AddRange(New String() {"Counter1Daily", "Counter1Total", "Counter2Daily", "Counter2Total"})
+        m_strTableName = "Digital Counters"
 
         Me.CreateHistoryDBTable()
 

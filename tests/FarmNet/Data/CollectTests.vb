@@ -307,6 +307,30 @@ Public Class CollectTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A 2.82's Digital Counters collected at day 2, then at day 3: the collect DB keeps the table under
+    ''' its name, so each collect writes its text file (and sheet), each day once.
+    ''' </summary>
+    <Fact>
+    Public Sub A282sDigitalCountersAreWrittenCollectAfterCollect()
+        Using farm As New ProgramFarm()
+            Dim tables As Dictionary(Of Integer, ControllerStandIn.Table) = Farm282(farm)
+            ' A day: counter 1's and 2's daily, then their totals.
+            For day As Integer = 1 To 3
+                Dim counters As Integer() = {10 + day, 20 + day, 100 + day, 200 + day}
+                counters.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray().CopyTo(tables(81).Bytes, (day - 1) * 16)
+            Next
+            tables(13).Bytes(0) = 2
+            farm.Connect()
+            Collect(farm, True, "Digital Counters")
+            Assert.Equal({"1 11 101", "2 12 102"}, TextLines(farm, "Digital Counters", 3))
+            tables(13).Bytes(0) = 3
+            Collect(farm, True, "Digital Counters")
+
+            Assert.Equal({"1 11 101", "2 12 102", "3 13 103"}, TextLines(farm, "Digital Counters", 3))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ACollectWithNoHouseChosenIsRefused()
         Using farm As New ProgramFarm()
