@@ -220,6 +220,15 @@ Public Class NewHistoryView
         Next
     End Sub
 
+    ''' <summary>
+    ''' A block is read from the view's own read index (m_intCalcIndex, which CopyData moves on a
+    ''' record at a time), in its ring.
+    ''' </summary>
+    Protected Overrides Sub CalculateOffsetAndByteToRead()
+        MyBase.CalculateOffsetAndByteToRead()
+        m_intOffset = CInt(m_intCalcIndex Mod m_intControllersHistoryBufferSizeInBytes)
+    End Sub
+
     Private Function CalcRecordIndex() As Long
         'The method is based on trial and error
         If m_intCalcIndex < m_intControllersHistoryBufferSizeInBytes Then Return m_intCalcIndex

@@ -45,10 +45,11 @@ Public Class HistorySetupTests
         If major = 4 Then Return
 
         ' The 2.23's History View reads History Setup with it for its columns; its records (82) hold
-        ' a Short an item ticked, the first one's growth day its index: two days.
-        tables(82).Bytes = {8S, 600S, 200S, 190S, 9S, 660S, 201S, 191S}.SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray()
-        OpenHistory("History View", Function() ShownTable.Columns.Count = 4 AndAlso ShownTable.Rows.Count = 2)
-        Assert.Equal({"009", "11:00", "20.1", "19.1"}, ShownTable.Rows(0).ItemArray.Select(Function(v) v.ToString()))
+        ' a Short an item ticked, the first one's growth day its index: 50 days, read in more than one block.
+        tables(82).Bytes = Enumerable.Range(1, 50).SelectMany(Function(i) {CShort(If(i = 1, 200, 10 + i)), CShort(600 + i), CShort(200 + i), CShort(190 + i)}).SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray()
+        OpenHistory("History View", Function() ShownTable.Columns.Count = 4 AndAlso ShownTable.Rows.Count = 50)
+        Assert.Equal(50, ShownTable.Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).Distinct().Count())
+        Assert.Equal({"060", "10:50", "25.0", "24.0"}, ShownTable.Select("[" & ShownTable.Columns(0).ColumnName & "] = '060'")(0).ItemArray.Select(Function(v) v.ToString()))
     End Sub
 
     ''' <summary>
