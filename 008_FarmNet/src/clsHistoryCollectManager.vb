@@ -864,6 +864,8 @@ Public Class clsHistoryCollectManager
                 m_objCollectDataBase.InsertData(objRows(0))
             End If
         Next
+        ' Stored by day and time: the record index loop of UpdateCollectDB has none of them left.
+        AddedRowsIndexes.Clear()
 
     End Sub
 

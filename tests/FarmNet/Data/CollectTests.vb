@@ -330,8 +330,10 @@ Public Class CollectTests
             Collect(farm, True, "Alarms", "Table Of Events", "History View")
 
             Assert.Equal({"Alarm 5 1", "Alarm 6 2", "Alarm 7 3"}, TextLines(farm, "Alarms", 2))
-            Assert.Equal({"1 01:00:00", "2 02:00:00", "3 03:00:00"}, TextLines(farm, "Table Of Events", 3))
+            Assert.Equal({"Event 3 #0 1 01:00:00", "Event 4 #0 2 02:00:00", "Event 5 #0 3 03:00:00"}, TextLines(farm, "Table Of Events", 3))
             Assert.Equal({"006 11:00 20.1", "012 12:00 20.2", "013 13:00 20.3"}, TextLines(farm, "History View", 3).OrderBy(Function(line) line))
+            ' House 2's view: its rows stored by day and time, then its index, at each collect.
+            Assert.Equal(2, Split(farm.LogText(), "Update the index of the: History View").Length - 1)
         End Using
     End Sub
 
