@@ -497,36 +497,21 @@ Public Class PlatinumProHouseTests
     End Function
 
     ''' <summary>
-    ''' Silo/Auger Layout on a house with an auger on a relay card (a new configuration, loaded as
-    ''' the site loads a house): a silo shows its auger as its list names it (the group's name and
+    ''' Silo/Auger Layout on a house with augers on a relay card: a silo shows its auger as its list names it (the group's name and
     ''' the auger's number), so Send with the silos as read sends them (a cell that is no item of its
     ''' list gave index -1: ArgumentOutOfRangeException in UpdateStruct, nothing sent).
     ''' </summary>
     <Fact>
     Public Sub TheSiloAugerLayoutSendsTheAugersAsRead()
-        Const AUGER As Byte = 1
+        Dim ids As Integer() = ConnectTheWaterFeedAndLightDevices()
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
-        ' Output group 1 (Auger, four relays) and auger 1 on relay 2 of the first card.
-        tables(33).Bytes = tables(33).Bytes.Concat(New Byte() {AUGER, 0, 4, 0, OutputDeviceTypeIs.IS_RELAY}).ToArray()
-        tables(28).Bytes = tables(28).Bytes.Concat(New Byte() {AUGER, 0, 0, DeviceIOType.Relay, 2, 0, 0, 0, 1, 0, 0, 0, RelayCardType.NORMALY_OPEN, CARD_KIND.RELAY_CARD}).Concat(New Byte(7) {}).ToArray()
-        ' Its signatures: three DOS date-times, 10 May 2024 at 08:00, 09:00 and 10:00.
-        tables(4).Bytes = {0, &H40, &HAA, &H58, 0, &H48, &HAA, &H58, 0, &H50, &HAA, &H58}
-        Assert.True(m_objControl.GetControllerSignature(False, True))
-        Assert.True(m_objControl.LoadControllerHardwareMap())
-        Assert.True(m_objControl.LoadDevicesGroupDefinition())
-        m_objControl.LoadIOMap()
-        m_objControl.LoadControlLanguageFromCSV()
-        m_objControl.InitiateTablePreferences()
         ' Silo 1 with auger 1, the others with none (silo ID, auger ID, type).
         Dim silos(1023) As Byte
         For i As Integer = 0 To 3
-            BitConverter.GetBytes(If(i = 0, AUGER Or (CInt(DeviceIOType.Relay) << 24), -1)).CopyTo(silos, i * 12 + 4)
+            BitConverter.GetBytes(If(i = 0, ids(6), -1)).CopyTo(silos, i * 12 + 4)
         Next
         tables(215).Bytes = silos
-        FocusOnTheHouse()
-        m_objControl.SetReferenceToRequestedControllerTable("SCALE", "Silo/Auger Layout", "Silo/Auger Layout", New List(Of TableGridEventsHandlerDefinition))
-        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
-        Assert.Equal("Auger1", m_objProgram.FormMember(Of DataTable)("dt_tables").Rows(0)(1).ToString)
+        Assert.Equal("Auger1", OpenedTable("Silo/Auger Layout", "SCALE").Rows(0)(1).ToString)
 
         tables(215).Bytes = New Byte(1023) {}
         m_objProgram.SendTable(m_objControl)
