@@ -111,7 +111,9 @@ Partial Public MustInherit Class BaseTransport
 
     Public Sub New()
         m_objConsumersEventsHandlers = New List(Of ConsumersEventsHandlers)
-        m_objFifo = New Queue
+        ' The port's thread (the Internet timer, the serial and modem DataReceived) fills the FIFO
+        ' while the reading thread empties it, so every call on it takes the queue's lock.
+        m_objFifo = Queue.Synchronized(New Queue)
     End Sub
 
     ''' <summary>
