@@ -1,11 +1,16 @@
+''' <summary>
+''' The aliases stand where Mono's Enum.ToString (a binary search of the values, the names of one
+''' value kept in their order) finds No and Yes, so a value reads "No" or "Yes" as History Setup's
+''' stored ticks are counted ("YES").
+''' </summary>
 Public Enum YES_NO As Byte
+    _NO = 0
+    NO_ = 0
+    NO_Curt = 0
     No = 0
+    YES_ = 1
     Yes = 1
-    _NO = No
-    NO_ = No
-    NO_Curt = No
-    YES_ = Yes
-    YES_ENABLE = Yes
+    YES_ENABLE = 1
 End Enum
 
 ''' <summary>
