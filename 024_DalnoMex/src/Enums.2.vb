@@ -1700,7 +1700,7 @@ Public Enum DataDirection
     Convertion = DATA_TO_PC
     ConvertToStruct = DATA_TO_PC
     data_direction = DATA_TO_PC
-    DataFromFileToTable = DATA_TO_PC
+    DataFromFileToTable = DATA_TO_CONTROLLER
     DataFromStructToWindow = DATA_TO_PC
     DataIn = DATA_TO_PC
     DataToDataTable = DATA_TO_PC
@@ -1784,7 +1784,7 @@ Public Enum DataDirection
     VIEW = DATA_TO_PC
     BuildStruct = DATA_TO_PC
     dat_transmit = DATA_TO_CONTROLLER
-    DataSending = DATA_TO_CONTROLLER
+    DataSending = DATA_TO_PC
     DataToDevise = DATA_TO_CONTROLLER
     DataTypeToByteArray = DATA_TO_CONTROLLER
     DirectionToBuffer = DATA_TO_CONTROLLER
