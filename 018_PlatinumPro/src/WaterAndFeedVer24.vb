@@ -19,6 +19,13 @@ Partial Public Class WaterAndFeedVer24
     Private m_intTotalWater As Int16
 
     ''' <summary>
+    ''' The water and feed table, 208 (the base class's other water and feed table beside 216).
+    ''' </summary>
+    Public Sub New()
+        m_intTableCommandID = 208
+    End Sub
+
+    ''' <summary>
     ''' Builds the layout: counts the devices, sizes one buffer record from that count, inserts the
     ''' extra columns into the group lists, then builds the column templates from those lists.
     ''' </summary>

@@ -379,13 +379,14 @@ Public Class PlatinumProHouseTests
 
     ''' <summary>
     ''' Tables whose own code kept them from opening: the water, feed and light schedules (their
-    ''' lists never made), Water On Demand (records read in the send's direction), Silo/Auger
-    ''' Layout and Hardware Checklist (grid columns and rows they do not count) show the
-    ''' controller's values; a schedule sends its edit (day 4 from 06:00 in each first record).
+    ''' lists never made; Water And Feed's command number never set), Water On Demand (records read
+    ''' in the send's direction), Silo/Auger Layout and Hardware Checklist (grid columns and rows they
+    ''' do not count) show the controller's values; a schedule sends its edit (day 4 from 06:00 in
+    ''' each first record).
     ''' </summary>
     <Fact>
     Public Sub TheSchedulesSiloAugerLayoutAndHardwareChecklistOpen()
-        For Each command As Integer In {165, 206, 207, 216}
+        For Each command As Integer In {165, 206, 207, 208, 216}
             Dim bytes(1023) As Byte
             BitConverter.GetBytes(4S).CopyTo(bytes, 0)
             BitConverter.GetBytes(360).CopyTo(bytes, 2)
@@ -399,7 +400,7 @@ Public Class PlatinumProHouseTests
                                                              Return m_objProgram.FormMember(Of DataTable)("dt_tables")
                                                          End Function
         Dim table As DataTable = Nothing
-        For Each key As String In {"Water On Demand", "LightForNoFeedDays", "Water And Feed Quantity", "Light"}
+        For Each key As String In {"Water On Demand", "LightForNoFeedDays", "Water And Feed", "Water And Feed Quantity", "Light"}
             table = open("DEVICE", key)
             Assert.Equal({"4", "06:00"}, {table.Rows(0)(0).ToString, table.Rows(0)(1).ToString})
         Next
