@@ -54,6 +54,9 @@ Partial Public Class ControllerOutputDeviceMap
                 End If
             End If
             If data_direction = DataDirection.DATA_TO_PC Then listDevices.Add(m_structDeviceMap)
+            ' From version 8 the output map also holds the inputs, which LoadOutputDevicesMap takes
+            ' as the input map.
+            If data_direction = DataDirection.DATA_TO_PC AndAlso IsVer2 AndAlso m_boolForOutput AndAlso m_structDeviceMap.InputOrOutput = TypeOfIO.Input Then m_listObjInputConfigData.Add(m_structDeviceMap)
         Next
     End Sub
 

@@ -39,6 +39,23 @@ Public Class NestsVer24
     End Enum
 
     ''' <summary>
+    ''' The nest table (75, as Nest's): 50 rows, each its row number and time columns, then the
+    ''' NestOpen columns InitializeTable inserts after them (at m_intIndex).
+    ''' </summary>
+    Public Sub New()
+        m_intTableCommandID = 75
+        TABLE_TOTAL_ROWS = 50
+        m_listStrColumnsForamt = New Dictionary(Of COLUMN_TYPE, String) From {{COLUMN_TYPE.ROW, "{0:0}"}, {COLUMN_TYPE.TO_TIME, "{0:00:00}"}, {COLUMN_TYPE.NESTOPEN, "{0:0}"}}
+        m_listColumnTemplate = New Dictionary(Of Int16, ColumnTemplate)
+        m_listStrTableDevicesGroup = New List(Of String)({"ROW", "TO_TIME"})
+        m_listenumTableDevicesGroup = New List(Of COLUMN_TYPE)({COLUMN_TYPE.ROW, COLUMN_TYPE.TO_TIME})
+        m_listenumTableGroupsTypeOfIO = New List(Of DalnoMex.TypeOfIO)({TypeOfIO.None, TypeOfIO.None})
+        m_listenumTableGroupsCardsKind = New List(Of DalnoMex.CARD_KIND)({CARD_KIND.ABS_NO_CARD, CARD_KIND.ABS_NO_CARD})
+        m_listRowsData = New Dictionary(Of Int16, RowLayout)
+        m_intIndex = 2
+    End Sub
+
+    ''' <summary>
     ''' Column numbers run from 0 in the order of the group lists, and a device group with no
     ''' connected device adds no column. m_listColumnTemplate must be empty on entry, because
     ''' numbering restarts at 0 and Dictionary.Add rejects a repeated key.

@@ -23,6 +23,7 @@ Public Class PlatinumProHouseTests
     Private Const LIGHT As Byte = 38
     Private Const LIGHT_DIMMER As Byte = 39
     Private Const WATER_METER As Byte = 73
+    Private Const NEST_OPEN As Byte = 42
     Private Const CURTAIN_SETUP As Integer = 54
     Private Const FANS_AIR_CAPACITY As Integer = 66
     Private Const WATER_ON_DEMAND As Integer = 239
@@ -447,6 +448,32 @@ Public Class PlatinumProHouseTests
         table.Rows(0)(6) = "9"
         m_objProgram.SendTable(m_objControl)
         Assert.Equal({ids(7), 9}, {BitConverter.ToInt32(m_objProgram.StoredBytes(216), 34), BitConverter.ToInt16(m_objProgram.StoredBytes(216), 38)})
+    End Sub
+
+    ''' <summary>
+    ''' Device / Nest in a house with a NestOpen input (the output map holds the inputs from memory
+    ''' version 8): the nest mode, then 50 rows of a time and each nest's ID and value (a column a
+    ''' nest); an edited time is sent and reads back.
+    ''' </summary>
+    <Fact>
+    Public Sub TheNestTableShowsAndSendsItsTimes()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        Dim nest As Integer = NEST_OPEN Or (CInt(DeviceIOType.AnalogInput) << 24)
+        tables(35).Bytes = tables(35).Bytes.Concat(New Byte() {NEST_OPEN, 0, 4, 0, InputDeviceTypeIs.IS_ANALOG_IN}).ToArray()
+        tables(28).Bytes = tables(28).Bytes.Concat(BitConverter.GetBytes(nest)).Concat(New Byte() {5, 0, 3, 0, 3, 0, 0, 0, 0, CARD_KIND.ANALOG_IN_CARD}).Concat(New Byte(7) {}).ToArray()
+        ConnectTheWaterFeedAndLightDevices()
+        Dim bytes(1023) As Byte
+        BitConverter.GetBytes(630S).CopyTo(bytes, 1)
+        For row As Integer = 0 To 49
+            BitConverter.GetBytes(nest).CopyTo(bytes, 3 + row * 8)
+        Next
+        tables(75).Bytes = bytes
+        Dim table As DataTable = OpenedTable("Nest", "DEVICE")
+        Assert.Equal("1,10:30,---", String.Join(",", table.Rows(0).ItemArray))
+        table.Rows(0)(1) = "11:45"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(705S, BitConverter.ToInt16(m_objProgram.StoredBytes(75), 1))
+        Assert.Equal("11:45", OpenedTable("Nest", "DEVICE").Rows(0)(1).ToString)
     End Sub
 
     ''' <summary>
