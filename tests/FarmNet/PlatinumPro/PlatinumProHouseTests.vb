@@ -23,6 +23,7 @@ Public Class PlatinumProHouseTests
     Private Const LIGHT As Byte = 38
     Private Const LIGHT_DIMMER As Byte = 39
     Private Const WATER_METER As Byte = 73
+    Private Const NEST_OPEN As Byte = 42
     Private Const CURTAIN_SETUP As Integer = 54
     Private Const FANS_AIR_CAPACITY As Integer = 66
     Private Const WATER_ON_DEMAND As Integer = 239
@@ -379,13 +380,14 @@ Public Class PlatinumProHouseTests
 
     ''' <summary>
     ''' Tables whose own code kept them from opening: the water, feed and light schedules (their
-    ''' lists never made), Water On Demand (records read in the send's direction), Silo/Auger
-    ''' Layout and Hardware Checklist (grid columns and rows they do not count) show the
-    ''' controller's values; a schedule sends its edit (day 4 from 06:00 in each first record).
+    ''' lists never made; Water And Feed's command number never set), Water On Demand (records read
+    ''' in the send's direction), Silo/Auger Layout and Hardware Checklist (grid columns and rows they
+    ''' do not count) show the controller's values; a schedule sends its edit (day 4 from 06:00 in
+    ''' each first record).
     ''' </summary>
     <Fact>
     Public Sub TheSchedulesSiloAugerLayoutAndHardwareChecklistOpen()
-        For Each command As Integer In {165, 206, 207, 216}
+        For Each command As Integer In {165, 206, 207, 208, 216}
             Dim bytes(1023) As Byte
             BitConverter.GetBytes(4S).CopyTo(bytes, 0)
             BitConverter.GetBytes(360).CopyTo(bytes, 2)
@@ -399,7 +401,7 @@ Public Class PlatinumProHouseTests
                                                              Return m_objProgram.FormMember(Of DataTable)("dt_tables")
                                                          End Function
         Dim table As DataTable = Nothing
-        For Each key As String In {"Water On Demand", "LightForNoFeedDays", "Water And Feed Quantity", "Light"}
+        For Each key As String In {"Water On Demand", "LightForNoFeedDays", "Water And Feed", "Water And Feed Quantity", "Light"}
             table = open("DEVICE", key)
             Assert.Equal({"4", "06:00"}, {table.Rows(0)(0).ToString, table.Rows(0)(1).ToString})
         Next
@@ -446,6 +448,32 @@ Public Class PlatinumProHouseTests
         table.Rows(0)(6) = "9"
         m_objProgram.SendTable(m_objControl)
         Assert.Equal({ids(7), 9}, {BitConverter.ToInt32(m_objProgram.StoredBytes(216), 34), BitConverter.ToInt16(m_objProgram.StoredBytes(216), 38)})
+    End Sub
+
+    ''' <summary>
+    ''' Device / Nest in a house with a NestOpen input (the output map holds the inputs from memory
+    ''' version 8): the nest mode, then 50 rows of a time and each nest's ID and value (a column a
+    ''' nest); an edited time is sent and reads back.
+    ''' </summary>
+    <Fact>
+    Public Sub TheNestTableShowsAndSendsItsTimes()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        Dim nest As Integer = NEST_OPEN Or (CInt(DeviceIOType.AnalogInput) << 24)
+        tables(35).Bytes = tables(35).Bytes.Concat(New Byte() {NEST_OPEN, 0, 4, 0, InputDeviceTypeIs.IS_ANALOG_IN}).ToArray()
+        tables(28).Bytes = tables(28).Bytes.Concat(BitConverter.GetBytes(nest)).Concat(New Byte() {5, 0, 3, 0, 3, 0, 0, 0, 0, CARD_KIND.ANALOG_IN_CARD}).Concat(New Byte(7) {}).ToArray()
+        ConnectTheWaterFeedAndLightDevices()
+        Dim bytes(1023) As Byte
+        BitConverter.GetBytes(630S).CopyTo(bytes, 1)
+        For row As Integer = 0 To 49
+            BitConverter.GetBytes(nest).CopyTo(bytes, 3 + row * 8)
+        Next
+        tables(75).Bytes = bytes
+        Dim table As DataTable = OpenedTable("Nest", "DEVICE")
+        Assert.Equal("1,10:30,---", String.Join(",", table.Rows(0).ItemArray))
+        table.Rows(0)(1) = "11:45"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(705S, BitConverter.ToInt16(m_objProgram.StoredBytes(75), 1))
+        Assert.Equal("11:45", OpenedTable("Nest", "DEVICE").Rows(0)(1).ToString)
     End Sub
 
     ''' <summary>
