@@ -338,6 +338,29 @@ Public Class CollectTests
     End Sub
 
     ''' <summary>
+    ''' A 2.23's History View collected, then again after the controller added a day: the collect DB
+    ''' holds History Setup's ticks as their YES_NO names, which the second collect counts ("Yes") as
+    ''' the view's columns, so the view is read on from its stored index, each record once.
+    ''' </summary>
+    <Fact>
+    Public Sub A223sHistoryViewCollectedAgainAfterADayHoldsEachRecordOnce()
+        Using farm As New ProgramFarm(45, 82)
+            Dim tables As Dictionary(Of Integer, ControllerStandIn.Table) = farm.StandIn.Controllers(2).Tables
+            ' History Setup (a byte an item): the growth day, the time and the target temperature ticked.
+            tables(45).Bytes(0) = 1 : tables(45).Bytes(1) = 1 : tables(45).Bytes(2) = 1
+            ' A view's record: its day (the first one's is the index, in Shorts), time and target temperature.
+            Dim setRecords = Sub(count As Short) tables(82).Bytes = Enumerable.Range(1, count).SelectMany(Function(i) {If(i = 1, CShort(3 * count), CShort(10 + i)), CShort(600 + 60 * i), CShort(200 + i)}).SelectMany(Function(v) BitConverter.GetBytes(v)).ToArray()
+            setRecords(2)
+            farm.Connect()
+            Collect(farm, True, "History View")
+            setRecords(3)
+            Collect(farm, True, "History View")
+
+            Assert.Equal({"006 11:00 20.1", "012 12:00 20.2", "013 13:00 20.3"}, TextLines(farm, "History View", 3).OrderBy(Function(line) line))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A 2.82's Digital Counters collected at day 2, then at day 3: the collect DB keeps the table under
     ''' its name, so each collect writes its text file (and sheet), each day once.
     ''' </summary>
