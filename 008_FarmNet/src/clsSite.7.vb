@@ -576,10 +576,11 @@ Partial Friend Class clsSite
 
     Private Sub HouseCollectDone(ByVal ControllerID As Integer)
         WriteLoggerFile("clsSite", "HouseCollectDone", ControllerID, 0, "DONE COLLECTING HOUSE " & ControllerID, 0, True, , , , True)
-        ' An abort skips any remaining non-history tables and goes straight to house selection.
+        ' An abort skips any remaining non-history tables and goes straight to house selection; a
+        ' collect that the abort has already ended (idle) stays idle.
         If m_boolAbortCollectingProcess Then
             WriteLoggerFile("clsSite", "HouseCollectDone", ControllerID, 0, "m_boolAbortCollectingProcess = TRUE ", 0, True, , , , True)
-            _COLLECT_GET_HOUSE()
+            If m_enumCollectState <> CollectStates.COLLECT_IDLE Then _COLLECT_GET_HOUSE()
             Exit Sub
         End If
         ' Pending non-history tables of the house run before the next house is selected.

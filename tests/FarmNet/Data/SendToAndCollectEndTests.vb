@@ -88,4 +88,36 @@ Public Class SendToAndCollectEndTests
             CollectTests.Collect(farm, True)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A collect aborted while house 1's history is read, the house's read ending after the collect: the
+    ''' Collect button is enabled, also after Setting and Main Screen, and the next collect runs and ends.
+    ''' </summary>
+    <Fact>
+    Public Sub ACollectAbortedDuringAHousesHistoryLeavesTheCollectButtonEnabled()
+        Using farm As New ProgramFarm()
+            CollectTests.SetTemperatureHistory(farm, 1, 21.5F, 22.5F)
+            farm.Connect()
+            farm.ToolButton("btnCollect").PerformClick()
+            Dim form As Form = ProgramFarm.OpenForm("frmNewCollect")
+            Dim house As TreeNode = CType(form.Controls.Find("tvHouses", True)(0), TreeView).Nodes(0)
+            house.Checked = True
+            house.Nodes("Temperature").Checked = True
+            Dim store As Object = GetType(ControllerStandIn.StandIn).GetField("m_objLock", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(farm.StandIn)
+            Monitor.Enter(store)
+            Try
+                Click(form, "btnStart")
+                Assert.NotNull(ProgramFarm.WaitFor(Function() If(farm.Site.GetType().GetField("m_enumCollectState", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(farm.Site).ToString() = "COLLECTING", "", Nothing), 30))
+                Click(form, "btnAbort")
+                Assert.True(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnCollect").Enabled, "", Nothing), 60) IsNot Nothing, "abort end")
+            Finally
+                Monitor.Exit(store)
+            End Try
+            Assert.True(ProgramFarm.WaitFor(Function() If(farm.LogText().Contains("m_boolAbortCollectingProcess = TRUE"), "", Nothing), 60) IsNot Nothing, "house's end")
+            farm.ToolButton("btnSetting").PerformClick()
+            farm.ToolButton("btnMainScreen").PerformClick()
+            Assert.True(farm.ToolButton("btnCollect").Enabled)
+            CollectTests.Collect(farm, True)
+        End Using
+    End Sub
 End Class
