@@ -266,17 +266,20 @@ Partial Friend Class clsSite
             Exit Sub
         End If
     End Sub
-    Public Sub ShowCollectErrorScreen()
+    Public Sub ShowCollectErrorScreen(Optional ByVal ShowScreen As Boolean = True)
 
         Try
-            ' Built from this collect's errors each time it is shown; the field then goes back to the
+            ' Built from this collect's errors while it is set (for the Collect Errors button, before
+            ' the collect is disposed, where the screen is not shown); the field then goes back to the
             ' Send To's House/Result table (or Nothing), so neither window shows the other's rows.
             If m_objCollect IsNot Nothing Then
                 Dim dtSendToResults As DataTable = m_dtCollectErrors
                 Call GetCollectError()
-                frmNewCollect_Errors.DefInstance.dgvErrorsList.DataSource = m_dtCollectErrors
+                m_dtCollectErrorsList = m_dtCollectErrors
                 m_dtCollectErrors = dtSendToResults
             End If
+            If Not ShowScreen Then Exit Sub
+            frmNewCollect_Errors.DefInstance.dgvErrorsList.DataSource = m_dtCollectErrorsList
             frmNewCollect_Errors.DefInstance.Show()
         Catch ex As Exception
             WriteErrorToFile("clsSite", "ShowCollectErrorScreen", ERROR_RETURN_CODES.NONE, 0, ex.ToString, 0, False, "", False)
@@ -300,6 +303,7 @@ Partial Friend Class clsSite
                         If m_objCollect.ErrorExist Then
                             g_frmMainForm.btnCollectErrors.Visible = True
                             g_frmMainForm.btnCollectErrors.Enabled = True
+                            Call ShowCollectErrorScreen(False)
                         End If
                     End If
                 Catch ex As Exception

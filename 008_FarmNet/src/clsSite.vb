@@ -77,6 +77,7 @@ Partial Friend Class clsSite
     Private m_boolAutoCollectCountdownStart As Boolean
 
     Private m_dtCollectErrors As DataTable
+    Private m_dtCollectErrorsList As DataTable
 
     Public m_objCollectThread As Thread
     Public sendToThread As Thread

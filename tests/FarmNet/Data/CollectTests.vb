@@ -42,6 +42,12 @@ Public Class CollectTests
         Assert.True(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnCollect").Enabled, "", Nothing), 120) IsNot Nothing, "collect end")
     End Sub
 
+    ''' <summary>The houses of the Collect Errors list's rows.</summary>
+    Private Shared Function ErrorHouses() As String()
+        Return CType(ProgramFarm.OpenForm("frmNewCollect_Errors").Controls.Find("dgvErrorsList", True).OfType(Of DataGridView)().Single().DataSource, DataTable).
+            Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(1))).Distinct().ToArray()
+    End Function
+
     Private Shared Function WorkbookTexts(file As String) As List(Of String)
         Using doc = SpreadsheetDocument.Open(file, False)
             Dim texts = doc.WorkbookPart.SharedStringTablePart.SharedStringTable.Elements(Of SharedStringItem)().Select(Function(i) i.InnerText).ToList()
@@ -256,20 +262,37 @@ Public Class CollectTests
             SetTemperatureHistory(farm, 1, 21.5F)
             SetTemperatureHistory(farm, 2, 21.5F)
             farm.Connect()
-            Dim errorHouses = Function() CType(ProgramFarm.OpenForm("frmNewCollect_Errors").Controls.Find("dgvErrorsList", True).OfType(Of DataGridView)().Single().DataSource, DataTable).
-                                  Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(1))).Distinct().ToArray()
             Dim history As ControllerStandIn.Table = farm.StandIn.Controllers(2).Tables(ProgramFarm.TEMPERATURE_HISTORY)
             farm.StandIn.Controllers(1).Tables.Remove(ProgramFarm.TEMPERATURE_HISTORY)
             farm.StandIn.Controllers(2).Tables.Remove(ProgramFarm.TEMPERATURE_HISTORY)
             Collect(farm, True)
-            Assert.Equal({"1", "2"}, errorHouses())
+            Assert.Equal({"1", "2"}, ErrorHouses())
             ' The Send To window opened then holds no result (its House/Result table), not the collect's rows.
             farm.Site.ShowSendTo()
             Assert.Null(ProgramFarm.OpenForm("frmNewSendTo").Controls.Find("DataGridView1", True).OfType(Of DataGridView)().Single().DataSource)
 
             farm.StandIn.Controllers(2).Tables(ProgramFarm.TEMPERATURE_HISTORY) = history
             Collect(farm, True)
-            Assert.Equal({"1"}, errorHouses())
+            Assert.Equal({"1"}, ErrorHouses())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' An auto collect (its countdown ended) in which both houses err after a manual collect in which house
+    ''' 1 erred: the tool bar's Collect Errors button shows the auto collect's rows of both houses.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCollectErrorsButtonShowsTheAutoCollectsErrors()
+        Using farm As New ProgramFarm()
+            SetTemperatureHistory(farm, 2, 21.5F)
+            farm.StandIn.Controllers(1).Tables.Remove(ProgramFarm.TEMPERATURE_HISTORY)
+            farm.Connect()
+            Collect(farm, True)
+            farm.StandIn.Controllers(2).Tables.Remove(ProgramFarm.TEMPERATURE_HISTORY)
+            FarmNet.modGlobals.ApplicationTimersClassObj.StartCoundown("Site", DalnoMex.CountdownEventsID.AUTO_COLLECT, 1)
+            Assert.True(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnCollectErrors").Visible, "", Nothing), 120) IsNot Nothing, "errors button")
+            farm.ToolButton("btnCollectErrors").PerformClick()
+            Assert.Equal({"1", "2"}, ErrorHouses())
         End Using
     End Sub
 
