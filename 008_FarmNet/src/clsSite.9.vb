@@ -175,8 +175,9 @@ Partial Friend Class clsSite
                 If (Not m_boolRemoteCollectInProcess) Then UpdateMainScreenMessage(Language.Item("COMMON_AutoCollectFinishedAt") & Now.ToLongTimeString, False, 10, -1, True)
                 If m_boolRemoteCollectInProcess Then UpdateMainScreenMessage(Language.Item("COMMON_AutoCollectForUploadFinishedAt") & Now.ToLongTimeString, False, 10, -1, True)
 
-                ' The next auto collect countdown starts here, with 60. The flags below are
-                ' cleared only when an auto collect was running.
+                ' The pause after an auto collect (AutoCollectInterval, 60) starts here; the next
+                ' auto collect waits for its time. The flags below are cleared only when an auto
+                ' collect was running.
                 ApplicationTimersClassObj.StartCoundown("Site", CountdownEventsID.AutoCollectInterval, 60, Nothing)
 
                 m_boolAutoCollectRunning = False

@@ -1656,6 +1656,9 @@ Public Enum CountdownEventsID
     DoProtectedFunction
     UPDATE_MESSAGE_BOARD
     UpdateAfterReceiveConfig
+    ' The pause after an auto collect, a countdown of its own: as START_COLLECT's name, its end
+    ' started the next auto collect at once, collect after collect.
+    AutoCollectInterval
     AUTO_COLLECT = AutoCollectStart
     START_COLLECT = AutoCollectStart
     ApplicationClose = ApplicationShutdown
@@ -1678,7 +1681,6 @@ Public Enum CountdownEventsID
     NETWORK_ALARM = UpdateMainScreenAlarm
     LoadForm = OpenConnectionForm
     SycClock = UpdateStatusBar
-    AutoCollectInterval = AutoCollectStart
     COLLECT_ALARMS_AT_THE_SAME_LUCKBOX_WITH_POWER_PROBLEM = CollectSiloEvents
 End Enum
 Public Enum DataDirection
