@@ -4,9 +4,9 @@
 Public Enum RelayGroupExistingStatus As Integer
     Group_Exist = 0
     Group_Not_Exist
-    OK
     Signal_Not_Define_Yet
-    Yes
+    OK = Group_Exist
+    Yes = Group_Exist
     Exist = Group_Exist
     Exists = Group_Exist
     grsExisd = Group_Exist

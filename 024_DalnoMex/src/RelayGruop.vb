@@ -17,7 +17,6 @@ Public Enum RelayGruop As Integer
     Nest
     Scale
     ByWaight_minmax_Setup
-    C1_Stir_Fan
     CoolingFans
     Fan
     FAN_DIRECTIONAL
@@ -36,8 +35,6 @@ Public Enum RelayGruop As Integer
     Var_Speed_High
     Var_Speed_Low
     VariableFan
-    Vent
-    Vent_Speed
     VentFans
     VentFansInverter
     Water_On_Demand_Vdimmer
@@ -50,4 +47,7 @@ Public Enum RelayGruop As Integer
     VariableSpeedFan = VariableSpeedFans
     WaterOnDemand = WaterOnDemand_Relay_And_AnalogOut
     RG_WatAndFeed = WaterAndFeed
+    C1_Stir_Fan = Stir_Fans
+    Vent = VariableSpeedFans
+    Vent_Speed = VariableFan
 End Enum
