@@ -144,6 +144,8 @@ Partial Public MustInherit Class cController
 
     Public Sub InitializeRequestedTableObject(ByRef _TableObj As SolnoLio.cTable, RequestedTableLangaugeName As String)
         modGlobals.SetTableObj = Nothing
+        ' The Set window goes with its table (a table opened, a collect's table): it closes on its own thread.
+        If set_form IsNot Nothing AndAlso set_form.IsHandleCreated Then set_form.BeginInvoke(New MethodInvoker(AddressOf set_form.Close))
         CType(m_objLanguageControl, DalnoMex.MyCol).CurrentSelectedLanguage = modGlobals.config_set.global_set.languageIndex
         InitiateRelatedTable()
 

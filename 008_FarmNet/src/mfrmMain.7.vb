@@ -926,7 +926,6 @@ Partial Friend Class mfrmMain
     Private Sub DisplaySiloEventsTableToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisplaySiloEventsTableToolStripMenuItem.Click
         If Not TypeOf mySite.m_objHouseInFocus?.Value Is cControl_406 Then Exit Sub
         mySite.m_objHouseInFocus.Value.DisplaySiloEvent = True
-        If Not set_form Is Nothing Then If Not set_form.IsDisposed Then set_form.Close()
         m_objListSettingTablesGridEventRequest.Clear()
         mySite.SettingModeRequest("HISTORY", "Silo Events", "Silo Events", m_objListSettingTablesGridEventRequest)
     End Sub

@@ -78,11 +78,10 @@ Partial Friend Class mfrmMain
 
     ''' <summary>
     ''' A table chosen in the tables menu (a node under a main menu) is requested from the house in
-    ''' focus. The set window belongs to the table open before, so it is closed first, as on a house switch.
+    ''' focus.
     ''' </summary>
     Private Sub TablesMenuAfterSelect(sender As Object, e As TreeViewEventArgs)
         If e.Node Is Nothing OrElse e.Node.Parent Is Nothing Then Exit Sub
-        If Not set_form Is Nothing Then If Not set_form.IsDisposed Then set_form.Close()
         m_strLastMainMenuSelectedKey = e.Node.Parent.Name
         m_strSelectedTableKey = e.Node.Name
         m_strSelectedTableName = e.Node.Text
