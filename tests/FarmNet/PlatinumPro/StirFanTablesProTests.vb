@@ -12,18 +12,11 @@ Partial Public Class PlatinumProHouseTests
     <Fact>
     Public Sub TheStirFanTablesOpenInAHouseWithStirFans()
         FocusOnTheHouse()
-        Dim shown As Boolean = False
-        Dim closer As New Windows.Forms.Timer With {.Interval = 200}
-        AddHandler closer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
-                                        shown = True
-                                        f.Close()
-                                    Next
-                                End Sub
-        closer.Start()
+        Dim closer As New DialogCloser
+        closer.CloseDialogs()
         m_objControl.SetReferenceToRequestedControllerTable("DEVICE", "Stir Fan Program", "Stir Fan Program", New List(Of TableGridEventsHandlerDefinition))
-        Assert.True(shown AndAlso modGlobals.TableObj Is Nothing)
-        shown = False
+        Assert.True(closer.Messages.Count > 0 AndAlso modGlobals.TableObj Is Nothing)
+        Dim messages As Integer = closer.Messages.Count
 
         Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
         tables(4).Bytes = {0, &H50, &HA1, &H58, 2, 0, 0, 0, &H20, &H50, &HA1, &H58}
@@ -50,8 +43,8 @@ Partial Public Class PlatinumProHouseTests
         m_objProgram.SendTable(m_objControl)
         Assert.Equal(7, tables(61).Bytes(0))
         Assert.Equal("True,True,True", String.Join(",", OpenedTable("Stir Fan Program", "DEVICE").Rows(0).ItemArray.Skip(1).Take(3)))
-        closer.Stop()
-        Assert.False(shown)
+        closer.StopClosing()
+        Assert.Equal(messages, closer.Messages.Count)
     End Sub
 
 End Class
