@@ -1498,8 +1498,8 @@ Public Enum CARD_KIND As Byte
     ABS_FEED_CARD
     ABS_SILO_CARD
     AC_1_PANEL
-    AIO
-    ALL
+    AIO = DIGITAL_IN_CARD
+    ALL = 16
     AugerCard
     CARD_CNTR
     CARD_KIND_INVERTER
@@ -1541,7 +1541,7 @@ Public Enum CARD_KIND As Byte
     VALVES_CARD
     VFC
     WATER_ON_DEMAND
-    Win_FCU
+    Win_FCU = ANALOG_IN_CARD
     NONE = NONE_CARD
     NO_CARD = NONE_CARD
     ABS_NO_CARD = NONE_CARD
