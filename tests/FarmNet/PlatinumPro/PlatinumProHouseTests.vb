@@ -24,6 +24,7 @@ Public Class PlatinumProHouseTests
     Private Const LIGHT_DIMMER As Byte = 39
     Private Const WATER_METER As Byte = 73
     Private Const NEST_OPEN As Byte = 42
+    Private Const TEMPERATURE As Byte = 50
     Private Const CURTAIN_SETUP As Integer = 54
     Private Const FANS_AIR_CAPACITY As Integer = 66
     Private Const WATER_ON_DEMAND As Integer = 239
@@ -477,6 +478,28 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Test / Analog Sensors and Digital Sensors name the device on each input, as Installation's
+    ''' sensor screens do: Temperature 1 on the analog input card's channel 2 (none on channel 1) and
+    ''' Water Meter 1 on the digital input card's channel 1 (a record a channel: the channel from 0,
+    ''' then its readings).
+    ''' </summary>
+    <Fact>
+    Public Sub TheTestSensorScreensNameEachInputsDevice()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        tables(14).Bytes = tables(14).Bytes.Concat(New Byte() {1, 0, 0, 0, CARD_KIND.ANALOG_IN_CARD, 0, 0, 3, 8, 0, 0, 1, 0, 0, 0, CARD_KIND.DIGITAL_IN_CARD, 0, 0, 4, 8, 0, 0}).ToArray()
+        tables(35).Bytes = tables(35).Bytes.Concat(New Byte() {TEMPERATURE, 0, 4, 0, InputDeviceTypeIs.IS_ANALOG_IN}).ToArray()
+        For Each device As Integer() In {({TEMPERATURE, DeviceIOType.AnalogInput, 2, CARD_KIND.ANALOG_IN_CARD}), ({WATER_METER, DeviceIOType.DigitalInput, 1, CARD_KIND.DIGITAL_IN_CARD})}
+            tables(28).Bytes = tables(28).Bytes.Concat(BitConverter.GetBytes(device(0) Or (device(1) << 24))).Concat(New Byte() {CByte(device(2)), 0, 3, 0, 3, 0, 0, 0, 0, CByte(device(3))}).Concat(New Byte(7) {}).ToArray()
+        Next
+        ConnectTheWaterFeedAndLightDevices()
+        tables(122).Bytes = Enumerable.Range(0, 8).SelectMany(Function(i) BitConverter.GetBytes(i).Concat(New Byte(9) {})).ToArray()
+        tables(123).Bytes = Enumerable.Range(0, 8).SelectMany(Function(i) BitConverter.GetBytes(i).Concat(New Byte(4) {})).ToArray()
+        Dim analog As DataTable = OpenedTable("Analog Sensors", "TEST")
+        Assert.Equal({"NONE", "Temperature 1"}, {analog.Rows(0)(1).ToString, analog.Rows(1)(1).ToString})
+        Assert.Equal("Water Meter 1", OpenedTable("Digital Sensors", "TEST").Rows(0)(1).ToString)
+    End Sub
+
+    ''' <summary>
     ''' The house's lights 1-2 (relays 2-3), light dimmer 1 (the analog output card's first channel),
     ''' water 1 (relay 4), feed 1-2 (relays 5-6) and augers 1-2 (relays 7-8) and their groups (Auger
     ''' 1, Feed 26 and Water 72 beside the constructor's), read again as after the controller's
@@ -500,6 +523,7 @@ Public Class PlatinumProHouseTests
         Next
         tables(28).Bytes = map.ToArray()
         Assert.True(m_objControl.GetControllerSignature(True), Errors())
+        Assert.True(m_objControl.LoadControllerHardwareMap(), Errors())
         Assert.True(m_objControl.LoadDevicesGroupDefinition(), Errors())
         Assert.True(m_objControl.LoadIOMap(), Errors())
         m_objControl.LoadControlLanguageFromCSV()
