@@ -114,14 +114,10 @@ Public Class clsEventsManager
         HISTORY_TABLE_READ_PROCESS_END
         PauseRefreshing = DoneRefreshingTable
         READ_SET_FAILED = 97
-        SaveLoad_StartProcessForController
-        SaveLoad_StartTableProcess
-        SaveLoad_StartTableUploadProcess
-        SaveLoad_StartUploadProcessForController
-        SaveLoad_TableDownloadProcessDoneForController
-        SaveLoad_TableUploadProcessDoneForController
-        SaveLoad_UploadDataToControllerDone
-        UpdateNumberOfCollectedRows
+        ' clsSaveAndLoad's names of the SL_ events, placed so that Mono's ToString names stay.
+        SaveLoad_StartTableProcess = SL_StartReadTable
+        SaveLoad_TableUploadProcessDoneForController = SL_TransmitingDataToControllerDone
+        UpdateNumberOfCollectedRows = 105
         COLLECT_UPLOAD_FTP_DONE = CollectUploadToFTPDone
         COLLECT_UPLOAD_FTP_START = CollectUploadToFTPStart
         CollectStartTable = TableCollectStart
@@ -130,6 +126,11 @@ Public Class clsEventsManager
         SHOW_SPLITBLOCK_FRAME = DisplayBlocksBar
         SaveLoad_SaveProcessStart = SL_ProcessStart
         SaveLoad_ProcessForAllDevicesDone = SL_ProcessFinish
+        SaveLoad_StartProcessForController = SL_DownloadDataFromControllerStart
+        SaveLoad_StartUploadProcessForController = SL_UploadDataToControllerStart
+        SaveLoad_UploadDataToControllerDone = SL_UploadDataToControllerEnd
+        SaveLoad_StartTableUploadProcess = SL_StartTransmitTableDataToContoller
+        SaveLoad_TableDownloadProcessDoneForController = SL_ReadTableDone
         PingControllerProcessCompleted = PingToAllControllersFinished
         PingControllersStateFound = PingOK
         PingControllersStateNotFound = PingFailed
