@@ -115,15 +115,15 @@ Public Enum ControllerType As Integer
     AC2000_PIG = 1
     AC2000_BROILER = 2
     AC2000_BREEDER = 3
-    AC2000_HP_BROILER = 8
+    AC2000HP = AC2000_HP_BROILER
     AC2000_PLUS_BREEDER = 30
-    AC2000_PLUS_BROILER = 31
+    CONTROLLER_AC2000_SE_Broiler = AC2000_PLUS_BROILER
     AC2000_PLUS_PIG = 32
 
     PLATINUM_PRO = 20
-    PLATINUM_PLUS = 23
-    PLATINUM_2_82 = 28
-    PLATINUM_PIGS = 46
+    Classic_Platinum_23 = PLATINUM_PLUS
+    Platinum = PLATINUM_2_82
+    Pigs_Platinum = PLATINUM_PIGS
 
     RSW2 = 4
 
@@ -170,18 +170,18 @@ Public Enum ControllerType As Integer
     PLATINUM_PLUS_BROILER_STANDARD
     PLATINUM_PLUS_BREEDER_STANDARD
     PLATINUM_PLUS_AC2000_3G_STANDARD
-    PLATINUM_PLUS_PRO_STANDARD
     PLATINUM_PLUS_PRO_TOUCH_STANDARD = 1111
+    PLATINUM_PLUS_PRO_STANDARD = 1111
     ''' <summary>
-    ''' Members after this count on: PIGS_STANDARD is 1114, PRO_PIGS_STANDARD 1120 and
-    ''' VIRTUAL_PLATINUM_CONTROLS_END 1121.
+    ''' Members after this count on from PlatinumPIG_14 (1114, PIGS_STANDARD's value): PRO_PIGS_STANDARD
+    ''' is 1120 and VIRTUAL_PLATINUM_CONTROLS_END 1121.
     ''' </summary>
     PLATINUM_PLUS_PRO_BREEDER_STANDARD = 1113
-    PLATINUM_PLUS_PIGS_STANDARD
+    PlatinumPIG_14 = 1114
 
     PLATINUM_PLUS_PRO_LAYER_PRECISION
     PLATINUM_PLUS_PRO_BREEDER_PRECISION
-    PLATINUM_PLUS_PRO_PIGS_PRECISION
+    PlatinumPIG_17 = 1117
 
     PLATINUM_PLUS_LAYERS_STANDARD
     PLATINUM_PLUS_PRO_LAYERS_STANDARD
@@ -413,8 +413,13 @@ Public Enum ControllerType As Integer
     Platinum_Pigs_HD_Double
     PLATINUM_PIGS_PRO_ADVANCED
     PLATINUM_PIGS_PRO_ADVANCED_SCALE
-    PLATINUM_PLUS_2_23
-    PLATINUM_PLUS_BROOD
+    ''' <summary>
+    ''' Another name of the 2.23 family's type, as IsNewPPFamily and the history browser read it. The
+    ''' names of a value stand where Mono's Enum.ToString (a binary search of the sorted values) finds
+    ''' the name each value had before this alias: base names and their aliases traded places.
+    ''' </summary>
+    PLATINUM_PLUS_2_23 = PLATINUM_PLUS
+    PLATINUM_PLUS_BROOD = 700
     Platinum_Plus_Pro
     Platinum_Plus_Pro_LT
     Platinum_Plus_Pro_ST
@@ -604,10 +609,10 @@ Public Enum ControllerType As Integer
     PlatinumPIG_11 = 1111
     PlatinumPIG_12 = 1112
     PlatinumPIG_13 = 1113
-    PlatinumPIG_14 = 1114
+    PLATINUM_PLUS_PIGS_STANDARD = 1114
     PlatinumPIG_15 = 1115
     PlatinumPIG_16 = 1116
-    PlatinumPIG_17 = 1117
+    PLATINUM_PLUS_PRO_PIGS_PRECISION = 1117
     PlatinumPIG_18 = 1118
     PlatinumPIG_19 = 1119
     PlatinumPIG_20 = 1120
@@ -619,25 +624,25 @@ Public Enum ControllerType As Integer
     Platinum_1116 = 1116
     _1115 = 1115
     _1119 = 1119
-    AC2000Broiler = AC2000_BROILER
-    CONTROLLER_AC2000_Broiler = AC2000_BROILER
     AC2000 = AC2000_BROILER
+    CONTROLLER_AC2000_Broiler = AC2000_BROILER
+    AC2000Broiler = AC2000_BROILER
     AC2000Breeder = AC2000_BREEDER
     CONTROLLER_AC2000_Breeder = AC2000_BREEDER
     AC_Breeder = AC2000_BREEDER
-    AC_Pigs = AC2000_PIG
-    CONTROLLER_AC2000_Pigs = AC2000_PIG
     AC2000PG = AC2000_PIG
-    AC2000HP = AC2000_HP_BROILER
-    CONTROLLER_AC2000_SE_Broiler = AC2000_PLUS_BROILER
+    CONTROLLER_AC2000_Pigs = AC2000_PIG
+    AC_Pigs = AC2000_PIG
+    AC2000_HP_BROILER = 8
+    AC2000_PLUS_BROILER = 31
     CONTROLLER_AC2000_SE_Breeder = AC2000_PLUS_BREEDER
     CONTROLLER_AC2000_SE_Pigs = AC2000_PLUS_PIG
-    PlatinumPro = PLATINUM_PRO
+    HighLayerPlatinum4_03 = PLATINUM_PRO
     PlatinumPlus = PLATINUM_PLUS
     PlatinumPigs = PLATINUM_PIGS
-    Pigs_Platinum = PLATINUM_PIGS
+    PLATINUM_PIGS = 46
     RFS6Controller = RFS6
-    CONTOLLER_SMART = SMART
+    SmartFamily = SMART
     ControlRH5M = HighLayerPlatinum
     ControlRHFSE = HighLayerPlatinum4_03
     NoController = NONE
@@ -646,15 +651,15 @@ Public Enum ControllerType As Integer
     PlatinumProFirst = VIRTUAL_PLATINUM_CONTROLS_START
     PLATINUM_ALONE_2_1121 = VIRTUAL_PLATINUM_CONTROLS_END
     PlatinumProLast = VIRTUAL_PLATINUM_CONTROLS_END
-    SmartFamily = SMART
+    CONTOLLER_SMART = SMART
     ValidControllerRFS6 = RFS6
     ValidControllerRSW2 = RSW2
-    Classic_Platinum_23 = PLATINUM_PLUS
+    PLATINUM_PLUS = 23
     HighLayerPlatinum = PLATINUM_PRO
-    HighLayerPlatinum4_03 = PLATINUM_PRO
+    PlatinumPro = PLATINUM_PRO
     Platinum3_23_AC2000Pigs = PLATINUM_PIGS
     Platinum3_082_AC2000CO2 = PLATINUM_2_82
-    Platinum = PLATINUM_2_82
+    PLATINUM_2_82 = 28
 End Enum
 ''' <summary>
 ''' No member is 0, so the default value of this type names no point.
