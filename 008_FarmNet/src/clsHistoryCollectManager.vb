@@ -250,8 +250,15 @@ Public Class clsHistoryCollectManager
         End If
         CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
         ' A table the collect DB lacks is made of the whole table (UpdateCollectDB), stored rows and
-        ' all, so its read starts after them as a history opened on screen does.
-        If Not m_objCollectDataBase.TableExist(m_objTable.TableName) Then ReadOnFromStoredTable()
+        ' all, so its read starts after them as a history opened on screen does. An old controller's
+        ' table (no master signature, nothing stored) on the new route reads on from the index the
+        ' collect DB stored, as UpdateCollectedTablesObjectsWithDBIndexes gives it on the old route.
+        If Not m_objCollectDataBase.TableExist(m_objTable.TableName) Then
+            ReadOnFromStoredTable()
+        ElseIf Not m_boolOldHistoryControllersBL AndAlso OldControllerHistoryBL() Then
+            m_intStoredTableIndex = Val(GetParamFromDT("TableIndex", m_objCollectDataBase.GetTable("TabelsIndexes"), "TableCommandID = '" & m_objTable.TableCmd & "'"))
+            ReadOnFromStoredTable()
+        End If
 
         If CType(m_objTable, cHistoryTable).TableLanguagesColumn IsNot Nothing Then
             Call AddTableColumnLanguageNames(CType(m_objTable, cHistoryTable).TableLanguagesColumn)
@@ -836,9 +843,10 @@ Public Class clsHistoryCollectManager
         Dim addedIndex As Object
         Dim objRows() As DataRow = Nothing
 
-        ' Runs only for controllers on the old history view format, and only for the "History
-        ' View" table. Each added entry here is a pair: item 0 is the day and item 1 is the time.
-        If (m_boolOldHistoryControllersBL = False OrElse CollectedTableData.TableName <> "History View") Then Exit Sub
+        ' Runs only for a "History View" on the old history view format, whose added entries are
+        ' pairs (item 0 is the day and item 1 is the time), on either route: the 2.23's view keeps
+        ' that format on the firmware IsNewPPFamily sends the new way (3.3 on).
+        If (Not TypeOf AddedRowsIndexes.FirstOrDefault() Is List(Of String) OrElse CollectedTableData.TableName <> "History View") Then Exit Sub
 
         WriteLoggerFile("HistoryCollectManager", "HandleOldPPHistoryViewFormat", m_objController.ControlNumber, _
                                       m_objTable.TableCmd, "", , True, True)

@@ -35,7 +35,7 @@ Public Class clsHistoryTableReadManager
 	Private m_boolAbortProcess As Boolean
 
 	Private m_boolTableHasMoreThenOneRow As Boolean = False
-	Private m_intStoredTableIndex As Long
+	Protected m_intStoredTableIndex As Long
 
 #End Region
 

@@ -384,6 +384,41 @@ Public Class CollectTests
     End Sub
 
     ''' <summary>
+    ''' A 4.06's History View (015's, command 151: a record index, then a Short an item History Setup
+    ''' ticks) collected, then again after the controller added a record: the 4.03-4.09 take the new
+    ''' collect route (IsNewPPFamily), whose related-table check has the History Setup the first
+    ''' collect stored, so the second collect adds the new record, each record once.
+    ''' </summary>
+    <Fact>
+    Public Sub A406sHistoryViewCollectedAgainAfterARecordHoldsEachRecordOnce()
+        Using farm As New ProgramFarm()
+            Dim house As New ControllerStandIn.Controller With {.ID = 2, .Type = DalnoMex.ControllerType.Classic_Platinum_23, .ProtocolVersion = 515, .SubType = 4}
+            Dim commands As New XElement("CommandsSet")
+            DalnoMex.Utilities.GetControllerCommandsData(commands, DalnoMex.ControllerType.Classic_Platinum_23, 4, 6, 1, 0)
+            For Each command As XElement In commands.Elements()
+                Dim number As Integer = CInt(command.Name.LocalName.Replace("Command_", ""))
+                house.Tables(number) = New ControllerStandIn.Table With {.Command = number, .Bytes = New Byte(CInt(command.<Size>.Value) - 1) {}}
+            Next
+            house.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {0, 0, 1, 6, 4, 0}}
+            ' History Setup (a byte and its group an item): the growth day, the time and the target temperature ticked.
+            house.Tables(45).Bytes(0) = 1 : house.Tables(45).Bytes(2) = 1 : house.Tables(45).Bytes(4) = 1
+            ' The view's property (signatures and the current record index) and its records: index, day, time, target temperature.
+            Dim setRecords = Sub(count As Byte)
+                                 house.Tables(177) = New ControllerStandIn.Table With {.Command = 177, .Bytes = {&H11, &H11, 0, 0, &H22, &H22, 0, 0, count, 0, 0, 0}}
+                                 house.Tables(151) = New ControllerStandIn.Table With {.Command = 151, .RecordSize = 10, .Bytes = Enumerable.Range(1, count).SelectMany(Function(i) BitConverter.GetBytes(i).Concat({CShort(10 + i), CShort(i << 11), CShort(200 + i)}.SelectMany(Function(v) BitConverter.GetBytes(v)))).ToArray()}
+                             End Sub
+            setRecords(2)
+            farm.StandIn.Controllers(2) = house
+            farm.Connect()
+            Collect(farm, True, "History View")
+            setRecords(3)
+            Collect(farm, True, "History View")
+
+            Assert.Equal({"11 2048 201", "12 4096 202", "13 6144 203"}, TextLines(farm, "History View", 3))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A 2.82's Digital Counters collected at day 2, then at day 3: the collect DB keeps the table under
     ''' its name, so each collect writes its text file (and sheet), each day once.
     ''' </summary>
