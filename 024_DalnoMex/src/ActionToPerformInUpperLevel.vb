@@ -5,12 +5,8 @@ Public Enum ActionToPerformInUpperLevel
     None
     ShowCalender
     UpdateGrid
-    AddNewRowToGridInForm_05
-    CellValidationNeeded
-    Click
-    FireEvent
-    Frost
-    GetDataAndNotifyParent
+    CellValidationNeeded = 4
+    GetDataAndNotifyParent = 8
     ReBuildDownGrid
     Save
     SetEndEditEventFlagFalse
@@ -18,13 +14,17 @@ Public Enum ActionToPerformInUpperLevel
     UpdateData
     UpdateLowerGrid
     UpdateMonitorUserActivityLock
+    UpdateGridWithData = UpdateGrid
     DoNothing = None
     NO_ACTION = None
     NoAction = None
     [Nothing] = None
     ShowCalendar = ShowCalender
-    UpdateGridWithData = UpdateGrid
     UpdateSpecificGridCells = UpdateGrid
     RedrawGridAfterEvent = UpdateGrid
     UpdateCellsAndNotifyController = UpdateGrid
+    AddNewRowToGridInForm_05 = UpdateGrid
+    Click = UpdateGrid
+    FireEvent = UpdateGrid
+    Frost = UpdateGrid
 End Enum
