@@ -784,6 +784,42 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Device / Levels Of Ventilation (153: 12 bytes, then a level's diff, on, off and its fan's
+    ''' ID, mode and speed) with Exhaust Fan 1 (group 9) on relay 2 and its air capacity: a click in
+    ''' level 4's fan cell shows the fan's next mode, Continues, with its capacity and chill range,
+    ''' and Send writes that mode.
+    ''' </summary>
+    <Fact>
+    Public Sub ALevelsOfVentilationFanClickShowsTheNewModeAndSendsIt()
+        Dim fan As Integer = 9 Or (DeviceIOType.Relay << 24)
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        tables(4).Bytes = {0, &H50, &HA1, &H58, 2, 0, 0, 0, &H20, &H50, &HA1, &H58}
+        tables(33).Bytes = tables(33).Bytes.Concat(New Byte() {9, 0, 10, 0, OutputDeviceTypeIs.IS_RELAY}).ToArray()
+        tables(28).Bytes = tables(28).Bytes.Concat(BitConverter.GetBytes(fan)).Concat(New Byte() {2, 0, 0, 0, 1, 0, 0, 0, RelayCardType.MULTI_RELAY, CARD_KIND.RELAY_CARD, 0, 0, 0, 0, 0, 0, 0, 0}).ToArray()
+        tables(FANS_AIR_CAPACITY).Bytes = BitConverter.GetBytes(fan).Concat(BitConverter.GetBytes(5000.0F)).ToArray()
+        Dim levels As New List(Of Byte)(New Byte(11) {})
+        For level As Integer = 1 To 30
+            levels.AddRange(New Byte(7) {})
+            levels.AddRange(BitConverter.GetBytes(fan).Concat(New Byte() {0, 0}))
+        Next
+        tables(153).Bytes = levels.ToArray()
+        Assert.True(m_objControl.GetControllerSignature(True) AndAlso m_objControl.LoadDevicesGroupDefinition() AndAlso m_objControl.LoadIOMap(), Errors())
+        m_objControl.LoadControlLanguageFromCSV()
+        m_objControl.ReadControllerExtraConfigurationData()
+        FocusOnTheHouse()
+        m_objControl.SetReferenceToRequestedControllerTable("DEVICE", "Levels Of Ventilation", "Levels Of Ventilation", m_objProgram.FormMember(Of List(Of TableGridEventsHandlerDefinition))("m_objListSettingTablesGridEventRequest"))
+        ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, m_objControl.ReadingTableProcessState().ToString & Errors())
+        Dim level4 As DataGridViewRow = m_objProgram.FormMember(Of DataGridView)("dogGrid").Rows(3)
+        Assert.Equal("0", level4.Cells(5).Value.ToString)
+        m_objProgram.MainForm.GetType().GetMethod("CheckForRequestForGridEvent", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(m_objProgram.MainForm, {DataGridViewEvents.CellClick, New DataGridViewCellEventArgs(4, 3)})
+        Assert.Equal("5000", level4.Cells(5).Value.ToString)
+        Assert.Equal("Infinity-Infinity", level4.Cells(6).Value.ToString)
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(CByte(PlatinumPro.LevelsOfVentilationNew.FanCycleState.Continues), m_objProgram.StoredBytes(153)(12 + 3 * 14 + 12))
+    End Sub
+
+    ''' <summary>
     ''' Control / System Parameters in the precision vent mode (the program configuration's 0):
     ''' its set points read and shown (memory version 26: the Ver7 vent and curtain levels, the
     ''' water on demand valve), the offset and the flush pressure edited and the set points sent.
