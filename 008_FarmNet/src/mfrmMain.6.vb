@@ -198,6 +198,8 @@ Partial Class mfrmMain
                     ' house is in focus.
                     If (mySite.m_objHouseInFocus Is Nothing) Or (mySite.m_objHouseInFocus IsNot Nothing) AndAlso (mySite.Node(btNewID).Value.ControllerNeedToValidate = False) Then
                         grdMainShow.Columns(intColIndex).Selected = True
+                        ' The set window belongs to the house being left: it closes, as on a tab switch.
+                        If mySite.Node(btNewID) IsNot mySite.m_objHouseInFocus Then If Not set_form Is Nothing Then If Not set_form.IsDisposed Then set_form.Close()
                         mySite.SetCurrentControllerInSettingMode(btNewID)
 
                         TabMainScreen.TabPages(0).Text = GetNameOfControllerTypeForDisplayInTheTabMain(mySite.m_objHouseInFocus.Value)

@@ -75,6 +75,32 @@ Public Class MainWindowScreensTests
             Assert.Equal("2", CStr(tabs.SelectedTab.Tag))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' House 1's Set window (Temperature Curve) left open across Main Screen: a click on house 2's
+    ''' column closes it, as a house tab switch does; its edits and Send went to house 2 (issue 60).
+    ''' </summary>
+    <Fact>
+    Public Sub AClickOnAnotherHousesColumnClosesTheSetWindow()
+        Using farm As New ProgramFarm(29, 101)
+            farm.Connect()
+            farm.ToolButton("btnSetting").PerformClick()
+            Dim menu As TreeView = CType(farm.MainForm.GetType().GetField("m_treeViewCtrlSubMenuItems", ProgramWindow.FLAGS).GetValue(farm.MainForm), TreeView)
+            menu.SelectedNode = menu.Nodes.Find("Temperature Curve", True)(0)
+            Dim table As Reflection.FieldInfo = farm.MainForm.GetType().GetField("dt_tables", ProgramWindow.FLAGS)
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(table.GetValue(farm.MainForm) IsNot Nothing AndAlso CType(table.GetValue(farm.MainForm), DataTable).Rows.Count > 0, "", Nothing), 30))
+            farm.ToolButton("btnSet").PerformClick()
+            Dim setForm As Form = ProgramFarm.OpenForm("frmSet")
+            Assert.NotNull(setForm)
+            farm.ToolButton("btnMainScreen").PerformClick()
+            Dim grid As DataGridView = CType(farm.MainForm.Controls.Find("grdMainShow", True)(0), DataGridView)
+            grid.ClearSelection()
+            grid.Columns(farm.Houses()(1).ColumnIndexInMainScreenGrid).Selected = True
+            GetType(Control).GetMethod("OnMouseClick", ProgramWindow.FLAGS).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+            Assert.Equal(2, farm.Site.m_objHouseInFocus.Value.ControlNumber)
+            Assert.True(setForm.IsDisposed)
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
