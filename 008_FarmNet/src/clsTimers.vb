@@ -480,6 +480,10 @@ Public Class clsTimers
                 g_frmMainForm.EnablDisableControlsDurringTableLoad(True)
                 If g_frmMainForm._TableReadInProcessMutex IsNot Nothing Then g_frmMainForm._TableReadInProcessMutex.Set()
 
+                ' The result shows as after a table's Send.
+                StartCoundown("Main", CountdownEventsID.SycClock, 1, New List(Of Object) From {Language("COMMON_TransmitTableOK"), Color.Green})
+                StartCoundown("Main", CountdownEventsID.SycClock, 30 * 10, New List(Of Object) From {Language("COMMON_SystemConnect"), Color.Green})
+
             Case ReadWriteTablesStates.TRANSMITING_SET_DATA_FAILED
 
                 g_objPortCommThread = Nothing
@@ -487,6 +491,9 @@ Public Class clsTimers
                 Table_Status(135)
                 g_frmMainForm.EnablDisableControlsDurringTableLoad(True)
                 If g_frmMainForm._TableReadInProcessMutex IsNot Nothing Then g_frmMainForm._TableReadInProcessMutex.Set()
+
+                StartCoundown("Main", CountdownEventsID.SycClock, 1, New List(Of Object) From {Language("COMMON_MSG_Error_Transmiting"), Color.Red})
+                StartCoundown("Main", CountdownEventsID.SycClock, 50 * 10, New List(Of Object) From {Language("COMMON_SystemConnect"), Color.Green})
 
         End Select
 
