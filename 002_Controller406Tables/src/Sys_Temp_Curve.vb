@@ -34,7 +34,7 @@ Public Class Sys_Temp_Curve
 
         ' The heater table is sent only after the curve itself is sent successfully. A failure
         ' in either returns False.
-        If MyBase.TransmitData(Primery) = False Then
+        If MyBase.TransmitData(Primery, offset) = False Then
             Return False
         End If
 
@@ -65,7 +65,6 @@ Public Class Sys_Temp_Curve
     End Function
 
     Public Overrides Sub SetRowsAndColsNum()
-        Me.m_intTableCommandID = 1
         MyBase.SetRowsAndColsNum()
         ' The three extra rows become rows 12 to 14, so the base rows must end at row 11.
         If m_objSysVariabletHeaters Is Nothing = False And Me.m_enumVentMode = VentMode.Summer Then

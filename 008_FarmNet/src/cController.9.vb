@@ -311,7 +311,7 @@ Partial Public MustInherit Class cController
             m_enumReadingTableProcessState = ReadWriteTablesStates.READING_SET_TABLE_STARTED
             m_enumReadingTableProcessStage = ReadingTableProcessStage.TRANSMIT_SET_DATA_TO_CONTROLLER
 
-            If SetTableObj.ReadData(m_intControllerNumber, 0) Then
+            If SetTableObj.ReadData(m_intControllerNumber, 0) AndAlso SetTableObj.ReadRelatedTables() Then
 
                 m_enumReadingTableProcessState = ReadWriteTablesStates.READING_SET_TABLE_DONE
 
@@ -459,10 +459,10 @@ Partial Public MustInherit Class cController
     Public Overridable Sub TransmitSet()
 
         mySite.ThreadsStop()
-        ' Sending the set table is reported with the CANCEL_SET_FORM_* states. The state is set
-        ' here, before the thread exists, so a poller sees it at once. TransmitSetDataToController
-        ' sets it again.
-        m_enumReadingTableProcessState = ReadWriteTablesStates.CANCEL_SET_FORM_STARTED
+        ' Sending the set table is reported with the states the reading timer acts on
+        ' (clsTimers.ManageSetTablesTransmitStates). The state is set here, before the thread
+        ' exists, so a poller sees it at once. TransmitSetDataToController sets it again.
+        m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_SET_DATA_STARTED
         Table_Status(DataDirection.TransferToRotem)
         ' Edits are read back from set_form.dt, the table bound to the set grid.
         dogTableSet.GetDataTable = set_form.dt
@@ -483,15 +483,15 @@ Partial Public MustInherit Class cController
     End Sub
     Public Overridable Sub TransmitSetDataToController()
         Try
-            m_enumReadingTableProcessState = ReadWriteTablesStates.CANCEL_SET_FORM_STARTED
+            m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_SET_DATA_STARTED
 
             If SetTableObj.TransmitData(m_intControllerNumber, 0) Then
-                m_enumReadingTableProcessState = ReadWriteTablesStates.CANCEL_SET_FORM_COMPLETED
+                m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_SET_DATA_DONE
             Else
-                m_enumReadingTableProcessState = ReadWriteTablesStates.CANCEL_SET_FORM_FAILED
+                m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_SET_DATA_FAILED
             End If
         Catch ex As System.Exception
-            m_enumReadingTableProcessState = ReadWriteTablesStates.CANCEL_SET_FORM_FAILED
+            m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_SET_DATA_FAILED
         End Try
     End Sub
     Public Sub LoadControlLanguageFromCSV()
