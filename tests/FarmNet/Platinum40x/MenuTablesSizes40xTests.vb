@@ -22,6 +22,11 @@ Public Class MenuTablesSizes40xTests
     <InlineData(9)>
     Public Sub EveryTableTheMenusAndHotKeysOpenHasItsSize(minor As Integer)
         Start(ControllerType.Classic_Platinum_23, {4, minor, 1})
+        ' A stir fan on relay 1 (receive once, byte 10 + relay: the 4.06-4.09's STIRFAN1, 96), so
+        ' that their Stir Fan Levels and Stir Fan Program open.
+        SetBytes(144, {0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 96})
+        Control.ReceiveOnce()
+        Control.InitiateTablePreferences()
         Dim commands As XElement = CType(GetType(FarmNet.cController).GetField("m_objControllerCommandsData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Control), XElement)
         Dim missing As New List(Of String)
         Dim check As Action(Of String, Object) = Sub(item, table)
