@@ -311,7 +311,7 @@ Partial Public MustInherit Class cController
             m_enumReadingTableProcessState = ReadWriteTablesStates.READING_SET_TABLE_STARTED
             m_enumReadingTableProcessStage = ReadingTableProcessStage.TRANSMIT_SET_DATA_TO_CONTROLLER
 
-            If SetTableObj.ReadData(m_intControllerNumber, 0) Then
+            If SetTableObj.ReadData(m_intControllerNumber, 0) AndAlso SetTableObj.ReadRelatedTables() Then
 
                 m_enumReadingTableProcessState = ReadWriteTablesStates.READING_SET_TABLE_DONE
 
