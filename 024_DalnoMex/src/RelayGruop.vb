@@ -20,8 +20,7 @@ Public Enum RelayGruop As Integer
     CoolingFans
     Fan
     FAN_DIRECTIONAL
-    Fans
-    Feed_Scale
+    Feed_Scale = 19
     Feeder
     FeedingSystemFanSpeed
     GENERIC
@@ -50,4 +49,5 @@ Public Enum RelayGruop As Integer
     C1_Stir_Fan = Stir_Fans
     Vent = VariableSpeedFans
     Vent_Speed = VariableFan
+    Fans = LevelsOfVentilation
 End Enum
