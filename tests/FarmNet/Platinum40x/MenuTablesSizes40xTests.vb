@@ -23,8 +23,9 @@ Public Class MenuTablesSizes40xTests
     Public Sub EveryTableTheMenusAndHotKeysOpenHasItsSize(minor As Integer)
         Start(ControllerType.Classic_Platinum_23, {4, minor, 1})
         ' A stir fan on relay 1 (receive once, byte 10 + relay: the 4.06-4.09's STIRFAN1, 96), so
-        ' that their Stir Fan Levels and Stir Fan Program open.
-        SetBytes(144, {0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 96})
+        ' that their Stir Fan Levels and Stir Fan Program open, and EXH_FAN1 (85) on relay 2, so that
+        ' Levels Of Ventilation opens.
+        SetBytes(144, {0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 96, 85})
         Control.ReceiveOnce()
         Control.InitiateTablePreferences()
         Dim commands As XElement = CType(GetType(FarmNet.cController).GetField("m_objControllerCommandsData", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Control), XElement)
