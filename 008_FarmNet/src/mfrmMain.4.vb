@@ -143,6 +143,11 @@ Partial Class mfrmMain
                 Case CountdownEventsID.ApplicationClose
                     mySite.HideUserMessage()
                     DoApplicationCloseAction()
+                    ' The tray icon is hidden and the window disposed here, on the UI thread: left to
+                    ' Mono's finalizers at End, they ran after the X connection and the tool bar's
+                    ' font were gone (FATAL, rc 255).
+                    NotifyIcon1.Visible = False
+                    Dispose()
                     End
                 Case CountdownEventsID.Show_MainScreen_UserMessage
                     UserMessage(enumUserMessage.SHOW)
