@@ -103,6 +103,9 @@ Public Class SendToAndCollectEndTests
             Dim house As TreeNode = CType(form.Controls.Find("tvHouses", True)(0), TreeView).Nodes(0)
             house.Checked = True
             house.Nodes("Temperature").Checked = True
+            ' The house's collect thread raises HouseCollectDone when it ends; the site's handler (added first) has run by then.
+            Dim houseEnded As Boolean = False
+            AddHandler FarmNet.modGlobals.EventManagerObj.HouseCollectDone, Sub(id) houseEnded = True
             Dim store As Object = GetType(ControllerStandIn.StandIn).GetField("m_objLock", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(farm.StandIn)
             Monitor.Enter(store)
             Try
@@ -113,7 +116,11 @@ Public Class SendToAndCollectEndTests
             Finally
                 Monitor.Exit(store)
             End Try
-            Assert.True(ProgramFarm.WaitFor(Function() If(farm.LogText().Contains("m_boolAbortCollectingProcess = TRUE"), "", Nothing), 60) IsNot Nothing, "house's end")
+            Do Until houseEnded
+                Application.DoEvents()
+                Thread.Sleep(20)
+            Loop
+            Assert.Contains("m_boolAbortCollectingProcess = TRUE", farm.LogText())
             farm.ToolButton("btnSetting").PerformClick()
             farm.ToolButton("btnMainScreen").PerformClick()
             Assert.True(farm.ToolButton("btnCollect").Enabled)
