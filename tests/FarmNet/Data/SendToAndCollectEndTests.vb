@@ -116,10 +116,8 @@ Public Class SendToAndCollectEndTests
             Finally
                 Monitor.Exit(store)
             End Try
-            Do Until houseEnded
-                Application.DoEvents()
-                Thread.Sleep(20)
-            Loop
+            ' The ceiling only keeps a broken program from hanging the run.
+            Assert.True(ProgramFarm.WaitFor(Function() If(houseEnded, "", Nothing), 900) IsNot Nothing, "house's end")
             Assert.Contains("m_boolAbortCollectingProcess = TRUE", farm.LogText())
             farm.ToolButton("btnSetting").PerformClick()
             farm.ToolButton("btnMainScreen").PerformClick()
