@@ -1607,33 +1607,37 @@ Public Enum DataGridViewEvents
     CellClick
     CellEnter
     CellEndEdit
-    BeginGridEdit
-    CausesValidation
-    CELL_CONTENT_DOUBLE_CLICK
-    CELL_PRESSED
-    CELL_VALUE_CHANGED
-    CellDblClicked
-    CellDoubleClick
-    CellLeave
-    CellPainting
-    CellValidating
-    CellValueChanged
-    CurrentCellDirtyStateChanged
-    DataError
-    DataGridEnter
-    DataGridLeave
-    EndGridEdit
-    OnPaint
-    OnSelectionChanged
-    SelectionChanged
-    ValueValidated
+    CELL_PRESSED = 6
+    CellLeave = 10
+    CurrentCellDirtyStateChanged = 14
+    DataGridLeave = 17
+    OnPaint = 19
     CELL_END_EDIT = CellEndEdit
     Down_CellEndEdit = CellEndEdit
+    ' The tables' names for the three events the screens raise (mfrmMain, frmSet); with values of
+    ' their own their handlers never ran. The lower grid edited (ValidateDownGrid takes its table),
+    ' a relay or sensor selected by click or key (the lower grid shows its card), a fan's mode cell
+    ' clicked. Their order keeps Mono's names of 0, 1 and 2 (Click, CellEnter, CellEndEdit).
+    EndGridEdit = CellEndEdit
+    CellValueChanged = CellEndEdit
+    CELL_VALUE_CHANGED = CellEndEdit
+    CellValidating = CellEndEdit
+    CausesValidation = CellEndEdit
+    DataError = CellEndEdit
+    ValueValidated = CellEndEdit
+    BeginGridEdit = CellEnter
+    SelectionChanged = CellEnter
+    OnSelectionChanged = CellEnter
+    DataGridEnter = CellEnter
     Click = CellClick
     OnMouseClick = CellClick
     CellMouseClick = CellClick
     ' The 2.23 family's Levels Of Ventilation changes a fan's mode on a click in its cell.
     DataCellChanged = CellClick
+    CellDoubleClick = CellClick
+    CellDblClicked = CellClick
+    CELL_CONTENT_DOUBLE_CLICK = CellClick
+    CellPainting = CellClick
 End Enum
 Public Enum CountdownEventsID
     NONE

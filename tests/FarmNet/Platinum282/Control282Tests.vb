@@ -580,4 +580,35 @@ Public Class Control282Tests
         Assert.Equal({"HEAT1", "TUN FAN1"}, {CStr(dt_tables.Rows(0)(1)), CStr(dt_tables.Rows(1)(1))})
     End Sub
 
+    ''' <summary>
+    ''' Relay Layout's lower grid shows the card type of the relay selected in the table grid
+    ''' (switch cards 1-3 Cooling, Heating, Stage Relay): the main window raises the cell's entry to
+    ''' the table's registration (SelectionChanged), whether a click or a key moved it there.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayLayoutsCardGridFollowsTheSelectedRelay()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        tables(59) = New ControllerStandIn.Table With {.Command = 59, .Bytes = New Byte(12) {}}
+        tables(21).Bytes = {RelayCardType.Cooling, RelayCardType.Heating, RelayCardType.Stage_Relay, 0, 0, 0, 0, 0}
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+
+        ' The main window's list of the table's grid events, as its tables menu hands it on.
+        control.SetReferenceToRequestedControllerTable("INSTALLATION", "Relay Layout", "Relay Layout", CType(MainFormField("m_objListSettingTablesGridEventRequest"), List(Of TableGridEventsHandlerDefinition)))
+        Dim dogGrid As DataGridView = CType(MainFormField("_dogGrid"), DataGridView)
+        Dim cards As DataGridView = CType(MainFormField("_doggrid2"), DataGridView)
+        Assert.True(Pumped(Function() dogGrid.Visible AndAlso dogGrid.Rows.Count = 40 AndAlso cards.Visible), "state " & control.ReadingTableProcessState().ToString)
+        Dim shown As New List(Of String)
+        For Each relay As Integer In {6, 11, 12}
+            dogGrid.CurrentCell = dogGrid.Rows(relay - 1).Cells(1)
+            shown.Add(CStr(cards.Rows(0).Cells(0).Value))
+        Next
+        Assert.Equal({"Heating", "Stage Relay (1, 3)", "Stage Relay (2, 4)"}, shown)
+    End Sub
+
 End Class
