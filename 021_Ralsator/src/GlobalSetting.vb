@@ -92,7 +92,8 @@ Public Class GlobalSetting
         End If
         Dim weightdays As Short = Me.weight_Days(Me.selected_weight_cycle)
         For index As Short = 1 To Me.global_setting.Weight_Cycle + 1
-            Dim value As Integer = CInt(Me.m_objDtForDownGrid.Rows(0).Item(index))
+            ' The checkbox cell's value is "1"/"0" or, as Mono's grid commits a tick, "True"/"False".
+            Dim value As Integer = CInt(CBool(Me.m_objDtForDownGrid.Rows(0).Item(index)))
             If ((Not value) <> 0) Then
                 weightdays -= CShort((2 ^ (index - 1)))
                 If weightdays < 0 Then
