@@ -818,9 +818,10 @@ Partial Public Class Sys_WaterAndFeed_BreederNew
         intDayList = m_intSelectedFeedDays(m_enumCycleMode)
 
         For intCount As Integer = 1 To m_enumCycleDays
-            ' Row 1 holds the day check boxes. Any nonzero value, such as -1 from CInt(True),
-            ' counts as selected, so it is reduced to 1 before shifting.
-            intDayBit = CInt(m_objDtForDownGrid.Rows(1)(intCount))
+            ' Row 1 holds the day check boxes: "1"/"0", or "True"/"False" as Mono's grid commits a
+            ' tick. Any nonzero value, such as -1 from CInt(True), counts as selected, so it is
+            ' reduced to 1 before shifting.
+            intDayBit = CInt(CBool(m_objDtForDownGrid.Rows(1)(intCount)))
             If intDayBit <> 0 Then
                 intDayBit = 1
             End If
