@@ -186,14 +186,16 @@ Partial Friend Class clsSite
             End If
         Else
             WriteLoggerFile("clsSite", "CollectProcessDone", ERROR_RETURN_CODES.NONE, 0, "Rest Manual Collect Form & Flags And Messages", 0, True, False, "", False, False)
-            ' Off the UI thread this whole method runs again on the form's thread. After Invoke
-            ' returns, this call still goes on to HandleMainScreenCollectUpdate and DisposeObject
-            ' below, so both run twice. If the form is already disposed, Exit Sub skips the main
-            ' screen update entirely.
+            ' Off the UI thread this whole method runs again on the form's thread, which ends the
+            ' collect there (idle, main screen update, DisposeObject). This call then ends too: the
+            ' Collect button is enabled by then, and a collect started from it must not be set idle
+            ' or disposed here. If the form is already disposed, Exit Sub skips the main screen
+            ' update entirely.
             If m_frmCollect.InvokeRequired Then
                 Try
                     If m_frmCollect.IsDisposed Then Exit Sub
                     m_frmCollect.Invoke(New CollectProcessFinishedDelegate(AddressOf CollectProcessDone))
+                    Exit Sub
                 Catch ex As Exception
                     WriteErrorToFile("clsSite", "CollectProcessDone when try to invoke", ERROR_RETURN_CODES.NONE, 0, ex.ToString, 0, False, "", False)
                 End Try
