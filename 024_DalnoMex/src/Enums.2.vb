@@ -1869,7 +1869,7 @@ Public Enum DataDirection
     VariableToByteArray = DATA_TO_CONTROLLER
     VelvonoStructToByteArray = DATA_TO_CONTROLLER
     ViewToData = DATA_TO_PC
-    WindowsToController = DATA_TO_CONTROLLER
+    WindowsToController = DATA_TO_PC
     WindowsToDevice = DATA_TO_CONTROLLER
     WindowsToTable = DATA_TO_CONTROLLER
     WindowToStruct = DATA_TO_PC

@@ -1,3 +1,5 @@
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports DalnoMex
 Imports Xunit
 
@@ -17,5 +19,33 @@ Public Class RelayLayout223Tests
         OpenTable("INSTALLATION", "Relay Layout")
         Assert.Equal(80, ShownTable.Rows.Count)
         Assert.Equal("HEAT1", CStr(ShownTable.Rows(0)(1)))
+    End Sub
+
+    ''' <summary>
+    ''' Relay Layout's card grid on a 2.23 whose receive once (144, its version 10 tail) names relay
+    ''' cards 1-3 (bytes 107-109: 1, 2, 3): the card of the relay clicked in the table grid is shown.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayLayoutShowsTheCardOfTheClickedRelay()
+        Start(ControllerType.Classic_Platinum_23, {3, 23, 1})
+        Dim receiveOnce(109) As Byte
+        receiveOnce(107) = 1 : receiveOnce(108) = 2 : receiveOnce(109) = 3
+        SetBytes(144, receiveOnce)
+        Control.ReceiveOnce()
+        Control.InitiateTablePreferences()
+        Dim frmMain As Object = GetType(FarmNet.modGlobals).GetField("g_frmMainForm", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim field As Func(Of String, Object) = Function(name) frmMain.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frmMain)
+        CType(field("_SettingTablesScreenPanel"), Panel).Visible = True
+        Control.SetReferenceToRequestedControllerTable("INSTALLATION", "Relay Layout", "Relay Layout", CType(field("m_objListSettingTablesGridEventRequest"), List(Of TableGridEventsHandlerDefinition)))
+        Dim dogGrid As DataGridView = CType(field("_dogGrid"), DataGridView)
+        Dim cards As DataGridView = CType(field("_doggrid2"), DataGridView)
+        Assert.True(RunUntil(Function() dogGrid.Visible AndAlso dogGrid.Rows.Count = 80 AndAlso cards.Visible), "the relays and their card are shown")
+        Dim shown As New List(Of String)
+        For Each relay As Integer In {1, 6, 11}
+            ' A click in the relay's row (the grid's CellClick, which the table asks for).
+            GetType(DataGridView).GetMethod("OnCellClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(dogGrid, {New DataGridViewCellEventArgs(1, relay - 1)})
+            shown.Add(CStr(cards.Rows(0).Cells(0).Value))
+        Next
+        Assert.Equal({"Normally Open", "Normally Closed", "Winch"}, shown)
     End Sub
 End Class
