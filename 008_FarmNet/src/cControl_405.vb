@@ -393,7 +393,7 @@ Public Class cControl_405
             Case "Water And Feed"
                 ' The table opens only when the relay group check returns 0; otherwise the message
                 ' is shown.
-                If CheckRelayGroupExisiting(RelayGruop.WaterFeed_Pump) = 0 Then
+                If CheckRelayGroupExisiting(RelayGruop.WaterAndFeed) = 0 Then
                     TableObj = New Controller_405_Tables.WaterAndFeed
                 Else
                     ' "~" in the language text becomes a line break.
@@ -441,7 +441,7 @@ Public Class cControl_405
                 End If
 
             Case "Stir Fan Levels"
-                If CheckRelayGroupExisiting(RelayGruop.StirFan) = 0 Then
+                If CheckRelayGroupExisiting(RelayGruop.Recirculation) = 0 Then
                     TableObj = New Controller_405_Tables.StirFanLevels()
                     _TableRelatedObjectList.Add(New Controller_403_Tables.Sys_VentilationLevels)
                 Else
@@ -660,7 +660,7 @@ Public Class cControl_405
                     HotKeyTable = New Controller_405_Tables.HK_AnalogOutoput
                     hot_key = &HFF
                 Case Ralsator.modConsts.HotKeys.HK_StirFan
-                    If CheckRelayGroupExisiting(RelayGruop.StirFan) = 0 Then
+                    If CheckRelayGroupExisiting(RelayGruop.Recirculation) = 0 Then
                         HotKeyTable = New Controller_405_Tables.HK_StirFan
                         hot_key = &HFF
                     Else
