@@ -117,6 +117,12 @@ Public Class frmSet
                 For Each row As DataGridViewRow In CType(objPair(1), DataGridView).Rows
                     intRowsHeight += row.Height
                 Next
+                Dim intColumnsWidth As Integer = If(CType(objPair(1), DataGridView).RowHeadersVisible, CType(objPair(1), DataGridView).RowHeadersWidth, 0)
+                For Each col As DataGridViewColumn In CType(objPair(1), DataGridView).Columns
+                    If col.Visible Then intColumnsWidth += col.Width
+                Next
+                ' Columns wider than the grid bring a horizontal scroll bar under the rows.
+                If intColumnsWidth > objPair(1).Width - 3 Then intRowsHeight += SystemInformation.HorizontalScrollBarHeight
                 objPair(1).Height = intRowsHeight + 3
                 intTop = objPair(1).Bottom + 6
             End If
@@ -150,6 +156,7 @@ Public Class frmSet
 
     Private Sub datagrid2_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid2.CellEndEdit
         mySite.m_objHouseInFocus.Value.CheckValSet2(e.RowIndex, e.ColumnIndex)
+        Call CheckForRequestForGridEvent(DataGridViewEvents.CellEndEdit, e)
     End Sub
 
     Private Sub datagrid3_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid3.CellEndEdit
