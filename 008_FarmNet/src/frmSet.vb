@@ -53,9 +53,7 @@ Public Class frmSet
                 End If
             Next
         End If
-        For Each col As DataGridViewColumn In datagrid.Columns
-            If col.Visible Then intWidth += col.Width
-        Next
+        intWidth = VisibleColumnsWidth(datagrid)
         If datagrid.ColumnHeadersVisible Then intHeight = datagrid.ColumnHeadersHeight
         For Each row As DataGridViewRow In datagrid.Rows
             If row.Visible Then intHeight += row.Height
@@ -102,6 +100,17 @@ Public Class frmSet
         End If
     End Sub
 
+    ''' <summary>
+    ''' The widths of the grid's visible columns (Mono's Columns.GetColumnsWidth gives 0 for them).
+    ''' </summary>
+    Private Shared Function VisibleColumnsWidth(ByVal grid As DataGridView) As Integer
+        Dim intWidth As Integer = 0
+        For Each col As DataGridViewColumn In grid.Columns
+            If col.Visible Then intWidth += col.Width
+        Next
+        Return intWidth
+    End Function
+
     Private Sub LocateLowerControls()
         Dim intTop As Integer = datagrid.Bottom + 6
         For Each objPair As Control() In {New Control() {Label2, datagrid2}, New Control() {Label3, datagrid3}}
@@ -113,16 +122,13 @@ Public Class frmSet
                 objPair(1).Left = datagrid.Left
                 objPair(1).Top = intTop
                 objPair(1).Width = datagrid.Width
-                Dim intRowsHeight As Integer = If(CType(objPair(1), DataGridView).ColumnHeadersVisible, CType(objPair(1), DataGridView).ColumnHeadersHeight, 0)
-                For Each row As DataGridViewRow In CType(objPair(1), DataGridView).Rows
+                Dim objGrid As DataGridView = CType(objPair(1), DataGridView)
+                Dim intRowsHeight As Integer = If(objGrid.ColumnHeadersVisible, objGrid.ColumnHeadersHeight, 0)
+                For Each row As DataGridViewRow In objGrid.Rows
                     intRowsHeight += row.Height
                 Next
-                Dim intColumnsWidth As Integer = If(CType(objPair(1), DataGridView).RowHeadersVisible, CType(objPair(1), DataGridView).RowHeadersWidth, 0)
-                For Each col As DataGridViewColumn In CType(objPair(1), DataGridView).Columns
-                    If col.Visible Then intColumnsWidth += col.Width
-                Next
                 ' Columns wider than the grid bring a horizontal scroll bar under the rows.
-                If intColumnsWidth > objPair(1).Width - 3 Then intRowsHeight += SystemInformation.HorizontalScrollBarHeight
+                If If(objGrid.RowHeadersVisible, objGrid.RowHeadersWidth, 0) + VisibleColumnsWidth(objGrid) > objGrid.Width - 3 Then intRowsHeight += SystemInformation.HorizontalScrollBarHeight
                 objPair(1).Height = intRowsHeight + 3
                 intTop = objPair(1).Bottom + 6
             End If
