@@ -33,10 +33,8 @@ Public Class RelayLayout223Tests
         SetBytes(144, receiveOnce)
         Control.ReceiveOnce()
         Control.InitiateTablePreferences()
-        Dim frmMain As Object = GetType(FarmNet.modGlobals).GetField("g_frmMainForm", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim frmMain As Object = OpenOnTheSettingsScreen("INSTALLATION", "Relay Layout")
         Dim field As Func(Of String, Object) = Function(name) frmMain.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frmMain)
-        CType(field("_SettingTablesScreenPanel"), Panel).Visible = True
-        Control.SetReferenceToRequestedControllerTable("INSTALLATION", "Relay Layout", "Relay Layout", CType(field("m_objListSettingTablesGridEventRequest"), List(Of TableGridEventsHandlerDefinition)))
         Dim dogGrid As DataGridView = CType(field("_dogGrid"), DataGridView)
         Dim cards As DataGridView = CType(field("_doggrid2"), DataGridView)
         Assert.True(RunUntil(Function() dogGrid.Visible AndAlso dogGrid.Rows.Count = 80 AndAlso cards.Visible), "the relays and their card are shown")

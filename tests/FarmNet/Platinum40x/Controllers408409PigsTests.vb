@@ -168,6 +168,18 @@ Public MustInherit Class PlatinumHouseRun
     End Sub
 
     ''' <summary>
+    ''' Opens a menu's table as the tree does, on the main window's settings screen, shown (its grids
+    ''' take clicks and edits only when shown), with the window's grid-event requests; returns the window.
+    ''' </summary>
+    Protected Function OpenOnTheSettingsScreen(menu As String, table As String) As Object
+        Dim frmMain As Object = GetType(FarmNet.modGlobals).GetField("g_frmMainForm", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        CType(frmMain.GetType().GetProperty("SettingTablesScreenPanel", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frmMain), System.Windows.Forms.Control).Visible = True
+        Dim requests As List(Of TableGridEventsHandlerDefinition) = CType(frmMain.GetType().GetField("m_objListSettingTablesGridEventRequest", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmMain), List(Of TableGridEventsHandlerDefinition))
+        Control.SetReferenceToRequestedControllerTable(menu, table, table, requests)
+        Return frmMain
+    End Function
+
+    ''' <summary>
     ''' A cell edited in the grid, checked, then the table's Send button, until the main form's
     ''' timer has ended the send (the menu is enabled again only then).
     ''' </summary>
