@@ -18,12 +18,13 @@ for attempt in 1 2 3; do
         exit 1
     fi
     # Mono ended natively with no summary (libgdiplus' double free finalizing a font, "double free
-    # or corruption" in GdipDeleteFont): the tests that had not finished run again.
+    # or corruption" in GdipDeleteFont), or the run's 3000 s ran out: the tests that had not finished
+    # run again.
     crashed=$(sed -n 's/^ *\(Tests\.[^( ]*\).* \[STARTING\]$/\1/p' "$log" | tail -n 1)
     skip=()
     for t in $(sed -n 's/^ *\(Tests\.[^( ]*\).* \[FINISHED\].*/\1/p' "$log" | sort -u); do
         [ "$t" = "$crashed" ] || skip+=(-nomethod "$t")
     done
-    echo "Mono ended natively during $crashed (attempt $attempt); running the tests that had not finished"
+    echo "The run ended with no summary during $crashed (attempt $attempt); running the tests that had not finished"
 done
 exit 1
