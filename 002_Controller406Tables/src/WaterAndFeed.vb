@@ -16,8 +16,7 @@ Public Class WaterAndFeed
 
         Dim i As Relays
 
-        ' The loop runs from WATER1 up to relay value 143 cast to Relays.
-        For i = Relays.WATER1 To CType(143, Relays)
+        For i = Relays.WATER1 To Relays.WATER4
             '' (PREV_PREV_replaced frm&array size ) 'using relays layout 
             Utilities.SearchedValue = i
             ' FindItemInArray compares against Utilities.SearchedValue, so it must be set before
@@ -27,10 +26,10 @@ Public Class WaterAndFeed
             End If
             m_intTableTotalColumns += 1
             m_strListRelaysColumnsHeaders.Add(GetRelayLanguageString(i))
-            ' The mask is picked by the relay's offset from a fixed base, not by how many columns
-            ' were added, so a relay keeps the same mask even when earlier relays of its group are
-            ' absent.
-            m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - 140))
+            ' The mask is picked by the relay's offset from its group's first relay, not by how many
+            ' columns were added, so a relay keeps the same mask even when earlier relays of its group
+            ' are absent.
+            m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - Relays.WATER1))
             m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.WATER)
         Next
 
@@ -42,7 +41,7 @@ Public Class WaterAndFeed
             End If
             m_intTableTotalColumns += 1
             m_strListRelaysColumnsHeaders.Add(GetRelayLanguageString(i))
-            m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - 144))
+            m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - Relays.FEED1))
             m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.FEED)
         Next
 
@@ -54,7 +53,7 @@ Public Class WaterAndFeed
             End If
             m_intTableTotalColumns += 1
             m_strListRelaysColumnsHeaders.Add(GetRelayLanguageString(i))
-            m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - 152))
+            m_intListRelayColumnsValuesMask.Add(RELAYS_PRESENT_MASK(i - Relays.AUGER1))
             m_intListColumnRelayType.Add(COLUMN_RELAY_TYPE.AUGER)
         Next
     End Sub
