@@ -4,11 +4,17 @@
 ''' VENT_SPEED), the variable stir fans start at 9 (AnalogOutput treats 9 to 12 as stir fans).
 ''' HK_AnalogOutoput adds VARIABLE_HEAT_1 to VARIABLE_STIR_FAN_4; StirFanLevels looks for the
 ''' fan outputs FAN_VENT_28_AO to JET_AO.
-''' Relays: the 4.06 layout as the tables walk it: TRICKL right before STIRFAN1 (StirFanLevels
-''' counts fan modes from TRICKL), STIRFAN1 to VARIABLE_STIR_FAN_4 15 codes (HK_StirFan's 15 FanModes,
-''' the last four the variable stir fans), TUN_FAN1 to Watering_Fan the fans, LIGHT1 to
-''' AIR_HEADER_2 the NofRelays light relays, LIGHT1 to END_FEED the timed outputs and NATURAL to
-''' CIRC_PAD the stages TempTimerSettings offers.
+''' Relays: the 4.05's codes (COOL1 110 to FAIL_SAFE 178, LIGHT1 148, WATER_LINE1 165), which the
+''' 4.06's own tables and cControl_406 name by number (Sys_Light 148-151, Sys_NippleFlushing 164 +
+''' line, EmergencySetting_PCI's fans 65-109, the main screen's groups) and the 4.08 and 4.09, which
+''' run these tables, install. The names only the 4.06 has share a code where their users need it:
+''' TRICKL is STIRFAN1 (StirFanLevels counts fan modes from TRICKL, which Ralsator's click writes at
+''' the fan's code less 95), STIRFAN1 to VARIABLE_STIR_FAN_4 the 15 codes 95-109 (HK_StirFan's 15
+''' FanModes, the last four the variable stir fans), Watering_Fan the last of them (TUN_FAN1 to
+''' Watering_Fan the fans, 65-109), IND_LIGHT12 and AIR_HEADER_2 LIGHT4 (LightForFeedDays' four
+''' masks, HK_Light's NofRelays light relays), END_FEED DRINK_LINE_DN (LIGHT1 to END_FEED the timed
+''' outputs); NATURAL to CIRC_PAD the stages TempTimerSettings offers. The shared names stand in
+''' the order in which Mono's ToString gives each code the device's own name (Relay Layout's).
 ''' AnalogSensorsCodes: the combo lists of AnalogSensors, in card order, None to Temperature25.
 ''' </summary>
 Public Module modConsts
@@ -128,8 +134,8 @@ Public Module modConsts
         EXH_FAN9
         EXH_FAN10
 
-        TRICKL
         STIRFAN1
+        TRICKL = STIRFAN1
         STIRFAN2
         STIRFAN3
         STIRFAN4
@@ -143,8 +149,8 @@ Public Module modConsts
         VARIABLE_STIR_FAN_1
         VARIABLE_STIR_FAN_2
         VARIABLE_STIR_FAN_3
-        VARIABLE_STIR_FAN_4
         Watering_Fan
+        VARIABLE_STIR_FAN_4 = Watering_Fan
 
         COOL1
         COOL2
@@ -197,8 +203,8 @@ Public Module modConsts
         LIGHT2
         LIGHT3
         LIGHT4
-        IND_LIGHT12 = LIGHT1 + 11
-        AIR_HEADER_2
+        IND_LIGHT12 = LIGHT4
+        AIR_HEADER_2 = LIGHT4
 
         AUGER1
         AUGER2
@@ -212,8 +218,8 @@ Public Module modConsts
         FEED_LINE_DN
 
         DRINK_LINE_UP
-        DRINK_LINE_DN
         END_FEED
+        DRINK_LINE_DN = END_FEED
 
         ALARM
         WATER_MAIN

@@ -1,7 +1,6 @@
 ''' <summary>
 ''' The Light hot key of the 4.08 and 4.09 (command 120, the 4.06's layout): its rows are the
-''' family's own light relays, LIGHT1 to LIGHT4, named by the family's codes (the 4.06's codes
-''' name other relays here).
+''' family's own light relays, LIGHT1 to LIGHT4, named by the family's codes.
 ''' </summary>
 Public Class HK_Light
     Inherits Controller_406_Tables.HK_Light

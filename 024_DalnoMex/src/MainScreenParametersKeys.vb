@@ -517,13 +517,13 @@ Public Enum MainScreenParametersKeys As Integer
     LightControlNextSoftUpDown
     LightControlStages
     LightFirstGroupStatus
+    LightSecondGroupStatus
+    LightThirdGroupStatus
     LightForthGroupStatus
     LightOnOfSensitiveRelay1
     LightOnOfSensitiveRelay2
     LightOnOfSensitiveRelay3
     LightOnOfSensitiveRelay4
-    LightSecondGroupStatus
-    LightThirdGroupStatus
     LowLoad2ActualCount
     LowLoadActualCount
     LowRadiantStatus

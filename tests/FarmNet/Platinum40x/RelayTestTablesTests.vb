@@ -94,7 +94,9 @@ Public Class RelayTestTablesTests
 
     ''' <summary>
     ''' A relay is named by its code's name in its family's Relays enum (GetRelayLanguageString's
-    ''' ToString), so no code there has a second name: ToString would show either one.
+    ''' ToString), so no code there has a second name: ToString would show either one. The 4.06's
+    ''' names that share a device's code (TRICKL, Watering_Fan, IND_LIGHT12, AIR_HEADER_2, END_FEED)
+    ''' are the exception, and ToString never gives them.
     ''' </summary>
     <Theory>
     <InlineData(GetType(Ralsator.modConsts.Relays))>
@@ -105,8 +107,10 @@ Public Class RelayTestTablesTests
     <InlineData(GetType(Controller_409_Tables.modConsts.Relays))>
     <InlineData(GetType(Belrirel.modConsts.Relays))>
     Public Sub EachRelayCodeHasOneName(relays As Type)
-        Dim named = [Enum].GetNames(relays).GroupBy(Function(n) Convert.ToInt32([Enum].Parse(relays, n))).Where(Function(g) g.Count() > 1)
+        Dim sharing As String() = {"TRICKL", "Watering_Fan", "IND_LIGHT12", "AIR_HEADER_2", "END_FEED"}
+        Dim named = [Enum].GetNames(relays).Except(sharing).GroupBy(Function(n) Convert.ToInt32([Enum].Parse(relays, n))).Where(Function(g) g.Count() > 1)
         Assert.True(Not named.Any(), String.Join("; ", named.Select(Function(g) g.Key & ": " & String.Join(", ", g))))
+        Assert.Empty([Enum].GetValues(relays).Cast(Of Object).Select(Function(code) code.ToString()).Intersect(sharing))
     End Sub
 
     Private Shared Function Field(name As String) As FieldInfo
