@@ -16,6 +16,7 @@ Public Class frmSet
     Public ListSetTablesGridEventRequest As New List(Of TableGridEventsHandlerDefinition)
 
     Private m_boolTablesAreReadOnly As Boolean
+    Private m_objLowerCellValueBeforeEdit As Object
 
     ''' <summary>
     ''' A read-only table (user password level) can't be edited or sent.
@@ -160,9 +161,19 @@ Public Class frmSet
         Call CheckForRequestForGridEvent(DataGridViewEvents.CellEndEdit, e)
     End Sub
 
+    Private Sub datagrid2_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles datagrid2.CellBeginEdit
+        m_objLowerCellValueBeforeEdit = datagrid2(e.ColumnIndex, e.RowIndex).Value
+    End Sub
+
     Private Sub datagrid2_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid2.CellEndEdit
         mySite.m_objHouseInFocus.Value.CheckValSet2(e.RowIndex, e.ColumnIndex)
-        Call CheckForRequestForGridEvent(DataGridViewEvents.CellEndEdit, e)
+        Try
+            Call CheckForRequestForGridEvent(DataGridViewEvents.CellEndEdit, e)
+        Catch ex As InvalidCastException
+            ' A value the table can't read (a letter in Water And Feed's feed day, a cell it asks as a
+            ' choice) is refused as its grid error handler (HandleGridError) would: the edit is cancelled.
+            datagrid2(e.ColumnIndex, e.RowIndex).Value = m_objLowerCellValueBeforeEdit
+        End Try
     End Sub
 
     Private Sub datagrid3_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles datagrid3.CellEndEdit
