@@ -384,6 +384,23 @@ Public Class CollectTests
     End Sub
 
     ''' <summary>
+    ''' House 2 made a Platinum 4.06.1: every table the shipped DB sizes for it, empty; History Setup
+    ''' (a byte and its group an item) ticks the growth day, the time and the target temperature.
+    ''' </summary>
+    Private Shared Function House406() As ControllerStandIn.Controller
+        Dim house As New ControllerStandIn.Controller With {.ID = 2, .Type = DalnoMex.ControllerType.Classic_Platinum_23, .ProtocolVersion = 515, .SubType = 4}
+        Dim commands As New XElement("CommandsSet")
+        DalnoMex.Utilities.GetControllerCommandsData(commands, DalnoMex.ControllerType.Classic_Platinum_23, 4, 6, 1, 0)
+        For Each command As XElement In commands.Elements()
+            Dim number As Integer = CInt(command.Name.LocalName.Replace("Command_", ""))
+            house.Tables(number) = New ControllerStandIn.Table With {.Command = number, .Bytes = New Byte(CInt(command.<Size>.Value) - 1) {}}
+        Next
+        house.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {0, 0, 1, 6, 4, 0}}
+        house.Tables(45).Bytes(0) = 1 : house.Tables(45).Bytes(2) = 1 : house.Tables(45).Bytes(4) = 1
+        Return house
+    End Function
+
+    ''' <summary>
     ''' A 4.06's History View (015's, command 151: a record index, then a Short an item History Setup
     ''' ticks) collected, then again after the controller added a record: the 4.03-4.09 take the new
     ''' collect route (IsNewPPFamily), whose related-table check has the History Setup the first
@@ -392,16 +409,7 @@ Public Class CollectTests
     <Fact>
     Public Sub A406sHistoryViewCollectedAgainAfterARecordHoldsEachRecordOnce()
         Using farm As New ProgramFarm()
-            Dim house As New ControllerStandIn.Controller With {.ID = 2, .Type = DalnoMex.ControllerType.Classic_Platinum_23, .ProtocolVersion = 515, .SubType = 4}
-            Dim commands As New XElement("CommandsSet")
-            DalnoMex.Utilities.GetControllerCommandsData(commands, DalnoMex.ControllerType.Classic_Platinum_23, 4, 6, 1, 0)
-            For Each command As XElement In commands.Elements()
-                Dim number As Integer = CInt(command.Name.LocalName.Replace("Command_", ""))
-                house.Tables(number) = New ControllerStandIn.Table With {.Command = number, .Bytes = New Byte(CInt(command.<Size>.Value) - 1) {}}
-            Next
-            house.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {0, 0, 1, 6, 4, 0}}
-            ' History Setup (a byte and its group an item): the growth day, the time and the target temperature ticked.
-            house.Tables(45).Bytes(0) = 1 : house.Tables(45).Bytes(2) = 1 : house.Tables(45).Bytes(4) = 1
+            Dim house As ControllerStandIn.Controller = House406()
             ' The view's property (signatures and the current record index) and its records: index, day, time, target temperature.
             Dim setRecords = Sub(count As Byte)
                                  house.Tables(177) = New ControllerStandIn.Table With {.Command = 177, .Bytes = {&H11, &H11, 0, 0, &H22, &H22, 0, 0, count, 0, 0, 0}}
@@ -415,6 +423,48 @@ Public Class CollectTests
             Collect(farm, True, "History View")
 
             Assert.Equal({"11 2048 201", "12 4096 202", "13 6144 203"}, TextLines(farm, "History View", 3))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A 4.06's History View and Temperature collected at 2 records, the view opened on screen at 4,
+    ''' then collected at 5 and at 6: each collect reads on from what the house's history file holds,
+    ''' so the file (History/farm/signature.xml, the rows History View shows) holds each record once,
+    ''' as the collect's own files do.
+    ''' </summary>
+    <Fact>
+    Public Sub A406sHistoriesCollectedAgainHoldEachRecordOnceInTheHistoryFile()
+        Using farm As New ProgramFarm()
+            Dim house As ControllerStandIn.Controller = House406()
+            ' The properties (the house's master signature, a DOS date; the table's; the current record index)
+            ' and the records: the view's index, day, time and target temperature; a day's average, minimum, maximum.
+            Dim setRecords = Sub(count As Byte)
+                                 For Each command As Integer In {177, 178}
+                                     house.Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = {&H10, &H21, &HCF, &H50, &H22, &H22, 0, 0, count, 0, 0, 0}}
+                                 Next
+                                 house.Tables(151) = New ControllerStandIn.Table With {.Command = 151, .RecordSize = 10, .Bytes = Enumerable.Range(1, count).SelectMany(Function(i) BitConverter.GetBytes(i).Concat({CShort(10 + i), CShort(i << 11), CShort(200 + i)}.SelectMany(Function(v) BitConverter.GetBytes(v)))).ToArray()}
+                                 house.Tables(83) = New ControllerStandIn.Table With {.Command = 83, .RecordSize = 12, .Bytes = Enumerable.Range(1, count).SelectMany(Function(i) {20.0F + i, 19.0F + i, 21.0F + i}.SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray()}
+                             End Sub
+            setRecords(2)
+            farm.StandIn.Controllers(2) = house
+            farm.Connect()
+            Collect(farm, True, "History View")
+            setRecords(4)
+            Dim house2 As FarmNet.cController = farm.Houses()(1)
+            house2.SetReferenceToRequestedControllerTable("HISTORY", "History View", "History View", New List(Of DalnoMex.TableGridEventsHandlerDefinition))
+            Assert.True(ProgramFarm.WaitFor(Function() If(house2.HistoryProcessState = 0, "", Nothing), 60) IsNot Nothing, "history shown")
+            farm.ToolButton("btnMainScreen").PerformClick()
+            setRecords(5)
+            Collect(farm, True, "History View")
+            setRecords(6)
+            Collect(farm, True, "History View")
+
+            Dim history As New DataSet
+            history.ReadXml(Directory.GetFiles(Path.Combine(DalnoMex.modConsts.HistoryFolder, "StandIn")).Single(Function(f) File.ReadAllText(f).Contains("<History_x0020_View>")))
+            For Each table As String In {"History View", "Temperature"}
+                Assert.Equal({"1", "2", "3", "4", "5", "6"}, history.Tables(table).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("RecordIndex"))).ToArray())
+            Next
+            Assert.Equal(Enumerable.Range(1, 6).Select(Function(i) (10 + i) & " " & (i << 11) & " " & (200 + i)).ToArray(), TextLines(farm, "History View", 3))
         End Using
     End Sub
 
