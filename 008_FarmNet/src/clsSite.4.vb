@@ -185,7 +185,8 @@ Partial Friend Class clsSite
                 m_structDeviceProtocolInfo.DeviceType =
                     [Enum].Parse(GetType(ControllerType),
                                  m_structSiteHousesImage.ControllerImageAttribute(m_intPingTargetControllerID.Value).strControllerType)
-                AddFoundControllerToSite(True)
+                ' The rebuilt house keeps its place in the image: its ID goes in with its attributes.
+                If AddFoundControllerToSite(True) Then m_structSiteHousesImage.AddControllerFoundInScan(Node(CStr(m_intPingTargetControllerID.Value)).Value.ControllerInfo)
             End If
 
             ' RemoveHouse runs for every unanswered ID, including one just rebuilt from the saved

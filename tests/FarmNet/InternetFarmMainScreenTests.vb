@@ -202,6 +202,54 @@ Public Class InternetFarmMainScreenTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' House 2 of the site image is off at one start: it is rebuilt from the image (its version
+    ''' unread) and the image is saved again. At the next start, house 2 back, both houses load
+    ''' (the saved image gave house 2's attributes without its ID, and the next start's LoadImage threw).
+    ''' </summary>
+    <Fact>
+    Public Sub AHouseOffAtOneStartLoadsAtTheNextStart()
+        Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
+        farmList.Element("DirectInternetList").SetElementValue("NumberOfControllersInSite", "2")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImage", "1,2")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImageAttribute", "[PlatinumPlus,3,23,1];[PlatinumPlus,3,23,1]")
+        farmList.Save(modConsts.DBFolder & "FarmList.DB")
+        Dim house2 As New ControllerStandIn.Controller With {.ID = 2, .Type = 23, .ProtocolVersion = 515, .SubType = 4}
+        For Each table As ControllerStandIn.Table In m_objStandIn.Controllers(1).Tables.Values
+            house2.Tables(table.Command) = New ControllerStandIn.Table With {.Command = table.Command, .Bytes = CType(table.Bytes.Clone(), Byte())}
+        Next
+        ' The notice that not every house has the configured language is answered.
+        Dim closer As New Timer With {.Interval = 500}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
+                                        f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
+        Dim names As New List(Of String)
+        For Each houseOn As Boolean In {False, True}
+            If houseOn Then m_objStandIn.Controllers(2) = house2
+            Using frm As Form = CType(Activator.CreateInstance(typeMainForm), Form)
+                frm.Show()
+                Dim farms As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet"), 30)
+                farms.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnDial").PerformClick()
+                ' The main screen shows once every house is loaded and the image saved.
+                Dim grid As DataGridView = CType(typeMainForm.GetProperty("grdMainShow", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), DataGridView)
+                WaitFor(Function() grid.Rows.Cast(Of DataGridViewRow)().FirstOrDefault(Function(r) r.Cells.Count > 1 AndAlso CStr(r.Cells(0).Value & "") = "Growth Day" AndAlso CStr(r.Cells(1).Value & "") <> ""), 240)
+                Dim tabs As TabControl = CType(typeMainForm.GetProperty("HousesSettingTablesTabs", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), TabControl)
+                names.Add(String.Join(",", tabs.TabPages.Cast(Of TabPage)().Select(Function(t) t.Name)))
+                Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+                site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
+                If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
+                frm.Hide()
+            End Using
+        Next
+        closer.Stop()
+        ' House 1 alone with house 2 off, both once it is back.
+        Assert.Equal({"1", "1,2"}, names)
+    End Sub
+
     <Fact>
     Public Sub ReconnectingWithTheSiteImageGivesTheHouseItsSettingsTab()
         ' FarmList.DB as the first Connect leaves it: the found house and its type and version.
