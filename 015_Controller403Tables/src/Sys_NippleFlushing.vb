@@ -240,9 +240,11 @@ Public Class Sys_NippleFlushing
 
         For i = 1 To 10
             ' FindItemInArray compares against SearchedValue, so SearchedValue must be set first.
-            ' Columns 1 to 10 look up codes 161 to 170; for example, column 3 checks 163.
+            ' Columns 1 to 10 look up codes 161 to 170; for example, column 3 checks 163. A house
+            ' that hands its tables no relay layout (the Platinum Pro, whose Set window this is
+            ' too) has none of them.
             SearchedValue = 161 + (i - 1)
-            If Array.Exists(_RelaysLayout, AddressOf FindItemInArray) Then
+            If _RelaysLayout IsNot Nothing AndAlso Array.Exists(_RelaysLayout, AddressOf FindItemInArray) Then
                 dg_table(0, i) = i
                 dg_table(1, i) = m_structNippleFlush.Order(i - 1)
             End If

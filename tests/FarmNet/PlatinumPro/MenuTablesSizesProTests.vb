@@ -5,8 +5,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Every table that the Platinum Pro house's menus (LANGUAGE_PLATINUM_PRO.CSV, as BuildMenu reads
-''' it for the house), its relay test and its hot-key list open, and the tables each reads with it,
-''' has its size and layout in the shipped ControllersCommands.DB (Version_26). A table the DB does
+''' it for the house), their Set windows, its relay test and its hot-key list open, and the tables
+''' each reads with it, has its size and layout in the shipped ControllersCommands.DB (Version_26). A table the DB does
 ''' not give keeps the layout version the table opened before it left in the tables' preferences
 ''' (the relay test read 19-byte records after the Control tables, and lost its names).
 ''' </summary>
@@ -52,6 +52,10 @@ Partial Public Class PlatinumProHouseTests
                 Next
                 If tables.Count > 0 Then opened += 1
                 check(menu & "/" & key, tables)
+                ' Its Set window, where the Set button is enabled: the set point and its related tables.
+                Dim setWindow As New List(Of SolnoLio.cTable)
+                MenuTablesSizes282Tests.AddWithRelated(MenuTablesWalk.OpenSetWindow(m_objControl, menu, key), setWindow)
+                check(menu & "/" & key & " > Set", setWindow)
             Next
         Next
         closer.Stop()
