@@ -31,12 +31,13 @@ Partial Public Class Sys_FeedersAndDrinkers
     ''' whatever the rows show.
     ''' </summary>
     Private Sub CopyDataVer7(ByVal data_direction As DataDirection)
+        Dim converters_count As Integer = 1
 
-        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.feed_of_line, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.feeder_time, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.drinker_time, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.feed_line_time, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.adjust_time, data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.feed_of_line, data_direction, converters_count)
+        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.feeder_time, data_direction, converters_count)
+        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.drinker_time, data_direction, converters_count)
+        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.feed_line_time, data_direction, converters_count)
+        Utilities.ElementConverterA(conv_buf, m_structFeedDrink.adjust_time, data_direction, converters_count)
 
     End Sub
 
