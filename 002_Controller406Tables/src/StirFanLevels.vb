@@ -20,11 +20,11 @@ Public Class StirFanLevels
 
 
         ' Images start after the Step column and one column per variable speed curve. For example,
-        ' 3 curves put images at column 4. Copying starts at STIRFAN1's offset from TRICKL.
+        ' 3 curves put images at column 4. Copying starts at the buffer's first table byte (index 1).
         m_intImagesStartColumn = Me.m_listEnumVarSpeed.Count + 1 'STEP ANIMAL(new locatuin of animal image)
 
         'table doesnt have binary pwm/freq... column ,but contains var speed curves
-        m_intCopyDataStartIndex = Relays.STIRFAN1 - Relays.TRICKL
+        m_intCopyDataStartIndex = 1
 
     End Sub
 

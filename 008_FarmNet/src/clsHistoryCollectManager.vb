@@ -811,7 +811,7 @@ Public Class clsHistoryCollectManager
                                                                            "TableColumns"}, _
                                                  New List(Of String) From {CType(m_objTable, cHistoryTable).PCTableIndex, _
                                                                            ColumnNameStr}, _
-                                                                           "TableCommandID = " & CStr(m_objTable.TableCmd))
+                                                                           "TableCommandID = '" & CStr(m_objTable.TableCmd) & "'")
 
             End If
 

@@ -432,7 +432,7 @@ Partial Friend Class clsSite
                 control = New cControl2_23(m_objCommunication.MessageAssembly)
             Case ControllerType.HighLayerPlatinum4_03
                 control = New cControl_PlatinumPro(m_objCommunication.MessageAssembly)
-            Case ControllerType.HighLayerPlatinum
+            Case ControllerType.HighLayerPlatinum, ControllerType.PlatinumProFirst To ControllerType.PlatinumProLast
                 control = New cControl_PlatinumPro(m_objCommunication.MessageAssembly)
             Case ControllerType.Platinum3_23_AC2000Pigs
                 control = New cControl2_23(m_objCommunication.MessageAssembly)

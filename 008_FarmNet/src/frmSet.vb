@@ -169,9 +169,10 @@ Public Class frmSet
         mySite.m_objHouseInFocus.Value.CheckValSet2(e.RowIndex, e.ColumnIndex)
         Try
             Call CheckForRequestForGridEvent(DataGridViewEvents.CellEndEdit, e)
-        Catch ex As InvalidCastException
-            ' A value the table can't read (a letter in Water And Feed's feed day, a cell it asks as a
-            ' choice) is refused as its grid error handler (HandleGridError) would: the edit is cancelled.
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+            ' A value the table can't read (a letter or a number too long for it in Water And Feed's feed
+            ' day, a cell it asks as a choice) is refused as its grid error handler (HandleGridError) would:
+            ' the edit is cancelled.
             datagrid2(e.ColumnIndex, e.RowIndex).Value = m_objLowerCellValueBeforeEdit
         End Try
     End Sub

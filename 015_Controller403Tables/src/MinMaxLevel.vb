@@ -71,7 +71,7 @@ Public Class MinMaxLevel
 
             ' By day, by day with curve and soft minimum all keep the day table and differ only in
             ' caption. By weight replaces the caption entirely.
-            Select Case CType(m_enumLevelControl, LevelControl)
+            Select Case Me.MinMaxLevel
                 Case modConsts.LevelControl.CM_ByDay
                     RemoveUnUsedRelatedTables({"MinMaxLevelByTime", "MinMaxLevelWeight"})
                 Case modConsts.LevelControl.CM_ByTime

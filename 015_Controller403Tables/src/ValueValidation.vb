@@ -79,7 +79,8 @@ Partial Public Class Sys_CoolPad
 End Class
 
 ''' <summary>
-''' Rows as UpdateStruct reads them: 0 the adjust time, 2, 3, 5 and 7 numbers; the rest are labels.
+''' Rows as UpdateStruct reads them: 0 the adjust time, 2, 3, 5 and 7 the byte fields (0 to 255); the
+''' rest are labels.
 ''' </summary>
 Partial Public Class Sys_FeedersAndDrinkers
     Private Sub ValueValidationVer7(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
@@ -87,7 +88,7 @@ Partial Public Class Sys_FeedersAndDrinkers
             Case 0
                 CheckTimeCell(dg_table, help_array, row_num, col_num)
             Case 2, 3, 5, 7
-                CheckNumberCell(dg_table, help_array, Language, row_num, col_num, 0, 999)
+                CheckNumberCell(dg_table, help_array, Language, row_num, col_num, 0, Byte.MaxValue)
             Case Else
                 AcceptCell(dg_table, help_array, row_num, col_num)
         End Select
