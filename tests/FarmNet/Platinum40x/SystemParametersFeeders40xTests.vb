@@ -15,6 +15,7 @@ Public Class SystemParametersFeeders40xTests
     Private Const SYS_EMERGENCY As Integer = 113
     Private Const RECEIVE_ONCE As Integer = 144
     Private Const FEEDERS_AND_DRINKERS As Integer = 137
+    Private Const FEED_CALIBRATION As Integer = 47
 
     <Theory>
     <InlineData(6)>
@@ -52,5 +53,20 @@ Public Class SystemParametersFeeders40xTests
         EditAndSend(0, 1, "20", FEEDERS_AND_DRINKERS)
         Assert.Equal(200S, BitConverter.ToInt16(Bytes(FEEDERS_AND_DRINKERS), 6))
         Assert.Equal(9S, BitConverter.ToInt16(Bytes(FEEDERS_AND_DRINKERS), 8))
+    End Sub
+
+    ''' <summary>
+    ''' Service / Feed Calibration on the 2.23 (firmware 3.23) and the 4.03 (FeedCalibration, table 47
+    ''' at layout 5): per silo, of two, the count method, a spare byte and the amount (a Single). The
+    ''' page is read-only (no Send, no Set window), as on the 4.05-4.09 and the Pro.
+    ''' </summary>
+    <Theory>
+    <InlineData(3, 23)>
+    <InlineData(4, 3)>
+    Public Sub FeedCalibrationShowsTheHousesValues(major As Integer, minor As Integer)
+        Start(ControllerType.Classic_Platinum_23, {major, minor, 1})
+        SetBytes(FEED_CALIBRATION, {1, 0, 0, 0, &H20, &H40, 0, 0, 0, 0, &HA0, &H3F})
+        OpenTable("SERVICE", "Feed Calibration")
+        Assert.Equal({"Time", "Pulse", "2.500", "1.250"}, ShownTable.Rows.Cast(Of DataRow).Select(Function(row) CStr(row(1))).ToArray())
     End Sub
 End Class
