@@ -5,7 +5,8 @@ Imports Xunit
 ''' <summary>
 ''' The 4.0x models through their own classes, made and loaded as clsSite does (PlatinumHouseRun):
 ''' the relay test the Test menu opens, and the Control menu's Temperature Curve and Timer Settings
-''' (their sizes and layouts from the program's DB) read, edited and sent, also after a history view.
+''' (their sizes and layouts from the program's DB) read, edited and sent, also after a history view,
+''' and its Min/Max Level, the table of the house's level control.
 ''' </summary>
 <Collection("WinForms")>
 Public Class Platinum40xSettingsTests
@@ -14,6 +15,7 @@ Public Class Platinum40xSettingsTests
     Private Const TEMPERATURE_CURVE As Integer = 29
     Private Const TIMER_SETTINGS As Integer = 35
     Private Const HISTORY_TEMPERATURE As Integer = 83
+    Private Const CONTROL_MODE As Integer = 43
 
     ''' <summary>
     ''' The relay test reads its table (command 72: the 4.03's 40 bytes, the 4.05 on 81 records of
@@ -71,5 +73,26 @@ Public Class Platinum40xSettingsTests
         Assert.Equal("10", ShownTable.Rows(0)(1).ToString)
         EditAndSend(0, 2, "7", TIMER_SETTINGS)
         Assert.Equal(7S, BitConverter.ToInt16(Bytes(TIMER_SETTINGS), 4))
+    End Sub
+
+    ''' <summary>
+    ''' Control > Min/Max Level keeps the table of the house's level control (table 43's Min_Max, a
+    ''' place in the 4.03-4.09's list: by day, by time, soft minimum), shows the stand-in's first
+    ''' record (31: day, cold minimum, minimum, maximum, a spare; 32: minimum, maximum, from) and
+    ''' sends an edit of its second column.
+    ''' </summary>
+    <Theory>
+    <InlineData(3, 0, "8,3,7", 31, 9)>
+    <InlineData(5, 1, "06:00,4,6", 32, 4)>
+    <InlineData(3, 2, "8,1,3,7", 31, 8)>
+    Public Sub MinMaxLevelOpensTheTableOfTheLevelControl(minor As Integer, levelControl As Byte, firstRow As String, command As Integer, editedByte As Integer)
+        Start(ControllerType.Classic_Platinum_23, {4, minor, 1})
+        SetBytes(CONTROL_MODE, {0, 0, 0, 0, 0, levelControl})
+        SetBytes(31, {0, 0, 0, 0, 0, 0, 8, 0, 1, 3, 7})
+        SetBytes(32, {0, 0, 0, 0, 4, 6, 104, 1})
+        OpenTable("CONTROL", "Min/Max Level")
+        Assert.Equal(firstRow, String.Join(",", ShownTable.Rows(0).ItemArray.Take(firstRow.Split(","c).Length)))
+        EditAndSend(0, 1, "2", command)
+        Assert.Equal(CByte(2), Bytes(command)(editedByte))
     End Sub
 End Class
