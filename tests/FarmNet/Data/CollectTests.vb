@@ -469,6 +469,46 @@ Public Class CollectTests
     End Sub
 
     ''' <summary>
+    ''' A Pro (house 2) with its Temperature and CO2 histories collected at 2 records, then at 3: the
+    ''' collect DB's TabelsIndexes row of each table takes the index read (the row found by its
+    ''' TableCommandID quoted, a text column: unquoted, Mono found no row for 83 beside 148), the second
+    ''' collect reads on from it, so the house's history file (the rows History shows) holds each record once.
+    ''' </summary>
+    <Fact>
+    Public Sub AProsHistoriesCollectedAgainHoldEachRecordOnceInTheHistoryFile()
+        Using farm As New ProgramFarm()
+            Dim house As New ControllerStandIn.Controller With {.ID = 2, .Type = DalnoMex.ControllerType.PLATINUM_PRO, .ProtocolVersion = 515}
+            ' The configuration tables empty (the cards, output and input groups, the output map).
+            Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 44}}
+            For command As Integer = 2 To 320
+                house.Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = New Byte(If(sizes.ContainsKey(command), sizes(command), 1024) - 1) {}}
+            Next
+            ' The version table: memory version 26, controller type 4, firmware 6.01.
+            house.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {&H1A, 4, 0, 1, 6, 0}}
+            ' The daily histories' property (master and table signatures, the current record index) and the
+            ' records of Temperature (83) and CO2 (148): day, index, average, minimum, maximum, 0, time.
+            Dim setRecords = Sub(count As Byte)
+                                 house.Tables(178).Bytes = {&H10, &H21, &HCF, &H50, &H22, &H22, 0, 0, count, 0, 0, 0}
+                                 For Each command As Integer In {83, 148}
+                                     house.Tables(command) = New ControllerStandIn.Table With {.Command = command, .RecordSize = 16, .Bytes = Enumerable.Range(1, count).SelectMany(Function(i) {CShort(i), CShort(i), CShort(2000 + i), CShort(1900 + i), CShort(2100 + i), 0S, 0S, 0S}.SelectMany(Function(v) BitConverter.GetBytes(v))).ToArray()}
+                                 Next
+                             End Sub
+            setRecords(2)
+            farm.StandIn.Controllers(2) = house
+            farm.Connect()
+            Collect(farm, True, "CO2")
+            setRecords(3)
+            Collect(farm, True, "CO2")
+
+            Dim history As New DataSet
+            history.ReadXml(Directory.GetFiles(Path.Combine(DalnoMex.modConsts.HistoryFolder, "StandIn")).Single(Function(f) File.ReadAllText(f).Contains("<CO2>")))
+            For Each table As String In {"Temperature", "CO2"}
+                Assert.Equal({"1", "2", "3"}, history.Tables(table).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("RecordIndex"))).ToArray())
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A 2.82's Digital Counters collected at day 2, then at day 3: the collect DB keeps the table under
     ''' its name, so each collect writes its text file (and sheet), each day once.
     ''' </summary>
