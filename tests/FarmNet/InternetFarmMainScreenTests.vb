@@ -206,17 +206,25 @@ Public Class InternetFarmMainScreenTests
     ''' House 2 of the site image is off at one start: it is rebuilt from the image (its version
     ''' unread) and the image is saved again. At the next start, house 2 back, both houses load
     ''' (the saved image gave house 2's attributes without its ID, and the next start's LoadImage threw).
+    ''' A Pro (type 20) is in the image by its refined type (1104), which the rebuild refused with a
+    ''' box ("not supported"): the Pro took no column at the start it was off.
     ''' </summary>
-    <Fact>
-    Public Sub AHouseOffAtOneStartLoadsAtTheNextStart()
+    <Theory>
+    <InlineData(23, "PlatinumPlus,3,23,1")>
+    <InlineData(20, "PLATINUM_PLUS_PRO_PRECISION,6,1,0")>
+    Public Sub AHouseOffAtOneStartLoadsAtTheNextStart(house2Type As Integer, house2Image As String)
         Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
         farmList.Element("DirectInternetList").SetElementValue("NumberOfControllersInSite", "2")
         farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImage", "1,2")
-        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImageAttribute", "[PlatinumPlus,3,23,1];[PlatinumPlus,3,23,1]")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImageAttribute", "[PlatinumPlus,3,23,1];[" & house2Image & "]")
         farmList.Save(modConsts.DBFolder & "FarmList.DB")
-        Dim house2 As New ControllerStandIn.Controller With {.ID = 2, .Type = 23, .ProtocolVersion = 515, .SubType = 4}
+        Dim house2 As New ControllerStandIn.Controller With {.ID = 2, .Type = house2Type, .ProtocolVersion = 515, .SubType = 4}
         For Each table As ControllerStandIn.Table In m_objStandIn.Controllers(1).Tables.Values
             house2.Tables(table.Command) = New ControllerStandIn.Table With {.Command = table.Command, .Bytes = CType(table.Bytes.Clone(), Byte())}
+        Next
+        ' The Pro's version table (memory version 26, controller type 4, firmware 6.01), its other tables 1024 bytes.
+        For intCommand As Integer = 1 To If(house2Type = 20, 320, 0)
+            house2.Tables(intCommand) = New ControllerStandIn.Table With {.Command = intCommand, .Bytes = If(intCommand = 1, New Byte() {&H1A, 4, 0, 1, 6, 0}, New Byte(1023) {})}
         Next
         ' The notice that not every house has the configured language is answered.
         Dim closer As New Timer With {.Interval = 500}
@@ -228,6 +236,7 @@ Public Class InternetFarmMainScreenTests
         closer.Start()
         Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
         Dim names As New List(Of String)
+        Dim columns As New List(Of String)
         For Each houseOn As Boolean In {False, True}
             If houseOn Then m_objStandIn.Controllers(2) = house2
             Using frm As Form = CType(Activator.CreateInstance(typeMainForm), Form)
@@ -238,7 +247,10 @@ Public Class InternetFarmMainScreenTests
                 Dim grid As DataGridView = CType(typeMainForm.GetProperty("grdMainShow", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), DataGridView)
                 WaitFor(Function() grid.Rows.Cast(Of DataGridViewRow)().FirstOrDefault(Function(r) r.Cells.Count > 1 AndAlso CStr(r.Cells(0).Value & "") = "Growth Day" AndAlso CStr(r.Cells(1).Value & "") <> ""), 240)
                 Dim tabs As TabControl = CType(typeMainForm.GetProperty("HousesSettingTablesTabs", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), TabControl)
+                ' A Pro's tab comes with the main timer's next pass.
+                WaitFor(Function() If(tabs.TabPages.Count > If(houseOn, 1, 0), tabs, Nothing), 30)
                 names.Add(String.Join(",", tabs.TabPages.Cast(Of TabPage)().Select(Function(t) t.Name)))
+                columns.Add(String.Join(",", grid.Columns.Cast(Of DataGridViewColumn)().Skip(1).Select(Function(c) c.ToolTipText)))
                 Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
                 site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
                 If FarmNet.modGlobals.ApplicationTimersClassObj IsNot Nothing Then FarmNet.modGlobals.ApplicationTimersClassObj.StopAllTimers()
@@ -248,6 +260,8 @@ Public Class InternetFarmMainScreenTests
         closer.Stop()
         ' House 1 alone with house 2 off, both once it is back.
         Assert.Equal({"1", "1,2"}, names)
+        ' House 2 has its column at both starts: rebuilt from the image, then loaded.
+        Assert.Equal({"1 (1),2 (2)", "1 (1),2 (2)"}, columns)
     End Sub
 
     <Fact>
