@@ -222,10 +222,7 @@ Public Class InternetFarmMainScreenTests
         For Each table As ControllerStandIn.Table In m_objStandIn.Controllers(1).Tables.Values
             house2.Tables(table.Command) = New ControllerStandIn.Table With {.Command = table.Command, .Bytes = CType(table.Bytes.Clone(), Byte())}
         Next
-        ' The Pro's version table (memory version 26, controller type 4, firmware 6.01), its other tables 1024 bytes.
-        For intCommand As Integer = 1 To If(house2Type = 20, 320, 0)
-            house2.Tables(intCommand) = New ControllerStandIn.Table With {.Command = intCommand, .Bytes = If(intCommand = 1, New Byte() {&H1A, 4, 0, 1, 6, 0}, New Byte(1023) {})}
-        Next
+        If house2Type = 20 Then house2 = ProgramFarm.ProHouse(2)
         ' The notice that not every house has the configured language is answered.
         Dim closer As New Timer With {.Interval = 500}
         AddHandler closer.Tick, Sub()

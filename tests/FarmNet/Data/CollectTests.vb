@@ -477,14 +477,7 @@ Public Class CollectTests
     <Fact>
     Public Sub AProsHistoriesCollectedAgainHoldEachRecordOnceInTheHistoryFile()
         Using farm As New ProgramFarm()
-            Dim house As New ControllerStandIn.Controller With {.ID = 2, .Type = DalnoMex.ControllerType.PLATINUM_PRO, .ProtocolVersion = 515}
-            ' The configuration tables empty (the cards, output and input groups, the output map).
-            Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 44}}
-            For command As Integer = 2 To 320
-                house.Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = New Byte(If(sizes.ContainsKey(command), sizes(command), 1024) - 1) {}}
-            Next
-            ' The version table: memory version 26, controller type 4, firmware 6.01.
-            house.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {&H1A, 4, 0, 1, 6, 0}}
+            Dim house As ControllerStandIn.Controller = ProgramFarm.ProHouse(2)
             ' The daily histories' property (master and table signatures, the current record index) and the
             ' records of Temperature (83) and CO2 (148): day, index, average, minimum, maximum, 0, time.
             Dim setRecords = Sub(count As Byte)

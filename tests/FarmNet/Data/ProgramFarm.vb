@@ -26,6 +26,21 @@ Public Class ProgramFarm
         End Get
     End Property
 
+    ''' <summary>
+    ''' A Platinum Pro house for the farm's stand-in: its version table (memory version 26, controller
+    ''' type 4, firmware 6.01), its configuration tables empty (the cards, output and input groups, the
+    ''' output map), its other tables up to 320 of 1024 bytes.
+    ''' </summary>
+    Public Shared Function ProHouse(id As Integer) As ControllerStandIn.Controller
+        Dim house As New ControllerStandIn.Controller With {.ID = id, .Type = DalnoMex.ControllerType.PLATINUM_PRO, .ProtocolVersion = 515}
+        Dim sizes As New Dictionary(Of Integer, Integer) From {{4, 12}, {14, 22}, {33, 10}, {35, 5}, {28, 44}}
+        For command As Integer = 2 To 320
+            house.Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = New Byte(If(sizes.ContainsKey(command), sizes(command), 1024) - 1) {}}
+        Next
+        house.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {&H1A, 4, 0, 1, 6, 0}}
+        Return house
+    End Function
+
     Public Sub New(ParamArray extraTables As Integer())
         modConsts.LanguageFolder = Folder & "LanguageFiles\"
         modConsts.SettingFolder = Folder & "Setting\"
