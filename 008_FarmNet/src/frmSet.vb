@@ -85,6 +85,8 @@ Public Class frmSet
             datagrid2.ColumnHeadersVisible = DownGridProperties.ShowColumnsHeaders
             datagrid2.ReadOnly = DownGridProperties.IsReadOnly Or m_boolTablesAreReadOnly
             datagrid2.Visible = True
+            ' The table's cell definitions (its read-only labels), as the main window applies them.
+            Call New clsGridDesiner().ConfigureGridCell(datagrid2, DownGridProperties)
         End If
         LocateLowerControls()
     End Sub
