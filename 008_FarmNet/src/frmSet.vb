@@ -85,7 +85,8 @@ Public Class frmSet
             datagrid2.ColumnHeadersVisible = DownGridProperties.ShowColumnsHeaders
             datagrid2.ReadOnly = DownGridProperties.IsReadOnly Or m_boolTablesAreReadOnly
             datagrid2.Visible = True
-            ' The table's cell definitions (its read-only labels), as the main window applies them.
+            ' The table's cell definitions (its read-only labels), as the main window applies them; after Visible,
+            ' as Mono binds the rows anew when the grid is shown and they would be lost.
             Call New clsGridDesiner().ConfigureGridCell(datagrid2, DownGridProperties)
         End If
         LocateLowerControls()
