@@ -404,6 +404,8 @@ Partial Friend Class mfrmMain
                 m_boolValueHasChanged = False
                 Utilities.WriteLoggerFile("mfrmMain", "HousesSettingTablesTabs.Selected", 0, 0, "Hide Panels", 0, True, False, "", False, False)
                 ClearSettingTablesTabPage()
+                ' The new house shows no table, so no Set, until one is read (StartReadTableProcess).
+                btnSet.Enabled = False
 
                 m_objDataOfSelectedContoller = mySite.m_objHouseInFocus.Value.ControllerInfo
                 ' If the new controller has the same node structure as the one just left, the
@@ -432,6 +434,7 @@ Partial Friend Class mfrmMain
             m_boolValueHasChanged = False
             Utilities.WriteLoggerFile("mfrmMain", "HousesSettingTablesTabs.Selected", 0, 0, "Hide Panels", 0, True, False, "", False, False)
             ClearSettingTablesTabPage()
+            btnSet.Enabled = False
             ' Reset so the deferred switch runs only once.
             m_intChangedTab = -1
 

@@ -101,6 +101,25 @@ Public Class MainWindowScreensTests
             Assert.True(setForm.IsDisposed)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Set on house 1's Temperature Curve, then the tab of house 2, a Pro (another menu, so no table
+    ''' is asked again): the tab shows no table and Set is off (left on, it threw in Set_Refernce).
+    ''' </summary>
+    <Fact>
+    Public Sub AnotherFamilysHouseTabTurnsSetOff()
+        Using farm As New ProgramFarm(29, 101)
+            farm.StandIn.Controllers(2) = ProgramFarm.ProHouse(2)
+            farm.Connect()
+            farm.ToolButton("btnSetting").PerformClick()
+            Dim menu As TreeView = CType(farm.MainForm.GetType().GetField("m_treeViewCtrlSubMenuItems", ProgramWindow.FLAGS).GetValue(farm.MainForm), TreeView)
+            menu.SelectedNode = menu.Nodes.Find("Temperature Curve", True)(0)
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(farm.ToolButton("btnSet").Enabled, "", Nothing), 30))
+            CType(farm.MainForm.Controls.Find("HousesSettingTablesTabs", True)(0), TabControl).SelectedIndex = 1
+            Assert.Equal(2, farm.Site.m_objHouseInFocus.Value.ControlNumber)
+            Assert.False(farm.ToolButton("btnSet").Enabled)
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
