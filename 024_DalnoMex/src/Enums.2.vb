@@ -1697,6 +1697,9 @@ Public Enum DataDirection
     DATA_TO_PC
     Transfer
     REAL_BYTERON_VALUE
+    ' The Pro's Analog Output fills its send buffer by this name (clsAnalogOutput.CopyDataForTransmit);
+    ' it and FromControllerToObject stand where Mono still names 0 and 1 as before.
+    fromBufferToData = DATA_TO_CONTROLLER
     BUFFER_TO_VARIABLE = DATA_TO_PC
     BufferToStruct = DATA_TO_PC
     BufferToStructure = DATA_TO_PC
@@ -1721,7 +1724,6 @@ Public Enum DataDirection
     FROM_PC_TO_VARIABLE = DATA_TO_PC
     FROM_RAW_DATA_TO_TABLE = DATA_TO_PC
     FromArrayToMem = DATA_TO_PC
-    fromBufferToData = DATA_TO_PC
     FromBufferToStruct = DATA_TO_PC
     FromBufferToTable = DATA_TO_PC
     FromBufferToVariable = DATA_TO_PC
@@ -1738,7 +1740,6 @@ Public Enum DataDirection
     FromCardToPC = DATA_TO_CONTROLLER
     FromController = DATA_TO_PC
     FromControllerToGrid = DATA_TO_PC
-    FromControllerToObject = DATA_TO_PC
     FromControllerToPC = DATA_TO_PC
     FromControllerToScreen = DATA_TO_PC
     FromConvBufferToInternalVar = DATA_TO_PC
@@ -1789,6 +1790,7 @@ Public Enum DataDirection
     ToObject = DATA_TO_PC
     ToServer = DATA_TO_PC
     ToStruct = DATA_TO_PC
+    FromControllerToObject = DATA_TO_PC
     ToTable = DATA_TO_PC
     ToView = DATA_TO_PC
     TransferFromRotem = DATA_TO_PC

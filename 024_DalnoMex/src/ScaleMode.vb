@@ -10,16 +10,12 @@ Public Enum ScaleMode As Byte
     adults
     AFC_Scale
     BirdScales
-    BOTH
-    EightScalesMixed
+    EightScalesMixed = 9
     EightScalesSexed
     FeedScales
-    FEMALE_SERIES
-    FemaleMixed
-    FourScalesSexed
+    FourScalesSexed = 14
     Kgs
-    MaleMixed
-    OneScaleSexed
+    OneScaleSexed = 17
     QualityControl
     Scale2FemaleMale
     Scale_Count_Mode
@@ -29,14 +25,21 @@ Public Enum ScaleMode As Byte
     ScaleFemale = FEMALE
     TOTAL_FEMALE = FEMALE
     MALE_ONLY = MALE
-    ScaleMale = MALE
     TOTAL_MALE = MALE
-    FemaleMale = SEXED
     SEPERATE = SEXED
     [single] = MIXED
     ScaleAll = MIXED
+    ' The Pro's Bird Curve (both weight columns in the sexed and the mixed mode, which its code
+    ' treats alike) and Bird Scale Setting (a female's or a male's range rows alone). With
+    ' TOTAL_MF, ScaleMale and FemaleMale where they stand, Mono names 0-4 as before.
+    BOTH = SEXED
+    FEMALE_SERIES = MIXED
     TOTAL_MF = MIXED
+    FemaleMixed = FEMALE
+    MaleMixed = MALE
     NotInitialized = UN_KNOWN
     ScaleNone = UN_KNOWN
     None = UN_KNOWN
+    ScaleMale = MALE
+    FemaleMale = SEXED
 End Enum
