@@ -64,8 +64,8 @@ Public Class Sys_FeedInventory
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
 
         MyBase.CopyData(data_direction)
-        ' FeedQuantityUpdate returns at once on READ_DATA, so only the active silo is loaded here.
-        m_objFeedQuantityUpdate.CopyData(DalnoMex.DataDirection.READ_DATA)
+        ' FeedQuantityUpdate packs the quantities on a send and returns at once on a read.
+        m_objFeedQuantityUpdate.CopyData(data_direction)
 
     End Sub
 
