@@ -133,7 +133,9 @@ Public Class ProgramFarm
 
     Public Function Houses() As List(Of FarmNet.cController)
         If Site Is Nothing Then Return New List(Of FarmNet.cController)
-        Return CType(Site.GetType().GetField("controllers_list").GetValue(Site), LinkedList(Of FarmNet.cController)).ToList()
+        ' The search adds to controllers_list on its own thread with no lock; the site's own copy walks
+        ' the nodes (First, Next), which an add never breaks, where ToList's CopyTo outran a grown list.
+        Return Site.SiteControllersList
     End Function
 
     Public Function ToolButton(name As String) As ToolStripItem
