@@ -146,8 +146,10 @@ Public Class Sys_WaterAndFeed
 
         End If
 
-        MyBase.UpdateHelpArray(dg_table)
+        ' UpdateDownGrid's water grid takes help_array too; the rows above take it back after it, as
+        ' ValueValidation puts a refused value back from it.
         UpdateDownGrid(False)
+        MyBase.UpdateHelpArray(dg_table)
     End Sub
 
 
@@ -190,6 +192,9 @@ Public Class Sys_WaterAndFeed
         Dim DataGridValue As Object
         Dim MinimumValue As Object = 0
         Dim MaximumValue As Object = 0
+        ' The Set window's lower grid (the feed days, two rows) comes here too; its Feed row is
+        ' taken by ValidateDownGrid, and only the table's own grid holds the rows below.
+        If dg_table.GetDataTable.Rows.Count <> m_intTableTotalRows Then Exit Sub
         If m_enumProductionType = PP_ProductionType.PP_Live_Production Then
             If row_num = 3 Then
                 ValidateFeedDayCycleSelect(row_num, col_num, dg_table)
@@ -280,6 +285,7 @@ Public Class Sys_WaterAndFeed
 
 
         UpdateDownGrid(True)
+        MyBase.UpdateHelpArray(dg_table)
 
     End Sub
 End Class
