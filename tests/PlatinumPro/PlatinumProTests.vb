@@ -32,6 +32,7 @@ Public Class PlatinumProTests
                     <Table Command="139" Size="80"/>
                     <Table Command="28" Size="44"/>
                     <Table Command="312" Size="9"/>
+                    <Table Command="58" Size="14"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -76,11 +77,55 @@ Public Class PlatinumProTests
         Assert.Empty(missing)
     End Sub
 
+    ''' <summary>
+    ''' Scale / Bird Curve (memory version 26) and Bird Scale Setting (the class the factory makes up
+    ''' to memory version 23) in each of the first commit's scale modes (PP_Sexed_Mixed0-3: Sexed,
+    ''' Mixed, Female, Male): the curve has both weight columns in the first two and one in the
+    ''' others; the setting shows the mode's ranges as the controller holds them.
+    ''' </summary>
+    <Theory>
+    <InlineData(0, 3, 2, "11")>
+    <InlineData(1, 3, 6, "13")>
+    <InlineData(2, 2, 2, "13")>
+    <InlineData(3, 2, 2, "15")>
+    Public Sub BirdCurveAndBirdScaleSettingShowEachScaleMode(mode As Byte, curveColumns As Integer, rangeRow As Integer, range As String)
+        Dim curve As cTable = New PlatinumPro.PlatinumProTableFactory(ControllerType.PLATINUM_PLUS_PRO_PRECISION, 26, Nothing).CreateTable("Scale", "Bird Curve")
+        Dim prefs As TablesPreferencesInitiator = Preferences(44, 780, 1)
+        prefs.ScaleMode = CType(mode, ScaleMode)
+        curve.InitializeTable(prefs, New List(Of Object) From {New PlatinumPro.ReferenceWeight(26), New PlatinumPro.GlobalSetting, New PlatinumPro.Time, New PlatinumPro.Sys_BirdCurveNew})
+        curve.SetRowsAndColsNum()
+        Dim dg_curve As New datagridTable()
+        dg_curve.Initialize(New DataTable())
+        curve.AddRowsAndColumnsToDatatable(dg_curve)
+        Assert.Equal(curveColumns, dg_curve.GetDataTable.Columns.Count)
+        Assert.True(curve.PrepareGridForDisplay(ShowGrid(dg_curve)))
+
+        ' The ranges 11 to 16: sexed high and low, mixed female high and low, mixed male high and low.
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(58).Bytes = {0, 0, 0, 11, 12, 13, 14, 15, 16, 0, 0, 0, 0, 0}
+        prefs = Preferences(58, 14, 2)
+        prefs.ScaleMode = CType(mode, ScaleMode)
+        prefs.MemoryVersion = 23S
+        prefs.platinumtype = ControllerType.PLATINUM_PLUS_PRO_PRECISION
+        Dim weights As New PlatinumPro.ReferenceWeight(23)
+        weights.InitializeTable(prefs)
+        Dim setting As cTable = New PlatinumPro.PlatinumProTableFactory(ControllerType.PLATINUM_PLUS_PRO_PRECISION, 23, Nothing).CreateTable("Scale", "Bird Scale Setting")
+        setting.InitializeTable(prefs, New List(Of Object) From {weights})
+        Assert.True(setting.ReadData(CONTROLLER_ID, 0US))
+        setting.CopyData(DataDirection.FromBufferToTable)
+        setting.SetRowsAndColsNum()
+        Dim dg_setting As New datagridTable()
+        dg_setting.Initialize(New DataTable())
+        setting.AddRowsAndColumnsToDatatable(dg_setting)
+        setting.ConvertDataFromStructureToDataTable(dg_setting)
+        Assert.Equal("Hi Range", dg_setting(rangeRow, 0).ToString)
+        Assert.Equal(range, dg_setting(rangeRow, 1).ToString)
+    End Sub
+
     Private Function Preferences(command As Integer, size As Integer, version As Integer) As TablesPreferencesInitiator
         Dim prefs As New TablesPreferencesInitiator(m_objCommunication.MessageAssembly)
         prefs.EventManager = m_objEventManager
         Dim words As New LanguageCollection(Lang.ENGLISH)
-        For Each pair As String() In {New String() {"PP_Stop", "Stop"}, New String() {"PP_Auto", "Auto"}, New String() {"PP_Manual", "Manual"}}
+        For Each pair As String() In {New String() {"PP_Stop", "Stop"}, New String() {"PP_Auto", "Auto"}, New String() {"PP_Manual", "Manual"}, New String() {"BirdScaleSetting_HiRangeForSexed", "Hi Range"}, New String() {"BirdScaleSetting_HiRangeForMixed", "Hi Range"}}
             Dim word As New ControllerLanguage(Lang.ENGLISH)
             word.KeyLanguagesStr.AddRange({pair(0), pair(1), ""})
             words.Add(word, pair(0))
