@@ -571,6 +571,39 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Installation / Analog Output with light dimmers 1-4 on the analog output card's channels 1-4
+    ''' (the map's volts): an edited maximum goes out in its channel's record of table 64 (device ID,
+    ''' channel from 0, minimum and maximum volt), the other records as they were (the send filled
+    ''' nothing: zeros).
+    ''' </summary>
+    <Fact>
+    Public Sub AnAnalogOutputEditIsSentAndTheOtherChannelsKeepTheirBytes()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        tables(4).Bytes = {0, &H50, &HA1, &H58, 2, 0, 0, 0, &H20, &H50, &HA1, &H58}
+        tables(14).Bytes(22) = 1
+        Dim map As New List(Of Byte)(tables(28).Bytes)
+        Dim records As New List(Of Byte)
+        For channel As Short = 1 To 4
+            Dim dimmer As Byte() = BitConverter.GetBytes(LIGHT_DIMMER Or ((channel - 1) << 8) Or (CInt(DeviceIOType.AnalogOutput) << 24))
+            Dim volts As Byte() = BitConverter.GetBytes(channel * 0.5F).Concat(BitConverter.GetBytes(10 - channel * 0.5F)).ToArray()
+            map.AddRange(dimmer.Concat({CByte(channel), 0, 2, 0, 3, 0, 0, 0, 0, CByte(CARD_KIND.ANALOG_OUT_CARD)}).Concat(volts))
+            records.AddRange(dimmer.Concat(BitConverter.GetBytes(CShort(channel - 1))).Concat(volts))
+        Next
+        tables(28).Bytes = map.ToArray()
+        tables(64).Bytes = records.ToArray()
+        Assert.True(m_objControl.GetControllerSignature(True), Errors())
+        Assert.True(m_objControl.LoadControllerHardwareMap(), Errors())
+        Assert.True(m_objControl.LoadIOMap(), Errors())
+        Dim table As DataTable = OpenedTable("Analog Output")
+        Assert.Equal("9.0", table.Rows(1)(4).ToString)
+        table.Rows(1)(4) = "8.5"
+        m_objProgram.SendTable(m_objControl)
+        Dim expected As Byte() = records.ToArray()
+        BitConverter.GetBytes(8.5F).CopyTo(expected, 24)
+        Assert.Equal(expected, m_objProgram.StoredBytes(64))
+    End Sub
+
+    ''' <summary>
     ''' Texts that read as their key: the Device menu's Light For No Feed Days (the item's key in
     ''' English), the Temperature And Humidity hot key's rows, System Parameters' and Hardware
     ''' Checklist's; the Natural hot key's labels stand in its cells, with no column headers
