@@ -8,7 +8,7 @@ Public Class ScaleCalibration
     Inherits cPlatinumProTable
 
     Private m_structScaleCalibrationData As structScaleCalibration
-    Private m_listStructScaleCalibrationData As List(Of structScaleCalibration)
+    Private m_listStructScaleCalibrationData As New List(Of structScaleCalibration)
 
     ''' <summary>
     ''' Fields are listed in the order each record is read from the receive buffer.
@@ -23,6 +23,12 @@ Public Class ScaleCalibration
     Private TotalChannel As Int16
     Private PRO_Controllers As Boolean
     Private AddOffset As Boolean
+
+    Sub New()
+        ' The 2.23's Scale Calibration command, as the Pro's Scale Test (90) and Scale Layout (56) are the 2.23's.
+        m_intTableCommandID = 17
+        m_intRecordSize = Utilities.SizeOf(m_structScaleCalibrationData)
+    End Sub
 
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As System.Collections.Generic.List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)

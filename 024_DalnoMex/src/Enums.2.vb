@@ -1558,14 +1558,17 @@ Public Enum CARD_KIND As Byte
     AnalogSensor = ANALOG_IN_CARD
     DC03_AnalogInput_Card_ID = ANALOG_IN_CARD
     CARD_DI = DIGITAL_IN_CARD
-    DIGITAL_INPUT = DIGITAL_IN_CARD
+    ' The Pro's Scale Calibration counts its channels by this name, on the scale card's sub types
+    ' (1, 104, 105) as Scale Test and the device tables count them; with ANALOG_OUT after AO08,
+    ' Mono names every kind as before.
+    DIGITAL_INPUT = SCALE_CARD
     DIGITAL_SENSOR_CARD = DIGITAL_IN_CARD
     DIGITAL_INPUT_CONTROL_BOARD = DIGITAL_IN_CARD
-    ANALOG_OUT = ANALOG_OUT_CARD
     ANALOG_OUTPUT_CARD = ANALOG_OUT_CARD
     ANALOG_OUTPUT_CONTROL_BOARD = ANALOG_OUT_CARD
     AnalogOutputModule = ANALOG_OUT_CARD
     AO08 = ANALOG_OUT_CARD
+    ANALOG_OUT = ANALOG_OUT_CARD
     SCALE = SCALE_CARD
     SCALES = SCALE_CARD
     SCL = SCALE_CARD

@@ -604,6 +604,22 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Scale / Scale Calibration on a house with a scale card of six channels (sub type 1): a row a
+    ''' channel with its record (table 17: device ID, offset, factor, channel from 0). Its record
+    ''' list was never made (NullReferenceException), and it counted a digital input card's channels.
+    ''' </summary>
+    <Fact>
+    Public Sub ScaleCalibrationShowsTheControllersRecords()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        tables(14).Bytes = tables(14).Bytes.Concat(New Byte() {1, 0, 0, 0, CARD_KIND.SCALE_CARD, 0, 0, 3, 6, 1, 0}).ToArray()
+        ConnectTheWaterFeedAndLightDevices()
+        tables(17).Bytes = Enumerable.Range(0, 6).SelectMany(Function(i) BitConverter.GetBytes(0).Concat(BitConverter.GetBytes(CShort(100 + i))).Concat(BitConverter.GetBytes(1.5F + i)).Concat({CByte(i)})).ToArray()
+        Dim table As DataTable = OpenedTable("Scale Calibration", "SCALE")
+        Assert.Equal(6, table.Rows.Count)
+        Assert.Equal("6,6.500,105", String.Join(",", table.Rows(5)(0), table.Rows(5)(2), table.Rows(5)(3)))
+    End Sub
+
+    ''' <summary>
     ''' Texts that read as their key: the Device menu's Light For No Feed Days (the item's key in
     ''' English), the Temperature And Humidity hot key's rows, System Parameters' and Hardware
     ''' Checklist's; the Natural hot key's labels stand in its cells, with no column headers
