@@ -40,7 +40,7 @@ Partial Public Class Sys_WaterAndFeed
         Get
             ' In daily mode the last properties object is returned without being refreshed from
             ' the down grid.
-            If m_enumCycleDays <> CycleDays.Daily Then
+            If m_enumCycleMode <> FeedCycleModes.DAILY Then
                 m_objDownGridProperties.TotalColumns = m_objDtForDownGrid.Columns.Count
                 m_objDownGridProperties.TotalRows = m_objDtForDownGrid.Rows.Count
                 m_objDownGridProperties.Data = m_objDtForDownGrid
