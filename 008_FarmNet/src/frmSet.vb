@@ -76,6 +76,9 @@ Public Class frmSet
     ''' Shows the lower grid of the table under the main grid (a copy of its data).
     ''' </summary>
     Public Sub ConfigureDownGrid(ByVal DownGridProperties As GridProperties)
+        ' Scrolled back to the first column (under Mono only the current cell moves it): Mono keeps the first
+        ' shown column when the columns go, and fewer columns (a shorter feed cycle) failed to bind and paint.
+        If datagrid2.RowCount > 0 Then datagrid2.CurrentCell = datagrid2(0, 0)
         datagrid2.DataSource = Nothing
         datagrid2.Columns.Clear()
         If DownGridProperties.Data Is Nothing Then
