@@ -133,11 +133,6 @@ Public Class Sys_StaticPressure : Inherits cPlatinumTable
 			dg_display.CellPresentation(1, 1) = New DataGridViewComboBoxCell()
 			dg_display.CellPresentation(2, 1) = New DataGridViewComboBoxCell()
 			dg_display.CellPresentation(3, 1) = New DataGridViewComboBoxCell()
-			' The second pressure fan combo exists only in Standard mode. Minimum mode uses row 10
-			' for a numeric value.
-			If Table_Version = 5 And m_enumVentMode = VentMode.Standard Then
-				dg_display.CellPresentation(10, 1) = New DataGridViewComboBoxCell()
-			End If
 			
 			' Items are listed in the order of the number suffix used when filling the grid, so
 			' item 0 is the text shown for a stored 0.
@@ -164,6 +159,7 @@ Public Class Sys_StaticPressure : Inherits cPlatinumTable
 				' entries in the same order as the numbering decoded by Get2ndPressureString. Keep
 				' the two in step.
 				If Table_version = 5 Then
+					dg_display.CellPresentation(10, 1) = New DataGridViewComboBoxCell()
 					dg_display.ComboCellList(10, 1) = Language("Relay_layout_None")
 					For i As Integer = 1 To 20
 						dg_display.ComboCellList(10, 1) = Language("Relay_layout_TunnelFan") & i.ToString()
