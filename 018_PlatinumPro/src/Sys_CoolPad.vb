@@ -167,39 +167,41 @@ Partial Public Class Sys_CoolPad
     ''' later field. Only version 1 carries Cool_Min_Level.
     ''' </summary>
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Duration, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Min_Level, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Time, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Temp_Hyst, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Hum_Hyst, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_PadDiff, data_direction, 1)
+        Dim index As Integer = 1
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Duration, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Min_Level, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Time, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Temp_Hyst, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Hum_Hyst, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_PadDiff, data_direction, index)
     End Sub
 
     Private Sub CopyDataVer2(ByVal data_direction As DataDirection)
         ' This is a new local array, so every element starts at 0.
         Dim byte_send(3) As Byte
+        Dim index As Integer = 1
 
 
         ' Version 2 has no Cool_Min_Level on the wire. The four pad levels follow
         ' Cool_Flush_Duration instead, so CoolMinLevel is neither sent nor received for these
         ' tables.
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Duration, data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Duration, data_direction, index)
 
-        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(0), data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(1), data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(2), data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(3), data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(0), data_direction, index)
+        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(1), data_direction, index)
+        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(2), data_direction, index)
+        Utilities.ElementConverterA(conv_buf, CType(Me.m_structCoolPad, Sys_CoolPad_Struct_Ver2).Cool_Min_Level_Pad(3), data_direction, index)
 
 
         ' This is one spare byte between the pad levels and Cool_Flush_Time. On send it goes out
         ' as 0. On receive it lands in the local array and is dropped. Removing it moves
         ' Cool_Flush_Time and every later field by one byte.
-        Utilities.ElementConverterA(conv_buf, byte_send(0), data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, byte_send(0), data_direction, index)
 
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Time, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Temp_Hyst, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Hum_Hyst, data_direction, 1)
-        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_PadDiff, data_direction, 1)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Flush_Time, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Temp_Hyst, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_Hum_Hyst, data_direction, index)
+        Utilities.ElementConverterA(conv_buf, Me.m_structCoolPad.Cool_PadDiff, data_direction, index)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

@@ -45,12 +45,13 @@ Public Class Sys_EggRoomSetPoint
     ''' The copy order must match the structure field order, Dummy included.
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
-        ElementConverterA(conv_buf, m_objStruct.LowTemperatureAlarm, data_direction, 1)
-        ElementConverterA(conv_buf, m_objStruct.HighTemperatureAlarm, data_direction, 1)
-        ElementConverterA(conv_buf, m_objStruct.LowHumidityAlarm, data_direction, 1)
-        ElementConverterA(conv_buf, m_objStruct.HighHumidityAlarm, data_direction, 1)
-        ElementConverterA(conv_buf, m_objStruct.AlarmDelay, data_direction, 1)
-        ElementConverterA(conv_buf, m_objStruct.Dummy, data_direction, 1)
+        Dim index As Integer = 1
+        ElementConverterA(conv_buf, m_objStruct.LowTemperatureAlarm, data_direction, index)
+        ElementConverterA(conv_buf, m_objStruct.HighTemperatureAlarm, data_direction, index)
+        ElementConverterA(conv_buf, m_objStruct.LowHumidityAlarm, data_direction, index)
+        ElementConverterA(conv_buf, m_objStruct.HighHumidityAlarm, data_direction, index)
+        ElementConverterA(conv_buf, m_objStruct.AlarmDelay, data_direction, index)
+        ElementConverterA(conv_buf, m_objStruct.Dummy, data_direction, index)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

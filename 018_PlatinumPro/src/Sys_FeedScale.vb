@@ -50,18 +50,18 @@ Public Class Sys_FeedScale
     ''' structure when adding a field.
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
-
-        ElementConverterA(conv_buf, SysFeedScale.MaxPortion, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.NotEmptyTime, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.Feed_Tare, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.Time, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.ValveCloseTime, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.MaxAugerTime, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.Optimize, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.StopDiff1, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.StopDiff2, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.StopDiff3, data_direction, 1)
-        ElementConverterA(conv_buf, SysFeedScale.StopDiff4, data_direction, 1)
+        Dim index As Integer = 1
+        ElementConverterA(conv_buf, SysFeedScale.MaxPortion, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.NotEmptyTime, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.Feed_Tare, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.Time, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.ValveCloseTime, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.MaxAugerTime, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.Optimize, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.StopDiff1, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.StopDiff2, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.StopDiff3, data_direction, index)
+        ElementConverterA(conv_buf, SysFeedScale.StopDiff4, data_direction, index)
 
     End Sub
 

@@ -620,6 +620,43 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Device / Cool Pad and Device / Feed Scale Program, Set (memory version 26, precision): the
+    ''' Hum Hyst (Sys_CoolPad 106, layout 1: flush duration, minimum level, flush time, temperature
+    ''' and humidity hysteresis, pad difference) and the time (Sys_FeedScale 286: maximum portion,
+    ''' not empty time, tare, time, ...) edited go out in their own bytes, the others as read, and
+    ''' the window opened again shows them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCoolPadAndFeedScaleSetWindowsSendTheEditedFieldInItsBytes()
+        FocusOnTheHouse()
+        For Each edit In {Tuple.Create("Cool Pad", 106, New Byte() {5, 2, 130, 0, 0, 0, 0, 0, 0, 0, &H40, &H40}, "1", 8, BitConverter.GetBytes(1.0F)),
+                          Tuple.Create("Feed Scale Program", 286, New Byte() {0, 0, 0, 0, 7, 0, 9, 0, 0, 0, 3, 4, 1}, "00:01", 8, BitConverter.GetBytes(1S))}
+            Dim bytes(1023) As Byte
+            edit.Item3.CopyTo(bytes, 0)
+            m_objProgram.StandIn.Controllers(ID).Tables(edit.Item2).Bytes = bytes.ToArray()
+            Dim open As Func(Of DataTable) = Function()
+                                                 OpenedTable(edit.Item1, "DEVICE")
+                                                 m_objControl.Set_Refernce(edit.Item1)
+                                                 Dim setForm As Form = Nothing
+                                                 ProgramController.WaitFor(Function()
+                                                                               setForm = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+                                                                               Return setForm IsNot Nothing AndAlso setForm.Visible AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled
+                                                                           End Function)
+                                                 Return CType(CType(setForm, Object).dt, DataTable)
+                                             End Function
+            open().Rows(0)(1) = edit.Item4
+            Dim setWindow As Form = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+            CType(setWindow.Controls.Find("cmdSend", True)(0), Button).PerformClick()
+            edit.Item6.CopyTo(bytes, edit.Item5)
+            ProgramController.WaitFor(Function() m_objProgram.StoredBytes(edit.Item2).SequenceEqual(bytes) AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+            Assert.Equal(bytes, m_objProgram.StoredBytes(edit.Item2))
+            setWindow.Close()
+            Assert.Equal(edit.Item4, open().Rows(0)(1).ToString)
+            CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form).Close()
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Texts that read as their key: the Device menu's Light For No Feed Days (the item's key in
     ''' English), the Temperature And Humidity hot key's rows, System Parameters' and Hardware
     ''' Checklist's; the Natural hot key's labels stand in its cells, with no column headers
