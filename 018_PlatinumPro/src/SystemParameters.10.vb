@@ -32,7 +32,7 @@ Partial Public Class SystemParameters
                 Case 1
                     dg_table.AddRow()
                     .value(row_num, 0) = Language("Sys_CoolPad_Struct.Cool_Temp_Hyst")
-                    .value(row_num, 1) = DiffToView(m_objSys_CoolPad.CoolHumHyst)
+                    .value(row_num, 1) = DiffToView(m_objSys_CoolPad.CoolTempHyst)
                     ' Column 2 keeps the field's key, which does not change with the translated
                     ' label in column 0.
                     .value(row_num, 2) = "Sys_CoolPad_Struct.Cool_Temp_Hyst"

@@ -954,6 +954,22 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' System Parameters shows the cool pad set point (106, layout 1: flush duration, minimum level,
+    ''' flush time, temperature and humidity hysteresis, pad difference) in its rows: the temperature
+    ''' hysteresis row its own value, not the humidity's (which a send then wrote into it).
+    ''' </summary>
+    <Fact>
+    Public Sub SystemParametersShowsTheCoolPadsTemperatureHysteresis()
+        Dim bytes(1023) As Byte
+        BitConverter.GetBytes(0.5F).CopyTo(bytes, 4)
+        BitConverter.GetBytes(3.0F).CopyTo(bytes, 8)
+        m_objProgram.StandIn.Controllers(ID).Tables(106).Bytes = bytes
+        Dim table As DataTable = OpenedTable("System Parameters", "CONTROL")
+        Dim row As Func(Of String, String) = Function(key) table.Rows.Cast(Of DataRow)().First(Function(r) r(2).ToString = key)(1).ToString
+        Assert.Equal({"0.5", "3"}, {row("Sys_CoolPad_Struct.Cool_Temp_Hyst"), row("Sys_CoolPad_Struct.Cool_Hum_Hyst")})
+    End Sub
+
+    ''' <summary>
     ''' A house whose water on demand set point names no valve (-1) shows and sends System
     ''' Parameters; the flush pressure and valve, not edited, go back as read.
     ''' </summary>
