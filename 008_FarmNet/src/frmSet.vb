@@ -195,6 +195,14 @@ Public Class frmSet
         Call CheckForRequestForGridEvent(DataGridViewEvents.CellEnter, e)
     End Sub
 
+    ''' <summary>
+    ''' The set table reads its rows back by their place (UpdateStruct), so its columns don't sort on a header
+    ''' click, as clsGridDesiner keeps the main window's (a sort rebound the rows and lost their combo cells).
+    ''' </summary>
+    Private Sub datagrid_ColumnAdded(ByVal sender As Object, ByVal e As DataGridViewColumnEventArgs) Handles datagrid.ColumnAdded, datagrid2.ColumnAdded, datagrid3.ColumnAdded
+        e.Column.SortMode = DataGridViewColumnSortMode.NotSortable
+    End Sub
+
     Private Sub datagrid_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles datagrid.DataError, datagrid2.DataError, datagrid3.DataError
         Utilities.WriteErrorToFile("frmSet", "datagrid_DataError", 0, 0, "e.ColumnIndex=" & e.ColumnIndex & vbTab & "e.RowIndex=" & e.RowIndex & vbTab & e.ToString, 0, False, "", False)
     End Sub
