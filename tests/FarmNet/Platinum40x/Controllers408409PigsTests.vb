@@ -179,6 +179,17 @@ Public MustInherit Class PlatinumHouseRun
         Return frmMain
     End Function
 
+    ''' <summary>The Set button on the table open (Set_Refernce), until the Set window shows the table read.</summary>
+    Protected Function OpenTheSetWindow(table As String) As Form
+        Control.Set_Refernce(table)
+        Dim setForm As Form = Nothing
+        Assert.True(RunUntil(Function()
+                                 setForm = CType(GetType(FarmNet.modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+                                 Return setForm IsNot Nothing AndAlso setForm.Visible AndAlso Not FarmNet.modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled
+                             End Function), "the set window is shown")
+        Return setForm
+    End Function
+
     ''' <summary>
     ''' A cell edited in the grid, checked, then the table's Send button, until the main form's
     ''' timer has ended the send (the menu is enabled again only then).
