@@ -333,19 +333,22 @@ Partial Public Class cControl_PlatinumPro
 
             If CheckTableObjName(TableObj, "GlobalSetting") Then
 
+                m_objUpdateVariablesList.Clear()
                 TableObj.UpdateVariables(m_objUpdateVariablesList)
 
-                ' Item 0 feeds both the global configuration and ScaleMode. A value outside 0 to
-                ' 255 makes the Byte conversion throw, and the exception is logged below.
+                ' Item 0, the scale mode GlobalSetting adds, feeds the global configuration,
+                ' ScaleMode and the tables' preferences, by which Bird Scale Setting lays out.
                 m_objConfigurator.UpdateConfiguration(ConfigurationType.Global_configuration, m_objUpdateVariablesList(0))
 
                 m_objProgramConfigData.ScaleMode = CType(m_objUpdateVariablesList(0), Byte)
+                m_objTablesConfigurator.ScaleMode = m_objProgramConfigData.ScaleMode
 
                 Exit Sub
             End If
 
             If CheckTableObjName(TableObj, "FanAirCapacity") Then
 
+                m_objUpdateVariablesList.Clear()
                 TableObj.UpdateVariables(m_objUpdateVariablesList)
 
                 m_objConfigurator.UpdateConfiguration(ConfigurationType.Global_configuration, m_objUpdateVariablesList(0))

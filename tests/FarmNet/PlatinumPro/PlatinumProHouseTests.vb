@@ -894,6 +894,28 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Scale / General Settings read (Sexed), Installation / Setup, General Settings sent as Female
+    ''' and read again: the controller's scale mode (the one its tables lay out by) is the one last
+    ''' read, nothing is logged by UpdateVariables, and Installation / Fans Air Capacity then keeps
+    ''' its fans as the house's global configuration.
+    ''' </summary>
+    <Fact>
+    Public Sub TheScaleModeIsTheOneGeneralSettingsLastRead()
+        OpenedTable("General Settings", "SCALE")
+        OpenedTable("Setup")
+        Dim table As DataTable = OpenedTable("General Settings", "SCALE")
+        Assert.Equal("Sexed", table.Rows(0)(1).ToString)
+        table.Rows(0)(1) = "Female"
+        m_objProgram.SendTable(m_objControl)
+        Assert.Equal(CByte(ScaleMode.FEMALE), m_objProgram.StoredBytes(58)(0))
+        OpenedTable("General Settings", "SCALE")
+        Assert.Equal(ScaleMode.FEMALE, m_objControl.ScaleMode)
+        OpenedTable("Fans Air Capacity")
+        Assert.IsType(Of List(Of ControllerFanAirCapacityData))(CType(m_objControl.TablesPreferencesInitiatorObj.Configurator, ControllerConfiguration.clsControllerConfiguratorManager).GetConfiguration(ConfigurationType.Global_configuration))
+        Assert.DoesNotContain("UpdateVariables", Errors())
+    End Sub
+
+    ''' <summary>
     ''' Device / Levels Of Ventilation (153: 12 bytes, then a level's diff, on, off and its fan's
     ''' ID, mode and speed) with Exhaust Fan 1 (group 9) on relay 2 and its air capacity: a click in
     ''' level 4's fan cell shows the fan's next mode, Continues, with its capacity and chill range,
