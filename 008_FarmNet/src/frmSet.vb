@@ -41,7 +41,7 @@ Public Class frmSet
     End Property
 
     ''' <summary>
-    ''' Sizes the grid to its columns and rows (the special columns' texts widen their columns),
+    ''' Sizes the grid to its columns and rows (the special columns' texts and the list cells' items widen their columns),
     ''' places the lower grid and the Send button under it and fits the window around them.
     ''' </summary>
     Public Sub BuildFormLayout(ByVal SpecialColumnsText As SortedList(Of Integer, String))
@@ -54,6 +54,13 @@ Public Class frmSet
                 End If
             Next
         End If
+        For Each row As DataGridViewRow In datagrid.Rows
+            For Each cell As DataGridViewComboBoxCell In row.Cells.OfType(Of DataGridViewComboBoxCell)()
+                For Each item As Object In cell.Items
+                    cell.OwningColumn.Width = Math.Max(cell.OwningColumn.Width, TextRenderer.MeasureText(item.ToString, datagrid.Font).Width + 10 + SystemInformation.VerticalScrollBarWidth)
+                Next
+            Next
+        Next
         intWidth = VisibleColumnsWidth(datagrid)
         If datagrid.ColumnHeadersVisible Then intHeight = datagrid.ColumnHeadersHeight
         For Each row As DataGridViewRow In datagrid.Rows
