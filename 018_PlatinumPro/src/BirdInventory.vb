@@ -57,6 +57,7 @@ Public Class BirdInventory
 
     End Sub
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
+        Dim index As Integer = 1
         If MemoryVersion >= 0 AndAlso MemoryVersion <= 14 Then
             With Me
                 ' Sending and receiving use the same field order: mortality, culled, moved,
@@ -69,37 +70,37 @@ Public Class BirdInventory
                     .Table_Version = cEmptyTable.Table_Version
                     m_intTotalTableDataSize = cEmptyTable.TableSize
                     With com_bird_inv
-                        ElementConverterA(conv_buf, .Add_Mortality(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Add_Mortality(1), data_direction, 1)
-                        ElementConverterA(conv_buf, bird_inv.Total_Mortality(2), data_direction, 1)
+                        ElementConverterA(conv_buf, .Add_Mortality(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Add_Mortality(1), data_direction, index)
+                        ElementConverterA(conv_buf, bird_inv.Total_Mortality(2), data_direction, index)
 
-                        ElementConverterA(conv_buf, .Add_Culled(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Add_Culled(1), data_direction, 1)
-                        ElementConverterA(conv_buf, bird_inv.Total_Culled(2), data_direction, 1)
+                        ElementConverterA(conv_buf, .Add_Culled(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Add_Culled(1), data_direction, index)
+                        ElementConverterA(conv_buf, bird_inv.Total_Culled(2), data_direction, index)
 
-                        ElementConverterA(conv_buf, .Add_Moved(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Add_Moved(1), data_direction, 1)
-                        ElementConverterA(conv_buf, bird_inv.Total_Moved(2), data_direction, 1)
+                        ElementConverterA(conv_buf, .Add_Moved(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Add_Moved(1), data_direction, index)
+                        ElementConverterA(conv_buf, bird_inv.Total_Moved(2), data_direction, index)
 
-                        ElementConverterA(conv_buf, .Initial_Chicks(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Initial_Chicks(1), data_direction, 1)
-                        ElementConverterA(conv_buf, bird_inv.Initial_Chicks(2), data_direction, 1)
+                        ElementConverterA(conv_buf, .Initial_Chicks(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Initial_Chicks(1), data_direction, index)
+                        ElementConverterA(conv_buf, bird_inv.Initial_Chicks(2), data_direction, index)
 
                     End With
                 Else
                     With bird_inv
-                        ElementConverterA(conv_buf, .Total_Mortality(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Mortality(1), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Mortality(2), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Culled(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Culled(1), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Culled(2), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Moved(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Moved(1), data_direction, 1)
-                        ElementConverterA(conv_buf, .Total_Moved(2), data_direction, 1)
-                        ElementConverterA(conv_buf, .Initial_Chicks(0), data_direction, 1)
-                        ElementConverterA(conv_buf, .Initial_Chicks(1), data_direction, 1)
-                        ElementConverterA(conv_buf, .Initial_Chicks(2), data_direction, 1)
+                        ElementConverterA(conv_buf, .Total_Mortality(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Mortality(1), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Mortality(2), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Culled(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Culled(1), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Culled(2), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Moved(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Moved(1), data_direction, index)
+                        ElementConverterA(conv_buf, .Total_Moved(2), data_direction, index)
+                        ElementConverterA(conv_buf, .Initial_Chicks(0), data_direction, index)
+                        ElementConverterA(conv_buf, .Initial_Chicks(1), data_direction, index)
+                        ElementConverterA(conv_buf, .Initial_Chicks(2), data_direction, index)
 
                     End With
                 End If
@@ -107,34 +108,34 @@ Public Class BirdInventory
         Else
             With Me
                 If data_direction = DataDirection.WindowsToDevice Then
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Mortality(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Mortality(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(2), data_direction, 1)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Mortality(0), data_direction, index)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Mortality(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(2), data_direction, index)
 
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Culled(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Culled(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(2), data_direction, 1)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Culled(0), data_direction, index)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Culled(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(2), data_direction, index)
 
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Moved(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Moved(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(2), data_direction, 1)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Moved(0), data_direction, index)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Add_Moved(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(2), data_direction, index)
 
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Initial_Chicks(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Initial_Chicks(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(2), data_direction, 1)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Initial_Chicks(0), data_direction, index)
+                    ElementConverterA(conv_buf, Com_Bird_Inv_New.Initial_Chicks(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(2), data_direction, index)
                 Else
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(2), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(2), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(2), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(0), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(1), data_direction, 1)
-                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(2), data_direction, 1)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(0), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Mortality(2), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(0), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Culled(2), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(0), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Total_Moved(2), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(0), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(1), data_direction, index)
+                    ElementConverterA(conv_buf, Bird_Inv_New.Initial_Chicks(2), data_direction, index)
 
                 End If
             End With

@@ -1063,6 +1063,28 @@ Public Class PlatinumProHouseTests
             Assert.Equal(level.Item3, firstRow())
         Next
     End Sub
+
+    ''' <summary>
+    ''' Management / Bird Inventory (12, memory version 26: mortality, culled, moved and initial,
+    ''' each male, female and total, an Int32 each) shows each field from its own bytes, and the
+    ''' added mortality (male 5, female 3) and male culled (2) go out in their own bytes, the totals
+    ''' with them, the rest as read.
+    ''' </summary>
+    <Fact>
+    Public Sub TheBirdInventoryShowsAndSendsEachFieldInItsOwnBytes()
+        Dim bytes(1023) As Byte
+        Dim values As Integer() = {11, 12, 13, 21, 22, 23, 31, 32, 33, 1000, 2000, 3000}
+        Buffer.BlockCopy(values, 0, bytes, 0, 48)
+        m_objProgram.StandIn.Controllers(ID).Tables(12).Bytes = bytes.ToArray()
+        Dim table As DataTable = OpenedTable("Bird Inventory", "MANAGEMENT")
+        Dim shown As Func(Of String) = Function() If(table.Rows.Count < 9, "", String.Join(";", {3, 5, 6, 7, 8}.Select(Function(r) String.Join(",", table.Rows(r).ItemArray.Skip(1)))))
+        ProgramController.WaitFor(Function() shown().StartsWith("1000"))
+        Assert.Equal("1000,2000,3000;11,12,13;21,22,23;31,32,33;937,1934,2931", shown())
+        table.Rows(0)(1) = "5" : table.Rows(0)(2) = "3" : table.Rows(1)(1) = "2"
+        m_objProgram.SendTable(m_objControl)
+        Buffer.BlockCopy(New Integer() {5, 3, 31, 2, 0, 45, 0, 0, 63}, 0, bytes, 0, 36)
+        Assert.Equal(bytes, m_objProgram.StoredBytes(12))
+    End Sub
     ''' The History menu's table shown in the grid: its property table gives the controller's
     ''' current record index (3).
     ''' </summary>
