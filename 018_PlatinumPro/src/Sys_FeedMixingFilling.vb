@@ -24,6 +24,7 @@ Public Class Sys_FeedMixingFilling
         m_intTotalHopperAuger = m_objDevicesGroupsManager.MaxDevicesInGroup("InterHopperAuger", TypeOfIO.output) - 1
 
         m_structMixingFilling = New MixingFilling(m_intTotalHopperAuger)
+        m_intTotalTableDataSize = Utilities.sizeof(m_structMixingFilling)
 
     End Sub
 
@@ -34,32 +35,32 @@ Public Class Sys_FeedMixingFilling
     ''' row order.
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
-
-        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.MaxPortionWeight, data_direction, 1)
-        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.StopBand, data_direction, 1)
+        Dim index As Integer = 1
+        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.MaxPortionWeight, data_direction, index)
+        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.StopBand, data_direction, index)
 
         For i As Int16 = 0 To m_intTotalHopperAuger
-            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.InterHopperAugerFeedRate(i), data_direction, 1)
+            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.InterHopperAugerFeedRate(i), data_direction, index)
         Next
 
-        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.FeedTare, data_direction, 1)
+        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.FeedTare, data_direction, index)
 
         For i As Int16 = 0 To m_intTotalHopperAuger
-            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.TimeFirstLineHopper(i), data_direction, 1)
-        Next
-
-        For i As Int16 = 0 To m_intTotalHopperAuger
-            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.TimeLastLineHopper(i), data_direction, 1)
+            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.TimeFirstLineHopper(i), data_direction, index)
         Next
 
         For i As Int16 = 0 To m_intTotalHopperAuger
-            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.FeedGap(i), data_direction, 1)
+            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.TimeLastLineHopper(i), data_direction, index)
         Next
 
-        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.NotEmptyTime, data_direction, 1)
-        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.ValveCloseTime, data_direction, 1)
-        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.MaxAugerTime, data_direction, 1)
-        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.Optimizer, data_direction, 1)
+        For i As Int16 = 0 To m_intTotalHopperAuger
+            Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.FeedGap(i), data_direction, index)
+        Next
+
+        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.NotEmptyTime, data_direction, index)
+        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.ValveCloseTime, data_direction, index)
+        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.MaxAugerTime, data_direction, index)
+        Call Utilities.ElementConverterA(conv_buf, m_structMixingFilling.Optimizer, data_direction, index)
 
     End Sub
 

@@ -1121,4 +1121,52 @@ Public Class PlatinumProHouseTests
         m_objProgram.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Device / Feed Scale Program, Set with advance feed (270 byte 40) and two inter-hopper augers
+    ''' (Sys_FeedMixingFilling 298: maximum portion, stop band, each auger's feed rate, tare, each
+    ''' auger's first-line and last-line times and gaps, not empty time, valve close, maximum auger
+    ''' time, optimizer): each row shows its own bytes, Max Auger Time 7 and Feed Tare 300 go out in
+    ''' theirs only, and the window opened again shows them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFeedMixingFillingSetWindowShowsAndSendsEachFieldInItsBytes()
+        Dim tables = m_objProgram.StandIn.Controllers(ID).Tables
+        ' New signatures: a group of two inter-hopper augers and advance feed.
+        tables(4).Bytes = {0, &H50, &HA1, &H58, &H40, &H50, &HA1, &H58, &H20, &H50, &HA1, &H58}
+        tables(270).Bytes(40) = 1
+        tables(33).Bytes = tables(33).Bytes.Concat(New Byte() {37, 0, 2, 0, OutputDeviceTypeIs.IS_RELAY}).ToArray()
+        Assert.True(m_objControl.GetControllerSignature(True), Errors())
+        Assert.True(m_objControl.LoadControllerHardwareMap(), Errors())
+        Assert.True(m_objControl.LoadDevicesGroupDefinition(), Errors())
+        Assert.True(m_objControl.LoadIOMap(), Errors())
+        m_objControl.LoadControlLanguageFromCSV()
+        m_objControl.ReceiveOnce()
+        ' 15 bytes and 10 an auger: 12, 1.5, 100, 200; 9, 11 ... 17; valve close 3, max auger 4, optimizer 1.
+        Dim bytes As List(Of Byte) = {12.0F, 1.5F, 100.0F, 200.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).Concat({9S, 11S, 12S, 13S, 14S, 15S, 16S, 17S}.SelectMany(Function(v) BitConverter.GetBytes(v))).Concat(New Byte() {3, 4, 1}).ToList()
+        tables(298).Bytes = bytes.ToArray()
+        Dim open As Func(Of DataTable) = Function()
+                                             OpenedTable("Feed Scale Program", "DEVICE")
+                                             m_objControl.Set_Refernce("Feed Scale Program")
+                                             Dim setForm As Form = Nothing
+                                             ProgramController.WaitFor(Function()
+                                                                           setForm = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+                                                                           Return setForm IsNot Nothing AndAlso setForm.Visible AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled
+                                                                       End Function)
+                                             Return CType(CType(setForm, Object).dt, DataTable)
+                                         End Function
+        Dim table As DataTable = open()
+        Assert.Equal("12,4,17,1.5,3,9,100,11,13,15,200,12,14,16", String.Join(",", {1, 2, 3, 4, 6, 7, 9, 10, 11, 12, 14, 15, 16, 17}.Select(Function(row) table.Rows(row)(1))))
+        table.Rows(2)(1) = "7"
+        table.Rows(7)(1) = "300"
+        Dim setWindow As Form = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+        CType(setWindow.Controls.Find("cmdSend", True)(0), Button).PerformClick()
+        bytes(33) = 7 : bytes(16) = 44 : bytes(17) = 1
+        ProgramController.WaitFor(Function() m_objProgram.StoredBytes(298).SequenceEqual(bytes) AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Assert.Equal(bytes, m_objProgram.StoredBytes(298))
+        setWindow.Close()
+        table = open()
+        Assert.Equal("7,300", table.Rows(2)(1).ToString & "," & table.Rows(7)(1).ToString)
+        CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form).Close()
+    End Sub
+
 End Class
