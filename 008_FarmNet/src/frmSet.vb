@@ -83,14 +83,16 @@ Public Class frmSet
     ''' Shows the lower grid of the table under the main grid (a copy of its data).
     ''' </summary>
     Public Sub ConfigureDownGrid(ByVal DownGridProperties As GridProperties)
-        ' Scrolled back to the first column (under Mono only the current cell moves it): Mono keeps the first
-        ' shown column when the columns go, and fewer columns (a shorter feed cycle) failed to bind and paint.
-        If datagrid2.RowCount > 0 Then datagrid2.CurrentCell = datagrid2(0, 0)
+        ' Scrolled back to the first column, hidden so that no paint comes between: Mono keeps the first shown column
+        ' when the columns go, however the grid was scrolled (its scroll bar, a cell's move), and fewer columns (a shorter
+        ' feed cycle) failed to bind and paint. Only a move of the current cell scrolls it back, and the grid's rows may
+        ' already be gone (the table rebuilds the day table an edit handed it from the grid), so the first column alone
+        ' is bound first: its binding makes its first cell current and scrolls back, where it needs no scroll bar.
+        datagrid2.Visible = False
         datagrid2.DataSource = Nothing
         datagrid2.Columns.Clear()
-        If DownGridProperties.Data Is Nothing Then
-            datagrid2.Visible = False
-        Else
+        If DownGridProperties.Data IsNot Nothing Then
+            If DownGridProperties.Data.Columns.Count > 0 Then datagrid2.DataSource = New DataView(DownGridProperties.Data).ToTable(False, DownGridProperties.Data.Columns(0).ColumnName)
             datagrid2.DataSource = DownGridProperties.Data.Copy
             datagrid2.ColumnHeadersVisible = DownGridProperties.ShowColumnsHeaders
             datagrid2.ReadOnly = DownGridProperties.IsReadOnly Or m_boolTablesAreReadOnly
