@@ -634,25 +634,15 @@ Public Class PlatinumProHouseTests
             Dim bytes(1023) As Byte
             edit.Item3.CopyTo(bytes, 0)
             m_objProgram.StandIn.Controllers(ID).Tables(edit.Item2).Bytes = bytes.ToArray()
-            Dim open As Func(Of DataTable) = Function()
-                                                 OpenedTable(edit.Item1, "DEVICE")
-                                                 m_objControl.Set_Refernce(edit.Item1)
-                                                 Dim setForm As Form = Nothing
-                                                 ProgramController.WaitFor(Function()
-                                                                               setForm = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
-                                                                               Return setForm IsNot Nothing AndAlso setForm.Visible AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled
-                                                                           End Function)
-                                                 Return CType(CType(setForm, Object).dt, DataTable)
-                                             End Function
-            open().Rows(0)(1) = edit.Item4
-            Dim setWindow As Form = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+            OpenedSetTable(edit.Item1).Rows(0)(1) = edit.Item4
+            Dim setWindow As Form = TheSetWindow()
             CType(setWindow.Controls.Find("cmdSend", True)(0), Button).PerformClick()
             edit.Item6.CopyTo(bytes, edit.Item5)
             ProgramController.WaitFor(Function() m_objProgram.StoredBytes(edit.Item2).SequenceEqual(bytes) AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
             Assert.Equal(bytes, m_objProgram.StoredBytes(edit.Item2))
             setWindow.Close()
-            Assert.Equal(edit.Item4, open().Rows(0)(1).ToString)
-            CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form).Close()
+            Assert.Equal(edit.Item4, OpenedSetTable(edit.Item1).Rows(0)(1).ToString)
+            TheSetWindow().Close()
         Next
     End Sub
 
@@ -772,6 +762,22 @@ Public Class PlatinumProHouseTests
         ProgramController.WaitFor(Function() Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.True(m_objControl.ReadingTableProcessState() = ReadWriteTablesStates.READING_DATA_DONE, key & ": " & m_objControl.ReadingTableProcessState().ToString & Errors())
         Return m_objProgram.FormMember(Of DataTable)("dt_tables")
+    End Function
+
+    ''' <summary>The window the Set button opens (modGlobals' set_form).</summary>
+    Private Shared Function TheSetWindow() As Form
+        Return CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+    End Function
+
+    ''' <summary>
+    ''' A Device table opened and its Set button clicked (Set_Refernce), until the Set window shows
+    ''' the table read: the window's table.
+    ''' </summary>
+    Private Function OpenedSetTable(key As String) As DataTable
+        OpenedTable(key, "DEVICE")
+        m_objControl.Set_Refernce(key)
+        ProgramController.WaitFor(Function() TheSetWindow() IsNot Nothing AndAlso TheSetWindow().Visible AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
+        Return CType(CType(TheSetWindow(), Object).dt, DataTable)
     End Function
 
     ''' <summary>
@@ -1085,6 +1091,8 @@ Public Class PlatinumProHouseTests
         Buffer.BlockCopy(New Integer() {5, 3, 31, 2, 0, 45, 0, 0, 63}, 0, bytes, 0, 36)
         Assert.Equal(bytes, m_objProgram.StoredBytes(12))
     End Sub
+
+    ''' <summary>
     ''' The History menu's table shown in the grid: its property table gives the controller's
     ''' current record index (3).
     ''' </summary>
@@ -1166,29 +1174,19 @@ Public Class PlatinumProHouseTests
         ' 15 bytes and 10 an auger: 12, 1.5, 100, 200; 9, 11 ... 17; valve close 3, max auger 4, optimizer 1.
         Dim bytes As List(Of Byte) = {12.0F, 1.5F, 100.0F, 200.0F}.SelectMany(Function(v) BitConverter.GetBytes(v)).Concat({9S, 11S, 12S, 13S, 14S, 15S, 16S, 17S}.SelectMany(Function(v) BitConverter.GetBytes(v))).Concat(New Byte() {3, 4, 1}).ToList()
         tables(298).Bytes = bytes.ToArray()
-        Dim open As Func(Of DataTable) = Function()
-                                             OpenedTable("Feed Scale Program", "DEVICE")
-                                             m_objControl.Set_Refernce("Feed Scale Program")
-                                             Dim setForm As Form = Nothing
-                                             ProgramController.WaitFor(Function()
-                                                                           setForm = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
-                                                                           Return setForm IsNot Nothing AndAlso setForm.Visible AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled
-                                                                       End Function)
-                                             Return CType(CType(setForm, Object).dt, DataTable)
-                                         End Function
-        Dim table As DataTable = open()
+        Dim table As DataTable = OpenedSetTable("Feed Scale Program")
         Assert.Equal("12,4,17,1.5,3,9,100,11,13,15,200,12,14,16", String.Join(",", {1, 2, 3, 4, 6, 7, 9, 10, 11, 12, 14, 15, 16, 17}.Select(Function(row) table.Rows(row)(1))))
         table.Rows(2)(1) = "7"
         table.Rows(7)(1) = "300"
-        Dim setWindow As Form = CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+        Dim setWindow As Form = TheSetWindow()
         CType(setWindow.Controls.Find("cmdSend", True)(0), Button).PerformClick()
         bytes(33) = 7 : bytes(16) = 44 : bytes(17) = 1
         ProgramController.WaitFor(Function() m_objProgram.StoredBytes(298).SequenceEqual(bytes) AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Assert.Equal(bytes, m_objProgram.StoredBytes(298))
         setWindow.Close()
-        table = open()
+        table = OpenedSetTable("Feed Scale Program")
         Assert.Equal("7,300", table.Rows(2)(1).ToString & "," & table.Rows(7)(1).ToString)
-        CType(GetType(modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form).Close()
+        TheSetWindow().Close()
     End Sub
 
 End Class
