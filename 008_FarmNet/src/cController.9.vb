@@ -368,7 +368,8 @@ Partial Public MustInherit Class cController
 
             'prepare the grid to be displayed
             If SetTableObj.PrepareGridForDisplay(m_objDgDisplayForSetForm) Then
-                'locate and resize the table after its layout is ready
+                'locate and resize the table after its layout is ready, its headers shown as the table asks (as on the main screen)
+                set_form.datagrid.ColumnHeadersVisible = SetTableObj.ShowColumnsHeader
                 set_form.BuildFormLayout(m_objDgDisplayForSetForm.SpecialColumnsText)
                 m_objDgDisplayForSetForm.ConfigureTheGridCaption(set_form.MainGridCaptionLabelHeight, SetTableObj.TableCaption, _
                                                             config_set.AppColorsSettings.TableCaptionBackColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.TableCaptionForeColor(config_set.comm_set.conn_type))

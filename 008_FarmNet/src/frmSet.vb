@@ -41,8 +41,8 @@ Public Class frmSet
     End Property
 
     ''' <summary>
-    ''' Sizes the grid to its columns and rows (the special columns' texts and the list cells' items widen their columns),
-    ''' places the lower grid and the Send button under it and fits the window around them.
+    ''' Sizes the grid to its columns and rows (its cells' texts, the special columns' texts and the list cells' items widen
+    ''' their columns), places the lower grid and the Send button under it and fits the window around them, on the screen.
     ''' </summary>
     Public Sub BuildFormLayout(ByVal SpecialColumnsText As SortedList(Of Integer, String))
         Dim intWidth As Integer = 0
@@ -55,6 +55,9 @@ Public Class frmSet
             Next
         End If
         For Each row As DataGridViewRow In datagrid.Rows
+            For Each col As DataGridViewColumn In datagrid.Columns
+                If SpecialColumnsText Is Nothing OrElse Not SpecialColumnsText.ContainsKey(col.Index) Then col.Width = Math.Max(col.Width, TextRenderer.MeasureText(Convert.ToString(row.Cells(col.Index).Value), row.Cells(col.Index).InheritedStyle.Font).Width + 10)
+            Next
             For Each cell As DataGridViewComboBoxCell In row.Cells.OfType(Of DataGridViewComboBoxCell)()
                 For Each item As Object In cell.Items
                     cell.OwningColumn.Width = Math.Max(cell.OwningColumn.Width, TextRenderer.MeasureText(item.ToString, datagrid.Font).Width + 10 + SystemInformation.VerticalScrollBarWidth)
@@ -157,6 +160,8 @@ Public Class frmSet
         cmdSend.Top = intTop
         cmdSend.Left = datagrid.Right - cmdSend.Width
         Me.ClientSize = New Size(Math.Max(datagrid.Right, cmdSend.Right) + datagrid.Left, cmdSend.Bottom + 10)
+        Dim objArea As Rectangle = Screen.PrimaryScreen.WorkingArea
+        Me.Location = New Point(Math.Max(objArea.Left, Math.Min(Left, objArea.Right - Width)), Math.Max(objArea.Top, Math.Min(Top, objArea.Bottom - Height)))
     End Sub
 
     ''' <summary>

@@ -152,6 +152,16 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Service / Nipple Flushing, Set: its window, with ten water line columns wider than the room right
+    ''' of where it opens, is moved onto the screen.
+    ''' </summary>
+    <Fact>
+    Public Sub AWideSetWindowIsKeptOnTheScreen()
+        OpenedSetTable("Nipple Flushing", "SERVICE")
+        Assert.True(Windows.Forms.Screen.PrimaryScreen.WorkingArea.Contains(TheSetWindow().Bounds), TheSetWindow().Bounds.ToString())
+    End Sub
+
+    ''' <summary>
     ''' History / Temperature: the history manager reads the table and shows it in the grid; the
     ''' Graph button charts it.
     ''' </summary>
@@ -773,8 +783,8 @@ Public Class PlatinumProHouseTests
     ''' A Device table opened and its Set button clicked (Set_Refernce), until the Set window shows
     ''' the table read: the window's table.
     ''' </summary>
-    Private Function OpenedSetTable(key As String) As DataTable
-        OpenedTable(key, "DEVICE")
+    Private Function OpenedSetTable(key As String, Optional menu As String = "DEVICE") As DataTable
+        OpenedTable(key, menu)
         m_objControl.Set_Refernce(key)
         ProgramController.WaitFor(Function() TheSetWindow() IsNot Nothing AndAlso TheSetWindow().Visible AndAlso Not modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled)
         Return CType(CType(TheSetWindow(), Object).dt, DataTable)
