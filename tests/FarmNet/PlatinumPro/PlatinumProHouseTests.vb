@@ -780,8 +780,8 @@ Public Class PlatinumProHouseTests
     End Function
 
     ''' <summary>
-    ''' A Device table opened and its Set button clicked (Set_Refernce), until the Set window shows
-    ''' the table read: the window's table.
+    ''' A table of the menu (Device unless named) opened and its Set button clicked (Set_Refernce), until
+    ''' the Set window shows the table read: the window's table.
     ''' </summary>
     Private Function OpenedSetTable(key As String, Optional menu As String = "DEVICE") As DataTable
         OpenedTable(key, menu)
