@@ -368,11 +368,15 @@ Partial Public MustInherit Class cController
 
             'prepare the grid to be displayed
             If SetTableObj.PrepareGridForDisplay(m_objDgDisplayForSetForm) Then
-                'locate and resize the table after its layout is ready, its headers shown as the table asks (as on the main screen)
+                'locate and resize the table after its layout is ready, its headers and its first ColumnsToDisplay columns (all
+                'where it is 0) shown as the table asks (as on the main screen), wide enough for its caption
                 set_form.datagrid.ColumnHeadersVisible = SetTableObj.ShowColumnsHeader
-                set_form.BuildFormLayout(m_objDgDisplayForSetForm.SpecialColumnsText)
+                For Each col As DataGridViewColumn In set_form.datagrid.Columns
+                    col.Visible = SetTableObj.ColumnsToDisplay = 0 OrElse col.Index < SetTableObj.ColumnsToDisplay
+                Next
                 m_objDgDisplayForSetForm.ConfigureTheGridCaption(set_form.MainGridCaptionLabelHeight, SetTableObj.TableCaption, _
                                                             config_set.AppColorsSettings.TableCaptionBackColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.TableCaptionForeColor(config_set.comm_set.conn_type))
+                set_form.BuildFormLayout(m_objDgDisplayForSetForm.SpecialColumnsText)
 
                 'call to an virtual method in order to add UI objects to the form
                 If SetTableObj.ShowDownGrid Then

@@ -22,6 +22,7 @@ Partial Class frmSet
         Me.combo1 = New System.Windows.Forms.ComboBox
         Me.MonthCalendar1 = New System.Windows.Forms.MonthCalendar
         Me.cmdSend = New System.Windows.Forms.Button
+        Me.lblNote = New System.Windows.Forms.Label
         CType(Me.datagrid, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.datagrid2, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.datagrid3, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -104,6 +105,14 @@ Partial Class frmSet
         Me.cmdSend.Text = "Send"
         Me.cmdSend.UseVisualStyleBackColor = True
         '
+        'lblNote
+        '
+        Me.lblNote.AutoSize = True
+        Me.lblNote.Location = New System.Drawing.Point(12, 290)
+        Me.lblNote.Name = "lblNote"
+        Me.lblNote.TabIndex = 9
+        Me.lblNote.Visible = False
+        '
         'frmSet
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -111,6 +120,7 @@ Partial Class frmSet
         Me.ClientSize = New System.Drawing.Size(584, 540)
         Me.Controls.Add(Me.MonthCalendar1)
         Me.Controls.Add(Me.cmdSend)
+        Me.Controls.Add(Me.lblNote)
         Me.Controls.Add(Me.combo1)
         Me.Controls.Add(Me.datagrid3)
         Me.Controls.Add(Me.Label3)
@@ -137,4 +147,5 @@ Partial Class frmSet
     Friend WithEvents combo1 As System.Windows.Forms.ComboBox
     Friend WithEvents MonthCalendar1 As System.Windows.Forms.MonthCalendar
     Friend WithEvents cmdSend As System.Windows.Forms.Button
+    Friend WithEvents lblNote As System.Windows.Forms.Label
 End Class

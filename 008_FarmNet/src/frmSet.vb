@@ -42,7 +42,8 @@ Public Class frmSet
 
     ''' <summary>
     ''' Sizes the grid to its columns and rows (its cells' texts, the special columns' texts and the list cells' items widen
-    ''' their columns), places the lower grid and the Send button under it and fits the window around them, on the screen.
+    ''' their columns, the caption the first one), places the note, the lower grid and the Send button under it and fits the
+    ''' window around them, on the screen.
     ''' </summary>
     Public Sub BuildFormLayout(ByVal SpecialColumnsText As SortedList(Of Integer, String))
         Dim intWidth As Integer = 0
@@ -65,6 +66,13 @@ Public Class frmSet
             Next
         Next
         intWidth = VisibleColumnsWidth(datagrid)
+        ' The caption reads in full: the first column takes the room it lacks, as the main window's set point grid
+        ' takes its caption's (clsGridDesiner.ConfigureGridForCompleteForm).
+        Dim intCaptionWidth As Integer = TextRenderer.MeasureText(lblGridCaption.Text, lblGridCaption.Font).Width + 30
+        If intWidth < intCaptionWidth Then
+            datagrid.Columns(0).Width += intCaptionWidth - intWidth
+            intWidth = intCaptionWidth
+        End If
         If datagrid.ColumnHeadersVisible Then intHeight = datagrid.ColumnHeadersHeight
         For Each row As DataGridViewRow In datagrid.Rows
             If row.Visible Then intHeight += row.Height
@@ -132,6 +140,12 @@ Public Class frmSet
 
     Private Sub LocateLowerControls()
         Dim intTop As Integer = datagrid.Bottom + 6
+        ' The note a table shows under its grid (lblNote, looked up by name on the grid's parent).
+        If lblNote.Visible Then
+            lblNote.Left = datagrid.Left
+            lblNote.Top = intTop
+            intTop = lblNote.Bottom + 6
+        End If
         For Each objPair As Control() In {New Control() {Label2, datagrid2}, New Control() {Label3, datagrid3}}
             If objPair(1).Visible Then
                 If objPair(0).Visible Then
@@ -159,7 +173,7 @@ Public Class frmSet
         End If
         cmdSend.Top = intTop
         cmdSend.Left = datagrid.Right - cmdSend.Width
-        Me.ClientSize = New Size(Math.Max(datagrid.Right, cmdSend.Right) + datagrid.Left, cmdSend.Bottom + 10)
+        Me.ClientSize = New Size(Math.Max(Math.Max(datagrid.Right, cmdSend.Right), If(lblNote.Visible, lblNote.Right, 0)) + datagrid.Left, cmdSend.Bottom + 10)
         Dim objArea As Rectangle = Screen.PrimaryScreen.WorkingArea
         Me.Location = New Point(Math.Max(objArea.Left, Math.Min(Left, objArea.Right - Width)), Math.Max(objArea.Top, Math.Min(Top, objArea.Bottom - Height)))
     End Sub

@@ -238,6 +238,35 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>
+    ''' Device > Curtain Levels, Set, with the shipped DB: the table's note (the window's lblNote, which the table
+    ''' looks up by name) shows under the grid and above Send, and the window is laid out under its caption.
+    ''' </summary>
+    <Fact>
+    Public Sub CurtainLevelsSetWindowShowsTheTablesNote()
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB")
+        Dim commands As XElement = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        control.CommandsData = commands
+        For Each command As Integer In {42, 104, 110}
+            m_objStandIn.Controllers(CONTROLLER_ID).Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = New Byte(CInt(commands.Element("Command_" & command).<Size>.Value) - 1) {}}
+        Next
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+        control.SetReferenceToRequestedControllerTable("DEVICE", "Curtain Levels", "Curtain Levels", New List(Of TableGridEventsHandlerDefinition))
+        Assert.True(Pumped(Function() CType(MainFormField("dt_tables"), DataTable).Rows.Count > 0), "state " & control.ReadingTableProcessState().ToString)
+        control.Set_Refernce("Curtain Levels")
+        Dim setForm As Form = Nothing
+        Assert.True(Pumped(Function()
+                               setForm = CType(GetType(FarmNet.modGlobals).GetField("set_form", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Form)
+                               Return setForm IsNot Nothing AndAlso setForm.Visible AndAlso Not FarmNet.modGlobals.ApplicationTimersClassObj.ReadingControllerTableTimer.Enabled
+                           End Function), "the set window is shown")
+        Dim note As Control = setForm.Controls("lblNote")
+        Assert.True(note IsNot Nothing AndAlso note.Visible, "no note")
+        Assert.InRange(note.Top, setForm.Controls("datagrid").Bottom, setForm.Controls("cmdSend").Top - note.Height)
+        Assert.NotEqual("", setForm.Controls("lblGridCaption").Text)
+    End Sub
+
+    ''' <summary>
     ''' Control > System Parameters opened after another table (whose layout gave the grid the table
     ''' font), with the shipped DB and language: the first section's title, in the grid's first row
     ''' (it has a top border where the column headers are hidden), is drawn.

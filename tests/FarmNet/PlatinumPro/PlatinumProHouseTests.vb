@@ -162,6 +162,17 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' Device > Natural Program, Set: only the table's two columns show, not the key, row and data columns it
+    ''' reads its rows back by.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSetWindowShowsOnlyTheTablesColumnsToDisplay()
+        OpenedSetTable("Natural Program")
+        Dim grid As Windows.Forms.DataGridView = CType(TheSetWindow().Controls.Find("datagrid", True)(0), Windows.Forms.DataGridView)
+        Assert.Equal(2, grid.Columns.Cast(Of Windows.Forms.DataGridViewColumn)().Count(Function(c) c.Visible))
+    End Sub
+
+    ''' <summary>
     ''' History / Temperature: the history manager reads the table and shows it in the grid; the
     ''' Graph button charts it.
     ''' </summary>
