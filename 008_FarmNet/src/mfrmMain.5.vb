@@ -236,6 +236,9 @@ Partial Friend Class mfrmMain
                 grdMainShow.Columns(i).HeaderCell.Style.ForeColor = Color.LightSteelBlue
             Next
             grdMainShow.Columns(0).HeaderCell.Style.Font = HeaderFont(FontStyle.Bold)
+            ' Mono grows no header row for the 16 pt header font (AutoSize leaves it at 23 px) and draws a
+            ' header's text only when the row holds its measured line and 2 pixels more.
+            grdMainShow.ColumnHeadersHeight = TextRenderer.MeasureText("0", HeaderFont(FontStyle.Bold)).Height + 2
             grdMainShow.Columns(0).HeaderCell.Style.ForeColor = Color.Green
             grdMainShow.Columns(0).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             grdMainShow.Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable

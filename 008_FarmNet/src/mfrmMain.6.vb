@@ -21,6 +21,12 @@ Partial Class mfrmMain
         Next
     End Sub
 
+    ' Mono repaints no column header whose text or style changes. Each change of a house's header
+    ' text comes with a change of its style, so the header is repainted on that.
+    Private Sub grdMainShow_CellStyleChanged(sender As Object, e As DataGridViewCellEventArgs) Handles grdMainShow.CellStyleChanged
+        If e.RowIndex = -1 Then grdMainShow.InvalidateCell(e.ColumnIndex, e.RowIndex)
+    End Sub
+
     Private Sub grdMainShow_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles grdMainShow.CellPainting
         If (e.RowIndex < 0) OrElse (e.ColumnIndex < 0) Then Exit Sub
         If mySite.NodeByMainGridIndex(e.ColumnIndex) IsNot Nothing Then

@@ -41,6 +41,38 @@ Public Class MainWindowScreensTests
     End Sub
 
     ''' <summary>
+    ''' The house columns' headers show the house names in their 16 pt font, and house 2, gone from
+    ''' the stand-in and taken for lost, blinks "Reconnecting 2" / " " (issue 98): Mono drew no header
+    ''' text in the 23 px header row, and repainted no header whose text changed.
+    ''' </summary>
+    <Fact>
+    Public Sub TheHouseHeadersShowTheNamesAndTheReconnectBlink()
+        Using farm As New ProgramFarm()
+            farm.Connect()
+            Dim grid As DataGridView = CType(farm.MainForm.Controls.Find("grdMainShow", True)(0), DataGridView)
+            Dim header As Rectangle = grid.GetCellDisplayRectangle(2, -1, False)
+            Dim colours As New HashSet(Of Integer)
+            Using bmp As New Bitmap(grid.Width, grid.Height)
+                grid.DrawToBitmap(bmp, New Rectangle(0, 0, grid.Width, grid.Height))
+                For x As Integer = header.Left + 3 To header.Right - 4
+                    For y As Integer = header.Top + 3 To header.Bottom - 4
+                        colours.Add(bmp.GetPixel(x, y).ToArgb())
+                    Next
+                Next
+            End Using
+            Assert.True(colours.Count > 2, "house 2's header shows its name")
+            Dim repainted As Boolean
+            AddHandler grid.Invalidated, Sub(s, e) repainted = repainted OrElse e.InvalidRect.IntersectsWith(header)
+            farm.StandIn.Controllers.Remove(2)
+            farm.Site.GetType().GetMethod("AddValidateController", ProgramWindow.FLAGS).Invoke(farm.Site, {farm.Houses()(1), True})
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(grid.Columns(2).HeaderText.StartsWith("Reconnecting"), "", Nothing), 5))
+            repainted = False
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(grid.Columns(2).HeaderText = " ", "", Nothing), 5))
+            Assert.True(repainted, "the blink's blank header is drawn")
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' "All Houses Saved" (10 s) closes when its time is up though the collect's end box is open:
     ''' Mono kept a form that a modal box had disabled, blank, for the rest of the run.
     ''' </summary>
