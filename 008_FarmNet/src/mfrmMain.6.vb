@@ -122,6 +122,8 @@ Partial Class mfrmMain
             Dim new_DG_name As String
 
             Dim myFrmRenameController As New frmRenameController
+            ' Mono closes the menu after this handler only while the pointer is still on its item.
+            CType(sender, ToolStripDropDown).Close()
             Dim Node As LinkedListNode(Of cController) = mySite.NodeByMainGridIndex(m_intColClicked)
 
             current_DG_name = Node.Value.NameItem
@@ -134,6 +136,8 @@ Partial Class mfrmMain
                 ' The tooltip shows the name followed by the control number, for example "House 1
                 ' (3)".
                 grdMainShow.Columns(m_intColClicked).ToolTipText = new_DG_name & " (" & Node.Value.ControlNumber.ToString & ")"
+                ' Mono repaints no header whose text changes.
+                grdMainShow.InvalidateCell(m_intColClicked, -1)
             End If
 
         Else

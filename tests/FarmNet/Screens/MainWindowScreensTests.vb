@@ -41,9 +41,11 @@ Public Class MainWindowScreensTests
     End Sub
 
     ''' <summary>
-    ''' The house columns' headers show the house names in their 16 pt font, and house 2, gone from
-    ''' the stand-in and taken for lost, blinks "Reconnecting 2" / " " (issue 98): Mono drew no header
-    ''' text in the 23 px header row, and repainted no header whose text changed.
+    ''' The house columns' headers show the house names in their 16 pt font; house 2, renamed from its
+    ''' header menu, shows its new name and the menu closes; gone from the stand-in and taken for lost,
+    ''' it blinks "Reconnecting Barn" / " " (issue 98): Mono drew no header text in the 23 px header
+    ''' row, repainted no header whose text changed, and left the menu open once the pointer had moved
+    ''' to the rename dialog.
     ''' </summary>
     <Fact>
     Public Sub TheHouseHeadersShowTheNamesAndTheReconnectBlink()
@@ -61,8 +63,27 @@ Public Class MainWindowScreensTests
                 Next
             End Using
             Assert.True(colours.Count > 2, "house 2's header shows its name")
+            ' Mono repaints the whole grid as the rename dialog opens and closes, before the new name is set.
             Dim repainted As Boolean
-            AddHandler grid.Invalidated, Sub(s, e) repainted = repainted OrElse e.InvalidRect.IntersectsWith(header)
+            AddHandler grid.Invalidated, Sub(s, e) repainted = repainted OrElse e.InvalidRect.IntersectsWith(header) AndAlso grid.Columns(2).HeaderText <> "2"
+            ' House 2's header menu as grdMainShow_ColumnHeaderMouseClick makes it: Rename clicked, then
+            ' the pointer leaves it for the dialog.
+            farm.MainForm.GetType().GetField("m_intColClicked", ProgramWindow.FLAGS).SetValue(farm.MainForm, 2)
+            Dim menu As New ContextMenuStrip
+            menu.Items.Add("Rename").Name = "Rename"
+            AddHandler menu.ItemClicked, Sub(s, e) farm.MainForm.GetType().GetMethod("ContextMenuItemClick", ProgramWindow.FLAGS).Invoke(farm.MainForm, {s, e})
+            Dim mouse As Reflection.MethodInfo() = {GetType(Control).GetMethod("OnMouseMove", ProgramWindow.FLAGS), GetType(Control).GetMethod("OnMouseUp", ProgramWindow.FLAGS)}
+            ProgramWindow.WhenShown("frmRenameController", Sub(f)
+                                                               mouse(0).Invoke(menu, {New MouseEventArgs(MouseButtons.None, 0, -5, -5, 0)})
+                                                               f.Controls("txtName").Text = "Barn"
+                                                               CType(f.Controls("btnSave"), Button).PerformClick()
+                                                           End Sub)
+            menu.Show(grid, 100, 10)
+            mouse(0).Invoke(menu, {New MouseEventArgs(MouseButtons.None, 0, 5, 5, 0)})
+            mouse(1).Invoke(menu, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+            Application.DoEvents()
+            Assert.True(repainted, "the renamed header is drawn")
+            Assert.False(menu.Visible, "the menu closes")
             farm.StandIn.Controllers.Remove(2)
             farm.Site.GetType().GetMethod("AddValidateController", ProgramWindow.FLAGS).Invoke(farm.Site, {farm.Houses()(1), True})
             Assert.NotNull(ProgramFarm.WaitFor(Function() If(grid.Columns(2).HeaderText.StartsWith("Reconnecting"), "", Nothing), 5))
