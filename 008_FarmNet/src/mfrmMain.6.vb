@@ -21,8 +21,9 @@ Partial Class mfrmMain
         Next
     End Sub
 
-    ' Mono repaints no column header whose text or style changes. Each change of a house's header
-    ' text comes with a change of its style, so the header is repainted on that.
+    ' Mono repaints no column header whose text or style changes. Connect, reconnect and the blink
+    ' change a house's header style with its text, so the header is repainted on that; a rename
+    ' (ContextMenuItemClick) changes no style and repaints its header itself.
     Private Sub grdMainShow_CellStyleChanged(sender As Object, e As DataGridViewCellEventArgs) Handles grdMainShow.CellStyleChanged
         If e.RowIndex = -1 Then grdMainShow.InvalidateCell(e.ColumnIndex, e.RowIndex)
     End Sub
