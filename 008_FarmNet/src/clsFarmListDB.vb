@@ -101,6 +101,9 @@ Public Class clsFarmListDB
                 ' Writes the purged table back to the DataSet and the file; an empty list is not
                 ' saved.
                 If m_dtActiveConnectionList.Rows.Count Then SaveRecord()
+                ' The walk leaves the first row current (SetCurrentRecord then returns for it), so
+                ' its house names are read here, as SetCurrentRecord reads another row's.
+                If m_dtActiveConnectionList.Rows.Count AndAlso Not RowIsDeleted() Then ParseCurrentRecordControllersNames()
             End If
         End Set
     End Property
@@ -244,6 +247,8 @@ Public Class clsFarmListDB
         RecordDate = Now.ToString
         NumberOfControllersInSite = 1
         'Assume one controller in site. Set the controllers names to be a sequence of 1,2,3...64
+        ' (not the names of the record current before, which the list still holds).
+        m_listStrCurrentRecordControllersNames = Enumerable.Range(1, 64).Select(Function(i) CStr(i)).ToList()
         PrimaryControllersNames = SetControllerNames()
     End Sub
 

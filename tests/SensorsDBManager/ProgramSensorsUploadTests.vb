@@ -68,7 +68,7 @@ Public Class ProgramSensorsUploadTests
             xConfig.Save(modConsts.SettingFolder & "Config.xml")
             Dim objFarm As New XElement("DirectInternetList", New XElement("RecordID", "1"), New XElement("Farm_Name", "StandIn"), New XElement("DirectIP", "127.0.0.1"),
                                         New XElement("DirectPort", objHouses.Port), New XElement("NumberOfControllersInSite", "1"),
-                                        New XElement("PRIMARY_controllers_names", "1-1"), New XElement("NewRowIndicator", "False"))
+                                        New XElement("PRIMARY_controllers_names", String.Join("@", Enumerable.Range(1, 64).Select(Function(i) i & "-" & i))), New XElement("NewRowIndicator", "False"))
             For Each strField As String In {"Account_Name", "Account_Pwd", "iChip_SN", "Baute_Rate", "Controller_Type", "Farm_Phone", "SiteControllersIDImage",
                                             "SiteControllersIDImageAttribute", "RecordDate", "AccountID", "SensorDBServerIP", "SensorDBAccountName", "SensorDBAccountPWD"}
                 objFarm.Add(New XElement(strField, ""))

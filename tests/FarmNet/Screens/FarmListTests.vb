@@ -83,7 +83,7 @@ Public Class FarmListTests
         Dim folder As String = Path.Combine(Path.GetTempPath(), "farmlist_" & Guid.NewGuid().ToString("N")) & "\"
         Directory.CreateDirectory(folder)
         modConsts.DBFolder = folder
-        File.WriteAllText(folder & "FarmList.DB", "<NewDataSet><ModemList><RecordID>1</RecordID><Farm_Name>Old</Farm_Name><Farm_Phone>123</Farm_Phone><NewRowIndicator>False</NewRowIndicator></ModemList></NewDataSet>")
+        File.WriteAllText(folder & "FarmList.DB", "<NewDataSet><ModemList><RecordID>1</RecordID><Farm_Name>Old</Farm_Name><Farm_Phone>123</Farm_Phone><PRIMARY_controllers_names>1-1</PRIMARY_controllers_names><NewRowIndicator>False</NewRowIndicator></ModemList></NewDataSet>")
         Dim farms As New FarmNet.clsFarmListDB
         farms.LoadDB()
         farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.ModemList
@@ -107,6 +107,28 @@ Public Class FarmListTests
     End Sub
 
     ''' <summary>
+    ''' House 2, renamed North Barn in FarmList.DB, keeps its name at the next start when its farm, the
+    ''' list's first row, is dialled (issue 103: the names list kept "1".."64" and the connect saved them
+    ''' over the stored names); a farm added next takes the names "1".."64", not that farm's.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFirstFarmsHouseNamesAreKeptAtTheNextStart()
+        Using farm As New ProgramFarm()
+            Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
+            farmList.Element("DirectInternetList").SetElementValue("PRIMARY_controllers_names", String.Join("@", Enumerable.Range(1, 64).Select(Function(i) i & "-" & If(i = 2, "North Barn", CStr(i)))))
+            farmList.Save(modConsts.DBFolder & "FarmList.DB")
+            farm.Connect()
+            Assert.Equal("North Barn", farm.Houses().First(Function(h) h.ControlNumber = 2).NameItem)
+            Assert.Contains("@2-North Barn@", File.ReadAllText(modConsts.DBFolder & "FarmList.DB"))
+            Dim farms As New FarmNet.clsFarmListDB
+            farms.LoadDB()
+            farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.DirectInternetList
+            farms.SetCurrentRecord(-1)
+            Assert.Equal("2", farms.ControllerName(2))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The list reloaded after an add, edit or delete keeps the columns Set_Grid names (IP Address,
     ''' Farm Name, Port #; the record ID hidden). The list is not shown: Mono's grid makes its
     ''' columns again when its window is made.
@@ -115,7 +137,7 @@ Public Class FarmListTests
     Public Sub TheReloadedFarmListKeepsItsColumnNames()
         Using program As New ProgramWindow(INTERNET_CONFIG)
             File.WriteAllText(modConsts.DBFolder & "FarmList.DB", "<NewDataSet><DirectInternetList><RecordID>1</RecordID><Farm_Name>North Farm</Farm_Name>" &
-                              "<DirectIP>127.0.0.1</DirectIP><DirectPort>5001</DirectPort><NewRowIndicator>False</NewRowIndicator></DirectInternetList></NewDataSet>")
+                              "<DirectIP>127.0.0.1</DirectIP><DirectPort>5001</DirectPort><PRIMARY_controllers_names>1-1</PRIMARY_controllers_names><NewRowIndicator>False</NewRowIndicator></DirectInternetList></NewDataSet>")
             FarmNet.modGlobals.g_objFarmListDBManager.LoadDB()
             Using list As Form = CType(Activator.CreateInstance(ProgramWindow.ProgramType("frmConnectInternet")), Form)
                 list.GetType().GetMethod("reload_grid", ProgramWindow.FLAGS).Invoke(list, Nothing)
