@@ -179,6 +179,9 @@ Public Class ProgramFarm
             Site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Site, Nothing)
         Catch ex As Exception
         End Try
+        ' The disconnect queues the farm list's reopening on the countdown, which would close the next
+        ' test's farm list.
+        FarmNet.modGlobals.ApplicationTimersClassObj.CountdownTimer.Stop()
         For Each frm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot MainForm).ToList()
             frm.Dispose()
         Next
