@@ -100,10 +100,12 @@ Public Class clsFarmListDB
                 Next
                 ' Writes the purged table back to the DataSet and the file; an empty list is not
                 ' saved.
-                If m_dtActiveConnectionList.Rows.Count Then SaveRecord()
-                ' The walk leaves the first row current (SetCurrentRecord then returns for it), so
-                ' its house names are read here, as SetCurrentRecord reads another row's.
-                If m_dtActiveConnectionList.Rows.Count AndAlso Not RowIsDeleted() Then ParseCurrentRecordControllersNames()
+                If m_dtActiveConnectionList.Rows.Count Then
+                    SaveRecord()
+                    ' The walk leaves the first row current (SetCurrentRecord then returns for it), so
+                    ' its house names are read here, as SetCurrentRecord reads another row's.
+                    If Not RowIsDeleted() Then ParseCurrentRecordControllersNames()
+                End If
             End If
         End Set
     End Property

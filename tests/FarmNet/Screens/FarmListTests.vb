@@ -114,9 +114,7 @@ Public Class FarmListTests
     <Fact>
     Public Sub TheFirstFarmsHouseNamesAreKeptAtTheNextStart()
         Using farm As New ProgramFarm()
-            Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
-            farmList.Element("DirectInternetList").SetElementValue("PRIMARY_controllers_names", String.Join("@", Enumerable.Range(1, 64).Select(Function(i) i & "-" & If(i = 2, "North Barn", CStr(i)))))
-            farmList.Save(modConsts.DBFolder & "FarmList.DB")
+            File.WriteAllText(modConsts.DBFolder & "FarmList.DB", File.ReadAllText(modConsts.DBFolder & "FarmList.DB").Replace("@2-2@", "@2-North Barn@"))
             farm.Connect()
             Assert.Equal("North Barn", farm.Houses().First(Function(h) h.ControlNumber = 2).NameItem)
             Assert.Contains("@2-North Barn@", File.ReadAllText(modConsts.DBFolder & "FarmList.DB"))
