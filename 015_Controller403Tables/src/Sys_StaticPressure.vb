@@ -90,7 +90,7 @@ Public Class Sys_StaticPressure
             dg_display.CellPresentation(2, 1) = New System.Windows.Forms.DataGridViewComboBoxCell()
             dg_display.CellPresentation(3, 1) = New System.Windows.Forms.DataGridViewComboBoxCell()
             'Second pressure device cell
-            If Table_Version >= 5 And m_enumVentMode = VentMode.Standard Then
+            If Table_Version >= 5 And m_enumVentMode <> VentMode.Precision Then
                 dg_display.CellPresentation(10, 1) = New DataGridViewComboBoxCell
             End If
             ' The two assignments per cell follow the key suffixes 0 and 1 that
