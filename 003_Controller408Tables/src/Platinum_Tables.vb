@@ -89,7 +89,7 @@ Public Class Sys_WaterAndFeed
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
         If m_enumProductionType = PP_ProductionType.PP_Live_Production Then
-            If m_enumVentMode = DalnoMex.VentMode.FanCycleVent Then
+            If m_enumVentMode = CType(1, DalnoMex.VentMode) Then
                 dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
                 For fanulator As Integer = 0 To CInt(m_listStrFanCombo.Count - 1)
                     dg_display.ComboCellList(0, 1) = m_listStrFanCombo(fanulator)
@@ -164,7 +164,7 @@ Public Class Sys_WaterAndFeed
             m_structWaterAndFeed.FeedDays = m_intSelectedFeedDays(1)
             m_structWaterAndFeed.FeedWeek = m_intSelectedFeedDays(0)
             m_structWaterAndFeed.Level = m_listVentModeParameterValue(0)
-            If m_enumVentMode = VentMode.FanCycleVent And m_enumProductionType = PP_ProductionType.PP_Live_Production Then
+            If m_enumVentMode = CType(1, VentMode) And m_enumProductionType = PP_ProductionType.PP_Live_Production Then
                 ' If row 0 was never edited, the fan value is still the display text set by
                 ' CopyData, so it is turned back into its list index here.
                 If IsNumeric(m_listVentModeParameterValue(1)) = False Then
@@ -209,7 +209,7 @@ Public Class Sys_WaterAndFeed
 
         End If
         DataGridValue = dg_table(row_num, col_num)
-        If row_num = 0 And m_enumVentMode = DalnoMex.VentMode.FanCycleVent Then
+        If row_num = 0 And m_enumVentMode = CType(1, DalnoMex.VentMode) Then
             ' In fan-cycle mode row 0 is a combo, so its index is stored without a range
             ' check.
             m_listVentModeParameterValue(1) = m_listStrFanCombo.IndexOf(CStr(DataGridValue))
