@@ -171,6 +171,8 @@ Partial Friend Class clsSite
                 OpenCommunicationForm(ConnectionFormsType.None)
             End If
         Else
+            ' The next connect rebuilds the layer: a transporter keeps its first address and port.
+            m_boolDisconnectTrasporter = True
             ' The message key is "COMMON_" plus the error code name. "#" in the text becomes the
             ' configured port name.
             MessageBox.Show(Language("COMMON_" & m_objCommunication.CommunicationError.ErrorCode.ToString).ToString.Replace("#", config_set.comm_set.port_name & " "), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -813,9 +813,9 @@ Partial Friend Class clsSite
             CloseCommunicationForm()
         End If
 
-        ' This check must stay ahead of the reset below. A DisconnectConnection call sets the
-        ' flag, so the next connect rebuilds the communication layer first and then clears the
-        ' flag.
+        ' This check must stay ahead of the reset below. A DisconnectConnection call or a failed
+        ' connect sets the flag, so the next connect rebuilds the communication layer first and
+        ' then clears the flag.
         If m_boolDisconnectTrasporter = True Then
             CreateCommunicationLayer()
         End If

@@ -121,6 +121,53 @@ Public Class InternetFarmMainScreenTests
     End Sub
 
     ''' <summary>
+    ''' A Dial of a farm whose port answers nothing ("Internet Socket Close"), then of the stand-in's
+    ''' farm, row 2 of the list: the second Dial reaches the stand-in (it went to the failed farm's
+    ''' address until a restart).
+    ''' </summary>
+    <Fact>
+    Public Sub AFailedDialLeavesTheNextDialToTheFarmDialled()
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim intDeadPort As Integer = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
+        Dim dead As New XElement(farmList.Element("DirectInternetList"))
+        dead.SetElementValue("DirectPort", CStr(intDeadPort))
+        farmList.Element("DirectInternetList").SetElementValue("RecordID", "2")
+        farmList.AddFirst(dead)
+        farmList.Save(modConsts.DBFolder & "FarmList.DB")
+        Dim failure As String = Nothing
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToArray()
+                                        failure = box.Text & failure : box.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Dim typeMainForm As Type = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.mfrmMain")
+        Using frm As Form = CType(Activator.CreateInstance(typeMainForm), Form)
+            frm.Show()
+            For Each intRow As Integer In {0, 1}
+                Dim farms As Form = WaitFor(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "frmConnectInternet" AndAlso f.Visible), 30)
+                Dim grid As DataGridView = farms.Controls.Find("FarmListGrid", True).OfType(Of DataGridView)().First()
+                grid.GetType().GetMethod("OnCellClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {New DataGridViewCellEventArgs(1, intRow)})
+                farms.Controls.OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Name = "btnDial").PerformClick()
+            Next
+            Dim mainGrid As DataGridView = CType(typeMainForm.GetProperty("grdMainShow", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(frm), DataGridView)
+            Dim growthDay As String = WaitFor(Function() mainGrid.Rows.Cast(Of DataGridViewRow)().
+                                                  Where(Function(r) r.Cells.Count > 1 AndAlso CStr(r.Cells(0).Value & "") = "Growth Day" AndAlso CStr(r.Cells(1).Value & "") <> "").
+                                                  Select(Function(r) CStr(r.Cells(1).Value)).FirstOrDefault(), 90)
+            closer.Stop()
+            Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
+            site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
+            Assert.NotNull(failure)
+            Assert.Equal(CStr(GROWTH_DAY), growthDay)
+            frm.Hide()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A pig house (type 46, which the ping takes as not found) comes in from the site image beside
     ''' the 2.23 house: loaded, then validated by its reconnect, it takes its settings tab after the
     ''' 2.23's, and the 2.23 keeps its own.
