@@ -6,6 +6,8 @@ Public Class Sys_WaterAndFeed
 
     Private m_listVentModeParameterString(1) As String
     Private m_listVentModeParameterValue(1) As Object
+    ' The vent mode that shows the fan in row 0: the two arrays above are indexed by the vent mode.
+    Private Const FAN_VENT_MODE As VentMode = CType(1, VentMode)
     Private m_listStrFanCombo As New List(Of String)
     Private m_listEnumFanCombo As New List(Of Integer)
 
@@ -89,7 +91,7 @@ Public Class Sys_WaterAndFeed
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
         If m_enumProductionType = PP_ProductionType.PP_Live_Production Then
-            If m_enumVentMode = CType(1, DalnoMex.VentMode) Then
+            If m_enumVentMode = FAN_VENT_MODE Then
                 dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
                 For fanulator As Integer = 0 To CInt(m_listStrFanCombo.Count - 1)
                     dg_display.ComboCellList(0, 1) = m_listStrFanCombo(fanulator)
@@ -164,7 +166,7 @@ Public Class Sys_WaterAndFeed
             m_structWaterAndFeed.FeedDays = m_intSelectedFeedDays(1)
             m_structWaterAndFeed.FeedWeek = m_intSelectedFeedDays(0)
             m_structWaterAndFeed.Level = m_listVentModeParameterValue(0)
-            If m_enumVentMode = CType(1, VentMode) And m_enumProductionType = PP_ProductionType.PP_Live_Production Then
+            If m_enumVentMode = FAN_VENT_MODE And m_enumProductionType = PP_ProductionType.PP_Live_Production Then
                 ' If row 0 was never edited, the fan value is still the display text set by
                 ' CopyData, so it is turned back into its list index here.
                 If IsNumeric(m_listVentModeParameterValue(1)) = False Then
@@ -209,7 +211,7 @@ Public Class Sys_WaterAndFeed
 
         End If
         DataGridValue = dg_table(row_num, col_num)
-        If row_num = 0 And m_enumVentMode = CType(1, DalnoMex.VentMode) Then
+        If row_num = 0 And m_enumVentMode = FAN_VENT_MODE Then
             ' In fan-cycle mode row 0 is a combo, so its index is stored without a range
             ' check.
             m_listVentModeParameterValue(1) = m_listStrFanCombo.IndexOf(CStr(DataGridValue))
