@@ -978,6 +978,7 @@ Public Class cControl_403
             _TableRelatedObjectList.Add(New Controller_403_Tables.Sys_VentilationLevels)
         ElseIf CheckTableObjName(TableObj, "StaticPressure_Standatd") Then
             SetTableObj = New Controller_403_Tables.Sys_StaticPressure
+            _TableRelatedObjectList.Add(New Controller_403_Tables.Sys_VentilationLevels)
         ElseIf CheckTableObjName(TableObj, "MinMaxLevel") Then
             If m_objTablesConfigurator.LevelControl = Controller_403_Tables.modConsts.LevelControl.by_CO2 Then
                 SetTableObj = New Controller_403_Tables.Sys_SoftMinMaxLevel

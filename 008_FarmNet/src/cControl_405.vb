@@ -727,6 +727,7 @@ Public Class cControl_405
             End If
         ElseIf CheckTableObjName(TableObj, NameOf(Controller_403_Tables.StaticPressure_Standatd), Nothing) Then
             SetTableObj = New Controller_405_Tables.Sys_StaticPressure
+            _TableRelatedObjectList.Add(New Controller_403_Tables.Sys_VentilationLevels)
         Else
             MyBase.ControlMenuTablesSetPointReference()
         End If

@@ -243,25 +243,30 @@ Public Class clsHistoryCollectManager
         ' UpdateCollectedTablesObjectsWithDBIndexes) or the history file's (the new one), so the
         ' stored rows after the DB's last ones (read on screen since) are read again: the table takes
         ' the stored rows before them, and the history file's start is a record earlier for each.
-        If m_objCollectDataBase.TableExist(m_objTable.TableName) AndAlso m_dtObjPCHistoryTableData IsNot Nothing Then
-            Dim dblLastCollected As Double = m_objCollectDataBase.GetOneColumnDataFromTable(m_objTable.TableName, "RecordIndex", 0, 0, True).Select(Function(v) Val(v)).DefaultIfEmpty(0).Max()
-            For Each drStored As DataRow In m_dtObjPCHistoryTableData.Rows.Cast(Of DataRow)().Where(Function(r) Val(r("RecordIndex")) > dblLastCollected).ToList()
-                m_dtObjPCHistoryTableData.Rows.Remove(drStored)
-                m_intStoredTableIndex -= 1
-            Next
-        End If
-        CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
-        ' A table the collect DB lacks is made of the whole table (UpdateCollectDB), stored rows and
-        ' all, so its read starts after them as a history opened on screen does; on the new route a
-        ' table the DB holds reads on from the house's history file too. An old controller's
-        ' table (no master signature, nothing stored) on the new route reads on from the index the
-        ' collect DB stored, as UpdateCollectedTablesObjectsWithDBIndexes gives it on the old route.
-        If Not m_objCollectDataBase.TableExist(m_objTable.TableName) Then
-            ReadOnFromStoredTable()
-        ElseIf Not m_boolOldHistoryControllersBL Then
-            If OldControllerHistoryBL() Then m_intStoredTableIndex = Val(GetParamFromDT("TableIndex", m_objCollectDataBase.GetTable("TabelsIndexes"), "TableCommandID = '" & m_objTable.TableCmd & "'"))
-            ReadOnFromStoredTable()
-        End If
+        ' An exit during the collect disposes the collect DB (Dispose) while this thread runs on.
+        Try
+            If m_objCollectDataBase.TableExist(m_objTable.TableName) AndAlso m_dtObjPCHistoryTableData IsNot Nothing Then
+                Dim dblLastCollected As Double = m_objCollectDataBase.GetOneColumnDataFromTable(m_objTable.TableName, "RecordIndex", 0, 0, True).Select(Function(v) Val(v)).DefaultIfEmpty(0).Max()
+                For Each drStored As DataRow In m_dtObjPCHistoryTableData.Rows.Cast(Of DataRow)().Where(Function(r) Val(r("RecordIndex")) > dblLastCollected).ToList()
+                    m_dtObjPCHistoryTableData.Rows.Remove(drStored)
+                    m_intStoredTableIndex -= 1
+                Next
+            End If
+            CType(m_objTable, cHistoryTable).TableDB = m_dtObjPCHistoryTableData
+            ' A table the collect DB lacks is made of the whole table (UpdateCollectDB), stored rows and
+            ' all, so its read starts after them as a history opened on screen does; on the new route a
+            ' table the DB holds reads on from the house's history file too. An old controller's
+            ' table (no master signature, nothing stored) on the new route reads on from the index the
+            ' collect DB stored, as UpdateCollectedTablesObjectsWithDBIndexes gives it on the old route.
+            If Not m_objCollectDataBase.TableExist(m_objTable.TableName) Then
+                ReadOnFromStoredTable()
+            ElseIf Not m_boolOldHistoryControllersBL Then
+                If OldControllerHistoryBL() Then m_intStoredTableIndex = Val(GetParamFromDT("TableIndex", m_objCollectDataBase.GetTable("TabelsIndexes"), "TableCommandID = '" & m_objTable.TableCmd & "'"))
+                ReadOnFromStoredTable()
+            End If
+        Catch ex As Exception
+            WriteErrorToFile("HistoryCollectManager", "LoadDataBaseToTableObject", CByte(0), , ex.ToString)
+        End Try
 
         If CType(m_objTable, cHistoryTable).TableLanguagesColumn IsNot Nothing Then
             Call AddTableColumnLanguageNames(CType(m_objTable, cHistoryTable).TableLanguagesColumn)

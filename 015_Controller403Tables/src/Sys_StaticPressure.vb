@@ -423,15 +423,14 @@ Public Class Sys_StaticPressure
     ''' <remarks></remarks>
     Protected Overridable Function Get2ndPressureString() As String
         Dim sRet As String
-        ' 0 means no device, 1 to 20 are tunnel fans and 21 to 30 are exhaust fans. A value above
-        ' 30 matches no case and Nothing is returned.
+        ' 0 means no device, 1 to 20 are tunnel fans and 21 to 30 are exhaust fans, named as
+        ' SetScondPressureDeviceCombo lists them (relay 64 + n). A value above 30 matches no case
+        ' and Nothing is returned.
         Select Case m_structSysPressure.SecondPressureFan
             Case 0
-                sRet = Language("Relay_layout_None")
-            Case 1 To 20
-                sRet = Language("Relay_layout_TunnelFan") & m_structSysPressure.SecondPressureFan
-            Case 21 To 30
-                sRet = Language("Relay_layout_ExhFan") & m_structSysPressure.SecondPressureFan
+                sRet = GetRelayLanguageString(0)
+            Case 1 To 30
+                sRet = GetRelayLanguageString(Relays.RADIANT16IGNITION + m_structSysPressure.SecondPressureFan)
         End Select
         Return (sRet)
     End Function

@@ -74,6 +74,21 @@ Public Class SendToAndCollectEndTests
     End Sub
 
     ''' <summary>
+    ''' An exit during a collect disposes the house's collect manager, its collect DB with it, while the collect's
+    ''' thread runs on: the thread's next table loads (LoadDataBaseToTableObject) with no exception. The collect DB
+    ''' read there, Nothing, threw NullReferenceException on that thread and ended FarmNet.
+    ''' </summary>
+    <Fact>
+    Public Sub AnExitDuringACollectLeavesTheNextTableToLoad()
+        Using program As New ProgramController(Rsw2ControllerTests.StandIn())
+            Dim collect As New clsHistoryCollectManager(True)
+            GetType(clsHistoryTableReadManager).GetField("m_objTable", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(collect, New Controller_403_Tables.HistoryTemperature())
+            collect.Dispose()
+            GetType(clsHistoryCollectManager).GetMethod("LoadDataBaseToTableObject", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(collect, Nothing)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' After a collect, Setting and back to Main Screen: the Collect button is enabled and collects.
     ''' </summary>
     <Fact>
