@@ -973,10 +973,7 @@ Public Class cControl_403
             _TableRelatedObjectList.Add(New Controller_403_Tables.Sys_RadiantHeaters)
         ElseIf CheckTableObjName(TableObj, "HumidityTreatment") Then
             SetTableObj = New Controller_403_Tables.Sys_Humidity
-        ElseIf CheckTableObjName(TableObj, "StaticPressure_Precision") Then
-            SetTableObj = New Controller_403_Tables.Sys_StaticPressure
-            _TableRelatedObjectList.Add(New Controller_403_Tables.Sys_VentilationLevels)
-        ElseIf CheckTableObjName(TableObj, "StaticPressure_Standatd") Then
+        ElseIf CheckTableObjName(TableObj, "StaticPressure_Precision") OrElse CheckTableObjName(TableObj, "StaticPressure_Standatd") Then
             SetTableObj = New Controller_403_Tables.Sys_StaticPressure
             _TableRelatedObjectList.Add(New Controller_403_Tables.Sys_VentilationLevels)
         ElseIf CheckTableObjName(TableObj, "MinMaxLevel") Then
