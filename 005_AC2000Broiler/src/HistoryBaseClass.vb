@@ -33,6 +33,19 @@ Public MustInherit Class HistoryBaseClass
     End Sub
 
     ''' <summary>
+    ''' The controller gives a history view its growth day before InitializeTable, where the
+    ''' sensor and scale histories set their buffer size: the records to read were counted on the
+    ''' default buffer (MAX_DAY bytes: 4 of 8 days of 20 bytes, and the read ended after them).
+    ''' Called once that size is set, this counts them again on it; with no count pending (a
+    ''' collect gives the index after InitializeTable) the table is left as it is.
+    ''' </summary>
+    Protected Sub CountRecordsOnBuffer()
+        If m_intTotalNofRecordsToComplete <= 0 Then Return
+        m_intTotalNofRecordsToComplete = 0
+        CurrentControllerTableIndex = m_intCurrentControllerIndex \ m_intRecordSize
+    End Sub
+
+    ''' <summary>
     ''' Adds a day's row: its growth day (also its record index) and its values in column order.
     ''' </summary>
     Protected Sub AddDayRecord(ByVal GrowthDay As Short, ByVal ParamArray Values() As Short)

@@ -322,6 +322,7 @@ Public Class NewScaleHistory_Ver8_13
         m_intRecordSize = struct_size
         ' 299 records of 23 bytes give 6877 bytes.
         m_intControllersHistoryBufferSizeInBytes = 299L * m_intRecordSize
+        CountRecordsOnBuffer()
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)

@@ -98,6 +98,7 @@ Public Class SensorHistory
             Case Else
                 m_intControllersHistoryBufferSizeInBytes = 299 * m_intRecordSize
         End Select
+        CountRecordsOnBuffer()
 
     End Sub
     ''' <summary>
@@ -275,6 +276,7 @@ Public Class SensorHistory_Ver8_13
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         ' Here the size does not depend on Table_Version: 299 * 20 = 5980 bytes.
         m_intControllersHistoryBufferSizeInBytes = 299 * m_intRecordSize
+        CountRecordsOnBuffer()
 
     End Sub
     ''' <summary>
@@ -457,6 +459,7 @@ Public Class SensorHumidity_Co2_History
 
         ' 299 * 12 = 3588 bytes, independent of Table_Version.
         m_intControllersHistoryBufferSizeInBytes = 299 * m_intRecordSize
+        CountRecordsOnBuffer()
     End Sub
     ''' <summary>
     ''' Copy the history data from the controllers history data buffer and handle the incoming packets

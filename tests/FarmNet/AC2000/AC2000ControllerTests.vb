@@ -248,14 +248,14 @@ Public Class AC2000ControllerTests
     End Function
 
     ''' <summary>
-    ''' The house in focus at growth day 3 (its main screen read): the history menu's table is read
-    ''' through the day index, shown, and the Graph button charts it.
+    ''' The house in focus at the growth day given (3 by default; its main screen read): the history
+    ''' menu's table is read through the day index, shown, and the Graph button charts it.
     ''' </summary>
-    Private Function HistoryChart(control As FarmNet.cController, key As String) As Form
+    Private Function HistoryChart(control As FarmNet.cController, key As String, Optional growthDay As Short = 3) As Form
         Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
         site.m_objHouseInFocus = New LinkedListNode(Of FarmNet.cController)(control)
-        BitConverter.GetBytes(3S).CopyTo(Bytes(AC2000_Broiler.Tablesi.MainScreen), 9)
-        BitConverter.GetBytes(3S).CopyTo(Bytes(AC2000_Broiler.Tablesi.ManagementGrowthDay), 0)
+        BitConverter.GetBytes(growthDay).CopyTo(Bytes(AC2000_Broiler.Tablesi.MainScreen), 9)
+        BitConverter.GetBytes(growthDay).CopyTo(Bytes(AC2000_Broiler.Tablesi.ManagementGrowthDay), 0)
         control.ReadAndDisplayMainScreenData()
         ShowSettingsTab()
         control.SetReferenceToRequestedControllerTable("HISTORY", key, key, Nothing)
@@ -295,6 +295,22 @@ Public Class AC2000ControllerTests
         Next
         HistoryChart(control, "Humidity").Dispose()
         Assert.Equal({"60", "61", "62"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(2))).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' From 8.13, History > Temperature reads the 20-byte day records of command 40 block after block:
+    ''' with 8 days in the controller (160 bytes, more than a history table's default buffer of 80)
+    ''' every day is shown once.
+    ''' </summary>
+    <Fact>
+    Public Sub BroilerTemperatureHistoryFrom813ShowsEveryDay()
+        StartStandIn(ControllerType.AC2000_BROILER, 8, 13)
+        Dim control = Connected(New FarmNet.cControl_AC2000Broiler(m_objCommunication.MessageAssembly), ControllerType.AC2000Broiler)
+        For day As Integer = 1 To 8
+            BitConverter.GetBytes(CShort(day)).CopyTo(Bytes(AC2000_Broiler.Tablesi.History_Temperature), (day - 1) * 20)
+        Next
+        HistoryChart(control, "Temperature", 8).Dispose()
+        Assert.Equal({"1", "2", "3", "4", "5", "6", "7", "8"}, ShownTable().AsEnumerable().Select(Function(r) CStr(r(0))).ToArray())
     End Sub
 
     <Fact>
