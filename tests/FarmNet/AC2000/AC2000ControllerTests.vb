@@ -298,9 +298,9 @@ Public Class AC2000ControllerTests
     End Sub
 
     ''' <summary>
-    ''' From 8.13, History > Temperature reads the 20-byte day records of command 40 block after block:
-    ''' with 8 days in the controller (160 bytes, more than a history table's default buffer of 80)
-    ''' every day is shown once.
+    ''' From 8.13, History > Temperature reads every 20-byte day record of command 40 up to the growth
+    ''' day: with 8 days in the controller (160 bytes, more than a history table's default buffer of
+    ''' 80) every day is shown once.
     ''' </summary>
     <Fact>
     Public Sub BroilerTemperatureHistoryFrom813ShowsEveryDay()
