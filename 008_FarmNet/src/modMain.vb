@@ -849,9 +849,14 @@ Module modMain
     ''' <summary>
     ''' The colors are ARGB integers. -16777216 is 0xFF000000, opaque black, and -1 is 0xFFFFFFFF,
     ''' opaque white. The new text is stored before the timer changes state, so a running blink
-    ''' picks it up.
+    ''' picks it up. The saving threads call it too: it runs on the UI thread, where the blinker
+    ''' (a Windows Forms timer) ticks.
     ''' </summary>
     Public Sub UpdateMainScreenMessage(Optional ByVal msg As String = "", Optional ByVal blink As Boolean = False, Optional ByVal msgColor As Integer = -16777216, Optional ByVal msgBgColor As Integer = -1, Optional ByVal ShowTheMessage As Boolean = True)
+        If g_frmMainForm.InvokeRequired = True Then
+            g_frmMainForm.Invoke(New Action(Sub() UpdateMainScreenMessage(msg, blink, msgColor, msgBgColor, ShowTheMessage)))
+            Exit Sub
+        End If
         m_strMainFormMassangerString = msg
         m_boolMainFormMassangerVisbilty = ShowTheMessage
         If blink = True Then

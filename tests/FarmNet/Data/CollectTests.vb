@@ -216,6 +216,28 @@ Public Class CollectTests
     End Sub
 
     ''' <summary>
+    ''' The saving message of a house, set as the thread that saved its Excel file sets it, blinks in
+    ''' the main window's status bar (shown, then blank, every 500 ms).
+    ''' </summary>
+    <Fact>
+    Public Sub TheSavingMessageSetByTheSavingThreadBlinks()
+        Using farm As New ProgramFarm()
+            farm.Connect()
+            Dim update As MethodInfo = GetType(FarmNet.modGlobals).Assembly.GetType("FarmNet.modMain").GetMethod("UpdateMainScreenMessage")
+            Dim saving As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() update.Invoke(Nothing, {"Saving House 2 Collected Data", True, -65536, -2894893, True}))
+            Dim shown As New HashSet(Of String)
+            Dim stopAt As DateTime = DateTime.Now.AddSeconds(3)
+            Do While DateTime.Now < stopAt
+                Application.DoEvents()
+                If saving.IsCompleted Then shown.Add(farm.ToolButton("ToolStripMsg").Text)
+                Threading.Thread.Sleep(20)
+            Loop
+            update.Invoke(Nothing, {"", False, -16777216, -1, False})
+            Assert.Equal({"", "Saving House 2 Collected Data"}, shown.OrderBy(Function(text) text).ToArray())
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' An RSW2 (house 2) collected, its Feed Supply opened on screen after two more records came,
     ''' then collected with one more: the history file holds each record once, and the collect's
     ''' file each record too.
