@@ -8,8 +8,8 @@ namespace WCFServiceAdapter {
     /// </summary>
     public class ServerDALClient : System.ServiceModel.ClientBase<WCFServiceAdapter.IServerDAL>, WCFServiceAdapter.IServerDAL {
         /// <summary>
-        /// One DataSet is reused for every error response, so a later failure clears the tables of
-        /// a DataSet returned by an earlier one.
+        /// Each error response is built in a new DataSet, so a later failure leaves a DataSet
+        /// returned by an earlier one untouched.
         /// </summary>
         private System.Data.DataSet m_dsResponse;
         private System.Data.DataTable m_dtErrorResponse;
@@ -189,7 +189,7 @@ namespace WCFServiceAdapter {
 
         /// <summary>
         /// Builds a one-row "ErrorData" table with ErrorCode and ErrorMessage and returns it inside
-        /// the shared DataSet. Codes are picked by matching the exception type name: -801 action
+        /// a new DataSet. Codes are picked by matching the exception type name: -801 action
         /// not supported, -802 endpoint not found or timeout, -804 server too busy, and -800 for
         /// anything else.
         /// </summary>
@@ -201,9 +201,9 @@ namespace WCFServiceAdapter {
                 m_dtErrorResponse.Dispose();
                 m_dtErrorResponse = null;
             }
-            // Clearing first keeps the error table as Tables[0]. The DataTable-returning methods
+            // A fresh DataSet keeps the error table as Tables[0]. The DataTable-returning methods
             // depend on that index.
-            m_dsResponse.Tables.Clear();
+            m_dsResponse = new System.Data.DataSet();
             m_dtErrorResponse = new System.Data.DataTable("ErrorData");
             m_dtErrorResponse.Columns.Add("ErrorCode");
             m_dtErrorResponse.Columns.Add("ErrorMessage");
