@@ -230,10 +230,9 @@ namespace TeldaRo
                     if (!WriteToDebugModuleOnly)
                         teldaro.WriteAllText(FileName, log_str + "\r\n", true, encode);
 
-                    // The module file is written only when WriteToDebugModuleOnly is true, and
-                    // then the main log is skipped. With the flag false, only the main log gets
-                    // the line.
-                    if (WriteToDebugModuleOnly)
+                    // The module file is written when a module name is passed or
+                    // WriteToDebugModuleOnly is true. The flag only makes the main log be skipped.
+                    if (WriteToDebugModuleOnly | Operators.CompareString(DebugModule, "", false) != 0)
                         if (Operators.CompareString(m_strDebugModule, "", false) != 0)
                     {
                         // The module file gets its own size check and archive move before the
@@ -333,15 +332,24 @@ namespace TeldaRo
                 }
 
                 // Slashes, spaces and colons in the local date-time text become underscores so the
-                // archive name is a legal file name. Two moves within the same second produce the
-                // same target name.
+                // archive name is a legal file name. A move within the same second as an earlier
+                // one gets a numbered suffix.
                 string strDate = DateAndTime.Now.ToLocalTime().ToString().Replace("/", "_").Replace(" ", "_").Replace(":", "_");
+                string strArchiveFile = Archive + @"\" + project_info.ProductName + "_" + strDate + ".Log";
+                while (teldaro.FileExists(strArchiveFile))
+                {
+                    strArchiveFile = Archive + @"\" + project_info.ProductName + "_" + strDate + "_" + Conversions.ToString(iArchivecounter) + ".Log";
+                    iArchivecounter = iArchivecounter + 1;
+                }
 
                 // now we move the file to archive
-                teldaro.MoveFile(teldaro.GetFileInfo(LogFile).FullName, Archive + @"\" + project_info.ProductName + "_" + strDate + ".Log");
+                teldaro.MoveFile(teldaro.GetFileInfo(LogFile).FullName, strArchiveFile);
 
                 // write log header
+                string strMainLogFile = LoggerFileName;
+                LoggerFileName = LogFile;
                 WriteLogHeader();
+                LoggerFileName = strMainLogFile;
                 return true;
             }
             catch (Exception ex)
@@ -458,9 +466,9 @@ namespace TeldaRo
 
 
                 // Create Diffrent Headeres
-                currentLineList = new List<string> { m_strLoggerStartTime, dashLine, "System & Environment Info", dashLine };
+                currentLineList = new List<string> { m_strLoggerStartTime ?? "", dashLine, "System & Environment Info", dashLine };
                 // All Data To Place On The Header
-                List<string> columnDataList = new List<string> { computer.Name, computer.Info.TotalPhysicalMemory.ToString(), computer.Info.AvailablePhysicalMemory.ToString(), Environment.WorkingSet.ToString(), os_name + bit_number, os_version, dot_net_version, user_name, m_strAppVersion, Path };
+                List<string> columnDataList = new List<string> { computer.Name, computer.Info.TotalPhysicalMemory.ToString(), computer.Info.AvailablePhysicalMemory.ToString(), Environment.WorkingSet.ToString(), os_name + bit_number, os_version, dot_net_version, user_name, m_strAppVersion ?? "", Path };
                 // The Headers Of Every Column
                 List<string> columnNameList = new List<string> { "Computer Name", "Total Physical Memory", "Available Physical Memory", "Application Memory Allocated", "OS", "OS Version", "Dot Net Framework Version", "User Name", "App Version", "Log Folder" };
 
@@ -553,9 +561,9 @@ namespace TeldaRo
             {
                 m_intArchiveCleanerCounter = 1;
 
-                System.Collections.ObjectModel.ReadOnlyCollection<string> myReadOnlyCollection = teldaro.GetFiles(Archive);
                 try
                 {
+                    System.Collections.ObjectModel.ReadOnlyCollection<string> myReadOnlyCollection = teldaro.GetFiles(Archive);
                     // Check For Archived Log Files And Delete Logs That are More Than 3 Days Old
                     foreach (string item in myReadOnlyCollection)
                     {

@@ -22,4 +22,18 @@ Public Class cTeldaRoTests
         Assert.Contains("after archive", current)
         Assert.DoesNotContain("first line", current)
     End Sub
+
+    <Fact>
+    Public Sub KeepsEveryLineBeforeTheArchiveFolderIsMade()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "teldaro_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim logger As New cTeldaRo("app.log", folder & Path.DirectorySeparatorChar, Path.Combine(folder, "Archive"), "1.0")
+
+        For i As Integer = 1 To 100
+            logger.WriteLoggerFile("line " & i, True)
+        Next
+
+        Assert.Equal(Enumerable.Range(1, 100).Select(Function(i) "line " & i),
+                     File.ReadAllLines(Path.Combine(folder, "app.log")).Where(Function(l) l.StartsWith("line ")))
+    End Sub
 End Class
