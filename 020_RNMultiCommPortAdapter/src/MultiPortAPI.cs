@@ -68,8 +68,8 @@ namespace RN_MultiCommPortAdapter
 
         /// <summary>
         /// Sets up folders and starts watchers for *.complete in the complete folder and *.err in
-        /// the dump folder. This overload leaves the log delegate null, so the XML execMessage,
-        /// which calls it, fails when used with an instance built here.
+        /// the dump folder. This overload leaves the log delegate null, so the XML execMessage
+        /// skips the delegate logging when used with an instance built here.
         /// </summary>
         public MultiPortAPI(
             int DeviceDelayTime,
@@ -291,7 +291,7 @@ namespace RN_MultiCommPortAdapter
                 return res;
 
             int NumberOfRetrays = m_intNumberOfRetrays;
-            m_funcWriteToLog.Invoke("MultiPortAPI","execMessage",0,0, "request file: " + ResponseFile + "  NumberOfRetrays:" + NumberOfRetrays + "  m_intWaitTimeForResponse:" + m_intWaitTimeForResponse.ToString(), 0, false, false, "", false, false);
+            m_funcWriteToLog?.Invoke("MultiPortAPI","execMessage",0,0, "request file: " + ResponseFile + "  NumberOfRetrays:" + NumberOfRetrays + "  m_intWaitTimeForResponse:" + m_intWaitTimeForResponse.ToString(), 0, false, false, "", false, false);
             log.InfoFormat("request file:{0}  NumberOfRetrays:{1}  m_intWaitTimeForResponse:{2}", ResponseFile, NumberOfRetrays, m_intWaitTimeForResponse.ToString());
             try
             {
@@ -299,13 +299,13 @@ namespace RN_MultiCommPortAdapter
 
                 while (NumberOfRetrays > 0 && !m_boolIsReadyResponse)
                 {
-                    m_funcWriteToLog.Invoke("MultiPortAPI", "execMessage", 0, 0, "NumberOfRetrays: " + NumberOfRetrays + "  m_boolIsReadyResponse:" + m_boolIsReadyResponse.ToString(), 0, false, false, "", false, false);
+                    m_funcWriteToLog?.Invoke("MultiPortAPI", "execMessage", 0, 0, "NumberOfRetrays: " + NumberOfRetrays + "  m_boolIsReadyResponse:" + m_boolIsReadyResponse.ToString(), 0, false, false, "", false, false);
                     log.InfoFormat("NumberOfRetrays:{0}  m_boolIsReadyResponse:{1}", NumberOfRetrays, m_boolIsReadyResponse.ToString());
 
                     // Checked before waiting, in case the reply arrived before the watcher began.
                     if (File.Exists(ResponseLocation + ResponseFile))
                     {
-                        m_funcWriteToLog.Invoke("MultiPortAPI", "execMessage", 0, 0, "Response file found, NumberOfRetrays: " + NumberOfRetrays + "  m_boolIsReadyResponse:" + m_boolIsReadyResponse.ToString(), 0, false, false, "", false, false);
+                        m_funcWriteToLog?.Invoke("MultiPortAPI", "execMessage", 0, 0, "Response file found, NumberOfRetrays: " + NumberOfRetrays + "  m_boolIsReadyResponse:" + m_boolIsReadyResponse.ToString(), 0, false, false, "", false, false);
                         log.InfoFormat("Response file found, NumberOfRetrays:{0}  m_boolIsReadyResponse:{1}", NumberOfRetrays, m_boolIsReadyResponse.ToString());
 
                         m_boolIsReadyResponse = true;
@@ -313,7 +313,7 @@ namespace RN_MultiCommPortAdapter
                     else
                     {
                         var z = m_objWatcher.WaitForFile(ResponseLocation, ResponseFile, Convert.ToInt32(m_intWaitTimeForResponse)).Result;
-                        m_funcWriteToLog.Invoke("MultiPortAPI", "execMessage", 0, 0, "Response file found, NumberOfRetrays: " + NumberOfRetrays + "  m_boolIsReadyResponse:" + m_boolIsReadyResponse.ToString(), 0, false, false, "", false, false);
+                        m_funcWriteToLog?.Invoke("MultiPortAPI", "execMessage", 0, 0, "Response file found, NumberOfRetrays: " + NumberOfRetrays + "  m_boolIsReadyResponse:" + m_boolIsReadyResponse.ToString(), 0, false, false, "", false, false);
                         log.InfoFormat("Response file found, NumberOfRetrays:{0}  m_boolIsReadyResponse:{1}", NumberOfRetrays, m_boolIsReadyResponse.ToString());
                         m_boolIsReadyResponse = m_objWatcher.IsFileReady;
                     }
@@ -335,9 +335,9 @@ namespace RN_MultiCommPortAdapter
                 if (m_boolIsReadyResponse)
                 {
                     ReadXMLResponseFile(ResponseLocation, ResponseFile, ref res);
-                    // Any parsed XML marks the call OK, even after an .err file set it to
+                    // Any parsed XML marks the call OK, unless an .err file set it to
                     // RESULT_FAIL.
-                    if (res.xData != null)
+                    if (res.xData != null && res.result.eResultType != resultType.RESULT_FAIL)
                     {
                         res.result.eResultType = resultType.RESULT_OK;
                     }
