@@ -107,8 +107,8 @@ Public Class RelaysTest
         ' Each relay 1..80 adds one entry, from its byte's low nibble (status and NO bit), so relay
         ' n is entry n - 1 as the base's properties read it.
         For j As Integer = 1 To Me._RelaysData.Length - 1
-            ' i restarts at 1 for every relay.
-            i = 1
+            ' i starts at this relay's first layout slot.
+            i = (j - 1) * AditionalText.Length + 1
             For Each Text As String In AditionalText
                 Dim info As Relay_Info = Nothing
 
