@@ -150,10 +150,11 @@ Partial Public Class SystemParameters
 
 
         Catch ex As Exception
-            ' Any exception is only logged and not rethrown, so the caller cannot tell a partial
+            ' Any exception is logged and then rethrown, so the caller can tell a partial
             ' read from a full one. Fields assigned before the failing line keep their new values,
             ' and every later field keeps its previous value.
             Utilities.WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
     End Sub
 #End Region
