@@ -277,6 +277,7 @@ Public Class TempTimerSettings
             Select Case P_Set(i).Stage
 
                 Case Relays.SET_TEMPERATURE
+                    dg_table.AddData(Me.TempToView(_STD.STDData.Set_Temperature), i, 1)
                     ' Kept as the upper bound for On in ValueValidation.
                     m_intSetTemperature = dg_table(i, 1)
                     dg_table.AddData("", i, 2)
@@ -346,7 +347,7 @@ Public Class TempTimerSettings
                         teststruct.Tunnel_On = DiffToTransmit(dg_table(i, 1) - set_temp)
                         teststruct.Tunnel_Off = DiffToTransmit(dg_table(i, 2) - set_temp)
                     Case Relays.SET_TEMPERATURE
-                        teststruct.Set_Temperature = DiffToTransmit(dg_table(i, 1))
+                        teststruct.Set_Temperature = TempToTransmit(dg_table(i, 1))
 
 
                     Case Relays.FAN_ON_ZERO To Relays.TANK, Relays.ON2 To Relays.HEATER6

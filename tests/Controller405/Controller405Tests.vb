@@ -17,6 +17,9 @@ Public Class Controller405Tests
     Private Const STD_FOGGERS_SIZE As Integer = 21 * 12
     Private Const SETUP As Integer = 49
     Private Const MIN_VENT_TIMER As Integer = 157
+    Private Const TEMP_TIMER_SETTINGS As Integer = 27
+    Private Const TEMP_TIMER_SETTINGS_SIZE As Integer = 139 * 12
+    Private Const STD_TABLE As Integer = 28
     ' Columns of the STD foggers grid.
     Private Const COL_FROM As Integer = 1
     Private Const COL_HUM As Integer = 3
@@ -36,6 +39,8 @@ Public Class Controller405Tests
                     <Table Command="159" Size="252"/>
                     <Table Command="49" Size="12"/>
                     <Table Command="157" Size="8"/>
+                    <Table Command="27" Size=<%= TEMP_TIMER_SETTINGS_SIZE %>/>
+                    <Table Command="28" Size="20"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -51,8 +56,8 @@ Public Class Controller405Tests
         Return prefs
     End Function
 
-    Private Function OpenTable(table As cTable, prefs As TablesPreferencesInitiator) As datagridTable
-        table.InitializeTable(prefs)
+    Private Function OpenTable(table As cTable, prefs As TablesPreferencesInitiator, Optional related As List(Of Object) = Nothing) As datagridTable
+        table.InitializeTable(prefs, related)
         Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.CopyData(DataDirection.FromBufferToTable)
         table.SetRowsAndColsNum()
@@ -188,6 +193,39 @@ Public Class Controller405Tests
         Dim dg_table As datagridTable = OpenTable(table, prefs)
 
         Assert.Equal("Relay 85", dg_table(0, 1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Temp And Timer Settings in Fahrenheit: the set temperature is absolute, so 77 typed in the
+    ''' set temperature row goes out in STD as 25 degrees Celsius.
+    ''' </summary>
+    <Fact>
+    Public Sub TempTimerSettingsSendTheSetTemperatureTypedInFahrenheitInCelsius()
+        Dim stdBytes As New List(Of Byte)
+        For Each value As Single In {20.0F, 0.0F, 0.0F, 0.0F, 0.0F}
+            stdBytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes = stdBytes.ToArray()
+        Dim setupTable As New Controller_403_Tables.Setup()
+        setupTable.InitializeTable(Preferences(SETUP, 12, 1))
+        Assert.True(setupTable.ReadData(CONTROLLER_ID, 0US))
+        setupTable.CopyData(DataDirection.FromBufferToTable)
+        Dim stdTable As New Controller_405_Tables.STD()
+        stdTable.InitializeTable(Preferences(STD_TABLE, 20, 2))
+        Assert.True(stdTable.ReadData(CONTROLLER_ID, 0US))
+        stdTable.CopyData(DataDirection.FromBufferToTable)
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_TIMER_SETTINGS, TEMP_TIMER_SETTINGS_SIZE, 3)
+        prefs.TemperatureUnit = TempUnits.Fahrenhait
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim table As New Controller_405_Tables.TempTimerSettings()
+        Dim dg_table As datagridTable = OpenTable(table, prefs, New List(Of Object) From {stdTable, setupTable})
+        Assert.Equal("68.0", dg_table(0, 1).ToString)
+
+        dg_table(0, 1) = "77"
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(25.0F, BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes, 0), 3)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
