@@ -154,8 +154,8 @@ Public Class SiloEvents
         m_strListLanguageColumnsNames.Add(Language.Item("PP_Time"))
         m_strListLanguageColumnsNames.Add(Language.Item("SiloEventColumnHeader_SiloNumber"))
         m_strListLanguageColumnsNames.Add(Language.Item("SiloEventColumnHeader_EmptySilo"))
-        m_strListLanguageColumnsNames.Add(Language.Item("SiloEventColumnHeader_RawA2DRead"))
         m_strListLanguageColumnsNames.Add(Language.Item("SiloEventColumnHeader_A2DRead"))
+        m_strListLanguageColumnsNames.Add(Language.Item("SiloEventColumnHeader_RawA2DRead"))
         m_strListLanguageColumnsNames.Add(Language.Item("SiloEventColumnHeader_Weight"))
         m_strListLanguageColumnsNames.Add(Language.Item("SiloEventColumnHeader_RawWeight"))
 
