@@ -926,7 +926,7 @@ Public Class SystemParameters
             .set_ItemFromTable(row_num, 2, , "Sys_Alarm_Setting_Struct.Advanced")
             .set_ItemFromTable(row_num, 3, , row_num)
 
-            define_grid_cell_combo(row_num, 1, "PP_Yes_No", combo_rows)
+            define_grid_cell_combo(increase(row_num), 1, "PP_Yes_No", combo_rows)
         End With
     End Sub
     ''' <summary>
