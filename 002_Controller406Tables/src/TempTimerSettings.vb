@@ -222,7 +222,7 @@ Public Class TempTimerSettings
                         STD.Tunnel_On = DiffToTransmit(dg_table(i, 1, -1) - SetTemp)
                         STD.Tunnel_Off = DiffToTransmit(dg_table(i, 2, -1) - SetTemp)
                     Case Relays.SET_TEMPERATURE
-                        STD.Set_Temperature = DiffToTransmit(dg_table(i, 1, -1))
+                        STD.Set_Temperature = TempToTransmit(dg_table(i, 1, -1))
                     Case Relays.LIGHT1 To Relays.END_FEED, Relays.CIRC_TIMER_ON_OFF, Relays.VENT_FLAP To Relays.CIRC_PAD
                         If Stage(i) <> Relays.NONE Then
                             timer_set(Stage(i)).Stage = 1
@@ -334,6 +334,7 @@ Public Class TempTimerSettings
                                 If Val(dg_table(row_num, col_num, -1)) >= Val(dg_table(row_num, 2, -1)) - Min_dif Then
                                     dg_table(row_num, 2, -1) = String.Format("{0:0.0}", Val(dg_table(row_num, col_num, -1)) + Min_dif)
                                     help_array(row_num, 2) = Val(dg_table(row_num, 2, -1))
+                                    help_array(row_num, col_num) = dg_table(row_num, col_num, -1)
                                     Exit Sub
                                 End If
                             Case 2
@@ -350,6 +351,7 @@ Public Class TempTimerSettings
                                 If Val(dg_table(row_num, col_num, -1)) <= Val(dg_table(row_num, 2, -1)) + Min_dif Then
                                     dg_table(row_num, 2, -1) = Val(dg_table(row_num, col_num, -1)) - Min_dif
                                     help_array(row_num, 2) = Val(dg_table(row_num, 2, -1))
+                                    help_array(row_num, col_num) = dg_table(row_num, col_num, -1)
                                     Exit Sub
                                 End If
                             Case 2

@@ -16,6 +16,10 @@ Public Class Controller406Tests
     Private Const MIN_VENT_RAMPING As Integer = 157
     Private Const MIN_VENT_RAMPING_SIZE As Integer = 12
     Private Const ROW_RAMPING As Integer = 1
+    Private Const TEMP_TIMER_SETTINGS As Integer = 27
+    Private Const TEMP_TIMER_SETTINGS_SIZE As Integer = 139 * 12
+    Private Const STD_TABLE As Integer = 28
+    Private Const SETUP As Integer = 49
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "c406_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -29,6 +33,9 @@ Public Class Controller406Tests
             <ControllerStandIn Address="127.0.0.1" Port="0">
                 <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
                     <Table Command="157" Size="12"/>
+                    <Table Command="27" Size=<%= TEMP_TIMER_SETTINGS_SIZE %>/>
+                    <Table Command="28" Size="20"/>
+                    <Table Command="49" Size="12"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -109,6 +116,46 @@ Public Class Controller406Tests
         table.CopyData(DataDirection.TO_BYTES)
         Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
         Assert.Equal(CShort(120), BitConverter.ToInt16(m_objStandIn.Controllers(CONTROLLER_ID).Tables(MIN_VENT_RAMPING).Bytes, 2))
+    End Sub
+
+    ''' <summary>
+    ''' Temp And Timer Settings in Fahrenheit: the set temperature is absolute, so 77 typed in the
+    ''' set temperature row goes out in STD as 25 degrees Celsius.
+    ''' </summary>
+    <Fact>
+    Public Sub TempTimerSettingsSendTheSetTemperatureTypedInFahrenheitInCelsius()
+        Dim stdBytes As New List(Of Byte)
+        For Each value As Single In {20.0F, 0.0F, 0.0F, 0.0F, 0.0F}
+            stdBytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes = stdBytes.ToArray()
+        Dim setupTable As New Controller_403_Tables.Setup()
+        setupTable.InitializeTable(Preferences(SETUP, 12, 1))
+        Assert.True(setupTable.ReadData(CONTROLLER_ID, 0US))
+        setupTable.CopyData(DataDirection.FromBufferToTable)
+        Dim stdTable As New Controller_405_Tables.STD()
+        stdTable.InitializeTable(Preferences(STD_TABLE, 20, 2))
+        Assert.True(stdTable.ReadData(CONTROLLER_ID, 0US))
+        stdTable.CopyData(DataDirection.FromBufferToTable)
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_TIMER_SETTINGS, TEMP_TIMER_SETTINGS_SIZE, 3)
+        prefs.TemperatureUnit = TempUnits.Fahrenhait
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim table As New Controller_406_Tables.TempTimerSettings()
+        table.InitializeTable(prefs, New List(Of Object) From {stdTable, setupTable})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("68.0", dg_table(0, 1).ToString)
+
+        dg_table(0, 1) = "77"
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(25.0F, BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes, 0), 3)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
