@@ -111,8 +111,9 @@ Public Class ReceiveOnce
         ElementConverterA(conv_buf, m_structReceiveOnce.zero_pressure, DataDirection.Table_2_Buffer, ElemntsPerColum)
         ElementConverterA(conv_buf, m_structReceiveOnce.reminder, DataDirection.Table_2_Buffer, ElemntsPerColum)
 
-        ' A slot value of 0 means no emergency card. The list is not cleared here, so each
-        ' call appends again.
+        ' A slot value of 0 means no emergency card. The list is cleared here, so each
+        ' call rebuilds it.
+        m_intArrayEmergencyCardSlotLocation.Clear()
         If pci.IBus.Emergency_1 > 0 Then _
             m_intArrayEmergencyCardSlotLocation.Add(pci.IBus.Emergency_1)
 

@@ -142,6 +142,23 @@ Public Class Controller408Tests
     End Sub
 
     ''' <summary>
+    ''' The setup read again at the house's next connect, with the emergency card slot that the
+    ''' configurator kept from the last one: the slot is listed once.
+    ''' </summary>
+    <Fact>
+    Public Sub ReceiveOnceListsTheEmergencySlotOnceWhenReadAgain()
+        Dim bytes(RECEIVE_ONCE_SIZE - 1) As Byte
+        bytes(10 + 81 + 8 + 5 + 8 + 16 + 1) = 8
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(RECEIVE_ONCE).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(RECEIVE_ONCE, RECEIVE_ONCE_SIZE, 13)
+        prefs.EmergencyCardSlotLocation = New List(Of Integer) From {8}
+        Dim table As New Controller_408_Tables.ReceiveOnce()
+        ReadTable(table, prefs)
+
+        Assert.Equal(New Integer() {8}, table.EmergencyCardSlotLocation.ToArray())
+    End Sub
+
+    ''' <summary>
     ''' Temp And Timer Settings as cControl_408 opens it (with the 4.05 STD and the 4.03 Setup):
     ''' the set temperature row (4.08 code 277) shows no off or timer, and an edit of it goes out
     ''' in STD while the relay rows are sent as offsets from it.
