@@ -268,6 +268,12 @@ Public Class Sys_CO2
     Public Sub UpdateStructVer4(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         m_intCO2Treatment = dg_display(0, 1)
         m_Fan = m_intComboList(CByte(dg_display(1, 1)))
+        Select Case m_Fan
+            Case 0 To 1
+                m_strSelectedDevice = Language.Item("PP_TreatmentBy" & m_Fan)
+            Case Else
+                m_strSelectedDevice = m_strComboList(m_Fan)
+        End Select
     End Sub
 
 End Class
@@ -504,8 +510,8 @@ Public Class Sys_CO2New
 
         ' Humidity_Below_heat 0 or 1 selects the key PP_Yes_No0 or PP_Yes_No1.
         dg_table(0, 1) = Language.Item("PP_Yes_No" & m_structCO2.Humidity_Below_heat)
-        ' m_strSelectedDevice is only set by CopyDataVer5 on receive, so this row has no text
-        ' until data has been received.
+        ' m_strSelectedDevice is set by CopyDataVer5 on receive and by UpdateStructVer5, so
+        ' this row has no text until data has been received or a fan has been chosen.
         dg_table(1, 1) = m_strSelectedDevice
         dg_table(2, 1) = Language.Item("PP_Yes_No" & m_structCO2.Humidity_Treatment_by_Heaters)
         dg_table(3, 1) = DiffToView(m_structCO2.Outside_Temp_to_Treat_by_Heaters)
@@ -522,6 +528,12 @@ Public Class Sys_CO2New
         ' The combo cell gives a position; m_intComboList turns it into the relay code that
         ' CopyDataVer5 sends.
         m_structCO2.Fan = m_intComboList(CByte(dg_display(1, 1)))
+        Select Case m_structCO2.Fan
+            Case 0 To 1
+                m_strSelectedDevice = Language.Item("PP_TreatmentBy" & m_structCO2.Fan)
+            Case Else
+                m_strSelectedDevice = m_strComboList(m_structCO2.Fan)
+        End Select
         m_structCO2.Humidity_Treatment_by_Heaters = dg_display(2, 1)
         ' Rows 3 and 4 are read as text from dg_table and converted with DiffToTransmit, the
         ' reverse of the DiffToView used when they were shown.
