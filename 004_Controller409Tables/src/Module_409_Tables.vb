@@ -40,14 +40,15 @@ Public Class ScaleLayout
         Try
             ' One byte per channel at 1-based buffer offsets, so channel 0 is byte 1 and channel 3
             ' is byte 4.
+            m_boolSiloSelected = False
             For j = 0 To m_arrInstalledScales.Length - 1
                 If data_direction = DataDirection.WriteToStructure Then
                     l_value = m_arrInstalledScales(j)
                 End If
                 Utilities.ElementConverter(conv_buf, l_value, data_direction, j + 1)
                 m_arrInstalledScales(j) = l_value
-                ' Types 3 to 6 count as silo scales. This loop only ever sets the flag; it is
-                ' cleared only in UpdateStruct.
+                ' Types 3 to 6 count as silo scales. The flag is cleared before this loop, so it
+                ' reflects only the types just copied.
                 If m_arrInstalledScales(j) > 2 And _
                 m_arrInstalledScales(j) < 7 Then
                     m_boolSiloSelected = True
