@@ -125,7 +125,7 @@ Partial Public Class Sys_FeedPlan
 
         ' Row order here must match the labels below, the Convert routines and UpdateStruct.
         ' Version 3 puts the start time in row 0, which moves every other row down by one.
-        If m_intMemoryVersion = 3 Then
+        If m_intMemoryVersion >= 3 Then
             dg_display.CellFormat(Utilities.increase(i), 1) = "{0:00:00}"
         End If
         dg_display.CellFormat(Utilities.increase(i), 1) = "{0:0}"
@@ -146,7 +146,7 @@ Partial Public Class Sys_FeedPlan
         dg_display.CellFormat(Utilities.increase(i), 1) = "{0:0}"
 
         i = 0
-        If m_intMemoryVersion = 3 Then
+        If m_intMemoryVersion >= 3 Then
             dg_display.Item(Utilities.increase(i), 0) = Language("TimeStrWithFormat")
         End If
         dg_display.Item(Utilities.increase(i), 0) = Language("m_structFeedPlan.MaxPortion")
@@ -170,7 +170,7 @@ Partial Public Class Sys_FeedPlan
         m_intTableTotalColumns = 2
 
         ' Extra row for the start time.
-        If m_intMemoryVersion = 3 Then
+        If m_intMemoryVersion >= 3 Then
             m_intTableTotalRows += 1
         End If
 

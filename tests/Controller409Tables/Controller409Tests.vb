@@ -197,6 +197,28 @@ Public Class Controller409Tests
     End Sub
 
     ''' <summary>
+    ''' A later memory version (4) has the start time row as well: ten rows, the feed tare last.
+    ''' </summary>
+    <Fact>
+    Public Sub FeedPlanOfALaterMemoryVersionShowsItsTenRows()
+        Dim data As New List(Of Byte)
+        For Each value As Single In {1.0F, 2.0F, 3.0F, 5.0F}
+            data.AddRange(BitConverter.GetBytes(value))
+        Next
+        For Each value As Short In {CShort(30), CShort(100), CShort(360), CShort(20), CShort(40), CShort(1)}
+            data.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SYS_FEED_PLAN).Bytes = data.ToArray()
+        Dim table As New Controller_409_Tables.Sys_FeedPlan()
+        table.InitializeTable(Preferences(SYS_FEED_PLAN, SYS_FEED_PLAN_SIZE, 2, 4))
+        Assert.True(table.ReadData(CONTROLLER_ID))
+        table.CopyData()
+        Dim dg_table As datagridTable = ShownTable(table)
+        Assert.Equal("06:00", dg_table(0, 1).ToString)
+        Assert.Equal("100", dg_table(9, 1).ToString)
+    End Sub
+
+    ''' <summary>
     ''' The feeding plan (Device menu): each day's feed per bird and auger shares, a share over 100
     ''' is refused and an accepted one is sent back.
     ''' </summary>
