@@ -154,6 +154,7 @@ Public Class Sys_Humidity
             Case 1 To 3
                 ' Position 0 holds 0 for no fan, and each later position holds a relay that exists
                 ' in the layout, so a combo index maps straight to a relay code.
+                m_ListEnumFanCombo.Clear()
                 m_ListEnumFanCombo.Add(0)
 
                 For i As Relays = Relays.TUN_FAN1 To Relays.EXH_FAN10
@@ -250,7 +251,7 @@ Public Class Sys_Humidity
             ' m_strComboList, such as a fan not in the current layout, makes the lookup throw.
             Select Case m_structHumidty_New.Fan
                 Case 0 To 1
-                    m_strSelectedDevice = CStr(Language.Item("PP_TreatmentBy" & CStr(m_structHumidty_New.Fan)))
+                    m_strSelectedDevice = m_strComboList(m_structHumidty_New.Fan)
                 Case Else
                     m_strSelectedDevice = m_strComboList(m_structHumidty_New.Fan)
             End Select
