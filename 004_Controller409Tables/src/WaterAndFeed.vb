@@ -32,7 +32,7 @@ Public Class WaterAndFeed : Inherits SolnoLio.cPlatinumTable
         enable_send_to = True
         ' The record size is derived from the structure, so any field change here must go with a
         ' matching change in CopyData.
-        m_intRecordSize = Len(m_structWaterFeed(0))
+        m_intRecordSize = Len(m_structWaterFeed(0)) + 1
 
     End Sub
     ''' <summary>
