@@ -102,9 +102,9 @@ Public Class ManagementTimeAndGrowthDay : Inherits cEmptyTable
             ErrStr = "Failed to transmit Growth day"
         End If
         m_objTimeTable.CopyData(0)
-        RetVal = m_objTimeTable.TransmitData(Primery)
-        If RetVal = False Then
+        If m_objTimeTable.TransmitData(Primery) = False Then
             ErrStr &= " Failed to transmit time table"
+            RetVal = False
         End If
         If RetVal = False Then
             Utilities.WriteErrorToFile(Me.GetType.Name, "TransmitData", 0, 0, ErrStr, 0, False, "", False)
