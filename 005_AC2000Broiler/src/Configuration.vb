@@ -377,7 +377,7 @@ Public Class Configuration
     Public Overridable Sub UpdateDataGridVer2(ByRef dg_table As DalnoMex.datagridTable)
         Dim i As Integer
 
-        For i = 0 To m_intTableTotalRows
+        For i = 0 To m_intTableTotalRows - 1
             dg_table(i, 0, -1) = Language("Ac2_Config_Row" & i)
         Next
 
@@ -717,9 +717,12 @@ Public Class Configuration
             End Select
         End Get
         Set(value As LengthUnits)
-            ' Only the base field changes. m_structConfig.Length_Unit, which CopyData writes to
-            ' the buffer, keeps its value.
+            ' The base field changes, and for versions 4 and 5 so does m_structConfig.Length_Unit,
+            ' which CopyData writes to the buffer.
             length_unit = value
+            If table_version = 4 Or table_version = 5 Then
+                m_structConfig.Length_Unit = CByte(value)
+            End If
 
 
         End Set
