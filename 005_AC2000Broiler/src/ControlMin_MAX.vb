@@ -176,8 +176,8 @@ Partial Public Class ControlMin_MAX
         Dim chr As Dundas.Charting.WinControl.Chart
         chr = CType(sender, Dundas.Charting.WinControl.Chart)
         Dim value_changed As Boolean = False
-        ' Series and points both start at 1. Series 0 and the first row's point are neither
-        ' written to the grid nor reloaded from it. Series i maps to grid column i + 1.
+        ' Series start at 1 and points at 0. Series 0 is neither written to the grid nor
+        ' reloaded from it. Series i maps to grid column i + 1.
         For i As Integer = 1 To chr.Series.Count - 1
             'finding the right series 
             If chr.Series(i).Enabled Then
@@ -185,7 +185,7 @@ Partial Public Class ControlMin_MAX
                 'change the relvant values on the table
                 'update the table
                 With chr.Series(i).Points
-                    For j As Integer = 1 To .Count - 1
+                    For j As Integer = 0 To .Count - 1
                         With .Item(j)
                             Dim y_values() As Double
                             y_values = .YValues
@@ -208,7 +208,7 @@ Partial Public Class ControlMin_MAX
 
         ' the table values are updated , update the chart values
         For i As Integer = 1 To chr.Series.Count - 1
-            For j As Integer = 1 To chr.Series.Item(i).Points.Count - 1
+            For j As Integer = 0 To chr.Series.Item(i).Points.Count - 1
                 Dim datapoint As Dundas.Charting.WinControl.DataPoint
                 datapoint = chr.Series.Item(i).Points.Item(j)
                 ' Reloading from the grid shows a value that validation reverted instead of the
