@@ -99,12 +99,12 @@ Public Class ControlTemperature
     Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
         Dim i As Integer, j As Short
         Dim day As Short
-        Dim SingleDay As Short
+        Dim SingleDay As Single
         For i = 0 To MyBase.m_intTableTotalRows - 1
             day = CUShort(dg_table(i, 0))
             SingleDay = 0
-            ' The running sum is held in a Short, so each step is rounded to a whole number. For
-            ' example, 0.3 + 0.2 + 0.4 stays 0.
+            ' The running sum is held in a Single, so fractional temperatures are kept. For
+            ' example, 0.3 + 0.2 + 0.4 gives 0.9.
             For j = 1 To 3
                 SingleDay = SingleDay + CSng(dg_table(i, j))
             Next
