@@ -42,7 +42,7 @@ Public Class InstRelayLayout
     Public ReadOnly Property RelayExist(ByVal index As Integer) As Boolean
         Get
             ' Func 0 marks an unused relay. A negative index throws.
-            If index > 28 Then Return False
+            If index > m_structP_Relay_Layout.GetUpperBound(0) Then Return False
             If m_structP_Relay_Layout(index).Func = 0 Then Return False Else Return True
         End Get
     End Property
@@ -78,6 +78,7 @@ Public Class InstRelayLayout
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         Dim index As Integer = 0
+        m_listIntInstalledRelaysFunc.Clear()
         ' A failure ends the copy without notice, and relays already copied keep their values.
         Try
             ' Each relay takes Len of the structure, which is two bytes: Func at i and Mode at
