@@ -409,8 +409,8 @@ Public Class InstSystemVariables
 
         'new param 43 (Fix 10B) is not AC2500
         If Table_Version >= 5 And ACType <> AC2000Type.AC2500 Then
-            ' The last row is not read here.
-            For index = 43 To m_intTableTotalRows - 2
+            ' Row 57, which holds combo text, is not read here.
+            For index = 43 To Math.Min(m_intTableTotalRows - 1, 56)
                 'line 22
                 Vars(index) = CSng(dg_table(index, 2))
             Next
@@ -598,8 +598,8 @@ Public Class InstSystemVariables
                 l_range_max = 99.9
 
             Case 44
-                l_range_min = DiffToView(0)
-                l_range_max = DiffToView(20)
+                l_range_min = 0
+                l_range_max = 20
 
 
             Case 39 ' row(39) = running mode...
