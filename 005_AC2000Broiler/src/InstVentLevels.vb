@@ -122,7 +122,11 @@ Public Class InstVentLevels : Inherits cAC2000Table
                 Utilities.ElementConverter(conv_buf, oVentLevelDataVer1.Vent_Diff, data_direction, buffer_index, IsBigEndian)
                 Utilities.ElementConverter(conv_buf, oVentLevelDataVer1.Vent_speed, data_direction, buffer_index, IsBigEndian)
 
-                m_objVentLevelData.Add(oVentLevelDataVer1)
+                If (table_index < m_objVentLevelData.Count) Then
+                    m_objVentLevelData(table_index) = oVentLevelDataVer1
+                Else
+                    m_objVentLevelData.Add(oVentLevelDataVer1)
+                End If
             Catch ex As Exception
                 Debug.WriteLine(ex.ToString)
             End Try
@@ -148,7 +152,11 @@ Public Class InstVentLevels : Inherits cAC2000Table
                 Utilities.ElementConverter(conv_buf, oVentLevelDataVer2.Vent_Diff, data_direction, buffer_index, IsBigEndian)
                 Utilities.ElementConverter(conv_buf, oVentLevelDataVer2.Vent_speed, data_direction, buffer_index, IsBigEndian)
 
-                m_objVentLevelData.Add(oVentLevelDataVer2)
+                If (table_index < m_objVentLevelData.Count) Then
+                    m_objVentLevelData(table_index) = oVentLevelDataVer2
+                Else
+                    m_objVentLevelData.Add(oVentLevelDataVer2)
+                End If
             Catch ex As Exception
                 Debug.WriteLine(ex.ToString)
             End Try
@@ -175,7 +183,11 @@ Public Class InstVentLevels : Inherits cAC2000Table
                 ' speed2 is the last field of a version 3 record.
                 Utilities.ElementConverter(conv_buf, oVentLevelDataVer3.Vent_speed2, data_direction, buffer_index, IsBigEndian)
 
-                m_objVentLevelData.Add(oVentLevelDataVer3)
+                If (table_index < m_objVentLevelData.Count) Then
+                    m_objVentLevelData(table_index) = oVentLevelDataVer3
+                Else
+                    m_objVentLevelData.Add(oVentLevelDataVer3)
+                End If
             Catch ex As Exception
                 Debug.WriteLine(ex.ToString)
             End Try
@@ -442,7 +454,7 @@ Public Class InstVentLevels : Inherits cAC2000Table
     Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim minimum_range_value As Object = 0 : Dim maximum_range_value As Object = 0
         Dim received_value As Object = dg_table(row_num, col_num, -1)
-        Dim ArrayData(7) As Byte : Dim zwap As Byte
+        Dim ArrayData(m_intTotaFans - 1) As Byte : Dim zwap As Byte
         Dim i, s, g As Integer
 
         Try
@@ -472,14 +484,14 @@ Public Class InstVentLevels : Inherits cAC2000Table
                     help_array(row_num, col_num) = received_value
                     'Sort the table columns  checking that one fan is defined one time 
 
-                    For i = 0 To 7
-                        ' Only fan columns 1 to 8 are read and rewritten, as eight Byte slots.
+                    For i = 0 To m_intTotaFans - 1
+                        ' All fan columns are read and rewritten, one Byte slot each.
                         ArrayData(i) = dg_table(row_num, i + 1, -1)
                     Next
 
                     ' The first pass sorts descending, so every 0 (empty slot) moves to the end.
-                    For s = 0 To 7
-                        For i = 0 To 6
+                    For s = 0 To m_intTotaFans - 1
+                        For i = 0 To m_intTotaFans - 2
                             If (ArrayData(i) < ArrayData(i + 1)) Then
                                 zwap = ArrayData(i)
                                 ArrayData(i) = ArrayData(i + 1)
@@ -490,8 +502,8 @@ Public Class InstVentLevels : Inherits cAC2000Table
 
                     ' The second pass sorts the non-zero part ascending, and a swap never moves a
                     ' 0 forward. For example 3, 0, 1, 3 becomes 3, 3, 1, 0 and then 1, 3, 3, 0.
-                    For s = 0 To 7
-                        For i = 0 To 6
+                    For s = 0 To m_intTotaFans - 1
+                        For i = 0 To m_intTotaFans - 2
                             If (ArrayData(i) > ArrayData(i + 1) And ArrayData(i + 1) <> 0) Then
                                 zwap = ArrayData(i)
                                 ArrayData(i) = ArrayData(i + 1)
@@ -502,21 +514,21 @@ Public Class InstVentLevels : Inherits cAC2000Table
 
                     ' A number equal to its right neighbour is removed by shifting the tail left,
                     ' so 1, 3, 3, 0 becomes 1, 3, 0, 0.
-                    For s = 0 To 6
+                    For s = 0 To m_intTotaFans - 2
                         If (ArrayData(s) = ArrayData(s + 1)) Then
-                            For g = s To 6
+                            For g = s To m_intTotaFans - 2
                                 ArrayData(g) = ArrayData(g + 1)
                             Next
                         End If
                     Next
 
-                    ' The shift copies slot 7 into slot 6 without clearing slot 7, so an equal
-                    ' pair left at the end is cleared here.
-                    If (ArrayData(6) = ArrayData(7)) Then
-                        ArrayData(7) = 0
+                    ' The shift copies the last slot into the one before it without clearing the
+                    ' last slot, so an equal pair left at the end is cleared here.
+                    If (ArrayData(m_intTotaFans - 2) = ArrayData(m_intTotaFans - 1)) Then
+                        ArrayData(m_intTotaFans - 1) = 0
                     End If
 
-                    For i = 0 To 7
+                    For i = 0 To m_intTotaFans - 1
 
                         If (ArrayData(i) = 0) Then
                             dg_table(row_num, i + 1, -1) = 0
@@ -558,7 +570,7 @@ Public Class InstVentLevels : Inherits cAC2000Table
     Private Sub ValueValidationVer2(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim minimum_range_value As Object = 0 : Dim maximum_range_value As Object = 0
         Dim received_value As Object = dg_table(row_num, col_num, -1)
-        Dim ArrayData(7) As Byte : Dim zwap As Byte
+        Dim ArrayData(m_intTotaFans - 1) As Byte : Dim zwap As Byte
         Dim i, s, g As Integer
 
         Try
@@ -584,15 +596,15 @@ Public Class InstVentLevels : Inherits cAC2000Table
                     help_array(row_num, col_num) = received_value
                     'Sort the table columns  checking that one fan is defined one time 
 
-                    For i = 0 To 7
+                    For i = 0 To m_intTotaFans - 1
                         ' Same fan-list normalisation as in ValueValidationVer1: empty slots move
                         ' to the end, numbers go in ascending order and a repeated number is
                         ' removed.
                         ArrayData(i) = dg_table(row_num, i + 1, -1)
                     Next
 
-                    For s = 0 To 7
-                        For i = 0 To 6
+                    For s = 0 To m_intTotaFans - 1
+                        For i = 0 To m_intTotaFans - 2
                             If (ArrayData(i) < ArrayData(i + 1)) Then
                                 zwap = ArrayData(i)
                                 ArrayData(i) = ArrayData(i + 1)
@@ -601,8 +613,8 @@ Public Class InstVentLevels : Inherits cAC2000Table
                         Next
                     Next
 
-                    For s = 0 To 7
-                        For i = 0 To 6
+                    For s = 0 To m_intTotaFans - 1
+                        For i = 0 To m_intTotaFans - 2
                             If (ArrayData(i) > ArrayData(i + 1) And ArrayData(i + 1) <> 0) Then
                                 zwap = ArrayData(i)
                                 ArrayData(i) = ArrayData(i + 1)
@@ -611,19 +623,19 @@ Public Class InstVentLevels : Inherits cAC2000Table
                         Next
                     Next
 
-                    For s = 0 To 6
+                    For s = 0 To m_intTotaFans - 2
                         If (ArrayData(s) = ArrayData(s + 1)) Then
-                            For g = s To 6
+                            For g = s To m_intTotaFans - 2
                                 ArrayData(g) = ArrayData(g + 1)
                             Next
                         End If
                     Next
 
-                    If (ArrayData(6) = ArrayData(7)) Then
-                        ArrayData(7) = 0
+                    If (ArrayData(m_intTotaFans - 2) = ArrayData(m_intTotaFans - 1)) Then
+                        ArrayData(m_intTotaFans - 1) = 0
                     End If
 
-                    For i = 0 To 7
+                    For i = 0 To m_intTotaFans - 1
 
                         If (ArrayData(i) = 0) Then
                             dg_table(row_num, i + 1, -1) = 0
