@@ -175,6 +175,8 @@ Public Class Last_100_Weights
                 If m_objWeightPointer(i) > 100 Then
                     adjusted_weight_pointer(i) = m_objWeightPointer(i) Mod 100
                     new_weight_pointer(i) = 100 - adjusted_weight_pointer(i)
+                Else
+                    new_weight_pointer(i) = 0
                 End If
 
                 ' This writes the reduced pointer back into the shared WeightPointer. Exact
