@@ -170,10 +170,13 @@ Public Class MainScreen
         Utilities.ElementConverter(conv_buf, main_screen.cooling, data_direction, i, Me.IsBigEndian)
         Utilities.ElementConverter(conv_buf, main_screen.alarm, data_direction, i, Me.IsBigEndian)
         Utilities.ElementConverter(conv_buf, main_screen.pressure_unit, data_direction, i, Me.IsBigEndian)
+        half_temp_sensor = CByte(main_screen.humidity And &HFF)
         Utilities.ElementConverter(conv_buf, half_temp_sensor, data_direction, i, Me.IsBigEndian)
         main_screen.humidity = half_temp_sensor
+        half_temp_sensor = CByte(main_screen.humidity_out And &HFF)
         Utilities.ElementConverter(conv_buf, half_temp_sensor, data_direction, i, Me.IsBigEndian)
         main_screen.humidity_out = half_temp_sensor
+        half_temp_sensor = CByte(main_screen.target_humidity And &HFF)
         Utilities.ElementConverter(conv_buf, half_temp_sensor, data_direction, i, Me.IsBigEndian)
         main_screen.target_humidity = half_temp_sensor
         Utilities.ElementConverter(conv_buf, main_screen.growth_day, data_direction, i, Me.IsBigEndian)
