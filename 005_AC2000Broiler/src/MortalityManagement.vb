@@ -110,13 +110,13 @@ Public Class MaleFemaleCurve
         Dim ret As Boolean
 
         ' Female values go first through the base class, then the male curve is sent with the same
-        ' Primery and offset. The value returned is the male send's result.
-        MyBase.TransmitData(Primery, offset)
+        ' Primery and offset. The value returned is True only when both sends succeed.
+        ret = MyBase.TransmitData(Primery, offset)
 
         ' Fills the male buffer from its structure before sending, so the values written by
         ' UpdateStruct are the ones sent.
         m_objCurveMale.CopyData(DataDirection.StructToArray)
-        ret = m_objCurveMale.TransmitData(Primery, offset)
+        ret = m_objCurveMale.TransmitData(Primery, offset) And ret
 
         Return ret
     End Function

@@ -26,6 +26,8 @@ Public Class AC2000Tests
                 <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
                     <Table Command="17" Size="80"/>
                     <Table Command="24" Size="4"/>
+                    <Table Command="29" Size="32"/>
+                    <Table Command="32" Size="32"/>
                     <Table Command="45" Size="598"/>
                     <Table Command="46" Size="598"/>
                     <Table Command="50" Size="60"/>
@@ -123,6 +125,30 @@ Public Class AC2000Tests
         Assert.Equal(12S, screen.growth_day)
         Assert.Equal(23.5, CDbl(screen.TemperatureSensor_1))
         Assert.Equal("- - -", screen.TemperatureSensor_2)
+    End Sub
+
+    <Fact>
+    Public Sub MaleFemaleCurveShowsAndSendsItsThousandths()
+        ' Day 1 of the female (29) and male (32) curves: 1.250 and 1.500, held as thousandths.
+        BitConverter.GetBytes(1250S).CopyTo(Bytes(29), 0)
+        BitConverter.GetBytes(1500S).CopyTo(Bytes(32), 0)
+        Dim male As New AC2000_Broiler.CurveMale()
+        male.InitializeTable(Preferences(1, 32))
+        Dim table As New AC2000_Broiler.MaleFemaleCurve()
+        table.InitializeTable(Preferences(1, 32), New List(Of Object) From {male})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        Assert.True(table.ReadRelatedTables())
+        table.CopyData(DataDirection.FromBufferToTable)
+        Dim dg_table = Grid(table)
+        Assert.Equal(1.25, CDbl(dg_table(0, 1)))
+        Assert.Equal(1.5, CDbl(dg_table(0, 2)))
+
+        dg_table(0, 1) = "1.300"
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(1300S, BitConverter.ToInt16(Bytes(29), 0))
+        Assert.Equal(1500S, BitConverter.ToInt16(Bytes(32), 0))
     End Sub
 
     Private Sub MortalityDays()
