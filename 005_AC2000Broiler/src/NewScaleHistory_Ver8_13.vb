@@ -271,11 +271,14 @@ Public Class NewScaleHistory_Ver8_13
     Private Function CalcDailyGain(ByVal ForScale As ScalesTypes) As Single
         Dim DailyGain As Single = 0
 
-        ' The first record of a read, or a zero weight, gives 0. The stored previous value is
-        ' still replaced, so a zero-weight day makes the next day's gain equal its full weight.
-        If m_intCurrentPCIndex = 0 Or m_objHistoryRecord.ScalesData(ForScale).Weight = 0 Then
+        ' The first record of a read, a zero weight, or no stored previous weight gives 0. A
+        ' zero-weight day keeps the stored previous value, so the next day's gain uses the last
+        ' nonzero weight.
+        If m_intCurrentPCIndex = 0 Or m_objHistoryRecord.ScalesData(ForScale).Weight = 0 Or m_arrayIntPrevValue(ForScale) = 0 Then
 
-            m_arrayIntPrevValue(ForScale) = m_objHistoryRecord.ScalesData(ForScale).Weight
+            If m_intCurrentPCIndex = 0 Or m_objHistoryRecord.ScalesData(ForScale).Weight <> 0 Then
+                m_arrayIntPrevValue(ForScale) = m_objHistoryRecord.ScalesData(ForScale).Weight
+            End If
             Return 0
         End If
 

@@ -32,6 +32,7 @@ Public Class AC2000Tests
                     <Table Command="46" Size="598"/>
                     <Table Command="50" Size="60"/>
                     <Table Command="68" Size="1196"/>
+                    <Table Command="75" Size="6877"/>
                     <Table Command="81" Size="1"/>
                     <Table Command="82" Size="7"/>
                 </Controller>
@@ -186,6 +187,20 @@ Public Class AC2000Tests
         Assert.Equal({"6", "7", "5"}, rows.Select(Function(r) CStr(r("Total"))).ToArray())
         ' The PC keeps the last day read.
         Assert.Equal(3L, table.PCTableIndex)
+    End Sub
+
+    <Fact>
+    Public Sub ScaleHistoryGainSkipsADayWithoutWeighing()
+        ' Days 1 to 3 (23 bytes a day: the day, then each scale's uniformity, deviation, weight
+        ' and count): the female scale weighs 1000, nothing, then 1100.
+        For Each day In {New Short() {1, 1000}, New Short() {2, 0}, New Short() {3, 1100}}
+            BitConverter.GetBytes(day(0)).CopyTo(Bytes(75), (day(0) - 1) * 23)
+            BitConverter.GetBytes(day(1)).CopyTo(Bytes(75), (day(0) - 1) * 23 + 5)
+        Next
+        Dim table As New AC2000_Broiler.NewScaleHistory_Ver8_13()
+        ReadHistory(table, Nothing)
+
+        Assert.Equal({0.0, 0.0, 100.0}, table.TableDB.AsEnumerable().Select(Function(r) CDbl(r("Female_DailyGain"))).ToArray())
     End Sub
 
     <Fact>
