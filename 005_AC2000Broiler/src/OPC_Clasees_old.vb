@@ -654,13 +654,14 @@ Public Class NewMortalityUpdate
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
                         Exit Sub
                     Else
+                        tmpdifference -= Val(help_array(row_num, col_num))
                         help_array(row_num, col_num) = Changed_val
 
                         tmpdifference += Changed_val
                         ' Rows 0 and 2 take the amount to add, and the read-only row below each
-                        ' shows the running total. An accepted entry is added to what that row
-                        ' already shows, so typing 5 under a total of 12 shows 17, and typing 3
-                        ' next shows 20.
+                        ' shows the running total. An accepted entry replaces the previous entry
+                        ' in that total, so typing 5 under a total of 12 shows 17, and typing 3
+                        ' next shows 15.
                         dg_table(row_num + 1, col_num) = tmpdifference
                         Exit Sub
 
