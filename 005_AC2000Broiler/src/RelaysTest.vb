@@ -38,7 +38,7 @@ Public Class RelaysTest
 	End Property
 	Public ReadOnly Property RelayImage(ByVal index As Integer, ByVal card_num As Integer) As Integer
 		Get
-			Return Me(index - 1)
+			Return Me.RelayLight(index)
 		End Get
 	End Property
 	''' <summary>
@@ -210,6 +210,7 @@ Public Class RelaysTest
 
 		' DataSource is cleared because rows cannot be added by hand to a data-bound DataGridView.
 		dg_display.TheDataGrid.DataSource = Nothing
+		Me.my_dgd.TheDataGrid.Columns.Clear()
 		Me.CreateNewGrid()
 		Me.CopyDataToNewGrid()
 		dg_display.TheDataGrid.Refresh()
@@ -236,7 +237,7 @@ Public Class RelaysTest
 				cell.Value = CType(Me.relay_images.Images(Me.RelayLight(index)), Image)
 
 				dg_display.TheDataGrid(0 + (3) * card_num, row).Value = index
-				dg_display.TheDataGrid(1 + (3) * card_num, row).Value = MyBase.GetRelayLanguageString(index)
+				dg_display.TheDataGrid(1 + (3) * card_num, row).Value = MyBase.GetRelayLanguageString(m_listIntInstalledRelaysFunc(index - 1))
 				dg_display.TheDataGrid.Rows(row).Cells(2 + (3) * card_num) = cell
 
 				index += 1
@@ -267,7 +268,7 @@ Public Class RelaysTest
 					If TypeOf (Me.my_dgd.TheDataGrid.Rows(row_index).Cells(col_index)) Is DataGridViewImageCell Then
 						Continue For
 					End If
-					Me.my_dgd.Item(row_index, col_index) = Me.my_dgd.Item(row_index, col_index)
+					Me.my_dgd.Item(row_index, col_index) = Me.my_dt.GetDataTable.Rows(row_index).Item(col_index)
 				Next
 			Next
 		Catch ex As Exception
