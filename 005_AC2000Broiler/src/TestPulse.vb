@@ -16,9 +16,8 @@ Public Class TestPulse
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
         conv_buf = New Byte(2) {}
         ' The passed offset is ignored and is derived from the growth day at two bytes per day.
-        ' Growth day 5 gives offset 8. Day 0 gives -2, which CUShort rejects with an
-        ' OverflowException.
-        offset = CUShort((m_intGrowthDay - 1) * 2)
+        ' Growth day 5 gives offset 8. Day 0 is read like day 1, at offset 0.
+        offset = CUShort(Math.Max(m_intGrowthDay - 1, 0) * 2)
         If ReadData(conv_buf, Primary, CByte(m_intTableCommandID), 2, offset, Table_Version) Then
             Return True
         Else

@@ -31,6 +31,7 @@ Public Class AC2000Tests
                     <Table Command="45" Size="598"/>
                     <Table Command="46" Size="598"/>
                     <Table Command="50" Size="60"/>
+                    <Table Command="60" Size="600"/>
                     <Table Command="68" Size="1196"/>
                     <Table Command="75" Size="6877"/>
                     <Table Command="81" Size="1"/>
@@ -150,6 +151,19 @@ Public Class AC2000Tests
         Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
         Assert.Equal(1300S, BitConverter.ToInt16(Bytes(29), 0))
         Assert.Equal(1500S, BitConverter.ToInt16(Bytes(32), 0))
+    End Sub
+
+    <Fact>
+    Public Sub PulseTestReadsOnTheFlocksFirstDay()
+        ' Growth day 0 reads the first day's count.
+        BitConverter.GetBytes(37S).CopyTo(Bytes(60), 0)
+        Dim table As New AC2000_Broiler.TestPulse()
+        Dim prefs = Preferences(1, 2)
+        prefs.GrowthDay = 0S
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        Assert.Equal(37, CInt(Grid(table)(0, 0)))
     End Sub
 
     Private Sub MortalityDays()
