@@ -42,7 +42,7 @@ Public Class TestScales
         dg_display.TheDataGrid.ReadOnly = True
         For i As Integer = 0 To 1
             dg_display.ColumnAlignment(i) = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
-            dg_display.ColumnFormat(i) = "{0.0}"
+            dg_display.ColumnFormat(i) = "{0:0.0}"
         Next
         ' Headers combine the localized Scale word with -1 and -2, in scale order.
         dg_display.TheDataGrid.Columns(0).HeaderText = Language("Scale") & "-1"
