@@ -192,10 +192,11 @@ Partial Public MustInherit Class BaseTransport
     ''' is negative.
     ''' </summary>
     Protected Function CurrentTimeInMilisecends() As Long
-        Dim TimeNow As Long = Now.Millisecond +
-                                         (Now.Second * 1000) +
-                                         (Now.Minute * ONE_MINUTE) +
-                                         (Now.Hour * 60 * ONE_MINUTE)
+        Dim _Now As DateTime = Now
+        Dim TimeNow As Long = _Now.Millisecond +
+                                         (_Now.Second * 1000) +
+                                         (_Now.Minute * ONE_MINUTE) +
+                                         (_Now.Hour * 60 * ONE_MINUTE)
         Return TimeNow
     End Function
 
