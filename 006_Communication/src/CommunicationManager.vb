@@ -420,14 +420,16 @@ Public Class CommunicationManager
                                             0)
             End If
         Catch ex As Exception
-            ' A construction failure is only logged. m_objCommunicationError is not changed, so
-            ' NoErrorOccur still returns True afterwards.
+            ' A construction failure is logged and recorded in m_objCommunicationError, so
+            ' NoErrorOccur returns False afterwards.
             m_objLogger.WriteErrorToLog("CommunicationFactory",
                                          "CreateMessageAssembly",
                                          Nothing,
                                          Nothing,
                                          "BBB" & vbNewLine & ex.ToString,
                                          0)
+            m_objCommunicationError.ErrorCode = CommunicationErrorCodes.CE_General
+            SetError("CommunicationManager", "CreateMessageAssembly", CommunicationErrorCodes.CE_General, ex.ToString)
         End Try
     End Sub
 
@@ -686,7 +688,7 @@ Public Class CommunicationManager
             ' were built with.
             If NoErrorOccur() Then
                 ' The port is recorded before the connect result is known. Only a successful
-                ' disconnect clears it.
+                ' disconnect or an exception during Connect clears it.
                 m_strPortInUse = _PortName
                 m_intPortInUseBaudRate = _BaudRate
                 m_objTransporter.Connect(_WaitTimeForEstablishConnection, _PortName, _BaudRate, _HandShake, _PhoneNumber, _IChipSerialNumber, _TCPClientReceiveBufferSize, _InternetAccountName, _InternetAccountPassword, _ServerURL, _ServerAccessPortNumber)
@@ -699,6 +701,9 @@ Public Class CommunicationManager
                                         Nothing,
                                         ex.ToString,
                                         0)
+            m_strPortInUse = ""
+            m_intPortInUseBaudRate = 0
+            SetError("CommunicationManager", "Connect", CommunicationErrorCodes.CE_General, ex.ToString)
         End Try
     End Sub
 
