@@ -124,8 +124,13 @@ Public Class Logger
                 End If
             Next
 
-            ' The number is one more than the count of matching files: with three archived logs
-            ' the new one becomes Communication_4.Log. On any error the log stays where it is.
+            Do While My.Computer.FileSystem.FileExists(m_strLoggerArchive & "\Communication_" & intFileCounter & ".Log")
+                intFileCounter += 1
+            Loop
+
+            ' The number starts at one more than the count of matching files and is raised until the
+            ' name is free: with three archived logs the new one becomes Communication_4.Log. On any
+            ' error the log stays where it is.
             objInfo.MoveTo(m_strLoggerArchive & "\Communication_" & intFileCounter & ".Log")
 
             Return True
