@@ -362,9 +362,9 @@ Public Class MessageAssembly
                                  ByVal MessageVersion As Byte) As Boolean
 
 
-        ' This locks the instance, not m_objSyncLock, so it does not wait for the other read
-        ' methods, and it sets m_boolReadWriteOpInProcess without checking it first.
-        SyncLock Me
+        ' This locks m_objSyncLock like the other read methods, and it sets
+        ' m_boolReadWriteOpInProcess without checking it first.
+        SyncLock m_objSyncLock
             ' Clearing here drops any abort raised before the call; only the disconnect flag or an
             ' abort arriving after this point stops the read.
             _AbortTableRead = False
@@ -400,7 +400,7 @@ Public Class MessageAssembly
                             Utilities.WriteErrorToFile("clsFTP", "ReadMessage", ControllerID, MessageCommand, "Failed to get data from controller. [MeesageSize:" & TotalMessageSize & _
                                 ", Block: " & (intCounter + 1).ToString & _
                                 " Offset:" & ((intCounter) * m_intCalculatedBlockSize).ToString & _
-                             " BytesToread:" & m_intArrayBytesToRead(intCounter).ToString & "]", 0, False, "", False)
+                             " BytesToread:" & TotalMessageSize.ToString & "]", 0, False, "", False)
                             boolRetVal = False
 
                         End If
@@ -422,7 +422,7 @@ Public Class MessageAssembly
                                                         "[MeesageSize:" & TotalMessageSize & _
                                                         ", Block: " & (intCounter + 1).ToString & _
                                                         " Offset:" & ((intCounter) * m_intCalculatedBlockSize).ToString & _
-                                                     " BytesToread:" & m_intArrayBytesToRead(intCounter).ToString & "]", 0, False, "", False)
+                                                     " BytesToread:" & TotalMessageSize.ToString & "]", 0, False, "", False)
                 SetReadWriteOpInProcessState(False)
 
                 Return False
@@ -687,12 +687,19 @@ Public Class MessageAssembly
             If disposing Then
 
             End If
-            RemoveHandler _EventManager.AbortControllerTableReading, AddressOf AbortTableRead
-            RemoveHandler CType(_ProtocolObj, clsRNP).BytesReceived, AddressOf ReceiveDataFromProtocol
-            RemoveHandler CType(_ProtocolObj, clsRNP).RNPError, AddressOf ReceiveErrorFromProtocol
-            RemoveHandler _EventManager.DisconnectRequestByUser, AddressOf AbortTableReadDueToDisconnectRequest
-            RemoveHandler _EventManager.FreezeRNPBytesReceiveEventHandler, AddressOf FreezeRNPBytesReceiveEventHandler
-            RemoveHandler _EventManager.ResumeRNPBytesReceiveEventHandler, AddressOf ResumeRNPBytesReceiveEventHandler
+            If _EventManager IsNot Nothing Then
+                RemoveHandler _EventManager.AbortControllerTableReading, AddressOf AbortTableRead
+            End If
+            Dim objRNP As clsRNP = TryCast(_ProtocolObj, clsRNP)
+            If objRNP IsNot Nothing Then
+                RemoveHandler objRNP.BytesReceived, AddressOf ReceiveDataFromProtocol
+                RemoveHandler objRNP.RNPError, AddressOf ReceiveErrorFromProtocol
+            End If
+            If _EventManager IsNot Nothing Then
+                RemoveHandler _EventManager.DisconnectRequestByUser, AddressOf AbortTableReadDueToDisconnectRequest
+                RemoveHandler _EventManager.FreezeRNPBytesReceiveEventHandler, AddressOf FreezeRNPBytesReceiveEventHandler
+                RemoveHandler _EventManager.ResumeRNPBytesReceiveEventHandler, AddressOf ResumeRNPBytesReceiveEventHandler
+            End If
             Utilities.DisposeObject(m_timerWaitForReadWriteOpProcessToFinish)
             _ReceivedByteAccumulator = Nothing
             m_intArrayBytesToRead = Nothing

@@ -137,6 +137,18 @@ Public Class cCommunicationManagerTests
     End Sub
 
     <Fact>
+    Public Sub RefusedSizeReadLeavesTheHistoryReadsWorking()
+        ConnectOverInternet()
+        Dim Assembly As MessageAssembly = m_objCommunication.MessageAssembly
+        Dim SizeBuffer(4) As Byte
+        Assert.False(Assembly.GetCommandSize(SizeBuffer, CONTROLLER_ID, 99, 4, TABLE_VERSION))
+
+        Dim Buffer(40) As Byte
+        Assert.True(Assembly.ReadHistoryMessage(Buffer, CONTROLLER_ID, TABLE_COMMAND, 40, 100, TABLE_VERSION, 40, 40))
+        Assert.Equal(m_objStandIn.Controllers(1).Tables(TABLE_COMMAND).Bytes.Skip(100).Take(40), Buffer.Skip(1))
+    End Sub
+
+    <Fact>
     Public Sub GatewayProtocolAnswersThroughTheRequestFolders()
         StartStandIn(Gateway:=True)
         Assert.Equal(CommunicationErrorCodes.NOERROR, CreateCommunicationLayer(Protocols.GW_Protocol))
