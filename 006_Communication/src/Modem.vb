@@ -115,6 +115,7 @@ Public Class Modem : Inherits BaseTransport
     Private Function DialTORemoteModem(ByVal _PortName As String, ByVal _BaudRate As Integer, ByVal _PhoneNumber As String) As Boolean
         Try
             m_boolModemToModemSyncInProcess = True
+            m_boolAbortModemToModemSyncProcess = False
             If PrepareModemForDialing(_PortName, _BaudRate) Then
                 DialRemoteModem(_PhoneNumber)
                 ' The polling timer starts before the start time is stored, and the time limit
@@ -159,6 +160,7 @@ Public Class Modem : Inherits BaseTransport
             RemoveHandler m_objSerialComm.DataReceived, AddressOf DataReceive
 
 
+            RemoveHandler m_objSerialComm.DataReceived, AddressOf DataReceiveForCommandMode
             AddHandler m_objSerialComm.DataReceived, AddressOf DataReceiveForCommandMode
             If m_boolModemToModemSyncInProcess Then
                 m_boolAbortModemToModemSyncProcess = True
@@ -259,8 +261,11 @@ Public Class Modem : Inherits BaseTransport
             If m_objSerialComm Is Nothing Then
                 Return False
             End If
-            ' Bytes come from the FIFO filled in data mode. If any dequeue fails, False is
-            ' returned, and bytes already copied stay in Data.
+            ' Bytes come from the FIFO filled in data mode. Nothing is dequeued unless the
+            ' FIFO holds every requested byte; if a dequeue still fails, False is returned.
+            If m_objFifo.Count < NumberOfBytesToRead Then
+                Return False
+            End If
             For bytecounter As Integer = 0 To NumberOfBytesToRead - 1
                 Data(bytecounter) = CByte(m_objFifo.Dequeue)
             Next
@@ -363,8 +368,8 @@ Public Class Modem : Inherits BaseTransport
         Try
             Dim strInitiateCommandString As String = CreateModemInitiateCommands()
 
-            ' The init string is sent without waiting for a reply.
-            Return WriteCommandToModem(strInitiateCommandString, 0, False)
+            ' The init string is sent and its reply awaited before the next command.
+            Return WriteCommandToModem(strInitiateCommandString, 0, True)
 
         Catch ex As Exception
             Return False
@@ -447,8 +452,8 @@ Public Class Modem : Inherits BaseTransport
 #Region "Private functions for the send & receive caller"
 
     Protected Overrides Function ReceiveExpectedByteComplete(ByVal ExpectedNumberOfByte As Integer) As Boolean
-        ' This counts bytes still in the port driver, not the FIFO.
-        Dim BytesCounter As Integer = m_objSerialComm.BytesToRead
+        ' This counts bytes already moved into the FIFO.
+        Dim BytesCounter As Integer = m_objFifo.Count
         If BytesCounter < ExpectedNumberOfByte Then
             Return False
         Else
@@ -520,6 +525,7 @@ Public Class Modem : Inherits BaseTransport
             ' The event is created before the write so that a reply arriving straight away
             ' still finds it to set. A zero timeout falls back to m_intCommandTimeout (1000
             ' ms).
+            If Me.m_objManualResetEvent IsNot Nothing Then Me.m_objManualResetEvent.Close()
             Me.m_objManualResetEvent = New System.Threading.ManualResetEvent(False)
 
             m_objSerialComm.Write(m_strModemCommand)
@@ -546,8 +552,8 @@ Public Class Modem : Inherits BaseTransport
 
     Private Function QuerySystemForModemCommand(ByVal CommandString As String) As String
         Try
-            Dim objQueryForModemInfoSearch As New System.Management.ManagementObjectSearcher("Select * From Win32_POTSModem")
-            Dim objQueryForModemInfoCollection As Management.ManagementObjectCollection = objQueryForModemInfoSearch.Get
+            Using objQueryForModemInfoSearch As New System.Management.ManagementObjectSearcher("Select * From Win32_POTSModem")
+            Using objQueryForModemInfoCollection As Management.ManagementObjectCollection = objQueryForModemInfoSearch.Get
             If objQueryForModemInfoCollection.Count <= 0 Then
                 Return ("")
 
@@ -564,6 +570,8 @@ Public Class Modem : Inherits BaseTransport
                 End If
             Next
             Return ("")
+            End Using
+            End Using
 
         Catch ex As Exception
             Log("[QuerySystemForModemCommand],[" & ex.ToString & "]", True, False)
@@ -640,9 +648,9 @@ Public Class Modem : Inherits BaseTransport
                     If CounterForStringStart > 0 And CounterForStringEnd > 0 Then
                         Dim tmp1 As String = "Connect Baud rate: "
 
-                        ' Every digit from "CONNECT " to the end of the line is collected.
+                        ' Every digit from "CONNECT " up to the "/" is collected.
                         ' Example: "CONNECT 28800/ARQ" yields 28800, which is raised to 38400.
-                        For i As Integer = CounterForStringStart To Commands(LoopCounter).Length
+                        For i As Integer = CounterForStringStart To CounterForStringEnd - 1
                             If IsNumeric(Mid(Commands(LoopCounter), i, 1)) Then
                                 tmp &= Mid(Commands(LoopCounter), i, 1)
                             End If
@@ -859,7 +867,7 @@ Public Class Modem : Inherits BaseTransport
 
             End If
 
-            m_objSerialComm.Read(m_tempBuffe, 0, m_BytesToRead)
+            m_BytesToRead = m_objSerialComm.Read(m_tempBuffe, 0, m_BytesToRead)
             For i As Integer = 0 To m_BytesToRead - 1
                 m_objFifo.Enqueue(m_tempBuffe(i))
             Next
