@@ -130,7 +130,9 @@ Public Class Serial
 
     Protected Overrides Function ReceiveExpectedByteComplete(ByVal ExpectedNumberOfByte As Integer) As Boolean
 
-        Dim BytesInBuffer As Integer = Device.BytesToRead
+        If Device Is Nothing Then Return False
+
+        Dim BytesInBuffer As Integer = m_objFifo.Count
 
         If BytesInBuffer < ExpectedNumberOfByte Then
             Return False
@@ -148,7 +150,10 @@ Public Class Serial
                 Return False
             End If
 
-            Device.Read(Data, 0, NumberOfBytesToRead)
+            Dim Offset As Integer = 0
+            While Offset < NumberOfBytesToRead
+                Offset += Device.Read(Data, Offset, NumberOfBytesToRead - Offset)
+            End While
             Return True
         Catch ex As Exception
             Log("[ReceiveData],[" & ex.ToString & "]", True, False)
@@ -191,9 +196,10 @@ Public Class Serial
             If m_BytesToRead > m_tempBuffe.Length Then m_BytesToRead = m_tempBuffe.Length
 
             Try
-                Device.Read(m_tempBuffe, 0, m_BytesToRead)
+                m_BytesToRead = Device.Read(m_tempBuffe, 0, m_BytesToRead)
             Catch ex As Exception
                 Log("[ReadDataFromBufer],[" & ex.ToString & "]", True, False)
+                Exit Sub
             End Try
 
             'Insert data to fifo
@@ -252,11 +258,16 @@ Public Class Serial
                 Return False
             End If
 
+            If m_objFifo.Count < NumberOfBytesToRead Then
+                Return False
+            End If
+
             For i As Integer = 0 To NumberOfBytesToRead - 1
                 Data(i) = CByte(m_objFifo.Dequeue())
             Next
             Return True
         Catch ex As Exception
+            Log("[Receive],[" & ex.ToString & "]", True, False)
             Return False
         End Try
 
@@ -273,6 +284,7 @@ Public Class Serial
             Device.Write(Data, 0, Data.Length)
             Return True
         Catch ex As Exception
+            Log("[Send],[" & ex.ToString & "]", True, False)
             Return False
         End Try
 
