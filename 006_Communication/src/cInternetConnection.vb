@@ -45,19 +45,26 @@ Public Class cInternetConnection
             request = DirectCast(WebRequest.Create(request_url), System.Net.HttpWebRequest)
             request.CookieContainer = myContainer
             response = DirectCast(request.GetResponse(), System.Net.HttpWebResponse)
-            m_XMLData.Load(response.GetResponseStream())
-            response.Close()
+            Try
+                m_XMLData.Load(response.GetResponseStream())
+            Finally
+                response.Close()
+            End Try
 
         Catch Ex As Exception
             SetError("GetAll", CommunicationErrorCodes.CE_InternetFaildToConnectToServer, Ex.ToString)
             Return False
         End Try
 
+        If m_XMLData.GetElementsByTagName("KEY").Count = 0 Then
+            SetError("GetAll", CommunicationErrorCodes.CE_InternetGeneralError, "KEY element missing from server response")
+            Return False
+        End If
         strRandKey = m_XMLData.GetElementsByTagName("KEY")(0).InnerXml
         strEncodeResult = New String(vbNullChar, 32)
         EncodeMD5String(strRandKey, strPwd, strEncodeResult)
 
-        request_url = strURL & "?Mode=1&User=" & strUser & "&Pass=" & strEncodeResult
+        request_url = strURL & "?Mode=1&User=" & Uri.EscapeDataString(strUser) & "&Pass=" & strEncodeResult
         Try
             request = DirectCast(WebRequest.Create(request_url), System.Net.HttpWebRequest)
             request.CookieContainer = myContainer
@@ -69,8 +76,11 @@ Public Class cInternetConnection
                 Return False
             End Try
 
-            m_XMLData.Load(response.GetResponseStream())
-            response.Close()
+            Try
+                m_XMLData.Load(response.GetResponseStream())
+            Finally
+                response.Close()
+            End Try
             chip_data = m_XMLData.InnerXml
             If m_XMLData.GetElementsByTagName("ERROR").Count > 0 Then
                 SetError("GetAll", CommunicationErrorCodes.CE_InternetAccountAccessError, m_XMLData.GetElementsByTagName("ERROR")(0).InnerText)
@@ -80,6 +90,9 @@ Public Class cInternetConnection
             Return True
 
         Catch Ex As Xml.XmlException
+            SetError("GetAll", CommunicationErrorCodes.CE_InternetGeneralError, Ex.ToString)
+            Return False
+        Catch Ex As Exception
             SetError("GetAll", CommunicationErrorCodes.CE_InternetGeneralError, Ex.ToString)
             Return False
         End Try
