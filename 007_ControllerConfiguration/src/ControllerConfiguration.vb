@@ -228,7 +228,7 @@ Public Class clsControllerConfiguratorManager
 
   Public ReadOnly Property CardNumberbyChannel(ByVal CardType As DalnoMex.CARD_KIND, ByVal Channel As Int16) As Int16
     Get
-      Return m_objCardsConfiguration.ActualChannelNumber(CardType, Channel)
+      Return m_objCardsConfiguration.GetCardAttributeByAbsChannel(CardType, Channel).CardEnumNum
     End Get
   End Property
 
@@ -515,9 +515,9 @@ Public Class clsControllerConfiguratorManager
       If DoUpdate Then
         m_listBoolSignatureChange(0) = True
         m_listStringSignature(0) = SystemSignature
-        ' Assigned, not appended, so any text the caller passed in is replaced.
-        SignatureChangeInfo = "[HRADWARE]"
       End If
+      ' Assigned, not appended, so any text the caller passed in is replaced.
+      SignatureChangeInfo = "[HRADWARE]"
       Return True
     Else
       Return False
@@ -526,12 +526,12 @@ Public Class clsControllerConfiguratorManager
 
   Private Function CheckAndUpdateProgramSignature(ByVal ProgramSignature As String, Optional ByRef SignatureChangeInfo As String = "", Optional ByVal DoUpdate As Boolean = True) As Boolean
     If m_listStringSignature(1) <> ProgramSignature Then
-      ' The separator is added before the DoUpdate check, so it is appended to non-empty text
-      ' even when no tag follows.
+      ' The separator and tag are added before the DoUpdate check, so a check-only call still
+      ' reports the change.
       If SignatureChangeInfo <> "" Then SignatureChangeInfo &= " AND "
+      SignatureChangeInfo &= "[INSTALL/PROGRAM]"
       If DoUpdate Then
         m_listBoolSignatureChange(1) = True
-        SignatureChangeInfo &= "[INSTALL/PROGRAM]"
         m_listStringSignature(1) = ProgramSignature
       End If
       Return True
@@ -543,9 +543,9 @@ Public Class clsControllerConfiguratorManager
   Private Function CheckAndUpdateIOMapSignature(ByVal IOMapSignature As String, Optional ByRef SignatureChangeInfo As String = "", Optional ByVal DoUpdate As Boolean = True) As Boolean
     If m_listStringSignature(2) <> IOMapSignature Then
       If SignatureChangeInfo <> "" Then SignatureChangeInfo &= " AND "
+      SignatureChangeInfo &= "[IO MAP]"
       If DoUpdate Then
         m_listBoolSignatureChange(2) = True
-        SignatureChangeInfo &= "[IO MAP]"
         m_listStringSignature(2) = IOMapSignature
       End If
       Return True
@@ -678,11 +678,11 @@ Friend Class clsIOMap
   End Property
 
   ''' <summary>
-  ''' Counts every output device of any card kind, so this returns the same number as TotalRelays.
+  ''' Counts only the output devices on analog output cards.
   ''' </summary>
   Friend ReadOnly Property TotalAnalogOutput() As Int16
     Get
-      Return m_ObjIOMap.OutputDevicesMap.Count
+      Return m_ObjIOMap.OutputDevicesMap.Where(Function(objAnalogDevice As DalnoMex.DeviceConfigData) objAnalogDevice.CardKind = CARD_KIND.ANALOG_OUTPUT_CARD).Count()
     End Get
   End Property
 
@@ -725,13 +725,20 @@ Friend Class clsIOMap
       ' those below SunPradoButton as digital buttons, and the rest as wind sensors.
       If SensorType < Device_IO_TYPE.PumpPressureSensor Then
         ' The dictionary only holds IO types that ParseConfigData actually met, so a type with
-        ' no devices throws KeyNotFoundException.
-        Return m_listIntTotalDevices(DalnoMex.DeviceIOType.AnalogInput)
+        ' no devices gives 0.
+        Return TotalDevicesOfType(DalnoMex.DeviceIOType.AnalogInput)
       ElseIf SensorType < Device_IO_TYPE.SunPradoButton Then
-        Return m_listIntTotalDevices(DalnoMex.DeviceIOType.DigitalButton)
+        Return TotalDevicesOfType(DalnoMex.DeviceIOType.DigitalButton)
       Else
-        Return m_listIntTotalDevices(DalnoMex.DeviceIOType.WindSensor)
+        Return TotalDevicesOfType(DalnoMex.DeviceIOType.WindSensor)
       End If
+    End Get
+  End Property
+
+  Private ReadOnly Property TotalDevicesOfType(ByVal IOType As DalnoMex.DeviceIOType) As Int16
+    Get
+      If m_listIntTotalDevices.ContainsKey(IOType) Then Return m_listIntTotalDevices(IOType)
+      Return 0
     End Get
   End Property
 
