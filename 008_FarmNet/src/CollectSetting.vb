@@ -37,8 +37,8 @@ Public Class CollectSetting
             ' Source entries with an empty site name are skipped.
             If Src.FarmsCollectSetting(intCnt).FarmName <> String.Empty Then
                 AddFarm(Src.FarmsCollectSetting(intCnt).FarmName)
-                FarmsCollectSetting(intCnt).CollectPreferences.copy_exist_set(Src.FarmsCollectSetting(intCnt).CollectPreferences)
-                FarmsCollectSetting(intCnt).HousesToCollect.AddRange(Src.FarmsCollectSetting(intCnt).HousesToCollect)
+                FarmsCollectSetting(FarmsNames.IndexOf(Src.FarmsCollectSetting(intCnt).FarmName)).CollectPreferences.copy_exist_set(Src.FarmsCollectSetting(intCnt).CollectPreferences)
+                FarmsCollectSetting(FarmsNames.IndexOf(Src.FarmsCollectSetting(intCnt).FarmName)).HousesToCollect.AddRange(Src.FarmsCollectSetting(intCnt).HousesToCollect)
             End If
         Next intCnt
     End Sub
@@ -63,7 +63,7 @@ Public Class CollectSetting
                        TablesList As List(Of String))
         If FarmName = String.Empty Then Return
         AddFarm(FarmName)
-        FarmsCollectSetting(FarmsNames.Count - 1).CollectPreferences.Copy(FarmCollectPreferences)
+        FarmsCollectSetting(FarmsNames.IndexOf(FarmName)).CollectPreferences.Copy(FarmCollectPreferences)
         AddHouseCollectDefinition(FarmName, HouseNumber, TablesList)
     End Sub
 #End Region 'Add Farm
@@ -135,7 +135,7 @@ Public Class CollectSetting
                 Dim objSerializer As XmlSerializer = New XmlSerializer(Me.GetType)
                 objSerializer.Serialize(objTextWriter, Me)
                 'Remove the declaration of the name space:
-                Dim strXml As String = System.Text.ASCIIEncoding.ASCII.GetString(objStream.ToArray())
+                Dim strXml As String = System.Text.Encoding.UTF8.GetString(objStream.ToArray())
                 ' The serializer adds the xsi and xsd namespace declarations to the root element.
                 ' Removing them keeps the stored element free of namespace attributes.
                 strXml = strXml.Replace(" xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema""", "")

@@ -56,4 +56,56 @@ Public Class ConfigMigrationTests
         Directory.Delete(folder, True)
     End Sub
 
+    ''' <summary>
+    ''' A farm name with a letter outside ASCII keeps its collect setting through the move to
+    ''' CollectSetting (it came out with question marks in its place).
+    ''' </summary>
+    <Fact>
+    Public Sub AFarmNameOutsideASCIIKeepsItsCollectSetting()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "farmnet_cfg_" & Guid.NewGuid().ToString("N")) & "\"
+        modConsts.SettingFolder = folder
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(folder & "Config.xml",
+            <Config>
+                <global_set><CurrentFarmName/></global_set>
+                <main_screen_set><CollectResolution>Ten_Minutes</CollectResolution></main_screen_set>
+                <NewCollect_Set><SitesCollectSet><SiteCollectSet>
+                    <FarmName>Nørd</FarmName><HouseSelectedForCollect>true</HouseSelectedForCollect>
+                    <CollectPreferences><Seperator>;</Seperator><CollectToAscii>false</CollectToAscii><CollectToExcel>true</CollectToExcel>
+                        <CollectDir>Collect</CollectDir><SelectedUploadMethod>Email</SelectedUploadMethod></CollectPreferences>
+                    <HouseCollectSet><HouseCollectSet><HouseSelectedForCollect>true</HouseSelectedForCollect><HouseData><ControllerID>1</ControllerID></HouseData>
+                        <Tables><TableName>Daily History</TableName></Tables></HouseCollectSet></HouseCollectSet>
+                </SiteCollectSet></SitesCollectSet></NewCollect_Set>
+            </Config>.ToString())
+
+        Assert.Equal({1}, ProgramWindow.Restart().CollectSetting.GetHousesMarkedForCollect("Nørd"))
+        Directory.Delete(folder, True)
+    End Sub
+
+    ''' <summary>
+    ''' A farm whose houses were all taken off is stored with an empty name; the farm after it keeps
+    ''' its collect preferences when Config.xml is read.
+    ''' </summary>
+    <Fact>
+    Public Sub AFarmAfterAnEmptiedOneKeepsItsCollectPreferences()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "farmnet_cfg_" & Guid.NewGuid().ToString("N")) & "\"
+        modConsts.SettingFolder = folder
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(folder & "Config.xml",
+            <Config>
+                <CollectSetting>
+                    <FarmsNames><string>South</string><string>North</string></FarmsNames>
+                    <FarmsCollectSetting>
+                        <FarmCollectDefinition><FarmName/></FarmCollectDefinition>
+                        <FarmCollectDefinition><FarmName>North</FarmName>
+                            <CollectPreferences><SelectedUploadMethod>Email</SelectedUploadMethod><Seperator>;</Seperator><CollectToAscii>false</CollectToAscii>
+                                <CollectToExcel>true</CollectToExcel><CollectDir>Collect</CollectDir></CollectPreferences></FarmCollectDefinition>
+                    </FarmsCollectSetting>
+                </CollectSetting>
+            </Config>.ToString())
+
+        Assert.Equal("Email", ProgramWindow.Restart().CollectSetting.FarmCollectPreferences("North").SelectedUploadMethod)
+        Directory.Delete(folder, True)
+    End Sub
+
 End Class
