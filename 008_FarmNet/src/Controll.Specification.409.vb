@@ -219,7 +219,7 @@ Public Class cControl_409
                     m_objTablesConfigurator.ProductionType = DalnoMex.PP_ProductionType.cBreeder
                 End If
                 ' Hot key 7 is added only under by-weight level control.
-                If m_objTablesConfigurator.LevelControl = Controller_403_Tables.modConsts.LevelControl.cByWeight Then
+                If m_objTablesConfigurator.LevelControl = Controller_403_Tables.modConsts.LevelControl.cByWeight AndAlso Not m_listStrHotHeysCaptionKeys.ContainsKey(7) Then
                     m_listStrHotHeysCaptionKeys.Add(7, "HK_AirStatus")
                 End If
                 Try
@@ -242,12 +242,13 @@ Public Class cControl_409
                     Try
                         _RelaysLayout(index) = obj_recive_once.Relay(index)
                     Catch ex As Exception
-                        DalnoMex.Utilities.WriteErrorToFile("", "", m_intControllerNumber, Nothing, "Problem coping relays functions: index=" & index.ToString & " val in index:" & Val(obj_recive_once.Relay(index)))
+                        DalnoMex.Utilities.WriteErrorToFile("", "", m_intControllerNumber, Nothing, "Problem coping relays functions: index=" & index.ToString & " error:" & ex.Message)
                     End Try
                 Next index
 
-                ' Eight analog outputs are appended to m_arrayObjAnalogOutput and then pushed to
+                ' m_arrayObjAnalogOutput is refilled with eight analog outputs and then pushed to
                 ' the configurator as an array.
+                m_arrayObjAnalogOutput.Clear()
                 For index = 0 To 7
                     m_arrayObjAnalogOutput.Add(ReciveOnce.AnalogOut(index))
                 Next index

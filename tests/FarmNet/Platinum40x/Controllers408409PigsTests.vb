@@ -316,6 +316,28 @@ Public Class Platinum40xHotKeysTests
         ' Each table made whole (the 4.06's analog output names once threw on a number the list held).
         Assert.DoesNotContain("Failed to initialize", String.Join("", Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f))))
     End Sub
+
+    ''' <summary>
+    ''' A house on level control by weight (receive once 144's LevelControl, a Short after the PCI
+    ''' bytes) lists the Air Status hot key (7); a reconnect reads the receive once again
+    ''' (clsSite.GetReconnectedControllerReceiveOnceData) and the house loads as it did the first
+    ''' time, with its eight analog outputs.
+    ''' </summary>
+    <Theory>
+    <InlineData(3, 130)>
+    <InlineData(8, 131)>
+    <InlineData(9, 132)>
+    Public Sub AByWeightHouseLoadsAgainOnAReconnect(minor As Integer, levelControlByte As Integer)
+        Start(ControllerType.Classic_Platinum_23, {4, minor, 1})
+        Dim once(levelControlByte) As Byte
+        once(levelControlByte) = CByte(Controller_403_Tables.modConsts.LevelControl.by_weight)
+        SetBytes(144, once)
+        Control.ReceiveOnce()
+        Control.ReceiveOnce()
+        Assert.True(Control.LoadConfigProcessSucceded)
+        Assert.True(CType(MenuTablesWalk.Field("m_listStrHotHeysCaptionKeys").GetValue(Control), SortedList(Of Integer, String)).ContainsKey(7))
+        Assert.Equal(8, CInt(CType(MenuTablesWalk.Field("m_objTablesConfigurator").GetValue(Control), Object).AnalogOutputs.Length))
+    End Sub
 End Class
 
 ''' <summary>
