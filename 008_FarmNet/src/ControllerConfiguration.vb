@@ -120,15 +120,13 @@ End Structure
 Public Structure lost_controller_ID_Number
     Public lost_controller_IDs() As String
     Public Sub Initialize()
-        ' One empty slot, which is all Add can fill until copy_exist_set sizes the array from
-        ' saved data.
+        ' One empty slot; Add grows the array when no empty slot is left.
         ReDim lost_controller_IDs(0)
         lost_controller_IDs(0) = ""
     End Sub
     ''' <summary>
-    ''' Fills only the first empty slot and never grows the array; after Initialize there is one
-    ''' slot, so a second different ID is dropped. A Nothing element counts as empty because VB
-    ''' compares Nothing equal to "".
+    ''' Fills the first empty slot, or grows the array by one and appends when no slot is empty.
+    ''' A Nothing element counts as empty because VB compares Nothing equal to "".
     ''' </summary>
     Public Sub Add(id_number As Byte)
         ' Set before Array.Exists runs, since the predicate is given only each element.
@@ -140,9 +138,12 @@ Public Structure lost_controller_ID_Number
         For i As Short = 0 To lost_controller_IDs.Length - 1
             If lost_controller_IDs(i) = "" Then
                 lost_controller_IDs(i) = id_number
-                Exit For
+                Exit Sub
             End If
         Next
+
+        ReDim Preserve lost_controller_IDs(lost_controller_IDs.Length)
+        lost_controller_IDs(lost_controller_IDs.Length - 1) = id_number
 
 
     End Sub
