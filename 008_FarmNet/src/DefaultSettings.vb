@@ -189,6 +189,8 @@ Public Structure SitesHistoryViewItemsSets
 	Public Sub copy_exist_set(ByVal exist_set As SitesHistoryViewItemsSets)
 		' A null controller array keeps the current one. Otherwise the array is resized to the
 		' source length, as in HistoryViewItemsSet.
+		Me.FarmName = exist_set.FarmName
+		Me.DataExist = exist_set.DataExist
 		If IsNothing(exist_set.SiteControllersHistoryViewItemsDefinition) Then Exit Sub
 		Try
 			Dim i As Int32
@@ -319,9 +321,9 @@ Public Structure SiteImage_Setting
                 ' An unknown type name makes Enum.Parse throw. The handler then logs it, so houses
                 ' after it are missing from both lookup lists.
                 ControllersType.Add(System.Enum.Parse(GetType(ControllerType), House.strControllerType))
-                ' The parts are joined without a separator, e.g. 1, 2, 3 gives "123".
+                ' The parts are joined with dots, e.g. 1, 2, 3 gives "1.2.3".
                 ' ControllerVersionExistInImage must build the same form.
-                ControllersVersions.Add(House.ControllerVersionMajor.ToString & House.ControllerVersionMinor.ToString & House.ControllerVersionRevision.ToString)
+                ControllersVersions.Add(House.ControllerVersionMajor.ToString & "." & House.ControllerVersionMinor.ToString & "." & House.ControllerVersionRevision.ToString)
             Next
         Catch ex As Exception
             WriteErrorToFile("clsXML", "SiteImage_Setting", 0, 0, ex.ToString)
@@ -345,7 +347,7 @@ Public Structure SiteImage_Setting
     End Function
     Public Function ControllerVersionExistInImage(ByVal ControllerVersion As Integer()) As Boolean
         ' Only the first three elements are used, and the array must hold at least three.
-        Dim ControllerVersionString As String = ControllerVersion(0).ToString & ControllerVersion(1).ToString & ControllerVersion(2).ToString
+        Dim ControllerVersionString As String = ControllerVersion(0).ToString & "." & ControllerVersion(1).ToString & "." & ControllerVersion(2).ToString
         Return Me.ControllersVersions.Contains(ControllerVersionString)
     End Function
 End Structure
