@@ -194,6 +194,7 @@ Partial Public Class EllipticalButton
                 ' Dotted focus ring drawn 4 px inside the edge.
                 focusRectangle = New Rectangle(4, 4, Width - 8, Height - 8)
                 g.DrawEllipse(focusPen, focusRectangle)
+                focusPen.Dispose()
             End If
 
             defaultBrush.Dispose()
@@ -206,6 +207,7 @@ Partial Public Class EllipticalButton
         End Try
     End Sub
     Protected Overrides Sub OnResize(e As System.EventArgs)
+        MyBase.OnResize(e)
         Me.Invalidate()
     End Sub
 #End Region
@@ -243,10 +245,12 @@ Partial Public Class EllipticalButton
     Protected Overrides Sub OnGotFocus(e As System.EventArgs)
         MeGotFocus = True
         Me.Invalidate()
+        MyBase.OnGotFocus(e)
     End Sub
     Protected Overrides Sub OnLostFocus(e As System.EventArgs)
         MeGotFocus = False
         Me.Invalidate()
+        MyBase.OnLostFocus(e)
     End Sub
     Public Event KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
     Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
