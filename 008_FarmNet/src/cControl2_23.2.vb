@@ -89,6 +89,7 @@ Partial Public Class cControl2_23
 
 
         ' Always adds exactly eight outputs, indexes 0 to 7, to m_arrayObjAnalogOutput.
+        m_arrayObjAnalogOutput.Clear()
         For intAnalogoutIndex = 0 To 7
             m_arrayObjAnalogOutput.Add(structAnalogOutput.AnalogOut(intAnalogoutIndex))
         Next
