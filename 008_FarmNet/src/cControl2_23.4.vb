@@ -61,8 +61,8 @@ Partial Public Class cControl2_23
         ' above leaves _TableObj as the caller passed it. The controller table index is set before
         ' StartReadProcess so that the read uses it.
         CType(_TableObj, SolnoLio.cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
-        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         CType(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
+        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         PrepareToShowTable()
     End Sub
 #End Region
