@@ -159,12 +159,12 @@ Partial Public Class cControl2_23
                 m_objTablesConfigurator.tablecaption = HotKeyTable.ToString
 
                 HotKeyTable.InitializeTable(m_objTablesConfigurator, _TableRelatedObjectList)             ' to add the sensor list for that table
-            End If
 
-            ' Removes the text Ralsator from the table name so the log entry is shorter.
-            WriteLoggerFile("2.23 Controller", "CreateRequestedHotKey", ControlNumber, 0, "Create Hot Key:" & HotKeyTable.ToString.Replace("Ralsator", ""))
+                ' Removes the text Ralsator from the table name so the log entry is shorter.
+                WriteLoggerFile("2.23 Controller", "CreateRequestedHotKey", ControlNumber, 0, "Create Hot Key:" & HotKeyTable.ToString.Replace("Ralsator", ""))
+            End If
         Catch ex As Exception
-            WriteErrorToFile("2.23 Controller", "CreateRequestedHotKey", m_intControllerNumber, CInt(ex.ToString))
+            WriteErrorToFile("2.23 Controller", "CreateRequestedHotKey", m_intControllerNumber, , ex.ToString)
         End Try
     End Sub
 
