@@ -1074,6 +1074,7 @@ Public Class cControl_403
                         hot_key = &HFF  ' Disable light hk process
                     Case Else
                         MessageBox.Show("No Hot Key!   ", g_frmMainForm.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
                 End Select
             End If
             If Not HotKeyTable Is Nothing Then
@@ -1321,9 +1322,9 @@ Public Class cControl_403
                 Next
         End Select
         ' Falls through from every case that did not return. If a vent or curtains controller
-        ' analog output is configured, any group, including one with no matching relays, is
-        ' reported as existing.
-        If AnalogOutputExist(New Ralsator.modConsts.Analog_Outputs() {Ralsator.modConsts.Analog_Outputs.Vent_Controller_AO}) Or AnalogOutputExist(New Ralsator.modConsts.Analog_Outputs() {Ralsator.modConsts.Analog_Outputs.Curtains_Controller_AO}) Then
+        ' analog output is configured, any group other than water-and-feed or recirculation,
+        ' including one with no matching relays, is reported as existing.
+        If Relay_Group <> RelayGruop.WaterAndFeed AndAlso Relay_Group <> RelayGruop.Recirculation AndAlso (AnalogOutputExist(New Ralsator.modConsts.Analog_Outputs() {Ralsator.modConsts.Analog_Outputs.Vent_Controller_AO}) Or AnalogOutputExist(New Ralsator.modConsts.Analog_Outputs() {Ralsator.modConsts.Analog_Outputs.Curtains_Controller_AO})) Then
             found += 1
         End If
         If found > 0 Then
