@@ -476,10 +476,11 @@ Public Class cControl_405
                 _TableRelatedObjectList.Add(New Ralsator.ActiveSilo)
                 _TableRelatedObjectList.Add(New Controller_405_Tables.MainScreen)
             ' With no current-sense card, Exit Sub skips the base call entirely. When the card
-            ' exists the key is left set, so the base call below still receives it.
+            ' exists the key is cleared, so the base call below ignores it.
             Case "Relay Current Setting"
                 If RelayCurrentCardExist() Then
                     TableObj = New Controller_405_Tables.RelayCurrent
+                    RequestedTableKey = ""
                 Else
                     MessageBox.Show(CStr(m_objLanguageControl.Item("PP_MessageCurrentCardExist")), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -675,7 +676,7 @@ Public Class cControl_405
                     hot_key = &HFF
                 Case Ralsator.modConsts.HotKeys.HK_Light
                     ' On the ARM branch hot_key is left unchanged, so the base call still sees
-                    ' HK_Light and may replace HotKeyTable.
+                    ' HK_Light and gives the ARM light table its size (15).
                     If m_objTablesConfigurator.ArmControllerType Then
                         HotKeyTable = New Controller_405_Tables.HK_Light
 
