@@ -250,7 +250,7 @@ Public Class cControl_408
                         ' logged and the loop continues, leaving that slot unchanged.
                         _RelaysLayout(i) = objMyTable.Relay(i)
                     Catch ex As Exception
-                        Utilities.WriteErrorToFile("", "", m_intControllerNumber, 0, "Problem coping relays functions: index=" + i.ToString + " val in index:" + CStr(Val(objMyTable.Relay(i))), 0, False, "", False)
+                        Utilities.WriteErrorToFile("", "", m_intControllerNumber, 0, "Problem coping relays functions: index=" + i.ToString + " error:" + ex.Message, 0, False, "", False)
                     End Try
                 Next
 
