@@ -1100,7 +1100,7 @@ Public Class cControl_AC2000Broiler
         ' other tables and the main screen use them.
         If (TypeOf TableObj Is AC2000_Broiler.InstRelayLayout) Then
             Dim ta As New List(Of Object)
-            Array.Clear(_RelaysLayout, 0, _RelaysLayout.Length - 1)
+            Array.Clear(_RelaysLayout, 0, _RelaysLayout.Length)
             CType(TableObj, AC2000_Broiler.InstRelayLayout).UpdateVariables(ta)
             Array.Copy(ta.ToArray, 0, _RelaysLayout, 0, ta.Count)
         End If
@@ -1223,10 +1223,10 @@ Public Class cControl_AC2000Broiler
                 If (m_frmRelaysTestLayout IsNot Nothing) Then CType(m_frmRelaysTestLayout, frmRelays).ShowHideEmergencyLable(i, False)
             Next i
         Catch ex As Exception
-
+            Utilities.WriteErrorToFile("cControl-AC2Bro", "UpdateRelays", ControlNumber, 0, ex.ToString, 0, False, "", False)
         End Try
 
-        ' Reached even after a swallowed exception, so the relay test timer is never left waiting
+        ' Reached even after a logged exception, so the relay test timer is never left waiting
         ' in the in-process state.
         _RelayTestStatus = RelayTestStaus.timerRelayTestTick_finished
     End Sub
@@ -1245,7 +1245,7 @@ Public Class cControl_AC2000Broiler
         g_objVision.Set_Value(AC_VISION_ITEMS.STATIC_PRESSURE, GetMainScreenValue(MainScreenParametersKeys.PRESSURE, True)) 'static pressure
         g_objVision.Set_Value(AC_VISION_ITEMS.DIFF_PRESSURE, GetMainScreenValue(MainScreenParametersKeys.DIFF_PRESSURE, True)) 'diff pressure
         g_objVision.Set_Value(AC_VISION_ITEMS.CO2, GetMainScreenValue(MainScreenParametersKeys.CO2, True))
-        g_objVision.Set_Value(AC_VISION_ITEMS.INSIDE_HUM, GetMainScreenValue(MainScreenParametersKeys.OUTSIDE_RH, True)) 'relative humidity %
+        g_objVision.Set_Value(AC_VISION_ITEMS.INSIDE_HUM, GetMainScreenValue(MainScreenParametersKeys.INSIDE_RH, True)) 'relative humidity %
         g_objVision.Set_Value(AC_VISION_ITEMS.OUTSIDE_TEMP, GetMainScreenValue(MainScreenParametersKeys.OUT_SIDE_TEMP))
         g_objVision.Set_Value(AC_VISION_ITEMS.INSIDE_TEMP, GetMainScreenValue(MainScreenParametersKeys.INSIDE_TEMP))
         g_objVision.Set_Value(AC_VISION_ITEMS.WIND_CHILL, GetMainScreenValue(MainScreenParametersKeys.WIND_CHILL))
@@ -1405,31 +1405,31 @@ Public Class cControl_AC2000Broiler
                 ' Installed heaters are counted as names containing HEAT with LOW plus those
                 ' containing HEAT with HIGH. Matching is a case-insensitive substring test on the
                 ' English names.
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("LOW")) + CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("HIGH"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("LOW")) + CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("HEAT") And x.ToUpper.Contains("HIGH"))
             Case "RadiantLow"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("LOW"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("LOW"))
             Case "RadiantHigh"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("HIGH"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("RADIANT") And x.ToUpper.Contains("HIGH"))
             Case "TunnelFan"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("GROUP"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("GROUP"))
             Case "StirFan"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("CIRCULATION"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("CIRCULATION"))
             Case "Cool"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("COOL"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("COOL"))
             Case "Fogger"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("FOGGER"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("FOGGER"))
             Case "TunnelOpen"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("TUNNEL") And x.ToUpper.Contains("OPEN"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("TUNNEL") And x.ToUpper.Contains("OPEN"))
             Case "CurtainOpen"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("CURT") And x.ToUpper.Contains("OPEN"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("CURT") And x.ToUpper.Contains("OPEN"))
             Case "InletOpen"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("INLET") And x.ToUpper.Contains("OPEN"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("INLET") And x.ToUpper.Contains("OPEN"))
             Case "ExtraSystem"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("EXTRA"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("EXTRA"))
             Case "Feed"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("FEED"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("FEED"))
             Case "Light"
-                Return CType(_RelaysLayout, Object()).Count(Function(x) x.ToUpper.Contains("LIGHT"))
+                Return CType(_RelaysLayout, Object()).Where(Function(y) y IsNot Nothing).Count(Function(x) x.ToUpper.Contains("LIGHT"))
         End Select
         Return 0
     End Function
