@@ -102,9 +102,8 @@ Partial Public Class cControl_PlatinumPro
         End If
 
 
-        ' The signature is saved before either definition is read, so it is recorded whether or
-        ' not the reads below succeed.
-        m_objConfigurator.SaveSignature(SignatureType.HardwareMapSignature)
+        ' The signature is saved only after both definitions were read, so a failed read is
+        ' retried on the next load.
         objDevicesGroupsDefinition = New DevicesGroup
 
         'Load Ouput Devices Group definition
@@ -120,6 +119,7 @@ Partial Public Class cControl_PlatinumPro
             ' The stored definition is replaced only when both reads succeeded. On failure the
             ' previous definition stays in place.
             m_objDevicesGroupsDefinition = objDevicesGroupsDefinition
+            m_objConfigurator.SaveSignature(SignatureType.HardwareMapSignature)
         End If
 
         m_objTablesConfigurator.Configurator = m_objConfigurator
@@ -205,7 +205,9 @@ Partial Public Class cControl_PlatinumPro
             ' Below memory version 8 the inputs come from a separate table. From version 8 on, the
             ' output device map also carries the input map, as done in LoadOutputDevicesMap.
             If (m_intControllerMemoryVersion < 8) Then
-                LoadInputDevicesMap(objIOMap)
+                If Not LoadInputDevicesMap(objIOMap) Then
+                    Return False
+                End If
             End If
 
 

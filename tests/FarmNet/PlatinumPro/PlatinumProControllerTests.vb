@@ -71,10 +71,10 @@ Public Class PlatinumProControllerTests
         tables(28).Bytes = bytes.ToArray()
     End Sub
 
-    Private Function Controller() As FarmNet.cControl_PlatinumPro
+    Private Function Controller(Optional memoryVersion As Integer = MEMORY_VERSION) As FarmNet.cControl_PlatinumPro
         Dim control As New FarmNet.cControl_PlatinumPro(m_objCommunication.MessageAssembly)
         control.ControlType = ControllerType.PLATINUM_PRO
-        control.CtrlMemoryVersion = MEMORY_VERSION
+        control.CtrlMemoryVersion = memoryVersion
         control.ControlNumber = CONTROLLER_ID
         control.InitTablePreferencesBasicData()
         Return control
@@ -106,6 +106,35 @@ Public Class PlatinumProControllerTests
         Assert.True(second.LoadDevicesGroupDefinition())
         Assert.False(second.LoadIOMap())
         Assert.Equal(16, CType(second.TablesPreferencesInitiatorObj.Configurator, ControllerConfiguration.clsControllerConfiguratorManager).TotalRelays)
+    End Sub
+
+    ''' <summary>
+    ''' Below memory version 8 the inputs' map is a table of its own (27): when it does not answer,
+    ''' the IO map is not kept under its signature, and the next load reads it again.
+    ''' </summary>
+    <Fact>
+    Public Sub BelowMemoryVersion8AnInputsMapThatFailsIsReadAgain()
+        ' The cards below memory version 8: kind, slot, channels, sub type.
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(14).Bytes = {CARD_KIND.RELAY_CARD, 0, 8, RelayCardType.MULTI_RELAY, CARD_KIND.RELAY_CARD, 1, 8, RelayCardType.NORMALY_CLOSE}
+        ' Its devices (17 bytes): device ID, channel, slot, card number, card type, normally closed, card kind, minimum volt.
+        Dim bytes As New List(Of Byte)
+        For Each device As Byte In {0, 1}
+            bytes.AddRange({3, device, 0, DeviceIOType.Relay})
+            bytes.AddRange(BitConverter.GetBytes(CShort(8 + device)))
+            bytes.AddRange(BitConverter.GetBytes(CShort(device)))
+            bytes.AddRange(BitConverter.GetBytes(1S))
+            bytes.AddRange({RelayCardType.NORMALY_OPEN, 0, CARD_KIND.RELAY_CARD})
+            bytes.AddRange(BitConverter.GetBytes(0.0F))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(28).Bytes = bytes.ToArray()
+        Dim control As FarmNet.cControl_PlatinumPro = Controller(7)
+        Assert.True(control.GetControllerSignature())
+        Assert.True(control.LoadControllerHardwareMap())
+        Assert.True(control.LoadDevicesGroupDefinition())
+        Assert.False(control.LoadIOMap())
+        ' Once it answers (two inputs of 6 bytes: device ID, channel), the next load reads the map.
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(27) = New ControllerStandIn.Table With {.Command = 27, .Bytes = New Byte(11) {}}
+        Assert.True(control.LoadIOMap())
     End Sub
 
     ''' <summary>
