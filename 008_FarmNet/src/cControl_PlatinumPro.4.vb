@@ -222,10 +222,6 @@ Partial Public Class cControl_PlatinumPro
                             End Select
                     End Select
 
-                    If m_objTablesConfigurator.MemoryVersion >= Memory_Version.MEMORY_VERSION_8 Then
-                        m_listStrTablesWithSetPoint.Add("NaturalProgram")
-                    End If
-
                 End If
 
                 If m_enumControllerType = ControllerType.PlatinumPIG_3 Then
@@ -237,7 +233,7 @@ Partial Public Class cControl_PlatinumPro
                 ' and 22 gets Ver7, with Layers variants from 18. For example, memory 20 adds
                 ' AlarmSettingTableVer6 and AlarmSettingTableVer6Layers. Any memory above 22 falls
                 ' to Case Else and gets Ver8.
-                If m_objTablesConfigurator.MemoryVersion >= Memory_Version.MEMORY_VERSION_5 Then
+                If m_objTablesConfigurator.MemoryVersion >= Memory_Version.MEMORY_VERSION_4 Then
                     ' Select Case True runs the first Case whose condition is True. The ranges
                     ' must stay in rising order and must not overlap. They rely on Memory_Version
                     ' values rising with the version number.
