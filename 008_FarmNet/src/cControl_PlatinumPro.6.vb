@@ -127,7 +127,7 @@ Partial Public Class cControl_PlatinumPro
                 _TableRelatedObjectList.Add(New Sys_WaterOnDemand)
                 _TableRelatedObjectList.Add(New Sys_STD_Curtain)
                 _TableRelatedObjectList.Add(New Sys_VentAndCurtainLevelsNew)
-                If (m_enumControllerType = ControllerType.Platinum9602 Or m_enumControllerType = ControllerType.Platinum9610 Or m_enumControllerType = ControllerType.Platinum9606_STD Or m_enumControllerType = ControllerType.Platinum9602) Then _TableRelatedObjectList.Add(New Sys_WaterAndFeed_Breeder)
+                If (m_enumControllerType = ControllerType.Platinum9602 Or m_enumControllerType = ControllerType.Platinum9610 Or m_enumControllerType = ControllerType.Platinum9606_STD Or m_enumControllerType = ControllerType.Platinum9608_DAN) Then _TableRelatedObjectList.Add(New Sys_WaterAndFeed_Breeder)
 
             Case Else
                 _TableRelatedObjectList.Add(New Sys_CycleHeaters)
@@ -138,7 +138,7 @@ Partial Public Class cControl_PlatinumPro
 
                 _TableRelatedObjectList.Add(VentAndCurtainLevelsTable())
 
-                ' This model set adds 9608_DAN and differs from the one in the 16 to 17 branch.
+                ' This model set is the same as the one in the 16 to 17 branch.
                 ' From version 23 the newer breeder table is used.
                 If m_enumControllerType = ControllerType.Platinum9602 Or m_enumControllerType = ControllerType.Platinum9610 Or m_enumControllerType = ControllerType.Platinum9606_STD Or m_enumControllerType = ControllerType.Platinum9608_DAN Then
                     If m_intControllerMemoryVersion >= 23 Then
