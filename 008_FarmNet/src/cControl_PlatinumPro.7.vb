@@ -295,7 +295,7 @@ Partial Public Class cControl_PlatinumPro
             End If
 
         Catch ex As Exception
-            Exit Sub
+            _sortedVersionList = New List(Of Integer)
         End Try
 
         ' An exact match wins; otherwise the list is ascending, so the last smaller entry is kept.
@@ -321,11 +321,11 @@ Partial Public Class cControl_PlatinumPro
         _intIndex = 0
 
         Try
-            For index = _sortedVersionList(_sortedVersionList.Count - 1) To 1 Step -1
+            For index = _intMemoryVersion To 1 Step -1
                 Dim _ibii As Integer = index
                 ' Matches on the text of the whole name attribute, including its name and quotes,
                 ' by substring. A type whose name is part of another type's name matches both.
-                _doubElement = (From o In _xelementFileDoc.Elements("MemoryVersion").Where(Function(item) CInt(item.Attribute("number").Value) = _intMemoryVersion).Elements("Controller_Type").Where(Function(z) z.Attribute("name").ToString().Contains(ControllerInfo.strControllerType)).Elements().ToList
+                _doubElement = (From o In _xelementFileDoc.Elements("MemoryVersion").Where(Function(item) CInt(item.Attribute("number").Value) = _ibii).Elements("Controller_Type").Where(Function(z) z.Attribute("name").ToString().Contains(ControllerInfo.strControllerType)).Elements().ToList
                                 Select o.Value).OfType(Of String)()
 
                 If _doubElement IsNot Nothing Then
@@ -334,7 +334,7 @@ Partial Public Class cControl_PlatinumPro
                         ' The attribute holds comma-separated entries. The first entry containing
                         ' the controller type gives the count after "=", so "TYPE_A=18,TYPE_B=36"
                         ' gives 36 for TYPE_B. A missing attribute throws and goes to the Catch.
-                        _strResult = _xelementFileDoc.Elements("MemoryVersion").Where(Function(item) CInt(item.Attribute("number").Value) = _intMemoryVersion).Elements("Controller_Type").Where(Function(z) z.Attribute("name").ToString().Contains(ControllerInfo.strControllerType)).Attributes("total_temperature_sensors").ElementAtOrDefault(0).Value.Split(","c).ToList.FirstOrDefault(Function(att) att.ToString.Contains(ControllerInfo.strControllerType))
+                        _strResult = _xelementFileDoc.Elements("MemoryVersion").Where(Function(item) CInt(item.Attribute("number").Value) = _ibii).Elements("Controller_Type").Where(Function(z) z.Attribute("name").ToString().Contains(ControllerInfo.strControllerType)).Attributes("total_temperature_sensors").ElementAtOrDefault(0).Value.Split(","c).ToList.FirstOrDefault(Function(att) att.ToString.Contains(ControllerInfo.strControllerType))
 
                         ' FirstOrDefault gives Nothing when no entry matches, and VB string
                         ' equality treats Nothing as "", so the count stays -1.
