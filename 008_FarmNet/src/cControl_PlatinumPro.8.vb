@@ -353,6 +353,7 @@ Partial Public Class cControl_PlatinumPro
                     If m_enumControllerType = ControllerType.OviTouch_Broiler Or m_enumControllerType = ControllerType.OviTouch_Layer Then
                         Return False
                     End If
+                    Return True
                 End If
             ElseIf CheckTableObjName(TableObj, "AmmoniaTreatment", Nothing) Then
                 Return True
