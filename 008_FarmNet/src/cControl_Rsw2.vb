@@ -253,6 +253,8 @@ Public Class cControl_Rsw2
 
             m_objTablesConfigurator.ControllerType = m_enumControllerType
 
+            m_objTablesConfigurator.ControllerVersionMajor = m_intControllerVerMajor
+
             m_objTablesConfigurator.ControllerVersionMinor = m_intControllerVerMinor
             m_objTablesConfigurator.ControllerVersionRevision = m_intControllerVerRevision
 
@@ -343,7 +345,7 @@ Public Class cControl_Rsw2
                         ' Breeder only needs feed cycle enabled. Other types, below, need both
                         ' feed by quantity and feed cycle, or no table is created.
                         If Not m_boolRSW2Feed_Cycle Then
-                            MessageBox.Show("ALWAYS", My.Application.Info.ProductName)
+                            MessageBox.Show(Language("COMMON_MSG_FeedCycleNoInfo"), My.Application.Info.ProductName)
                         Else
                             TableObj = New RSW2_Tables.ControlFeedCycle
                         End If
@@ -570,10 +572,10 @@ Public Class cControl_Rsw2
         ' The controller table index has to be set before StartReadProcess, because that call
         ' begins the read.
         CType(_TableObj, cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
-        CType(_TableObj, cHistoryTable).StartReadProcess()
         CType(_TableObj, cHistoryTable).LogReadHistory = m_boolLogReadHistory
 
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
+        CType(_TableObj, cHistoryTable).StartReadProcess()
         PrepareToShowTable()
     End Sub
 
