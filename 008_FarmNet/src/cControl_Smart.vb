@@ -449,8 +449,8 @@ Public Class cControl_Smart
         ' The table index is set before StartReadProcess so that the read begins at the
         ' requested position.
         CType(_TableObj, cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
-        CType(_TableObj, cHistoryTable).StartReadProcess()
         CType(_TableObj, cHistoryTable).LogReadHistory = m_boolLogReadHistory
+        CType(_TableObj, cHistoryTable).StartReadProcess()
 
 
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
