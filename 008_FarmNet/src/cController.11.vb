@@ -7,8 +7,8 @@ Partial Public MustInherit Class cController
 
 #Region "Editing function"
     ''' <summary>
-    ''' Each call disposes the collection and builds a new one, so afterwards only the table
-    ''' registered last can be found by name.
+    ''' The collection is created on the first call, and each call adds the table under its
+    ''' name, so every registered table can be found by name.
     ''' </summary>
     Protected Overridable Sub AddRelatedTableForSavedTable(ByVal tableName As String, ByVal ParamArray RelatedTable() As Object)
         Dim TempTableRelatedObjectListForSaveSetting As New TableRelatedObjectListForSaveSetting
@@ -16,8 +16,9 @@ Partial Public MustInherit Class cController
             .TableName = tableName
             ._TableRelatedObjectList = New List(Of Object)()
             ._TableRelatedObjectList.AddRange(RelatedTable)
-            Utilities.DisposeObject(_TableRelatedObjectListForSaveSetting)
-            _TableRelatedObjectListForSaveSetting = New MyCol(config_set.global_set.languageIndex)
+            If _TableRelatedObjectListForSaveSetting Is Nothing Then
+                _TableRelatedObjectListForSaveSetting = New MyCol(config_set.global_set.languageIndex)
+            End If
             _TableRelatedObjectListForSaveSetting.Add(TempTableRelatedObjectListForSaveSetting, tableName)
         End With
     End Sub
@@ -298,7 +299,11 @@ Partial Public MustInherit Class cController
     End Function
 
     Private Sub PrepareAlarmsForUpload(ByVal ReceivedAlarms As cNetAlarm)
-        m_listAlarms.Clear()
+        ' An alarm already uploaded as Off leaves the list, so it is sent Off once and is listed
+        ' again when the controller reports it again.
+        For Each strID As String In m_listAlarms.Keys.Where(Function(k) m_listAlarms(k).Status = DalnoMex.Alarm_Status.Off AndAlso Not m_listAlarms(k).UploadToServer).ToList()
+            m_listAlarms.Remove(strID)
+        Next
         ReceivedAlarms.LangCollection = Language_Alarm
         ' Every AlarmSensorData built below takes m_objControllerDate, so it is initialized first.
         If m_objControllerDate.IsEmpty Then m_objControllerDate.Init()
