@@ -262,7 +262,7 @@ Partial Public MustInherit Class cController
             If ControllerInfo.ControllerVersionMinor <> objVersion.VersoftMinor Then
                 WriteErrorToFile("cController", _
                                  "SetControllerVersion", _
-                                 0, 0, _
+                                 m_intControllerNumber, 0, _
                                 "Controller found in the re-connect process do not match the one that was lost", _
                                 0)
 
@@ -392,6 +392,7 @@ Partial Public MustInherit Class cController
                         ' A changed signature moves the stage to the reload-config state instead
                         ' of done.
                         m_enumReadingTableProcessState = m_listEnumReloadConfigStateOptions(m_enumReadingTableProcessStage)
+                        DisposeObject(ctlSignature)
                         Return
                     End If
                 End If
@@ -648,8 +649,8 @@ Partial Public MustInherit Class cController
                 ' before the selected language index is applied.
                 If IsNothing(g_objRelaysTest.LangCollection) Then g_objRelaysTest.LangCollection = m_objLanguageControl
 
-                g_objRelaysTest.LangCollection.CurrentSelectedLanguage = config_set.global_set.languageIndex
                 g_objRelaysTest.LangCollection = m_objLanguageControl
+                g_objRelaysTest.LangCollection.CurrentSelectedLanguage = config_set.global_set.languageIndex
                 _RelayTestStatus = RelayTestStaus.Success
             Else
                 _RelayTestStatus = RelayTestStaus.NoData
