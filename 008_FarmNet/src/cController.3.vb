@@ -49,14 +49,14 @@ Partial Public MustInherit Class cController
                 ShowSetForm()
             End If
         Catch ex As Exception
-
+            Call WriteErrorToFile("cController", "RefreshTestTables", , , ex.ToString())
         End Try
 
     End Sub
     Private Sub ShowSetForm()
         ' The form is touched only on its own UI thread, so calls from other threads are passed
-        ' through Invoke.
-        If set_form.InvokeRequired Then
+        ' through Invoke; a closed form, whose window is gone, is passed on to the check below.
+        If set_form.InvokeRequired AndAlso set_form.IsHandleCreated Then
             set_form.Invoke(New ShowSetFormDelegate(AddressOf ShowSetForm))
         Else
             Try
