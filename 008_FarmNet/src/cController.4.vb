@@ -107,7 +107,7 @@ Partial Public MustInherit Class cController
         Dim strTimeStr As String = m_objMainScreenParametersManager.GetItemValueByKey(DalnoMex.MainScreenParametersKeys.SampleTime, m_intControllerNumber)
         If strTimeStr = "" Then
 
-            objSampleData.SampleTime = String.Format("{0}:{1}", Now.Hour, Now.Minute)
+            strTimeStr = String.Format("{0}:{1}", Now.Hour, Now.Minute)
         End If
         If Not m_objMainScreenParametersManager.RelevantItems(Me.m_enumControllerType, Me.m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision).Contains(LightSensorKey.ToString) Then
             Return
