@@ -157,7 +157,7 @@ Partial Public MustInherit Class cController
                 For Each TheTableName In Me.m_listStrNamesOfTablesSelectedForCollect
                     If TheTableName.ToLower = SensorsReadsData.TableName.ToLower Then
                         blnTableSelectForCollect = True
-                    ElseIf TheTableName.ToLower.Contains("scale") Then
+                    ElseIf TheTableName.ToLower.Contains("scale") AndAlso SensorsReadsData.TableName.ToLower.Contains("scale") Then
 
                         blnTableSelectForCollect = True
                     End If
@@ -259,7 +259,7 @@ Partial Public MustInherit Class cController
         intColumnStartAt = CShort(objTableCollected.StartColumnIndexForConvertDataForUpload)
         intNewTableColumnIndex = 0
 
-        newRow("GrowthDay") = m_intGrowthDay
+        If dtNewFormat.Columns.Contains("GrowthDay") Then newRow("GrowthDay") = m_intGrowthDay
         For iRow As Integer = intRowStartAt To dtOrginalDataFormat.Rows.Count - 1
             For iColumn As Integer = intColumnStartAt To dtOrginalDataFormat.Columns.Count - 1
 
