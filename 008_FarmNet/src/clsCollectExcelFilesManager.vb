@@ -31,6 +31,7 @@ Friend Class clsCollectExcelFilesManager
     Public Event SavingEXCELComplete(ComplitionStatus As String, EXCELFileFullName As String)
     Private m_objQueue As Queue(Of cEXCELCollectResult) = New Queue(Of cEXCELCollectResult)()
     Private m_objLock As Object = New Object()
+    Private m_objSaveLock As Object = New Object()
 
     Private m_ListStrErrors As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)()
 
@@ -71,12 +72,20 @@ Friend Class clsCollectExcelFilesManager
     Private Function SaveCollectToExcel() As cEXCELCollectResult
         Dim objCollect As cEXCELCollectResult
 
+        SyncLock m_objSaveLock
         Try
-            objCollect = m_objQueue.Dequeue
+            SyncLock m_objLock
+                objCollect = m_objQueue.Dequeue
+            End SyncLock
 
             ' Order matters: load the existing sheets, merge the collected tables, then rewrite
-            ' the whole file. A sheet that is not loaded is lost when the file is saved.
+            ' the whole file. A workbook that does not load whole is left as it is.
             LoadDataFromExcel(objCollect)
+            If objCollect.ErrorMsg <> "" Then
+                DalnoMex.Utilities.DisposeObject(objCollect.CollectedData)
+                DalnoMex.Utilities.DisposeObject(objCollect.DataForSaving)
+                Return objCollect
+            End If
             UpdateExcelDataset(objCollect)
 
             SaveExcelDatasetToExcelFile(objCollect)
@@ -88,6 +97,7 @@ Friend Class clsCollectExcelFilesManager
         Catch ex As Exception
             objCollect.SetError(Reflection.MethodBase.GetCurrentMethod.Name, ex.ToString)
         End Try
+        End SyncLock
         Return objCollect
     End Function
 

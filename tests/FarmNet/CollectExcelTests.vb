@@ -153,4 +153,20 @@ Public Class CollectExcelTests
         Assert.StartsWith("[ERROR]", strStatus)
         Assert.False(File.Exists(ExcelFile()))
     End Sub
+
+    <Fact>
+    Public Sub AWorkbookThatDoesNotLoadIsLeftAsItIs()
+        CreateHouseDB("Daily")
+        Assert.Equal("OK", SaveCollect(HistoryTable("Daily", 20), HistoryTable("Alarms", 40, 41)))
+        ' The Daily sheet's header names Day twice, so the workbook no longer loads whole.
+        Using doc = SpreadsheetDocument.Open(ExcelFile(), True)
+            Dim sh As Sheet = doc.WorkbookPart.Workbook.Sheets.Elements(Of Sheet)().First(Function(s) s.Name.Value = "Daily")
+            Dim listCells = CType(doc.WorkbookPart.GetPartById(sh.Id), WorksheetPart).Worksheet.Descendants(Of Cell)().ToList()
+            listCells.First(Function(c) c.CellReference.Value = "B1").CellValue.Text = listCells.First(Function(c) c.CellReference.Value = "A1").CellValue.Text
+        End Using
+
+        Assert.StartsWith("[ERROR]", SaveCollect(HistoryTable("Daily", 25)))
+        ' The Alarms sheet, after the one that failed, is still there.
+        Assert.Equal({"Day", "1", "2"}, ReadWorkbook(Nothing)("Alarms").Select(Function(s) s.Split(";"c)(0)).ToArray())
+    End Sub
 End Class
