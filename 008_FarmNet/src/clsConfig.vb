@@ -397,8 +397,11 @@ End Class
             ' SettingFolder is joined with no separator added, so it must end with one. The
             ' existing Config.xml is overwritten.
             mStreamWriter = New StreamWriter(Dalnomex.modConsts.SettingFolder & "Config.xml")
-            mXmlSerializer.Serialize(mStreamWriter, Me)
-            mStreamWriter.Close()
+            Try
+                mXmlSerializer.Serialize(mStreamWriter, Me)
+            Finally
+                mStreamWriter.Close()
+            End Try
             mXmlSerializer = Nothing
             DisposeObject(mStreamWriter)
         Catch ex As Exception
