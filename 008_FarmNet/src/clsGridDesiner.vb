@@ -342,7 +342,10 @@ Public Class clsGridDesiner
 
         ' A single column is stretched to the full grid width.
         If m_intGridTotalColumns = 1 Then
-            m_objTheGrid.Columns(0).Width = m_objTheGrid.Width
+            m_objTheGrid.Columns(0).Width = m_objTheGrid.Width - IIf(m_objTheGrid.RowHeadersVisible, m_objTheGrid.RowHeadersWidth, 0) - 2
+            If m_enumGridScrollBars = ScrollBars.Vertical Or m_enumGridScrollBars = ScrollBars.Both Then
+                m_objTheGrid.Columns(0).Width -= VERTICAL_SCROLL_HEIGHT
+            End If
         End If
     End Sub
 
@@ -488,6 +491,7 @@ Public Class clsGridDesiner
         SetGridColumnWidth()
 
         SetTheGridWidth()
+        m_objTheGrid.ScrollBars = m_enumGridScrollBars
 
         If m_intGridCaptionLengthInPixel > m_objTheGrid.Width Then
             m_objTheGrid.Columns(0).Width += m_intGridCaptionLengthInPixel - m_objTheGrid.Width
