@@ -127,6 +127,7 @@ Public Class clsHistoryTableReadManager
 		Utilities.WriteLoggerFile("HistoryTableManager", "GetTable", m_objController.ControlNumber, 0, vbTab & vbTab & "START THE PROCESS OF LOADING TABLE: " & HistoryTableName, 0, True, True, "", False, True)
 
 		m_boolAbortProcess = False
+		m_boolTableHasMoreThenOneRow = False
 		_START_PROCESS()
 		m_enumPreviousState = m_enumState
 		' The tick runs on the UI message loop, so it cannot fire before the table names below are
@@ -382,7 +383,11 @@ Public Class clsHistoryTableReadManager
 		If OldControllerHistoryBL() Then
 			m_enumState = HistoryProcessStates.PREPARE_FOR_READ_HISTORY_TABLE
 			If m_dsObjPCHistoryTablesData Is Nothing Then
-				SetupNewDatabase()
+				Try
+					SetupNewDatabase()
+				Catch ex As Exception
+					_ABORT_PROCESS()
+				End Try
 			End If
 		Else
 			Try
@@ -639,7 +644,11 @@ Public Class clsHistoryTableReadManager
 			Else
 				' A table not yet listed is registered with the controller's current signature, so
 				' the compare below returns True for it.
-				m_dtObjPCHistoryTablesProperty.Rows.Add(m_strRequestedHistoryTable, m_strTableSignature, True, Now.ToString)
+				If m_dtObjPCHistoryTablesProperty.Columns.Contains("CreationDate") Then
+					m_dtObjPCHistoryTablesProperty.Rows.Add(m_strRequestedHistoryTable, m_strTableSignature, True, "", Now.ToString)
+				Else
+					m_dtObjPCHistoryTablesProperty.Rows.Add(m_strRequestedHistoryTable, m_strTableSignature, True, "")
+				End If
 				strSignature = m_strTableSignature
 			End If
 
@@ -753,7 +762,7 @@ Public Class clsHistoryTableReadManager
 		Try
 			strSignature = CType(m_objTable, HistoryPropertyBaseTable).GetSignature(SignatureType.TABLE)
 
-			Dim dtPCHistoryTableDataNow As DataTable = m_dsObjPCHistoryTablesData.Tables(m_strRequestedHistoryTable)
+			Dim dtPCHistoryTableDataNow As DataTable = m_dtObjPCHistoryTableData
 			If dtPCHistoryTableDataNow Is Nothing Then
 				Exit Sub
 			End If
@@ -905,10 +914,10 @@ Public Class clsHistoryTableReadManager
 				m_dsObjPCHistoryTablesData.WriteXml(HistoryFolder & "Archive\" & config_set.global_set(config_set.comm_set.conn_type) & "\" & m_strControllerDBMasterSignature & ".xml")
 				m_dsObjPCHistoryTablesData.Tables.Remove("History View")
 			End If
-			' The old setup table is removed so the copy added in SaveHistoryDB does not collide
-			' with it by name.
-			m_dsObjPCHistoryTablesData.Tables.Remove(HistoryTableDB.TableName)
 		End If
+		' The old setup table is removed so the copy added in SaveHistoryDB does not collide
+		' with it by name.
+		m_dsObjPCHistoryTablesData.Tables.Remove(HistoryTableDB.TableName)
 
 	End Sub
 
@@ -1021,7 +1030,7 @@ Public Class clsHistoryTableReadManager
 			_PROCESS_FINISHED()
 		ElseIf SomeDataReceivedFromController() Then
 			' Tables whose type name contains "SiloEvents" never show a message box.
-			If Not m_objTable.GetType().Name.Contains("SiloEvents") Then
+			If m_objTable Is Nothing OrElse Not m_objTable.GetType().Name.Contains("SiloEvents") Then
 				If m_listObjErrors.Count = 0 Then
 					MessageBox.Show(Language("COMMON_NoDataToDisplay"), My.Application.Info.ProductName)
 				Else
@@ -1036,12 +1045,12 @@ Public Class clsHistoryTableReadManager
 			_WAIT_FOR_SAVING_DATA_TO_COMPLETE()
 		Else
 			If m_listObjErrors.Count = 0 Then
-				If Not m_objTable.GetType().Name.Contains("SiloEvents") Then
+				If m_objTable Is Nothing OrElse Not m_objTable.GetType().Name.Contains("SiloEvents") Then
 					MessageBox.Show(Language("COMMON_NoDataToDisplay"), My.Application.Info.ProductName)
 				End If
 				_IDLE_STATE()
 			Else
-				If Not m_objTable.GetType().Name.Contains("SiloEvents") Then
+				If m_objTable Is Nothing OrElse Not m_objTable.GetType().Name.Contains("SiloEvents") Then
 					MessageBox.Show(m_listObjErrors(m_listObjErrors.Count - 1).ErrorDescription, My.Application.Info.ProductName)
 				End If
 			End If
@@ -1050,7 +1059,9 @@ Public Class clsHistoryTableReadManager
 			_PROCESS_FINISHED()
 		End If
 
-		EventManagerObj.Raise_Event(clsEventsManager.Events.HISTORY_TABLE_READ_DONE, Nothing)
+		If m_enumState <> HistoryProcessStates.END_OF_PROCESS And m_enumState <> HistoryProcessStates.WAIT_FOR_SAVING_DATA_TO_COMPLETE Then
+			EventManagerObj.Raise_Event(clsEventsManager.Events.HISTORY_TABLE_READ_DONE, Nothing)
+		End If
 	End Sub
 
 	Private Function SomeDataReceivedFromController() As Boolean
