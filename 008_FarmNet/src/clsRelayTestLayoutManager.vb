@@ -84,7 +84,7 @@ Public Class clsRelayTestLayoutManager
         ''' </summary>
         Public Sub Copy(exist_set As RelayTestFormLayout)
             Try
-                If FormLayout.NumberOfRelaysColumnsToDisplay = exist_set.NumberOfRelaysColumnsToDisplay Then
+                If FormLayout.NumberOfRelaysColumnsToDisplay <> exist_set.NumberOfRelaysColumnsToDisplay Then
                     m_boolReArrangeLayout = True
                 End If
                 If FormLayout.NumberOfRelaysColumnsToDisplay <> exist_set.NumberOfRelaysColumnsToDisplay Then
@@ -120,7 +120,7 @@ Public Class clsRelayTestLayoutManager
             End Try
         End Sub
         ''' <summary>
-        ''' Any exception is swallowed, so the caller gets no sign that writing failed.
+        ''' Any exception is logged and not rethrown, so the caller gets no sign that writing failed.
         ''' </summary>
         Friend Sub Save()
             Try
@@ -132,7 +132,7 @@ Public Class clsRelayTestLayoutManager
                 x.Serialize(writer, Me)
                 writer.Close()
             Catch ex As Exception
-
+                WriteErrorToFile("clsXML", "RelayDisplaySetting - Save", 0, 0, ex.ToString)
             End Try
         End Sub
 
@@ -143,10 +143,10 @@ Public Class clsRelayTestLayoutManager
                 If File.Exists(m_objConfigFolder.FullName & m_strConfigFileName) Then
                     Dim x As New XmlSerializer(Me.GetType)
 
-                    Dim reader As New FileStream(m_objConfigFolder.FullName & m_strConfigFileName, FileMode.Open)
-                    Dim MyData As RelaysTestLayoutConfig = x.Deserialize(reader)
-                    Copy(MyData)
-                    reader.Close()
+                    Using reader As New FileStream(m_objConfigFolder.FullName & m_strConfigFileName, FileMode.Open)
+                        Dim MyData As RelaysTestLayoutConfig = x.Deserialize(reader)
+                        Copy(MyData)
+                    End Using
                 Else
                 End If
             Catch ex As Exception
@@ -260,7 +260,10 @@ Public Class clsRelayTestLayoutManager
     Private Sub CreateLayout()
         m_intNextContainerXLocation = m_objConfig.FormLayout.FirstColumn_X_Offset
         m_intNextContainerYLocation = m_objConfig.FormLayout.FirstRow_Y_Offset
-        ' Clearing first lets Save rebuild the whole grid on the same panel.
+        ' Disposing and clearing first lets Save rebuild the whole grid on the same panel.
+        For i As Integer = m_objMainPanel.Controls.Count - 1 To 0 Step -1
+            m_objMainPanel.Controls(i).Dispose()
+        Next
         m_objMainPanel.Controls.Clear()
         m_objPoint = New Point(m_intNextContainerXLocation, m_intNextContainerYLocation)
 
