@@ -866,6 +866,8 @@ Public Class clsSaveAndLoad
     ''' resuming sends the table again.
     ''' </summary>
     Private Sub RequestAbortUploadProcess()
+        ' An upload already paused (by a protocol error) keeps the state it resumes to.
+        If m_enumUploadProcessState >= UploadProcessStates.REQUEST_ABORT_PROCESS Then Exit Sub
         m_enumUploadProcessStateBeforeAbortRequst = m_enumUploadProcessState
         'If Table Is in struggle to load data to controller then move state back ................
         If m_enumUploadProcessStateBeforeAbortRequst = UploadProcessStates.TransmitTableDataToControllerInProcess Then
@@ -894,8 +896,9 @@ Public Class clsSaveAndLoad
             If m_objControllerNodeElement Is Nothing Then
                 Utilities.WriteErrorToFile("SaveAndLoad", "StartUploadDataToController", m_objControllerInProcessInfo.ControllerID, 0, "The requested controller set for upload(" & m_listIntUploadMap(m_objControllerToProcess.Value.ControlNumber) & "), didn't found in Setting file", 0, False, "", False)
                 _START_UPLOAD_STATE()
+            Else
+                _NEXT_UPLOAD_STATE()
             End If
-            _NEXT_UPLOAD_STATE()
         End If
     End Sub
     ''' <summary>
@@ -956,10 +959,12 @@ Public Class clsSaveAndLoad
                 Utilities.WriteErrorToFile("SaveAndLoad", "TransmitTableDataToController", m_objControllerInProcessInfo.ControllerID, m_objTableInProcess.Value.TableID, " Target Table version(" & m_objTableInProcess.Value.TableObj.Table_Version & ") didn't match to the table version(" & m_objTableElementNode.@TableVersion & ") in setting ", 0, False, "", False)
                 _GET_NEXT_TABLE_TO_UPDATE()
             Else
-                ' This is set directly, without the guard. RequestAbortUploadProcess rewinds this
-                ' state to TransmitTableDataToController, so a resumed upload sends the table
-                ' again.
-                m_enumUploadProcessState = UploadProcessStates.TransmitTableDataToControllerInProcess
+                ' This is set only while no pause or abort is pending. RequestAbortUploadProcess
+                ' rewinds this state to TransmitTableDataToController, so a resumed upload sends the
+                ' table again.
+                If m_enumUploadProcessState < UploadProcessStates.REQUEST_ABORT_PROCESS Then
+                    m_enumUploadProcessState = UploadProcessStates.TransmitTableDataToControllerInProcess
+                End If
                 ' The stored hex text is turned back into the table's buffer before TransmitData
                 ' sends it.
                 m_objTableInProcess.Value.TableObj.ConvertSettingHexStringToByteBuffer(m_objTableElementNode.<Data>.Value)
@@ -970,7 +975,9 @@ Public Class clsSaveAndLoad
                 Else
                     Utilities.WriteErrorToFile("SaveAndLoad", "TransmitTableDataToController", m_objControllerInProcessInfo.ControllerID, m_objTableInProcess.Value.TableID, " Transmit Table Data Failed", 0, False, "", False)
                     AddTableOperationResultInfoToReport(Language.Item("COMMON_Failed").ToString.ToUpper)
-                    m_enumUploadProcessState = UploadProcessStates.TransmitTableDataFailed
+                    If m_enumUploadProcessState < UploadProcessStates.REQUEST_ABORT_PROCESS Then
+                        m_enumUploadProcessState = UploadProcessStates.TransmitTableDataFailed
+                    End If
                 End If
                 AddNoteToReport("")
                 'Notify GUI that table was Load to controller
@@ -994,6 +1001,9 @@ Public Class clsSaveAndLoad
 
         m_enumProtocolErrorCode = CInt(m_ObjProtocolError.errorcode)
         If (_AbortProcessInProtocolErrors.Contains(m_enumProtocolErrorCode)) Then
+            If m_enumUploadProcessState < UploadProcessStates.REQUEST_ABORT_PROCESS Then
+                m_enumUploadProcessStateBeforeAbortRequst = UploadProcessStates.TransmitTableDataToController
+            End If
             _UPLOAD_STATE_ABORT()
         Else
             _GET_NEXT_TABLE_TO_UPDATE()
@@ -1138,8 +1148,8 @@ Public Class clsSaveAndLoad
         m_strSaveAndLoadSettingFile = config_set.global_set.LastSiteDownloadFolder & "\" & SettingFileName & ".set"
         If (IO.File.Exists(m_strSaveAndLoadSettingFile) = False) Then
             CreateSiteElement()
-        Else
-            LoadSettingFileToSiteElement()
+        ElseIf LoadSettingFileToSiteElement() = False Then
+            CreateSiteElement()
         End If
     End Sub
 
@@ -1158,7 +1168,7 @@ Public Class clsSaveAndLoad
     ''' <summary>
     ''' This builds m_listObjTables for the current controller from the families in
     ''' SaveAndLoadWhereClauseQuery. Table classes are searched in the comma-separated
-    ''' TablesAssemblyName. An exception ends the loop and is swallowed, so the list then holds only
+    ''' TablesAssemblyName. An exception ends the loop and is logged, so the list then holds only
     ''' the tables added before it.
     ''' </summary>
     Private Sub CreateTablesListForProcess()
@@ -1198,7 +1208,7 @@ Public Class clsSaveAndLoad
             End If
 
         Catch ex As Exception
-
+            Utilities.WriteErrorToFile("SaveAndLoad", "CreateTablesListForProcess", m_objControllerInProcessInfo.ControllerID, 0, ex.ToString, 0, False, "", False)
         End Try
 
     End Sub
@@ -1388,7 +1398,7 @@ Public Class clsSaveAndLoad
         Next
 
         CreateExistControllerIDsList()
-        ParseSettingFileForUpload()
+        ParseSettingFileForUpload(m_strSaveAndLoadSettingFile)
         m_objProcessThread = New Thread(AddressOf UploadStateMachine)
         WriteReportHeader()
         _START_UPLOAD_STATE()
