@@ -66,7 +66,7 @@ Partial Friend Class clsSite
     End Function
     Public Sub ChangeCommunicationDevice(ByVal NewConnectionTypeRequested As DalnoMex.Utilities.TransportDevices, ByVal NumberOfHousesToSearch As Integer, Optional ByVal QAMode As Boolean = False)
         ' ChangeCommunicationDevice is the single entry for switching transport or reconnecting on
-        ' the current one. Exceptions are swallowed, and the Finally block still runs.
+        ' the current one. Exceptions are logged, and the Finally block still runs.
         CloseCommunicationForm()
         Try
             My.Computer.Audio.Stop()
@@ -91,6 +91,7 @@ Partial Friend Class clsSite
             g_frmMainForm.Cursor = Cursors.Default
             ConnectToSite(False, False)
         Catch ex As Exception
+            WriteErrorToFile("clsSite", "ChangeCommunicationDevice", 0, 0, ex.ToString)
 
         Finally
             ' This sits in Finally so that auto-collect is offered only on local cable, even after
