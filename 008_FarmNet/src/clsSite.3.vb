@@ -809,6 +809,8 @@ Partial Friend Class clsSite
             ' controller.
             Return False
 
+        Finally
+            pass.Dispose()
         End Try
     End Function
 
