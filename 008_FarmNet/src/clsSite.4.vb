@@ -199,8 +199,8 @@ Partial Friend Class clsSite
             EventManagerObj.Raise_Event(clsEventsManager.Events.PingControllersStateNotFound,
                                         New List(Of Object) From {m_intPingTargetControllerID.Value - 1, m_structSiteHousesImage.ImageExist})
             ' When the unanswered house is ID 64 the search is marked done here. Once the ping
-            ' list ends, DonePing takes its early exit, so the loop stops without moving to
-            ' LOAD_CONTROLLERS_CONFIGURATION and without raising PingControllerProcessCompleted.
+            ' list ends, DonePing still raises PingControllerProcessCompleted, because its early
+            ' exit applies only after a stop.
             If m_intPingTargetControllerID.Value = 64 Then
                 m_enumSreachProcessState = SearchProcessStates.DONE_SEARCH_PROCESS
             End If
@@ -214,10 +214,11 @@ Partial Friend Class clsSite
 
     Private Sub DonePing()
         Try
-            ' Early exit for a finished search. The ping state is cleared, but no completion event
-            ' is raised and configuration loading is not started.
+            ' Early exit for a search finished by stop. The ping state is cleared, but no completion
+            ' event is raised and configuration loading is not started.
             If m_enumPingProcessState = PingControllersStates.GO_TO_FINISH_STATE AndAlso
-                m_enumSreachProcessState = SearchProcessStates.DONE_SEARCH_PROCESS Then
+                m_enumSreachProcessState = SearchProcessStates.DONE_SEARCH_PROCESS AndAlso
+                m_boolStopSearchProcess Then
                 'No happend when stop was pressed during the ping process
                 m_enumPingProcessState = PingControllersStates.NoPingProcess
                 Exit Sub
@@ -249,8 +250,10 @@ Partial Friend Class clsSite
                 ' untouched.
                 m_structSiteHousesImage.SaveImage = True
             End If
+            ' Houses rebuilt from the image are loaded as well, so that the main screen reconnects
+            ' them; only an empty list ends the search here.
+            If controllers_list.Count > 0 Then m_enumSreachProcessState = SearchProcessStates.LOAD_CONTROLLERS_CONFIGURATION
             m_enumPingProcessState = PingControllersStates.NoPingProcess
-            m_enumSreachProcessState = SearchProcessStates.LOAD_CONTROLLERS_CONFIGURATION
             EventManagerObj.Raise_Event(clsEventsManager.Events.PingControllerProcessCompleted, Nothing)
         Catch ex As Exception
             ' Even on an error the ping state is cleared so the loop ends, and the search still

@@ -170,11 +170,14 @@ Public Class InternetFarmMainScreenTests
     ''' <summary>
     ''' A pig house (type 46, which the ping takes as not found) comes in from the site image beside
     ''' the 2.23 house: loaded, then validated by its reconnect, it takes its settings tab after the
-    ''' 2.23's, and the 2.23 keeps its own.
+    ''' 2.23's, and the 2.23 keeps its own. As house 64, the last of the ping list, it still lets
+    ''' the houses load (the search ended with none loaded).
     ''' </summary>
-    <Fact>
-    Public Sub APigHouseFromTheSiteImageTakesItsTabBesideTheOthers()
-        Dim pigs As New ControllerStandIn.Controller With {.ID = 2, .Type = CInt(ControllerType.Platinum3_23_AC2000Pigs), .ProtocolVersion = 515, .SubType = 4}
+    <Theory>
+    <InlineData(2)>
+    <InlineData(64)>
+    Public Sub APigHouseFromTheSiteImageTakesItsTabBesideTheOthers(pigID As Integer)
+        Dim pigs As New ControllerStandIn.Controller With {.ID = pigID, .Type = CInt(ControllerType.Platinum3_23_AC2000Pigs), .ProtocolVersion = 515, .SubType = 4}
         pigs.Tables(1) = New ControllerStandIn.Table With {.Command = 1, .Bytes = {0, 0, 1, 6, 4, 0}}
         Dim commands As New XElement("CommandsSet")
         Utilities.GetControllerCommandsData(commands, ControllerType.Platinum3_23_AC2000Pigs, 4, 6, 1, 0)
@@ -182,10 +185,10 @@ Public Class InternetFarmMainScreenTests
             Dim intCommand As Integer = CInt(command.Name.LocalName.Replace("Command_", ""))
             pigs.Tables(intCommand) = New ControllerStandIn.Table With {.Command = intCommand, .Bytes = New Byte(CInt(command.<Size>.Value) - 1) {}}
         Next
-        m_objStandIn.Controllers(2) = pigs
+        m_objStandIn.Controllers(pigID) = pigs
         Dim farmList As XElement = XElement.Load(modConsts.DBFolder & "FarmList.DB")
         farmList.Element("DirectInternetList").SetElementValue("NumberOfControllersInSite", "2")
-        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImage", "1,2")
+        farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImage", "1," & pigID)
         farmList.Element("DirectInternetList").SetElementValue("SiteControllersIDImageAttribute", "[PlatinumPlus,3,23,1];[PLATINUM_PIGS,4,6,1]")
         farmList.Save(modConsts.DBFolder & "FarmList.DB")
         ' The notice that not every house has the configured language is answered.
@@ -206,7 +209,7 @@ Public Class InternetFarmMainScreenTests
             Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing)
             site.GetType().GetMethod("DisconnectConnection", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(site, Nothing)
             closer.Stop()
-            Assert.Equal("1,2", names)
+            Assert.Equal("1," & pigID, names)
             ' (A tab asked for the pig house while it still waited for its reconnect went in at -1.)
             Assert.DoesNotContain(Directory.GetFiles(modConsts.LogsFolder, "*", SearchOption.AllDirectories), Function(f) File.ReadAllText(f).Contains("Insertion index was out of range"))
             frm.Hide()
