@@ -155,7 +155,7 @@ Partial Class clsSite
                 Exit While
             End If
             CheckIfMainScreenIsFreezing()
-            If m_intMainScreenNotUpdatedCounter > 100 Then
+            If m_intMainScreenNotUpdatedCounter > 100 AndAlso m_enumMainScreenProcessState <> MainScreenTableReadProcessStates.SYSTEM_GENERAL_PROCESS_GO_TO_IDEL Then
                 m_enumMainScreenProcessState = MainScreenTableReadProcessStates.SET_NEXT_CONTROLLER
             End If
         End While
@@ -187,9 +187,10 @@ Partial Class clsSite
                 ElseIf m_intMainScreenNotUpdatedCounter > 100 Then
                     boolFreezCondition = True
                 End If
-                If boolFreezCondition Then
+                If boolFreezCondition AndAlso m_enumMainScreenProcessState <> MainScreenTableReadProcessStates.SYSTEM_GENERAL_PROCESS_GO_TO_IDEL Then
                     m_enumMainScreenProcessState = MainScreenTableReadProcessStates.SET_NEXT_CONTROLLER
                     strError = "Main screen Freezes (Freeze counter=" & m_intMainScreenNotUpdatedCounter.ToString & ") - free it to start update again"
+                    If m_intMainScreenNotUpdatedCounter <= 100 Then m_intMainScreenNotUpdatedCounter = 1
 
                 End If
             End If
