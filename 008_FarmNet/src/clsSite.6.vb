@@ -62,7 +62,9 @@ Partial Class clsSite
 
             End While
             'Change the state of STateMachine
-            m_enumMainScreenProcessState = MainScreenTableReadProcessStates.SET_NEXT_CONTROLLER_TO_READ_DATA
+            If m_enumMainScreenProcessState <> MainScreenTableReadProcessStates.INCREASE_FAIL_CONNECT_COUNTER Then
+                m_enumMainScreenProcessState = MainScreenTableReadProcessStates.SET_NEXT_CONTROLLER_TO_READ_DATA
+            End If
             WriteLoggerFile("clsSite", "ReconnectControllers", Me.CurrentControllerInMainScreenProcess.Value.ControlNumber, 0, "RECONNCTING TO HOUSE " & Me.CurrentControllerInMainScreenProcess.Value.ControlNumber & " FINISHED", 0, config_set.DebugSet.LogMainScreenThread, True, "", False, True)
 
         Catch ex As Exception
@@ -570,10 +572,12 @@ Partial Class clsSite
         Dim nodeTmp As LinkedListNode(Of cController)
 
         nodeTmp = Me.controllers_list.First
-        ' Only the type and version lists are cleared here; entries are only ever added to the
-        ' language list in this file.
+        ' The type, version and language lists are cleared here; the language list ends with
+        ' the languages that every controller supports.
         m_enumListSiteControllersTypes.Clear()
         m_strListSiteControllersVersion.Clear()
+        m_enumListAvailableLangauges.Clear()
+        Dim blnFirstController As Boolean = True
         While (nodeTmp IsNot Nothing)
             ' The version key joins major, minor and revision with no separator; for example, 2,
             ' 13 and 5 give "2135".
@@ -611,7 +615,17 @@ Partial Class clsSite
 
             ' Languages are gathered for every controller, including ones skipped by the condition
             ' above.
+            Dim arrPrevLangs As DalnoMex.Lang() = m_enumListAvailableLangauges.ToArray()
+            m_enumListAvailableLangauges.Clear()
             GetControllerAvailableLangauges(nodeTmp.Value.ControlType)
+            If Not blnFirstController Then
+                For Each objLang As DalnoMex.Lang In m_enumListAvailableLangauges.ToArray()
+                    If Not arrPrevLangs.Contains(objLang) Then
+                        m_enumListAvailableLangauges.Remove(objLang)
+                    End If
+                Next
+            End If
+            blnFirstController = False
             nodeTmp = nodeTmp.Next
         End While
 
