@@ -734,7 +734,7 @@ Partial Friend Class clsSite
         Dim eErrorCode As CommunicationErrorCodes
         Dim objException As Object = Nothing
 
-        If CommunicationPortStatus("") = BaseTransport.Port_Status.Is_Close Then
+        If CommunicationPortStatus("") = BaseTransport.Port_Status.PORT_OPEN Then
 
             CloseCommunicationPort()
         End If
