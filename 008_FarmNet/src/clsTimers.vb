@@ -88,7 +88,8 @@ Public Class clsTimers
 
         ' The abort flag is shared with the relay test poll, and whichever tick handler sees it
         ' first consumes it.
-        If _AbortTableReadByUser Then
+        Dim abortedByUser As Boolean = _AbortTableReadByUser
+        If abortedByUser Then
             _AbortTableReadByUser = False
             m_enumReadingTableProcessState = ReadWriteTablesStates.READING_DATA_FAILED_BY_USER
             g_frmMainForm.EnablDisableControlsDurringTableLoad(True)
@@ -97,9 +98,12 @@ Public Class clsTimers
         ' Cleared every tick. Only the READING_SET_TABLE_STARTED case sets it, so it holds True
         ' only for the rest of that tick.
         _ReadSetTable = False
-        ' The house in focus owns the process state. This tick always dispatches on the value it
-        ' reports, replacing whatever this class stored since the last tick.
-        m_enumReadingTableProcessState = mySite.m_objHouseInFocus.Value.ReadingTableProcessState()
+        ' The house in focus owns the process state. Unless a user abort was taken on this tick,
+        ' the tick dispatches on the value it reports, replacing whatever this class stored since
+        ' the last tick.
+        If Not abortedByUser Then
+            m_enumReadingTableProcessState = mySite.m_objHouseInFocus.Value.ReadingTableProcessState()
+        End If
         ' The range tests rely on the numeric order of ReadWriteTablesStates, so reordering or
         ' inserting enum members moves states between handlers. The read range is tested first, so
         ' it wins any overlap.
@@ -292,9 +296,9 @@ Public Class clsTimers
                     If m_failsafeStopwatch.ElapsedMilliseconds >= config_set.global_set.StopWatchTimer Then
                         Utilities.WriteErrorToFile("clsRequestQueueManager", "GetRequest", 0, 0, "Waited too much for TRANSMITING_DATA_CHECK_SIGNATURE_IN_PROCESS State, move ReadingTableProcessState to TRANSMITING_DATA_FAILED State.", 0, False, "", False)
                         m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_DATA_FAILED
+                        m_failsafeStopwatch = Nothing
                     End If
                 End If
-                m_failsafeStopwatch = Nothing
 
             Case ReadWriteTablesStates.TRANSMITING_DATA_CONFIG_SET_DATA_IN_PROCESS
 
@@ -309,9 +313,9 @@ Public Class clsTimers
                     If m_failsafeStopwatch.ElapsedMilliseconds >= config_set.global_set.StopWatchTimer Then
                         Utilities.WriteErrorToFile("clsRequestQueueManager", "GetRequest", 0, 0, "Waited too much for TRANSMITING_DATA_CHECK_SIGNATURE_IN_PROCESS State, move ReadingTableProcessState to TRANSMITING_DATA_FAILED State.", 0, False, "", False)
                         m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_DATA_FAILED
+                        m_failsafeStopwatch = Nothing
                     End If
                 End If
-                m_failsafeStopwatch = Nothing
 
             Case ReadWriteTablesStates.TRANSMITING_DATA_DONE
 
@@ -444,10 +448,10 @@ Public Class clsTimers
                 Else
                     If m_failsafeStopwatch.ElapsedMilliseconds >= config_set.global_set.StopWatchTimer Then
                         Utilities.WriteErrorToFile("clsRequestQueueManager", "GetRequest", 0, 0, "Waited too much for TRANSMITING_DATA_CHECK_SIGNATURE_IN_PROCESS State, move ReadingTableProcessState to TRANSMITING_DATA_FAILED State.", 0, False, "", False)
-                        m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_DATA_FAILED
+                        m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_SET_DATA_FAILED
+                        m_failsafeStopwatch = Nothing
                     End If
                 End If
-                m_failsafeStopwatch = Nothing
 
             Case ReadWriteTablesStates.TRANSMITING_SET_DATA_CONFIG_SET_DATA_IN_PROCESS
 
@@ -461,10 +465,10 @@ Public Class clsTimers
                 Else
                     If m_failsafeStopwatch.ElapsedMilliseconds >= config_set.global_set.StopWatchTimer Then
                         Utilities.WriteErrorToFile("clsRequestQueueManager", "GetRequest", 0, 0, "Waited too much for TRANSMITING_DATA_CHECK_SIGNATURE_IN_PROCESS State, move ReadingTableProcessState to TRANSMITING_DATA_FAILED State.", 0, False, "", False)
-                        m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_DATA_FAILED
+                        m_enumReadingTableProcessState = ReadWriteTablesStates.TRANSMITING_SET_DATA_FAILED
+                        m_failsafeStopwatch = Nothing
                     End If
                 End If
-                m_failsafeStopwatch = Nothing
 
             Case ReadWriteTablesStates.TRANSMITING_SET_DATA_DONE
 
@@ -520,6 +524,7 @@ Public Class clsTimers
 
                 mySite.m_objHouseInFocus.Value.ReadDataFailed(301, _ReadSetTable)
                 g_frmMainForm.EnablDisableControlsDurringTableLoad(True)
+                If g_frmMainForm._TableReadInProcessMutex IsNot Nothing Then g_frmMainForm._TableReadInProcessMutex.Set()
                 m_enumReadingTableProcessState = ReadWriteTablesStates.NO_READ_PROCESS
                 g_frmMainForm.CloseCommunicationInfoForm()
 
@@ -534,6 +539,8 @@ Public Class clsTimers
                 End Try
 
                 mySite.m_objHouseInFocus.Value.ReadDataFailed(131, False)
+                g_frmMainForm.EnablDisableControlsDurringTableLoad(True)
+                If g_frmMainForm._TableReadInProcessMutex IsNot Nothing Then g_frmMainForm._TableReadInProcessMutex.Set()
 
             Case ReadWriteTablesStates.REQUEST_TO_DISCONNECT
 
@@ -561,6 +568,7 @@ Public Class clsTimers
         ' slot for the new one.
         g_objPortCommThread = Nothing
         ReadingControllerTableTimer.Stop()
+        m_failsafeStopwatch = Nothing
         g_objPortCommThread = New Threading.Thread(AddressOf mySite.m_objHouseInFocus.Value.CheckControllerSignatureInSettingMode)
         g_objPortCommThread.Start()
         ReadingControllerTableTimer.Start()
@@ -571,6 +579,7 @@ Public Class clsTimers
 
         g_objPortCommThread = Nothing
         ReadingControllerTableTimer.Stop()
+        m_failsafeStopwatch = Nothing
         g_objPortCommThread = New Threading.Thread(AddressOf mySite.m_objHouseInFocus.Value.ReloadControllerDataInSettingMode)
         g_objPortCommThread.Start()
         ReadingControllerTableTimer.Start()
@@ -596,9 +605,9 @@ Public Class clsTimers
     ''' controller_number is used directly as the grid column index when restoring the header.
     ''' </summary>
     Public Sub StopReconnectTimer(ByVal controller_number As Integer, ByVal controller_name As String)
+        ControllerValidation_Timer.Stop()
         Utilities.DisposeObject(m_objValidateFont)
         Utilities.DisposeObject(m_objEmptyValidateFont)
-        ControllerValidation_Timer.Stop()
 
         UpdateMainScreenGridColumnHeaders(controller_number, controller_name)
 
@@ -682,7 +691,7 @@ Public Class clsTimers
                     mySite.m_objHouseInFocus.Value.CloseRelayTestForm()
                     ' Waits at most 10 ms for the worker and does not stop a worker that is still
                     ' busy.
-                    relaysTableThread.Join(10)
+                    If relaysTableThread IsNot Nothing Then relaysTableThread.Join(10)
                     g_objRelaysTest = Nothing
                 Case RelayTestStaus.Retry
                     ' The status is read again here because it may have changed since the Select
@@ -717,6 +726,7 @@ Public Class clsTimers
                     relaysTableTimer.Start()
             End Select
         Catch ex As Exception
+            Utilities.WriteErrorToFile("clsTimers", "relaysTableTimer_Tick", 0, 0, ex.ToString, 0, False, "", False)
         End Try
     End Sub
 
