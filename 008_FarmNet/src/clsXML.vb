@@ -274,6 +274,7 @@ End Structure
             If Utilities.has_valid_value(exist_set.SamePassword) Then SamePassword = exist_set.SamePassword
             If Utilities.has_valid_value(exist_set.VisionSetup) Then VisionSetup = exist_set.VisionSetup
 
+            If TempReminderFlag Is Nothing Then TempReminderFlag = New List(Of Integer)(New Integer(modGlobals.MAXIMUM_CONTROLLER_NUM) {})
             For i As Byte = 1 To modGlobals.MAXIMUM_CONTROLLER_NUM
 
                 If Utilities.has_valid_value(exist_set.TempReminderFlag(i)) Then TempReminderFlag(i) = exist_set.TempReminderFlag(i)
@@ -301,6 +302,12 @@ End Structure
                 If exist_set.CurrentFarmName.Count > 0 Then
                     CurrentFarmName.Clear()
                     CurrentFarmName.AddRange(exist_set.CurrentFarmName.ToArray())
+                End If
+            End If
+            If Not exist_set.Pass Is Nothing Then
+                If exist_set.Pass.Count > 0 Then
+                    Pass.Clear()
+                    Pass.AddRange(exist_set.Pass.ToArray())
                 End If
             End If
 
@@ -402,7 +409,7 @@ End Structure
     ''' </summary>
     Public Sub copy_exist_set(ByVal exist_set As columns_width)
         Try
-            If Not CObj(exist_set) Is Nothing Then
+            If Not exist_set.col_width Is Nothing Then
 
                 If exist_set.col_width.Length > 0 Then
 
