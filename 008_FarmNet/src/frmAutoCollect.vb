@@ -79,6 +79,7 @@ Public Class frmAutoCollect
                 ' back on.
                 m_boolCountingEnable = False
                 NumericUpDown1.Value = 1
+                m_boolCountingEnable = True
                 m_intLastValue = 0
                 m_intCounter = 1
             End If
