@@ -48,7 +48,7 @@ Public Class frmBlockSize
         ' The lower limit is checked only here, since typing allows values under 32.
         If Val(txtBlockSize.Text) > 256 Or Val(txtBlockSize.Text) < 32 Then
             ShowMinMaxMsg(Language("COMMON_ValueRange"), 32, 256)
-            txtBlockSize.Text = m_strBlockSize
+            txtBlockSize.Text = config_set.comm_set.block_size
             ' A caret position past the end puts the cursor after the text.
             txtBlockSize.SelectionStart = txtBlockSize.TextLength + 1
             txtBlockSize.Focus()
