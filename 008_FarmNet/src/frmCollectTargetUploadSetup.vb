@@ -21,6 +21,8 @@ Public Class frmCollectTargetUploadSetup
 
     Private m_listTempMail As New List(Of String)
 
+    Private m_listTempMailSetting As List(Of MailAddress_Setting) = Nothing
+
     Public WriteOnly Property UploaMethod As String
         Set(ByVal value As String)
             ' Enum.Parse is case-sensitive and accepts "FTP", "EMail", "0" or "1"; any other
@@ -79,8 +81,11 @@ Public Class frmCollectTargetUploadSetup
         txtMailAddress.Text = ""
         For i As Integer = 0 To config_set.EMail_Setting.AddressesSelectedForReceive().Count - 1
             If txtMailAddress.Text <> "" Then txtMailAddress.Text &= ";"
-            txtMailAddress.Text &= config_set.EMail_Setting.AddressesSetting(i).Address
+            txtMailAddress.Text &= config_set.EMail_Setting.AddressesSelectedForReceive()(i)
         Next
+        m_listTempMail.Clear()
+        m_listTempMail.AddRange(config_set.EMail_Setting.AddressesSelectedForReceive())
+        m_listTempMailSetting = Nothing
     End Sub
 
     Private Sub SetForFTP()
@@ -131,7 +136,16 @@ Public Class frmCollectTargetUploadSetup
     End Sub
 
     Private Sub SaveEMail()
-        ' Takes the pieces split out on the last LostFocus of txtMailAddress.
+        ' Takes the pieces split out on the last LostFocus of txtMailAddress, or the addresses
+        ' last shown from the settings.
+        If m_listTempMailSetting IsNot Nothing Then
+            config_set.EMail_Setting.AddressesSetting.Clear()
+            Try
+                config_set.EMail_Setting.AddressesSetting.AddRange(m_listTempMailSetting)
+            Catch ex As Exception
+
+            End Try
+        End If
         config_set.EMail_Setting.AddressesSelectedForReceive().Clear()
         config_set.EMail_Setting.AddressesSelectedForReceive().AddRange(m_listTempMail)
         config_set.EMail_Setting.Sender = ""
@@ -225,14 +239,9 @@ Public Class frmCollectTargetUploadSetup
         Else
             If strValidAddresses <> "" Then
                 txtMailAddress.Text = strValidAddresses
-                ' Replaces the whole stored address list with just the typed addresses, each
-                ' marked SelectedForSendTo.
-                config_set.EMail_Setting.AddressesSetting.Clear()
-                Try
-                    config_set.EMail_Setting.AddressesSetting.AddRange(mailSetting)
-                Catch ex As Exception
-
-                End Try
+                ' Holds the typed addresses, each marked SelectedForSendTo, to replace the whole
+                ' stored address list on Save.
+                m_listTempMailSetting = mailSetting
             End If
         End If
     End Sub

@@ -31,4 +31,29 @@ Public Class UploadTargetSetupTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Setup > FTP / E-Mail > E-Mail shows the addresses ticked for receiving; addresses typed and then
+    ''' cancelled leave the stored list as it was, and saved they replace it.
+    ''' </summary>
+    <Fact>
+    Public Sub TheEMailSetupShowsTheReceiversAndKeepsTypedAddressesOnlyWhenSaved()
+        Using program As New ProgramWindow("<Config><global_set><languageIndex>ENGLISH</languageIndex></global_set><EMail_Setting><AddressesSetting>" &
+                                           "<MailAddress_Setting><Address>farm@example.org</Address><SelectedForSendTo>false</SelectedForSendTo></MailAddress_Setting>" &
+                                           "<MailAddress_Setting><Address>office@example.org</Address><SelectedForSendTo>true</SelectedForSendTo></MailAddress_Setting>" &
+                                           "</AddressesSetting></EMail_Setting></Config>")
+            For Each strButton As String In {"btnCancel", "btnSave"}
+                Using frm As New FarmNet.frmCollectTargetUploadSetup With {.UploaMethod = "EMail"}
+                    frm.Show()
+                    Dim txtMail As TextBox = ProgramWindow.Find(Of TextBox)(frm, "txtMailAddress")
+                    Assert.Equal("office@example.org", txtMail.Text)
+                    txtMail.Text = "vet@example.org"
+                    ' The user leaves the box (the form has no focus here, so its LostFocus is raised in code).
+                    GetType(Control).GetMethod("OnLostFocus", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(txtMail, {EventArgs.Empty})
+                    ProgramWindow.Find(Of Button)(frm, strButton).PerformClick()
+                End Using
+            Next
+            Assert.Equal({"vet@example.org"}, ProgramWindow.Restart().EMail_Setting.AddressesSelectedForReceive())
+        End Using
+    End Sub
+
 End Class
