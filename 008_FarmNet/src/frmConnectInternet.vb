@@ -177,6 +177,10 @@ Friend Class frmConnectInternet
             RowNumber = m_intSelectedRow
         End If
 
+        If FarmListGrid.DataSource Is Nothing Then
+            Return True
+        End If
+
         If FarmListGrid.DataSource.Rows(RowNumber).Item(EMPTY_ROW_FLAG_COLUMN) Is DBNull.Value Then
             Return True
         Else
@@ -258,6 +262,7 @@ Friend Class frmConnectInternet
             btnEditRecord.Enabled = False
             btnDial.Enabled = False
         End If
+        m_boolLoaded = True
 
     End Sub
 

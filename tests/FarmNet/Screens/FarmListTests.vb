@@ -146,4 +146,22 @@ Public Class FarmListTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Moving down the shown list (the arrow keys) makes the farm of the new row the one Dial and
+    ''' Delete act on.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFarmMovedToInTheListIsTheCurrentOne()
+        Using program As New ProgramWindow(INTERNET_CONFIG)
+            File.WriteAllText(modConsts.DBFolder & "FarmList.DB", "<NewDataSet>" & String.Join("", {"1 North Farm", "2 South Farm"}.Select(Function(f) "<DirectInternetList><RecordID>" & f.Substring(0, 1) & "</RecordID><Farm_Name>" & f.Substring(2) &
+                              "</Farm_Name><DirectIP>127.0.0.1</DirectIP><DirectPort>5001</DirectPort><PRIMARY_controllers_names>1-1</PRIMARY_controllers_names><NewRowIndicator>False</NewRowIndicator></DirectInternetList>")) & "</NewDataSet>")
+            FarmNet.modGlobals.g_objFarmListDBManager.LoadDB()
+            program.Click("btnInternet")
+            Dim list As Form = ProgramWindow.OpenForm("frmConnectInternet")
+            Dim grid As DataGridView = ProgramWindow.Find(Of DataGridView)(list, "FarmListGrid")
+            grid.CurrentCell = grid.Rows(1).Cells(1)
+            Assert.Equal("South Farm", FarmNet.modGlobals.g_objFarmListDBManager.FarmName)
+        End Using
+    End Sub
+
 End Class
