@@ -56,8 +56,8 @@ Public Class frmFarmName
             Me.Close()
         Else
 
-            ' Untrimmed check: spaces alone close the form without the message.
-            If txtFarmName.Text = "" Then
+            ' Trimmed check: a blank or spaces-only name shows the message.
+            If Trim(txtFarmName.Text) = "" Then
                 MessageBox.Show("No Farm Name were selected!", My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 Me.Close()
