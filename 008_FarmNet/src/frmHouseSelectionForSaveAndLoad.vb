@@ -53,6 +53,7 @@ Public Class frmHouseSelectionForSaveAndLoad
         chkselectAll.Checked = testAll
         chkselectAll.Name = "chkselectAll"
         AddHandler chkselectAll.CheckedChanged, AddressOf SelectAll
+        AddHandler chkselectAll.Click, AddressOf SelectAll
         Me.Controls.Add(chkselectAll)
         chkselectAll = New RadioButton
         chkselectAll.Font = New Font("Arial Unicode MS", 8.25, FontStyle.Regular, GraphicsUnit.Point, 177)
@@ -65,6 +66,7 @@ Public Class frmHouseSelectionForSaveAndLoad
         chkselectAll.Name = "UnchkselectAll"
         Me.Controls.Add(chkselectAll)
         AddHandler chkselectAll.CheckedChanged, AddressOf UnSelectAll
+        AddHandler chkselectAll.Click, AddressOf UnSelectAll
 
 
         btnClose.Text = Language.Item("COMMON_Close")
@@ -106,11 +108,11 @@ Public Class frmHouseSelectionForSaveAndLoad
 
             m_objCtrlCheckBox.Font = New Font("Arial Unicode MS", 8.25, FontStyle.Regular, GraphicsUnit.Point, 177)
             Me.Controls.Add(m_objCtrlCheckBox)
-            ' After boxes 10, 20, 30 and so on, the next box goes 65 px to the right at the same
-            ' top instead of below. rowstotal is at least 2 here, so every such break widens the
+            ' After boxes 10, 20, 30 and so on, the next box goes 65 px to the right at the first
+            ' row's top instead of below. rowstotal is at least 2 here, so every such break widens the
             ' form by 150.
             If (indx Mod 10 = 0) Then
-                top = m_objCtrlCheckBox.Top
+                top = Me.Controls("CtrlCheckBox_0").Top
                 left = m_objCtrlCheckBox.Left + 5 + m_objCtrlCheckBox.Width
                 rowstotal = rowstotal + 1
                 If rowstotal >= 2 Then
