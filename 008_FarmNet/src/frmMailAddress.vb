@@ -34,9 +34,9 @@ Public Class frmMailAddress
         _dlgRes = m_frmEditor.ShowDialog()
         ' Any result other than Cancel adds the address, ticked for sending.
         If Not _dlgRes = Windows.Forms.DialogResult.Cancel Then
-            m_objSelectedAddress = New ListViewItem(m_frmEditor.MailAddress)
-            m_objSelectedAddress.Checked = True
-            lstAddresses.Items.Add(m_objSelectedAddress)
+            Dim lstitm As New ListViewItem(m_frmEditor.MailAddress)
+            lstitm.Checked = True
+            lstAddresses.Items.Add(lstitm)
         End If
         m_frmEditor.Dispose()
         m_frmEditor = Nothing
@@ -48,12 +48,13 @@ Public Class frmMailAddress
     Private Sub btnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEdit.Click
         m_frmEditor = New frmMailAddressEditor
         m_frmEditor.MailAddress = m_objSelectedAddress.Text
-        m_frmEditor.ShowDialog()
-        ' Removing and re-adding moves the edited address to the end, which is also the order it
-        ' is saved in.
-        lstAddresses.Items.RemoveAt(m_objSelectedAddress.Index)
-        m_objSelectedAddress.Text = m_frmEditor.MailAddress
-        lstAddresses.Items.Add(m_objSelectedAddress)
+        If Not m_frmEditor.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+            ' Removing and re-adding moves the edited address to the end, which is also the order it
+            ' is saved in.
+            lstAddresses.Items.RemoveAt(m_objSelectedAddress.Index)
+            m_objSelectedAddress.Text = m_frmEditor.MailAddress
+            lstAddresses.Items.Add(m_objSelectedAddress)
+        End If
         m_frmEditor.Dispose()
         m_frmEditor = Nothing
     End Sub
@@ -76,6 +77,9 @@ Public Class frmMailAddress
 
     Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
         lstAddresses.Items.RemoveAt(m_objSelectedAddress.Index)
+        m_objSelectedAddress = Nothing
+        btnEdit.Enabled = False
+        btnDelete.Enabled = False
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click

@@ -68,6 +68,30 @@ Public Class DialogFormsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Delete after New removes the recipient selected before, not the new one.
+    ''' </summary>
+    <Fact>
+    Public Sub DeleteAfterANewRecipientRemovesTheSelectedOne()
+        Using program As New ProgramWindow("<Config><global_set><languageIndex>ENGLISH</languageIndex></global_set><EMail_Setting><AddressesSetting>" &
+                                           "<MailAddress_Setting><Address>farm@example.org</Address><SelectedForSendTo>true</SelectedForSendTo></MailAddress_Setting>" &
+                                           "<MailAddress_Setting><Address>office@example.org</Address><SelectedForSendTo>true</SelectedForSendTo></MailAddress_Setting>" &
+                                           "</AddressesSetting></EMail_Setting></Config>")
+            Using form As New FarmNet.frmMailAddress
+                form.Show()
+                ProgramWindow.Find(Of ListView)(form, "lstAddresses").Items(0).Selected = True
+                ProgramWindow.WhenShown("frmMailAddressEditor", Sub(editor)
+                                                                    editor.Controls("txtMailAddress").Text = "vet@example.org"
+                                                                    Click(editor, "btnOK")
+                                                                End Sub)
+                ProgramWindow.Find(Of Button)(form, "btnNew").PerformClick()
+                ProgramWindow.Find(Of Button)(form, "btnDelete").PerformClick()
+                ProgramWindow.Find(Of Button)(form, "btnSave").PerformClick()
+            End Using
+            Assert.Equal({"office@example.org", "vet@example.org"}, ProgramWindow.Restart().EMail_Setting.AddressesSelectedForReceive())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheUserMessageClosesAfterItsDisplayTime()
         Using form As New FarmNet.frmUserMessages
