@@ -78,8 +78,8 @@ Public Class frmNewHistoryBrowser
 
 
         Try
-            ' With no columns loaded there is nothing to print.
-            If grid.ColumnCount <= 0 Then
+            ' With no columns loaded, or no table shown, there is nothing to print.
+            If grid.ColumnCount <= 0 OrElse Not grid.Visible Then
                 Exit Sub
             End If
 
@@ -150,9 +150,10 @@ Public Class frmNewHistoryBrowser
     Private Sub ToolStripbtnExcel_Click(sender As Object, e As EventArgs) Handles ToolStripbtnExcel.Click
 
         Dim ExcelPath As String = "Excel Not Installed"
-        ' The key is the tab name, which is the same key used in m_listObjCollectResultDB. The
-        ' lookup throws when this house had no .xls file.
-        Dim ExcelDBPath As String = m_listCollectExcel(tabBarns.SelectedTab.Name)
+        ' The key is the tab name, which is the same key used in m_listObjCollectResultDB. When
+        ' this house had no .xls file there is nothing to open.
+        Dim ExcelDBPath As String = Nothing
+        If Not m_listCollectExcel.TryGetValue(tabBarns.SelectedTab.Name, ExcelDBPath) Then Exit Sub
 
         Dim MyKeyNames As String() = {"App Paths", "ProgramFilesDir"}
         Dim MyKey As RegistryKey
@@ -236,6 +237,8 @@ Public Class frmNewHistoryBrowser
 
             'added 13.1.13
             Dim contType As String = CStr(m_objDTHouseInfo.Rows(0).Item("ControllerType"))
+            If contType = "PLATINUM_PLUS_2_23" Then contType = "PLATINUM_PLUS"
+            If contType = "PLATINUM_PLUS_2_82" Then contType = "PLATINUM_2_82"
             ' A ControllerType text that is not an enum member throws into the catch, and Print
             ' and Export below are then not enabled.
             Dim ct As ControllerType = CInt([Enum].Parse(GetType(ControllerType), contType))
@@ -267,6 +270,7 @@ Public Class frmNewHistoryBrowser
             ' Tab names are the database keys set in InitTabsNumber. GetTablesLanguageNames must
             ' run before InitListView.
             m_objSelectedCollectResultDB = m_listObjCollectResultDB(tabBarns.SelectedTab.Name)
+            ToolStripbtnExcel.Enabled = m_listCollectExcel.ContainsKey(tabBarns.SelectedTab.Name)
             GetTablesLanguageNames()
 
             InitListView(tabBarns.SelectedIndex)
@@ -409,8 +413,10 @@ Public Class frmNewHistoryBrowser
         TextFileToolStripMenuItem.Text = CStr(Language.Item("COMMON_HBExportToTXT"))
         CopyToClipboardToolStripMenuItem.Text = CStr(Language.Item("COMMON_HBExportToClipBoard"))
 
-        lblFarmName.Left = 10
-        txtFarmName.Left = 10
+        If Not config_set.global_set.languageIndex = Lang.Hebrew Then
+            lblFarmName.Left = 10
+            txtFarmName.Left = 10
+        End If
 
         ' The first dynamic field starts 20 pixels right of the farm name column: 10+150+20=180.
         ' AddInfoOnScreen reads these positions, so InitForm must run before OpenSelectedFile
@@ -625,10 +631,11 @@ Public Class frmNewHistoryBrowser
                 m_objDTSelectedTable = _TempDataTr
             End If
         Catch ex As Exception
-            ' After any failure m_objDTSelectedTable becomes _TempDataTr as it stands. That may be
-            ' the empty clone, or the unsorted copy still holding RecordIndex.
+            ' After any failure m_objDTSelectedTable becomes _TempDataTr as it stands only when it
+            ' holds every row, such as the unsorted copy still holding RecordIndex; otherwise the
+            ' original table is kept.
             Utilities.WriteErrorToFile("cVelvonoDB", "GetTableSortedForDisplay", 0, 0, "While try to sort " & "'" & m_objDTSelectedTable.TableName & "' (Original table will return):" & vbNewLine & ex.ToString, 0, False, "", False)
-            If Not _TempDataTr Is Nothing Then
+            If Not _TempDataTr Is Nothing AndAlso _TempDataTr.Rows.Count = m_objDTSelectedTable.Rows.Count Then
                 m_objDTSelectedTable = _TempDataTr
             End If
         End Try
@@ -637,8 +644,8 @@ Public Class frmNewHistoryBrowser
     Private Sub GetCollectEXCELResultFile(ByVal CollectResultFolder As String, ByVal DBKey As String)
 
         CollectResultFolder = CollectResultFolder & "\EXCEL_Files"
-        ' The enabled state is overwritten on each call, so after the scan it reflects the last
-        ' database examined.
+        ' The enabled state is overwritten on each call; InitTabsNumber and the tab change then
+        ' set it for the selected house.
         ToolStripbtnExcel.Enabled = False
         If Not IO.Directory.Exists(CollectResultFolder) Then Exit Sub
 
@@ -806,6 +813,14 @@ Public Class frmNewHistoryBrowser
             End Try
         Next
 
+        If Not IsNothing(PanelInfo.Controls("txtControllerType")) AndAlso Not IsNothing(PanelInfo.Controls("FlockNumber")) Then
+            If PanelInfo.Controls("txtControllerType").Text.ToUpper.Contains("PIG") Then
+                PanelInfo.Controls("FlockNumber").Text = CStr(Language.Item("COMMON_Group"))
+            Else
+                PanelInfo.Controls("FlockNumber").Text = CStr(Language.Item("COMMON_FlockNumber"))
+            End If
+        End If
+
         Me.txtFarmName.Text = CStr(m_objDTHouseInfo.Rows(0).Item("FarmName"))
 
     End Sub
@@ -858,6 +873,7 @@ Public Class frmNewHistoryBrowser
             Next
 
             tabBarns.SelectedIndex = 0
+            ToolStripbtnExcel.Enabled = m_listCollectExcel.ContainsKey(tabBarns.SelectedTab.Name)
             ' The info panel starts on the first database, matching tab index 0.
             m_objDTHouseInfo = m_listObjCollectResultDB.Values(0).GetTable("HouseGeneralInfo")
             SetInfoPanel()
@@ -935,7 +951,7 @@ Public Class frmNewHistoryBrowser
         grid_height += strip_height + 3
 
         'check if we need sliders
-        For i = 0 To col_count - 1
+        For i = 0 To col_count
             col_width += grid.Columns(i).Width
         Next
         If row_count > max_rows Then
@@ -1140,6 +1156,8 @@ Public Class frmNewHistoryBrowser
         Catch ex As Exception
             grid.Visible = False
             gridCaption.Visible = False
+            Utilities.WriteErrorToFile("History Browser", "ReadUpdateAndDisplayGrid", 0, 0, ex.ToString, 0, False, "", False)
+            Throw
         Finally
             Me.Cursor = Cursors.Default
         End Try
