@@ -30,20 +30,36 @@ Public Class frmRelayTestLayoutConfig
     End Sub
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
-        ' CShort throws on text that is not a number. The combo boxes also accept typed values, so
-        ' the saved count can fall outside the offered options.
-        m_objLayout.NumberOfRelaysRowSToDisplay = CShort(cmbNumberOfRows.Text)
-        m_objLayout.NumberOfRelaysColumnsToDisplay = CShort(cmbNumberOfRelays.Text)
+        ' The combo boxes also accept typed values, so only text that matches an offered option is saved.
+        Dim shtRows As Short
+        Dim shtCols As Short
+        If Not TryReadOption(cmbNumberOfRows, m_listIntNumberOfRowToDisplayOptios, shtRows) OrElse
+           Not TryReadOption(cmbNumberOfRelays, m_listIntNumberOfRelaysInRowOptios, shtCols) Then Exit Sub
+        m_objLayout.NumberOfRelaysRowSToDisplay = shtRows
+        m_objLayout.NumberOfRelaysColumnsToDisplay = shtCols
         mySite.m_objHouseInFocus.Value.RelayTestFormLayout = m_objLayout
     End Sub
 
     Private Sub btnSaveClose_Click(sender As Object, e As EventArgs) Handles btnSaveClose.Click
         ' Same save steps as btnSave_Click; keep the two in step.
-        m_objLayout.NumberOfRelaysRowSToDisplay = CShort(cmbNumberOfRows.Text)
-        m_objLayout.NumberOfRelaysColumnsToDisplay = CShort(cmbNumberOfRelays.Text)
+        Dim shtRows As Short
+        Dim shtCols As Short
+        If Not TryReadOption(cmbNumberOfRows, m_listIntNumberOfRowToDisplayOptios, shtRows) OrElse
+           Not TryReadOption(cmbNumberOfRelays, m_listIntNumberOfRelaysInRowOptios, shtCols) Then Exit Sub
+        m_objLayout.NumberOfRelaysRowSToDisplay = shtRows
+        m_objLayout.NumberOfRelaysColumnsToDisplay = shtCols
         mySite.m_objHouseInFocus.Value.RelayTestFormLayout = m_objLayout
         Me.Close()
     End Sub
+
+    Private Function TryReadOption(cmb As ComboBox, options As List(Of Byte), ByRef value As Short) As Boolean
+        If Short.TryParse(cmb.Text, value) AndAlso value >= 0 AndAlso value <= Byte.MaxValue AndAlso
+           options.Contains(CByte(value)) Then Return True
+        System.Media.SystemSounds.Beep.Play()
+        cmb.Focus()
+        cmb.SelectAll()
+        Return False
+    End Function
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         Me.Close()
