@@ -5,6 +5,8 @@ Public Class frmSensorsDBServiceRegister
     Private m_strRegistrationErrorMsg As String
     Private m_strServerIP As String
     Private m_objTestThread As Thread
+    Private m_strAccountName As String
+    Private m_strAccountPwd As String
 
     Private Sub frmWEBServiceAccount_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
@@ -32,7 +34,7 @@ Public Class frmSensorsDBServiceRegister
         End If
 
         If g_objSensorsDBManager.IsActive Then
-            txtRegisterMsg.Text = Language("COMMON_CurrentAccountConnected").ToString().Replace("~", config_set.SensorsUpload_Set.AccountName).Replace("~", CStr(CInt(config_set.SensorsUpload_Set.AccountID)))
+            txtRegisterMsg.Text = Strings.Replace(Strings.Replace(Language("COMMON_CurrentAccountConnected").ToString(), "~", config_set.SensorsUpload_Set.AccountName, 1, 1), "~", CStr(CInt(config_set.SensorsUpload_Set.AccountID)), 1, 1)
         End If
 
         If config_set.SensorsUpload_Set.ServerPortNumber <> 0 Then
@@ -52,7 +54,9 @@ Public Class frmSensorsDBServiceRegister
         If e.KeyCode = Keys.Delete Then Exit Sub
 
         Dim strLastChar As String
-        If (e.KeyCode = Keys.Space) Or (CType(sender, TextBox).Text = "") Then
+        If e.KeyCode = Keys.Space Then
+            strLastChar = " "
+        ElseIf CType(sender, TextBox).Text = "" Then
             strLastChar = "."
         Else
             strLastChar = CType(sender, TextBox).Text.Substring(CType(sender, TextBox).Text.Length - 1, 1)
@@ -60,7 +64,7 @@ Public Class frmSensorsDBServiceRegister
 
         If Not IsNumeric(strLastChar) Then
             e.SuppressKeyPress = True
-            If (strLastChar = ".") Or (CType(sender, TextBox).Text.Length >= 3) Then
+            If (strLastChar = ".") Or (strLastChar = " ") Or (CType(sender, TextBox).Text.Length >= 3) Then
                 Select Case DirectCast(sender, TextBox).Name
                     Case "txtServerIP1"
                         txtServerIP1.Text = txtServerIP1.Text.Replace(strLastChar, "")
@@ -128,6 +132,8 @@ Public Class frmSensorsDBServiceRegister
         picSpinner.Visible = True
         txtRegisterMsg.Text = ""
         lblWaitForRegister.Visible = True
+        m_strAccountName = txtAccountName.Text
+        m_strAccountPwd = txtAccountPwd.Text
         m_objTestThread = New Thread(AddressOf Register)
         m_objTestThread.IsBackground = True
         m_objTestThread.Start()
@@ -140,7 +146,7 @@ Public Class frmSensorsDBServiceRegister
 
     Private Sub Register()
 
-        If g_objSensorsDBManager.RegisterForServices(m_strServerIP, txtAccountName.Text, txtAccountPwd.Text, m_strRegistrationErrorMsg) Then
+        If g_objSensorsDBManager.RegisterForServices(m_strServerIP, m_strAccountName, m_strAccountPwd, m_strRegistrationErrorMsg) Then
             RaiseEvent RegEnd(True)
         Else
             RaiseEvent RegEnd(False)
@@ -168,7 +174,7 @@ Public Class frmSensorsDBServiceRegister
                 If config_set.SensorsUpload_Set.ServerIP.Contains(":") Then
                     config_set.SensorsUpload_Set.ServerIP = config_set.SensorsUpload_Set.ServerIP.Substring(0, g_objSensorsDBManager.ServerIP.IndexOf(":"))
                 End If
-                config_set.SensorsUpload_Set.ServerPortNumber = CShort(txtPortNumber.Text)
+                config_set.SensorsUpload_Set.ServerPortNumber = CShort(Val(txtPortNumber.Text))
 
                 config_set.global_set.DebugAcc1 = "!@#~1958" & txtAccountPwd.Text
                 config_set.SensorsUpload_Set.AccountName = txtAccountName.Text
