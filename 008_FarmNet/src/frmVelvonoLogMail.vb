@@ -46,7 +46,7 @@ Public Class frmVelvonoLogMail
 
     Private Sub btnAddAttach_Click(sender As Object, e As EventArgs) Handles btnAddAttach.Click
         AttachFileSelector.Multiselect = True
-        AttachFileSelector.ShowDialog()
+        If AttachFileSelector.ShowDialog() <> DialogResult.OK Then Exit Sub
         If AttachFileSelector.FileNames.Length > 0 Then
             For Each FilePath As String In AttachFileSelector.FileNames
                 ' Paths are separated by ";". Each pick adds to the text already there, so
@@ -58,7 +58,7 @@ Public Class frmVelvonoLogMail
     End Sub
 
     Private Sub frmVelvonoLogMail_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Array.Clear(AttachFileSelector.FileNames, 0, AttachFileSelector.FileNames.Length)
+        AttachFileSelector.FileName = Nothing
         ' The program's log is attached to begin with.
         txtAttach.Text = LogsFolder & My.Application.Info.ProductName & ".Log"
     End Sub
