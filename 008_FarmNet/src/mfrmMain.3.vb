@@ -27,7 +27,7 @@ Partial Friend Class mfrmMain
 
     Public WriteOnly Property EnableMainGridResize() As Boolean
         Set(ByVal value As Boolean)
-            m_boolGridFirstBuild = False
+            m_boolGridFirstBuild = Not value
         End Set
     End Property
     Private Sub Handle_UnhandledException(ByVal sender As Object, ByVal e As UnhandledExceptionEventArgs)
@@ -50,7 +50,11 @@ Partial Friend Class mfrmMain
 
         Utilities.WriteLoggerFile("", "", Nothing, 0, subsmallStrerImmage, 0, True, True, "", False, False)
 
-        Me.Cursor = Cursors.Default
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New MethodInvoker(Sub() Me.Cursor = Cursors.Default))
+        Else
+            Me.Cursor = Cursors.Default
+        End If
     End Sub
     Private Sub Handle_ThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
         Utilities.WriteLoggerFile("", "", Nothing, 0, "***********************************", 0, True, True, "", False, False)
@@ -128,12 +132,16 @@ Partial Friend Class mfrmMain
         g_objFarmListDBManager = New clsFarmListDB
         g_frmMainForm = Me
         Try
-            ' A failure here is swallowed. If Language.csv fails, Alarm.csv is not tried, and both
-            ' keep the collections created above.
+            ' A failure here is logged. Each file is loaded on its own, and a file that fails
+            ' keeps the collection created above.
             Language = Utilities.Load_International_Msg(config_set.global_set.languageIndex, LanguageFolder + "Language.csv")
+        Catch ex As Exception
+            Utilities.WriteErrorToFile("mfrmMain", "InitGlobalObject", Nothing, 0, "In load Language.csv:" + vbCrLf + ex.ToString, 0, False, "", False)
+        End Try
+        Try
             Language_Alarm = Utilities.Load_International_Msg(config_set.global_set.languageIndex, LanguageFolder + "Alarm.csv")
         Catch ex As Exception
-
+            Utilities.WriteErrorToFile("mfrmMain", "InitGlobalObject", Nothing, 0, "In load Alarm.csv:" + vbCrLf + ex.ToString, 0, False, "", False)
         End Try
 
     End Sub
@@ -391,8 +399,8 @@ Partial Friend Class mfrmMain
                 Dim savedCompileDate As String = config_set.global_set.ApplicationVersionCompileDate
 
                 If savedCompileDate <> "" Then
-                    ' Parts are compared from year down to minute. The first part where the file
-                    ' value is greater marks the file as newer.
+                    ' Parts are compared from year down to minute. The first part that differs
+                    ' decides; if the file value is greater, the file is newer.
                     For index As Integer = 0 To idxsToChack.Length - 1
                         Dim NewestCompileDate As Integer = ParseCompileDate(parseContent, idxsToChack(index))
 
@@ -407,6 +415,8 @@ Partial Friend Class mfrmMain
 
                         If NewestCompileDate > savedCompileDateSplit Then
                             isChange = True
+                            Exit For
+                        ElseIf NewestCompileDate < savedCompileDateSplit Then
                             Exit For
                         End If
                     Next
