@@ -197,7 +197,7 @@ Partial Friend Class mfrmMain
             ' This is how many columns of the 82-pixel minimum fit beside column 0. Integer
             ' assignment rounds, so 1720 / 82 = 20.98 gives 21.
             j = (My.Computer.Screen.WorkingArea.Width - grdMainShow.Columns(0).Width) / 82
-            If j > mySite.SiteControllersIDs.Count Then
+            If j > mySite.SiteControllersIDs.Count AndAlso mySite.SiteControllersIDs.Count > 0 Then
                 ' The spare width is shared evenly, keeping a 30-pixel margin. Example: a working
                 ' area of 1920, column 0 at 200 and 10 controllers gives (1920 - 200 - 30) / 10 =
                 ' 169.
@@ -430,7 +430,8 @@ Partial Friend Class mfrmMain
 
 
             grdMainShow.Columns(mySite.m_objHouseInFocus.Value.ColumnIndexInMainScreenGrid).Selected = False
-            mySite.SetCurrentControllerInSettingMode(HousesSettingTablesTabs.TabPages(m_intChangedTab).Tag)
+            Dim tabTag As Object = HousesSettingTablesTabs.TabPages(m_intChangedTab).Tag
+            mySite.SetCurrentControllerInSettingMode(If(IsNothing(tabTag), m_intChangedTab + 1, CInt(Val(tabTag))))
 
             m_objDataOfSelectedContoller = mySite.m_objHouseInFocus.Value.ControllerInfo
             BuildMenuForSelectedController()
@@ -481,6 +482,12 @@ Partial Friend Class mfrmMain
     End Sub
 
     Private Sub StatusBar1_PanelClick(sender As Object, e As StatusBarPanelClickEventArgs) Handles StatusBar1.PanelClick
+        Dim oldMenu As ContextMenuStrip = StatusBar1.ContextMenuStrip
+        If oldMenu IsNot Nothing Then
+            StatusBar1.ContextMenuStrip = Nothing
+            RemoveHandler oldMenu.ItemClicked, AddressOf ContextMenuStatusBar
+            oldMenu.Dispose()
+        End If
         If e.StatusBarPanel.Name = "StatusBarHiddenCols" And e.Button = MouseButtons.Right Then
             ' With no hidden columns, right-clicking offers no menu.
             If config_set.main_screen_set.hidden_columns(config_set.comm_set.conn_type) = 0 Then
@@ -652,8 +659,8 @@ Partial Friend Class mfrmMain
         dogGrid.AllowUserToAddRows = False
         dogGrid.Refresh()
         dogFormat1.Reset()
-        dogFormat1.Initialize(dt_tables)
         dt_tables = ControllerTableData
+        dogFormat1.Initialize(dt_tables)
         ' A table loads from here: the values its layout writes into the grid are no edits.
         m_boolFinishLoadTable = False
         dogGrid.Show()
