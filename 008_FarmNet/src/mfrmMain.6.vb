@@ -8,6 +8,8 @@ Imports System.Windows.Forms.DataGridView
 Partial Class mfrmMain
     Inherits System.Windows.Forms.Form
 
+    Private m_ctxColumnHeaderMenu As ContextMenuStrip
+
 #Region "VelvonoGrid"
 
     ' The designer fixes the cells' font (DefaultCellStyle) and Mono grows no row for a larger one:
@@ -67,7 +69,12 @@ Partial Class mfrmMain
     Private Sub grdMainShow_ColumnHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles grdMainShow.ColumnHeaderMouseClick
         If Not (e.Button = MouseButtons.Right) Then Exit Sub
         If e.ColumnIndex = 0 Then Exit Sub
+        If m_ctxColumnHeaderMenu IsNot Nothing Then
+            RemoveHandler m_ctxColumnHeaderMenu.ItemClicked, AddressOf ContextMenuItemClick
+            m_ctxColumnHeaderMenu.Dispose()
+        End If
         Dim ContextMenu As New ContextMenuStrip
+        m_ctxColumnHeaderMenu = ContextMenu
         ContextMenu.Font = New System.Drawing.Font("Arial Unicode MS", 8.25!, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
 
         ' Kept in a field because the ItemClicked handler runs later and needs the column.
@@ -159,24 +166,26 @@ Partial Class mfrmMain
 
     End Sub
     Private Sub grdMainShow_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles grdMainShow.DataError
+        Dim intHouseNum As Integer = 0
+        If mySite.m_objHouseInFocus IsNot Nothing Then intHouseNum = mySite.m_objHouseInFocus.Value.ControlNumber
         If e.Context = DataGridViewDataErrorContexts.Commit Then
-            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", mySite.m_objHouseInFocus.Value.ControlNumber, 0, "Commit error", 0, True, "MainScreenGridError", False)
+            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", intHouseNum, 0, "Commit error", 0, True, "MainScreenGridError", False)
         End If
         If e.Context = DataGridViewDataErrorContexts.CurrentCellChange Then
-            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", mySite.m_objHouseInFocus.Value.ControlNumber, 0, "Cell change", 0, True, "MainScreenGridError", False)
+            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", intHouseNum, 0, "Cell change", 0, True, "MainScreenGridError", False)
         End If
         If e.Context = DataGridViewDataErrorContexts.Parsing Then
-            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", mySite.m_objHouseInFocus.Value.ControlNumber, 0, "parsing error", 0, True, "MainScreenGridError", False)
+            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", intHouseNum, 0, "parsing error", 0, True, "MainScreenGridError", False)
         End If
         If e.Context = DataGridViewDataErrorContexts.LeaveControl Then
-            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", mySite.m_objHouseInFocus.Value.ControlNumber, 0, "leave control error", 0, True, "MainScreenGridError", False)
+            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", intHouseNum, 0, "leave control error", 0, True, "MainScreenGridError", False)
         End If
         Dim view As DataGridView = CType(sender, DataGridView)
         ' Constraint violations also mark the row and the cell with error text.
         If TypeOf e.Exception Is ConstraintException Then
             view.Rows(e.RowIndex).ErrorText = "an error"
             view.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "an error"
-            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", mySite.m_objHouseInFocus.Value.ControlNumber, 0, "TypeOf (e.Exception) Is ConstraintException {A}", 0, True, "MainScreenGridError", False)
+            WriteErrorToFile("mFrmMain", "grdMainShow_DataError", intHouseNum, 0, "TypeOf (e.Exception) Is ConstraintException {A}", 0, True, "MainScreenGridError", False)
             e.ThrowException = False
         End If
         Dim strRowIndex As String
