@@ -130,8 +130,8 @@ Partial Public Class clsDeviceManager
 
     ''' <summary>
     ''' The three lists are parallel by index and the loop length comes from DevicesGroupsID, so
-    ''' a shorter list throws ArgumentOutOfRangeException. A relay group that fails to add is
-    ''' skipped and the loop continues, while an analog group failure propagates.
+    ''' a shorter list throws ArgumentOutOfRangeException. A relay or analog group that fails to
+    ''' add propagates its exception.
     ''' </summary>
     Public Sub CreateDevicesDB(ByVal DevicesGroupsID As List(Of Byte), ByVal TotalDevicesInGroups As List(Of Integer), ByVal DevicesGroupsIOTypes As List(Of enumIOType))
         Dim TmpDeviceGroupAttribute As structDeviceGroupAttribute
@@ -144,7 +144,7 @@ Partial Public Class clsDeviceManager
                 Try
                     m_objRelaysManager.AddGroup(TmpDeviceGroupAttribute)
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             End If
