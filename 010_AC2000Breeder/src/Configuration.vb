@@ -185,7 +185,7 @@ Public Class Configuration
     End Sub
     Public Overrides Sub UpdateDataGridVer2(ByRef dg_table As Velvono.datagridTable)
         Dim idx As Integer
-        For idx = 0 To m_intTableTotalRows
+        For idx = 0 To m_intTableTotalRows - 1
             dg_table(idx, 0) = MyBase.Language("Ac2_Config_Row" & idx)
 
         Next
@@ -215,9 +215,9 @@ Public Class Configuration
     End Sub
     Public Overrides Sub UpdateStructVer3(ByVal dg_table As Velvono.datagridTable, ByVal dg_display As Velvono.datagridDisplay)
 
-        ' empty_house is set to 1 only when the cell text is exactly "Yes". Any other text
+        ' empty_house is set to 1 only when the cell text is exactly the Ac2_Yes_No0 text. Any other text
         ' stores 0.
-        If dg_table(0, 1).ToString = "Yes" Then
+        If dg_table(0, 1).ToString = CType(MyBase.Language("Ac2_Yes_No0"), String) Then
             m_structConfig.empty_house = CType("1", Byte)
         Else
             m_structConfig.empty_house = CType("0", Byte)
