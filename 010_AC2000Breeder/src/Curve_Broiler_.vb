@@ -256,13 +256,18 @@ Public Class MaleFemaleCurve
                                        Optional ByRef AbortTransmit As Boolean = False)
 
         For i As Integer = 0 To m_intTableTotalRows - 1
-            ' Val returns 0 for empty or non-numeric text. Values are scaled to thousandths, so
-            ' 1.234 becomes 1234 for the next CopyData write.
-            _Curve(i) = Val(dg_table(i, 1)) * 1000
-            m_objCurveMale(i) = Val(dg_table(i, 2)) * 1000
+            ' Numeric text is read in the current culture; other text falls back to Val. Values are
+            ' scaled to thousandths, so 1.234 becomes 1234 for the next CopyData write.
+            _Curve(i) = ParseCell(dg_table(i, 1)) * 1000
+            m_objCurveMale(i) = ParseCell(dg_table(i, 2)) * 1000
         Next
 
     End Sub
+
+    Private Shared Function ParseCell(ByVal cell As Object) As Double
+        If IsNumeric(cell) Then Return CDbl(cell)
+        Return Val(cell)
+    End Function
 #End Region
     ''' <summary>
     ''' Fill a buffer with values from given structure, and send them to controller.
@@ -277,9 +282,9 @@ Public Class MaleFemaleCurve
         ' The male table is packed into its own buffer here because its TransmitData sends that
         ' buffer, not this one.
         Me.m_objCurveMale.CopyData(DataDirection.write_to_byte_array)
-        ' The female table is sent first. The returned result is only that of the male send,
-        ' because it replaces the female result.
-        _ok = m_objCurveMale.TransmitData(Primery, offset)
+        ' The female table is sent first. The returned result is True only when both sends
+        ' succeed.
+        _ok = m_objCurveMale.TransmitData(Primery, offset) AndAlso _ok
         Return _ok
     End Function
 

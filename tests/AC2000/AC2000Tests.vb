@@ -270,6 +270,32 @@ Public Class AC2000Tests
     End Sub
 
     <Fact>
+    Public Sub BreederCurveTypedWithADecimalCommaIsSentInThousandths()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            For Each command As Integer In {29, 32}
+                m_objStandIn.Controllers(CONTROLLER_ID).Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = New Byte(31) {}}
+            Next
+            Dim male As New AC2000_Breeder.CurveMale()
+            male.InitializeTable(Preferences(1, 32))
+            Dim table As New AC2000_Breeder.MaleFemaleCurve()
+            table.InitializeTable(Preferences(1, 32), New List(Of Object) From {male})
+            Dim dg_table = Grid(table)
+
+            dg_table(0, 1) = "1,25"
+            dg_table(0, 2) = "0,5"
+            table.UpdateStruct(dg_table, Nothing)
+            table.CopyData(DataDirection.TO_BYTES)
+            Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+            Assert.Equal(1250S, BitConverter.ToInt16(Bytes(29), 0))
+            Assert.Equal(500S, BitConverter.ToInt16(Bytes(32), 0))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub HeaterHistoryJoinsTheNextHeaterOfTheSameDay()
         ' Heater 1 and heater 2 keep a Short of minutes a day each, on their own commands.
         For day As Integer = 0 To 2
