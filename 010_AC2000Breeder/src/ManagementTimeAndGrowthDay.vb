@@ -141,11 +141,10 @@ Public Class ManagementTimeAndGrowthDay
 
         If Not RVal Then err_msg = err_msg & " Failed to transmit  Day Cycle table"
 
-        ' At this point RVal holds only the day-cycle result. The log is written and False
-        ' returned only when that last transmit fails.
-        If Not RVal Then DalnoMex.Utilities.WriteErrorToFile("ManagementTimeAndGrowth", "TransmitData", 0, 0, err_msg, 0)
+        ' The log is written and False returned when any of the transmits above fails.
+        If err_msg <> "" Then DalnoMex.Utilities.WriteErrorToFile("ManagementTimeAndGrowth", "TransmitData", 0, 0, err_msg, 0)
 
-        Return RVal
+        Return err_msg = ""
 
     End Function
 
