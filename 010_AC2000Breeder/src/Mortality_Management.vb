@@ -406,7 +406,7 @@ Public Class NewMortalityManagement
         End If
         ' The row below is read before the row is checked. This relies on validation running only
         ' for the editable rows 0 and 2, because row 3 has no row below it.
-        prev_value = CShort(Val(dg_table(row_num + 1, 1)))
+        prev_value = CShort(Val(help_array(row_num + 1, col_num)))
         Select Case row_num
             Case 0, 2
                 min_limit = 0
@@ -417,8 +417,8 @@ Public Class NewMortalityManagement
                     dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
                 Else
                     help_array(row_num, col_num) = tmp
-                    ' Unlike MortalityManagement, the base is read from the total row's cell
-                    ' rather than help_array. Example: 12 plus an entry of 3 gives 15. prev_value
+                    ' As in MortalityManagement, the base is the total row's value held in
+                    ' help_array. Example: 12 plus an entry of 3 gives 15. prev_value
                     ' is a Short, so the total must stay within 32767.
                     prev_value += tmp
                     dg_table.Item(row_num + 1, col_num, -1) = prev_value

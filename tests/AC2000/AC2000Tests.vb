@@ -296,6 +296,24 @@ Public Class AC2000Tests
     End Sub
 
     <Fact>
+    Public Sub BreederMortalityEntryCorrectedIsAddedOnceToTheDailyTotal()
+        Dim female As New AC2000_Breeder.FemaleMortalityUpdate() With {.DataToUpdate = 12}
+        female.InitializeTable(Preferences(1, 2))
+        Dim male As New AC2000_Breeder.MaleMortalityUpdate()
+        male.InitializeTable(Preferences(1, 2))
+        Dim table As New AC2000_Breeder.NewMortalityManagement()
+        table.InitializeTable(Preferences(1, 2), New List(Of Object) From {female, male})
+        Dim dg_table = Grid(table)
+
+        ' 3 is typed, then put right as 5: the day's 12 females become 17.
+        dg_table(0, 1) = 3
+        table.ValueValidation(0, 1, dg_table)
+        dg_table(0, 1) = 5
+        table.ValueValidation(0, 1, dg_table)
+        Assert.Equal(17, CInt(dg_table(1, 1)))
+    End Sub
+
+    <Fact>
     Public Sub HeaterHistoryJoinsTheNextHeaterOfTheSameDay()
         ' Heater 1 and heater 2 keep a Short of minutes a day each, on their own commands.
         For day As Integer = 0 To 2
