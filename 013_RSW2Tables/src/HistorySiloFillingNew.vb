@@ -102,7 +102,8 @@ Public Class HistorySiloFillingNew
         End Select
 
         m_strListLanguageColumnsNames.Add(Language(strColPrefix & "0").ToString)
-        ' For breeder farms the list holds only the first header entry.
+        ' Breeder farms have a language text for Growth Day only: Date, Silo1 and Silo2 keep
+        ' their DB names, and the record index's name comes last, as the others' Index does.
         If m_enumRSW2Type <> RSW2_TYPES.TYPE_RSW2_BREEDER Then
             ' The key suffix i matches the column's position in the DB column list, and entry 0 is
             ' added above. The " 1" suffix keeps silo 1 headers apart from those of the silo 2
@@ -110,6 +111,11 @@ Public Class HistorySiloFillingNew
             For i As Integer = 1 To m_strListDBTableColumnsNames.Count - 1
                 m_strListLanguageColumnsNames.Add(Language(strColPrefix & i).ToString & " 1")
             Next
+        Else
+            For i As Integer = 2 To m_strListDBTableColumnsNames.Count - 1
+                m_strListLanguageColumnsNames.Add(m_strListDBTableColumnsNames(i))
+            Next
+            m_strListLanguageColumnsNames.Add(m_strListDBTableColumnsNames(1))
         End If
 
         m_strKeyListLanguageColumnsNames.Add(m_strTableName, m_strListLanguageColumnsNames)
