@@ -356,9 +356,9 @@ Public Class ManagmentGrowthDayFlockBreeder : Inherits cRSW2Table
 	End Sub
 
 	Private Sub UpdateDataGridVer4(ByRef dg_table As datagridTable)
-		' The grid shows MyBase.GrowthDay, while UpdateStruct and CopyData use
-		' m_IntGrowth_Day.
-		dg_table.Item(0, 1) = MyBase.GrowthDay
+		' The grid shows m_IntGrowth_Day, the same field that UpdateStruct and CopyData
+		' use.
+		dg_table.Item(0, 1) = m_IntGrowth_Day
 		dg_table.Item(1, 1) = FlockNum
 		dg_table.Item(0, 0) = Language("RSW2_Growth_Day_Row0")
 		dg_table.Item(1, 0) = Language("RSW2_Growth_Day_Row1")

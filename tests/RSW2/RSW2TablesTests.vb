@@ -232,6 +232,29 @@ Public Class RSW2TablesTests
     End Sub
 
     <Fact>
+    Public Sub BreederGrowthDayAndFlockShowsTheGrowthDayReadAndSendsItBack()
+        ' Version 4: flock number 12 (four bytes), then growth day 35.
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(17) = New ControllerStandIn.Table With {.Command = 17, .Bytes = New Byte() {12, 0, 0, 0, 35, 0}}
+        Dim prefs As Rsw2Preferences = Preferences(6)
+        prefs.Table_Version = 4
+        Dim table As New ManagmentGrowthDayFlockBreeder()
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromController)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal({"35", "12"}, {CStr(dg_table(0, 1)), CStr(dg_table(1, 1))})
+
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(New Byte() {12, 0, 0, 0, 35, 0}, StoredBytes(17))
+    End Sub
+
+    <Fact>
     Public Sub SiloFillingHistoryReadsTheRecordsThePCHasNotGot()
         ' 12-byte records: DOS clock, record index, growth day, filling, inventory.
         Dim history As Byte() = StoredBytes(26)
