@@ -215,8 +215,10 @@ Public Class TestRelaysBreNew
 
         Select Case Table_Version
             Case 1, 2
-                For i = 0 To 8
-                    dg_display.Item(i, 0) = (Language.Item("RSW2_Test_Relay" & i + 1)).ToString
+                ' The 25 state bytes of versions 1 and 2 are the BREEDER_RSW2A layout, so their
+                ' rows take its relay names (RSW2_Test_Relay names only relays 1 to 9).
+                For i = 0 To 24
+                    dg_display.Item(i, 0) = (Language.Item("RSW2_Test_Relay_Bro" & i + 1)).ToString
                 Next i
             Case Else
                 Select Case m_enumRSW2Type
@@ -260,7 +262,11 @@ Public Class TestRelaysBreNew
                 Next
             Case Else
                 For k = 0 To 24
-                    dg_table.AddData(Language.Item("RSW2_OFF_ON" & Relays_BROILER_Value(k)), k, 1)
+                    If Table_Version = 1 OrElse Table_Version = 2 OrElse m_enumRSW2Type = DalnoMex.RSW2_TYPES.BREEDER_RSW2A Then
+                        dg_table.AddData(Language.Item("RSW2_OFF_ON" & Relays_BROILER_Value(k)), k, 1)
+                    Else
+                        dg_table.AddData(Language.Item("RSW2_OFF_ON" & Relays_BREEDER_Value(k)), k, 1)
+                    End If
                 Next
         End Select
     End Sub
