@@ -106,9 +106,9 @@ Public Class HistoryAlarms
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
         Dim i As Int16
-        ' With 4 total columns this sets headers for columns 0 to 2, while the alignment below
-        ' covers columns 0 to 3.
-        Dim max_col As Int16 = m_intTableTotalColumns - 2
+        ' With 4 total columns this sets headers for columns 0 to 3, the same columns the
+        ' alignment below covers.
+        Dim max_col As Int16 = m_intTableTotalColumns - 1
         For i = 0 To max_col
             dg_display.TheDataGrid.Columns(i).HeaderText = m_strListLanguageColumnsNames(i)
         Next
