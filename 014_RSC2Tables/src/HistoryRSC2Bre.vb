@@ -43,8 +43,8 @@ Public Class HistoryRSC2Bre
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         m_objHistoryRecord = New RSC2_HistoryStruct
-        ' Gain lists restart empty so their positions line up with growth days of the next
-        ' read.
+        ' Gain lists restart empty so their entries line up with the queued records of the
+        ' next read.
         LastDailyGainValue1.Clear()
         LastDailyGainValue2.Clear()
         struct_size = Utilities.sizeof(m_objHistoryRecord)
@@ -136,14 +136,16 @@ Public Class HistoryRSC2Bre
         m_objTableRecordToAdd("GrowthDay") = m_objQueueRecord.GrowthDay
         m_objTableRecordToAdd("AverageWeights1") = String.Format(record_format, WeightToViewNoFormat(m_objQueueRecord.Weight1 / 1000))
         m_objTableRecordToAdd("Uniformity1") = m_objQueueRecord.Unif1
-        ' Indexed by growth day, not by queue position; see CalculateDailyGain1.
-        m_objTableRecordToAdd("Gain1") = String.Format(record_format, WeightToViewNoFormat(LastDailyGainValue1(m_objQueueRecord.GrowthDay) / 1000))
+        ' Taken in queue order, one entry per record; see CalculateDailyGain1.
+        m_objTableRecordToAdd("Gain1") = String.Format(record_format, WeightToViewNoFormat(LastDailyGainValue1(0) / 1000))
+        LastDailyGainValue1.RemoveAt(0)
         m_objTableRecordToAdd("SD1") = String.Format(record_format, WeightToViewNoFormat(m_objQueueRecord.SD1 / 1000))
         m_objTableRecordToAdd("CV1") = m_objQueueRecord.CV1
         m_objTableRecordToAdd("NumOfWeight1") = m_objQueueRecord.Count1
         m_objTableRecordToAdd("AverageWeights2") = String.Format(record_format, WeightToViewNoFormat(m_objQueueRecord.Weight2 / 1000))
         m_objTableRecordToAdd("Uniformity2") = m_objQueueRecord.Unif2
-        m_objTableRecordToAdd("Gain2") = String.Format(record_format, WeightToViewNoFormat(LastDailyGainValue2(m_objQueueRecord.GrowthDay) / 1000))
+        m_objTableRecordToAdd("Gain2") = String.Format(record_format, WeightToViewNoFormat(LastDailyGainValue2(0) / 1000))
+        LastDailyGainValue2.RemoveAt(0)
         m_objTableRecordToAdd("SD2") = String.Format(record_format, WeightToViewNoFormat(m_objQueueRecord.SD2 / 1000))
         m_objTableRecordToAdd("CV2") = m_objQueueRecord.CV2
         m_objTableRecordToAdd("NumOfWeight2") = m_objQueueRecord.Count2
@@ -166,8 +168,8 @@ Public Class HistoryRSC2Bre
     End Sub
 
     ''' <summary>
-    ''' Appends exactly one entry per record, so AddReceivedRecordToDB can look up the gain by
-    ''' GrowthDay only when days arrive in order from 0 with no gaps. For example, 1450 then
+    ''' Appends exactly one entry per record, so AddReceivedRecordToDB takes the gains in the
+    ''' same order as it dequeues the records. For example, 1450 then
     ''' 1520 on the next day gives a gain of 70, shown as 0.070.
     ''' </summary>
     Private Sub CalculateDailyGain1(ByRef GrothDay As Short)

@@ -333,4 +333,35 @@ Public Class RSC2Tests
         Assert.Equal({"0.120", "30", "90"}, {CStr(rows.ElementAt(2)("AverageWeights2")), CStr(rows.ElementAt(2)("NumOfWeight2")), CStr(rows.ElementAt(2)("Uniformity2"))})
     End Sub
 
+    <Fact>
+    Public Sub BreederHistoryFromALaterDayGivesEachRecordItsGain()
+        ' Days 20 and 21: scale 1 weighs 900 and 960 g, scale 2 800 and 870 g.
+        Dim bytes As New List(Of Byte)
+        For day As Integer = 20 To 21
+            bytes.AddRange(BitConverter.GetBytes(CUShort(day - 19)))
+            bytes.AddRange(BitConverter.GetBytes(CShort(day)))
+            For Each weight As UShort In {New UShort() {900, 960}(day - 20), New UShort() {800, 870}(day - 20)}
+                bytes.AddRange(BitConverter.GetBytes(weight))
+                bytes.AddRange({30, 0, 4, 0, 10, 90})
+            Next
+        Next
+        TableBytes(HISTORY_BREEDER) = bytes.ToArray()
+        Dim table As New HistoryRSC2Bre()
+        table.PCTableIndex = 1
+        table.CurrentControllerTableIndex = 2
+        table.StartReadProcess()
+        table.InitializeTable(Preferences(0))
+
+        Do
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.ProcessReceivedBlockOfData()
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        ' The first record read has no day before it: its gain is its whole weight.
+        Dim rows = table.TableDB.AsEnumerable()
+        Assert.Equal({"0.900", "0.060"}, rows.Select(Function(r) CStr(r("Gain1"))).ToArray())
+        Assert.Equal({"0.800", "0.070"}, rows.Select(Function(r) CStr(r("Gain2"))).ToArray())
+    End Sub
+
 End Class
