@@ -360,7 +360,7 @@ Public Class HistoryRSC2Indexes
         ' Only one element is read: the current index.
         Dim elements_count As Short = 1
 
-        Utilities.ElementConverter(conv_buf, cmd_row, DataDirection.data_direction, elements_count, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, cmd_row, data_direction, elements_count, IsBigEndian)
         ' The value read here is stored as the controller's current table index.
         m_intCurrentControllerTableIndex = cmd_row
 
