@@ -224,8 +224,8 @@ Public Class RelayLayout_PCI
 		m_structRelaysLayout(0).Func = 10
 
     For i = 0 To m_intTableTotalRows - 1
-      ' CByte throws if the cell value is not numeric or lies outside 0 to 255.
-      m_structRelaysLayout(i + 1).Func = CByte(dg_display.Item(i, 1))
+      ' Column 1 shows the function's name and the grid is read-only, so Func keeps its loaded
+      ' code.
       If m_enumVentMode = VentMode.PCI Then
         ' Checkbox cells are compared as the text "True".
         If dg_table(i, 2) = "True" Then

@@ -17,6 +17,8 @@ Public Class Controller403Tests
     Private Const TEMP_TIMER_SETTINGS As Integer = 27
     Private Const STD_TABLE As Integer = 28
     Private Const SETUP As Integer = 49
+    Private Const RELAY_LAYOUT As Integer = 50
+    Private Const RELAY_LAYOUT_SIZE As Integer = 81 * 4
     ' Rows of the version 4 cool pad grid.
     Private Const ROW_HUM_HYST As Integer = 1
     Private Const ROW_FLUSH_TIME As Integer = 2
@@ -38,6 +40,7 @@ Public Class Controller403Tests
                     <Table Command="28" Size="20"/>
                     <Table Command="49" Size="12"/>
                     <Table Command="121" Size="300"/>
+                    <Table Command="50" Size=<%= RELAY_LAYOUT_SIZE %>/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -221,6 +224,29 @@ Public Class Controller403Tests
 
         m_objStandIn.Controllers(CONTROLLER_ID).Tables.Remove(121)
         Assert.NotEqual(0, table.ReadMainScreen(CONTROLLER_ID, False))
+    End Sub
+
+    ''' <summary>
+    ''' Relay Layout sent on (send to, set point): the grid shows each relay's function by name, and
+    ''' the functions go back in the codes the controller holds.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayLayoutSendsTheFunctionsItShowsByName()
+        Dim bytes(RELAY_LAYOUT_SIZE - 1) As Byte
+        ' Record 0 is no relay; each record is the function and the mode (Shorts).
+        BitConverter.GetBytes(CShort(Ralsator.modConsts.Relays.HEAT1)).CopyTo(bytes, 4)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(RELAY_LAYOUT).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(RELAY_LAYOUT, RELAY_LAYOUT_SIZE, 1)
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim table As New Controller_403_Tables.RelayLayout_PCI()
+        Dim dg_table As datagridTable = OpenTable(table, prefs)
+        Assert.Equal("Relay 1", dg_table(0, 1).ToString)
+
+        table.UpdateStruct(dg_table, ShowGrid(dg_table))
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(RELAY_LAYOUT).Bytes
+        Assert.Equal(CShort(Ralsator.modConsts.Relays.HEAT1), BitConverter.ToInt16(sent, 4))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
