@@ -14,12 +14,12 @@ Public Class DigitalSensors
 	End Sub
 
 	''' <summary>
-	''' Accepts 1 to 8 and reads byte index-1. Any other index shows a message box and returns 0.
+	''' Accepts 1 to 8 and reads byte index. Any other index shows a message box and returns 0.
 	''' </summary>
 	Default Public ReadOnly Property Sensor(ByVal index As Integer)
 		Get
 			If index >= 1 And index <= 8 Then
-				Return digital_sensors(index - 1)
+				Return digital_sensors(index)
 			Else
 				MessageBox.Show("No sensor " & index)
 				Return 0
