@@ -56,6 +56,7 @@ Public Class TempDefinition
         Dim i As Integer
 
         'init all data
+        If data_direction = DalnoMex.DataDirection.FromBufferToStruct Then m_listStructTemperatureDefinition.Clear()
         For i = 1 To m_intNumberOfElementInTempDefinition
             If data_direction = DalnoMex.DataDirection.FromBufferToStruct Then
                 Me.m_StructTemperatureDefinition = New TempDefinition_Struct
@@ -111,6 +112,8 @@ Public Class TempDefinition
         For i = 1 To 143
             If m_listStructTemperatureDefinition(i).device > 0 Then
                 Me.m_intTableTotalRows += 1
+            Else
+                Exit For
             End If
         Next
     End Sub

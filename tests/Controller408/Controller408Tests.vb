@@ -416,6 +416,44 @@ Public Class Controller408Tests
     End Sub
 
     ''' <summary>
+    ''' Temp Definition shows the devices up to the first empty record and sends the others back
+    ''' as they were; read again (the window's refresh) it shows what the controller holds now.
+    ''' </summary>
+    <Fact>
+    Public Sub TempDefinitionSendsOnlyTheShownDevicesAndShowsTheNewOnesWhenReadAgain()
+        Dim bytes(TEMP_DEFINITION_SIZE - 1) As Byte
+        BitConverter.GetBytes(CShort(Controller_408_Tables.modConsts.Relays.HEAT1)).CopyTo(bytes, 6)
+        BitConverter.GetBytes(1).CopyTo(bytes, 8)
+        ' Record 2 is empty; record 3 holds heater 2 with sensor 2.
+        BitConverter.GetBytes(CShort(Controller_408_Tables.modConsts.Relays.HEAT2)).CopyTo(bytes, 18)
+        BitConverter.GetBytes(2).CopyTo(bytes, 20)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_DEFINITION).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_DEFINITION, TEMP_DEFINITION_SIZE, 1)
+        prefs.NofAnalogInputCards = 1
+        Dim words As New LanguageCollection(Lang.ENGLISH)
+        Dim word As New ControllerLanguage(Lang.ENGLISH)
+        word.KeyLanguagesStr.AddRange({"Temp_Def_Heaters", "Heater", ""})
+        words.Add(word, "Temp_Def_Heaters")
+        prefs.LangCollection = words
+        Dim table As New Controller_408_Tables.TempDefinition()
+        Dim dg_table As datagridTable = OpenTable(table, prefs)
+        Assert.Equal(1, dg_table.GetDataTable.Rows.Count)
+
+        table.UpdateStruct(dg_table, ShowGrid(dg_table))
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_DEFINITION).Bytes
+        Assert.Equal({1, 0, 2}, {BitConverter.ToInt32(sent, 8), BitConverter.ToInt32(sent, 14), BitConverter.ToInt32(sent, 20)})
+
+        BitConverter.GetBytes(CShort(Controller_408_Tables.modConsts.Relays.HEAT2)).CopyTo(sent, 6)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_DEFINITION).Bytes = sent
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("Heater 2", dg_table(0, 0).ToString.Trim())
+    End Sub
+
+    ''' <summary>
     ''' Water And Feed's set point on a live production house: the duration stays within 0 to 999,
     ''' and the edit goes back with the level the controller holds.
     ''' </summary>
