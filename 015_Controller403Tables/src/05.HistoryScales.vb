@@ -182,6 +182,7 @@ Public Class HistoryScales : Inherits cHistoryTable
     End Sub
 
     Private Sub GetScaleData(ByRef OutputRecordData As ControllerScaleHistoryData, ByRef index As Integer)
+        Dim intStartIX As Integer = index
         Try
             ' Reads must follow the field order of each scale block in the buffer. The index is
             ' passed by reference, so the next field and the next scale continue from where this
@@ -194,6 +195,8 @@ Public Class HistoryScales : Inherits cHistoryTable
             Utilities.ElementConverterA(conv_buf, OutputRecordData.Weight, 1, index)
         Catch ex As Exception
             Utilities.WriteErrorToFile("HistoryScale", "GetScaleData", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0, False, "", False)
+            OutputRecordData = New ControllerScaleHistoryData
+            index = intStartIX + Utilities.sizeof(OutputRecordData)
         End Try
     End Sub
 
@@ -371,23 +374,27 @@ Public Class HistoryScales : Inherits cHistoryTable
         If blnNeedToAddColumns Then
             ' Gains are rebuilt from row 0 onward. Row 0 has no earlier weight, so its own gain is
             ' left as it is.
-            LastDailygainValue(0) = Me.m_dtObjTableDB.Rows(0)(ScalesTypes.Scale1Female1.ToString + "_Weight")
-            LastDailygainValue(1) = Me.m_dtObjTableDB.Rows(0)(ScalesTypes.Scale2Male1.ToString + "_Weight")
-            LastDailygainValue(2) = Me.m_dtObjTableDB.Rows(0)(ScalesTypes.Female2.ToString + "_Weight")
-            LastDailygainValue(3) = Me.m_dtObjTableDB.Rows(0)(ScalesTypes.Male2.ToString + "_Weight")
-            LastDailygainValue(4) = Me.m_dtObjTableDB.Rows(0)(ScalesTypes.Common.ToString + "_Weight")
+            For enumScale As ScalesTypes = ScalesTypes.Scale1Female1 To Me.m_enumToScale
+                LastDailygainValue(enumScale) = Me.GetWeightValue(Me.m_dtObjTableDB.Rows(0), enumScale.ToString + "_Weight")
+            Next
+            LastDailygainValue(4) = Me.GetWeightValue(Me.m_dtObjTableDB.Rows(0), ScalesTypes.Common.ToString + "_Weight")
             For intRowloop As Integer = 1 To Me.m_dtObjTableDB.Rows.Count - 1
                 For enumScale As ScalesTypes = ScalesTypes.Scale1Female1 To Me.m_enumToScale
-                    DailyGainValue = Me.m_dtObjTableDB.Rows(intRowloop)(enumScale.ToString + "_Weight") - LastDailygainValue(enumScale)
+                    DailyGainValue = Me.GetWeightValue(Me.m_dtObjTableDB.Rows(intRowloop), enumScale.ToString + "_Weight") - LastDailygainValue(enumScale)
                     Me.m_dtObjTableDB.Rows(intRowloop)(enumScale.ToString + "_DailyGain") = String.Format("{0:0.000}", DailyGainValue)
-                    LastDailygainValue(enumScale) = Me.m_dtObjTableDB.Rows(intRowloop)(enumScale.ToString + "_Weight")
+                    LastDailygainValue(enumScale) = Me.GetWeightValue(Me.m_dtObjTableDB.Rows(intRowloop), enumScale.ToString + "_Weight")
                 Next
-                DailyGainValue = Me.m_dtObjTableDB.Rows(intRowloop)(ScalesTypes.Common.ToString + "_Weight") - LastDailygainValue(4)
+                DailyGainValue = Me.GetWeightValue(Me.m_dtObjTableDB.Rows(intRowloop), ScalesTypes.Common.ToString + "_Weight") - LastDailygainValue(4)
                 Me.m_dtObjTableDB.Rows(intRowloop)(ScalesTypes.Common.ToString + "_DailyGain") = String.Format("{0:0.000}", DailyGainValue)
-                LastDailygainValue(4) = Me.m_dtObjTableDB.Rows(intRowloop)(ScalesTypes.Common.ToString + "_Weight")
+                LastDailygainValue(4) = Me.GetWeightValue(Me.m_dtObjTableDB.Rows(intRowloop), ScalesTypes.Common.ToString + "_Weight")
             Next
         End If
     End Sub
+
+    Private Function GetWeightValue(ByVal Row As DataRow, ByVal ColumnName As String) As Single
+        If Row(ColumnName) Is DBNull.Value Then Return 0
+        Return CSng(Row(ColumnName))
+    End Function
 
     Public Overrides Function LoadChart(ByRef dg_table As datagridTable, ByVal file_path As String, ByVal form_title As String) As Boolean
         Dim dtTemp As New DataTable()

@@ -249,6 +249,30 @@ Public Class Controller403Tests
         Assert.Equal(CShort(Ralsator.modConsts.Relays.HEAT1), BitConverter.ToInt16(sent, 4))
     End Sub
 
+    ''' <summary>
+    ''' A Scale History stored without a scale's weight column (sexed mode) still loads: the column
+    ''' is added and the daily gains are worked out again, a missing weight counting as 0.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryScalesLoadsAStoredTableThatLacksAWeightColumn()
+        Dim prefs As TablesPreferencesInitiator = Preferences(96, 64, 1)
+        prefs.ScaleMode = ScaleMode.SEXED
+        Dim table As New Controller_403_Tables.HistoryScales()
+        table.InitializeTable(prefs)
+        Dim stored As DataTable = table.TableDB.Clone()
+        stored.Columns.Remove("Scale1Female1_Weight")
+        For Each weight As String In {"1.520", "1.585"}
+            Dim row As DataRow = stored.NewRow()
+            row("Scale2Male1_Weight") = weight
+            row("Common_Weight") = weight
+            stored.Rows.Add(row)
+        Next
+
+        table.TableDB = stored
+        Assert.Equal("0.000", table.TableDB.Rows(1)("Scale1Female1_DailyGain"))
+        Assert.Equal("0.065", table.TableDB.Rows(1)("Scale2Male1_DailyGain"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each form As Form In m_listForms
             form.Dispose()
