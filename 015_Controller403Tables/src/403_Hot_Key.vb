@@ -341,7 +341,7 @@ Public Class HK_AnalogOutoput
         Public OutputFunction() As Byte
         Public Output() As Byte
         Public Sub New(ByVal NofAnalogOutput As Integer)
-            ' ReDim gives 9 elements for 8 outputs; CopyData and the grid use only indices 0 to 7.
+            ' ReDim takes an upper bound; passing 7 gives the 8 elements CopyData and the grid use.
             ReDim OutputFunction(NofAnalogOutput)
             ReDim Output(NofAnalogOutput)
         End Sub
@@ -354,7 +354,7 @@ Public Class HK_AnalogOutoput
         ' the record size come from it.
         m_intTableCommandID = 125
         TOTAL_ANALOG_OUTPUTS = 8
-        m_structHK = New HK_AnalogOutoput_Struct(TOTAL_ANALOG_OUTPUTS)
+        m_structHK = New HK_AnalogOutoput_Struct(TOTAL_ANALOG_OUTPUTS - 1)
         struct_size = Utilities.sizeof(m_structHK)
         m_intRecordSize = struct_size
     End Sub
