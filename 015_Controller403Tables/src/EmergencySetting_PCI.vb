@@ -175,9 +175,9 @@ Public Class EmergencySetting_PCI
         If (m_intArrayEmergencyCardSlotLocation.Count = 1 And m_intArrayEmergencyCardSlotLocation(0) = 8) Then
             index_offset = 5
         End If
-        Try
-            Dim str_oper As String
-            For relay_num = 0 To m_listIntEmergencyRelaysAttribute.Count - 1 Step 1
+        Dim str_oper As String = ""
+        For relay_num = 0 To m_listIntEmergencyRelaysAttribute.Count - 1 Step 1
+            Try
                 str_day = ""
                 m_structRelayAttribute = m_listIntEmergencyRelaysAttribute.Item(relay_num)
                 dg_table.AddData(m_structRelayAttribute.RelayNumber, relay_num, 0)
@@ -205,7 +205,7 @@ Public Class EmergencySetting_PCI
 
                 If (m_structRelayAttribute.RelayGroup = RelayGroup.FAN) Then
                     ' Operation indexes a two-entry list, so it must be 0 or 1. Any other value
-                    ' throws, and the catch then leaves the remaining rows unfilled.
+                    ' throws, and the catch then leaves the rest of this row unfilled.
                     str_oper = m_listStrMinVentTemp(emerg_set(index_offset).Operation)
                 ElseIf (m_structRelayAttribute.RelayGroup = RelayGroup.OTHER) Then
                     str_oper = m_listStrOnOff(emerg_set(index_offset).Operation)
@@ -215,15 +215,14 @@ Public Class EmergencySetting_PCI
                     str_oper = ""
                 End If
                 dg_table.AddData(str_oper, relay_num, 4)
-                ' The text is reset here so that a cool row, which matches no branch above, does
-                ' not inherit the previous row's operation text.
-                str_oper = ""
-                index_offset += 1
-            Next
-
-        Catch ex As Exception
-            Utilities.WriteErrorToFile("", "", 0, 0, "", 0, False, "", False)
-        End Try
+            Catch ex As Exception
+                Utilities.WriteErrorToFile("EmergencySetting_PCI", "UpdateDataGridVer1", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False, "", False)
+            End Try
+            ' The text is reset here so that a cool row, which matches no branch above, does
+            ' not inherit the previous row's operation text.
+            str_oper = ""
+            index_offset += 1
+        Next
         MyBase.UpdateHelpArray(dg_table)
         Dim test_unit As cUnits
         ' This runs even after a failed fill, so the emergency set always carries the table's
