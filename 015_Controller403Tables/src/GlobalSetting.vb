@@ -53,7 +53,7 @@ Public Class GlobalSetting
             Utilities.ElementConverter(conv_buf, m_structGlobalSetting.BeginTime, data_direction, indx, _IsBigEndian)
             Utilities.ElementConverter(conv_buf, m_structGlobalSetting.EndTime, data_direction, indx, _IsBigEndian)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
