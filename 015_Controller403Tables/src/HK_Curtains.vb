@@ -114,14 +114,14 @@ Public Class HK_Curtains
             dg_table(8, 3) = ""
         Else
             dg_table(6, 1) = ""
-            dg_table(6, 2) = String.Format("{0:0.0}", m_structHK.VentPosition(5))
+            dg_table(6, 2) = String.Format("{0:0.0}", m_structHK.VentPosition(5) / 10)
 
             dg_table(7, 1) = ""
-            dg_table(7, 2) = String.Format("{0:0.0}", m_structHK.VentPosition(6))
+            dg_table(7, 2) = String.Format("{0:0.0}", m_structHK.VentPosition(6) / 10)
             dg_table(7, 3) = m_structHK.StepNo(6)
 
             dg_table(8, 1) = ""
-            dg_table(8, 2) = String.Format("{0:0.0}", m_structHK.VentPosition(7))
+            dg_table(8, 2) = String.Format("{0:0.0}", m_structHK.VentPosition(7) / 10)
             dg_table(8, 3) = ""
 
         End If
