@@ -96,6 +96,7 @@ Public Class LightForFeedDays
             Next
         Catch ex As Exception
             count = 500
+            Throw
         End Try
     End Sub
 
