@@ -569,8 +569,16 @@ Public Class MainScreen
         Utilities.ElementConverterA(conv_buf, m_structMainScreen.Weight, data_direction, index)
 
         ' Only the first two feed inventory entries are transferred, whatever the silo count.
-        Utilities.ElementConverterA(conv_buf, m_structMainScreen.Feed_Inv(0), data_direction, index)
-        Utilities.ElementConverterA(conv_buf, m_structMainScreen.Feed_Inv(1), data_direction, index)
+        Dim silos As Integer = m_structMainScreen.Feed_Inv.Length
+        Dim feedInv(1) As Single
+        For i = 0 To Math.Min(silos, 2) - 1
+            feedInv(i) = m_structMainScreen.Feed_Inv(i)
+        Next
+        Utilities.ElementConverterA(conv_buf, feedInv(0), data_direction, index)
+        Utilities.ElementConverterA(conv_buf, feedInv(1), data_direction, index)
+        For i = 0 To Math.Min(silos, 2) - 1
+            m_structMainScreen.Feed_Inv(i) = feedInv(i)
+        Next
 
     End Sub
 
