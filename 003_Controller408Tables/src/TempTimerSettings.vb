@@ -237,7 +237,7 @@ Public Class TempTimerSettings
 
 					Case modConsts.Relays.SET_TEMPERATURE
 
-						pom_STD.Set_Temperature = DiffToTransmit(CSng(dg_table(r, 1)))
+						pom_STD.Set_Temperature = TempToTransmit(CSng(dg_table(r, 1)))
 
 					' These relays have no timer choice, so their timer is always reset to 0.
 					Case 1 To 16, 17 To 63, 118 To 121

@@ -212,7 +212,7 @@ Public Class TempTimerSettings
                     Stt.Tunnel_On = DiffToTransmit(CSng(dg_table(row, 1)) - temp)
                     Stt.Tunnel_Off = DiffToTransmit(CSng(dg_table(row, 2)) - temp)
                 ElseIf aRelay = CInt(Relays.SET_TEMPERATURE) Then
-                    Stt.Set_Temperature = DiffToTransmit((CSng(dg_table(row, 1))))
+                    Stt.Set_Temperature = TempToTransmit((CSng(dg_table(row, 1))))
                 ElseIf (aRelay >= 1 AndAlso aRelay <= 16) OrElse _
                     (aRelay >= 17 AndAlso aRelay <= 63) OrElse _
                     (aRelay >= 118 AndAlso aRelay <= 121) Then
