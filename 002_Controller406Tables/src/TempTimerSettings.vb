@@ -157,6 +157,7 @@ Public Class TempTimerSettings
             Select Case P_Set(i).Stage
 
                 Case Relays.SET_TEMPERATURE
+                    dg_table.AddData(TempToView(_STD.STDData.Set_Temperature, False), i, 1)
                     ' Kept so ValueValidation can limit on values against the displayed set
                     ' temperature.
                     m_intSetTemperature = dg_table(i, 1, -1)

@@ -163,6 +163,7 @@ Public Class TempTimerSettings
 
 			Select Case P_Set(r).Stage
 				Case modConsts.Relays.SET_TEMPERATURE ' hash temp
+					dg_table.AddData(TempToView(_STD.STDData.Set_Temperature, False), r, 1)
 					' Keeps the set temperature in view units for later comparisons.
 					m_intSetTemperature = CSng(dg_table(r, 1))
 					dg_table.AddData("", r, 2)

@@ -155,6 +155,7 @@ Public Class TempTimerSettings
             End If
             Dim aRelay As Relays = Me.P_Set(row).Stage
             If aRelay = Relays.SET_TEMPERATURE Then
+                dg_table.AddData(Me.TempToView(Me._STD.STDData.Set_Temperature), row, 1)
                 ' Kept in view units, as shown in the grid.
                 m_intSetTemperature = CSng(dg_table(row, 1))
                 dg_table.AddData("", row, 2)

@@ -377,6 +377,7 @@ Public Class TempTimerSettings
 
             Select Case P_Set(i).Stage
                 Case 254 + _ConstShiftForVer300AndDown
+                    dg_table.AddData(TempToView(_STD.m_structSTD.Set_Temperature, False), i, 1)
                     ' Keeps the set temperature in display units. Validation uses it as the upper
                     ' limit for a relay's On value.
                     m_intSetTemperature = CSng(dg_table(i, 1))
