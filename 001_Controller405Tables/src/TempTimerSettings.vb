@@ -441,10 +441,11 @@ Public Class TempTimerSettings
                             End If
                             ' An On too close to Off does not reject the entry; Off is pushed up
                             ' to On + diff. Example: On 22.0, Off 22.2, diff 0.3 gives Off 22.3.
-                            ' The pushed Off also becomes its restore value.
+                            ' The pushed Off and the On become their restore values.
                             If Val(dg_table(row_num, col_num)) >= Val(dg_table(row_num, 2)) - diff Then
                                 dg_table(row_num, 2) = Val(dg_table(row_num, col_num)) + diff
                                 help_array(row_num, 2) = Val(dg_table(row_num, 2))
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 Exit Sub
                             End If
 
@@ -465,6 +466,7 @@ Public Class TempTimerSettings
                             If Val(dg_table(row_num, col_num)) <= Val(dg_table(row_num, 2)) + diff Then
                                 dg_table(row_num, 2) = Val(dg_table(row_num, col_num)) - diff
                                 help_array(row_num, 2) = Val(dg_table(row_num, 2))
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 Exit Sub
                             End If
 

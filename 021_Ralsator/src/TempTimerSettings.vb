@@ -593,6 +593,7 @@ Public Class TempTimerSettings
                                 ' 22.3.
                                 dg_table(row_num, 2) = (Val(dg_table(row_num, col_num)) + diff)
                                 help_array(row_num, 2) = Val(dg_table(row_num, 2))
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 Exit Sub
                             End If
                         Case 2
@@ -608,6 +609,7 @@ Public Class TempTimerSettings
                                 ' Lowering On too close to Off pushes Off down by the gap.
                                 dg_table(row_num, 2) = (Val(dg_table(row_num, col_num)) - diff)
                                 help_array(row_num, 2) = Val(dg_table(row_num, 2))
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 Exit Sub
                             End If
                         Case 2
