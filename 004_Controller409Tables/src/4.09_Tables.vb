@@ -88,6 +88,7 @@ Public Class Sys_CO2
         Select Case Table_Version
             Case 1 To 3
                 ' Entry 0 holds code 0, so the list index equals the combo position.
+                m_ListEnumFanCombo.Clear()
                 m_ListEnumFanCombo.Add(0)
                 For i = Relays.TUN_FAN1 To CType(94, Relays)
                     If Utilities.RelayExist(_RelaysLayout, i) Then m_ListEnumFanCombo.Add(i)
