@@ -404,6 +404,7 @@ Public Class Sys_Humidity
         ' The combo index is mapped to its stored value here; storing the index itself would send
         ' a position instead of a relay code.
         m_structHumidty_New.Fan = m_intComboList(CByte(dg_display.Item(2, 1)))
+        m_strSelectedDevice = m_strComboList(m_structHumidty_New.Fan)
 
         m_structHumidty_New.Humidity_Treatment_by_Heaters = CByte(dg_display.Item(3, 1))
         ' Converted from display units back to device units; DiffToView does the reverse when the
