@@ -38,6 +38,7 @@ Public Class ScaleLayout
         Dim l_value As Byte
         Dim converters_count As Integer = 1
 
+        m_boolSiloSelected = False
         For j = 0 To m_arrInstalledScales.Length - 1
             l_value = m_arrInstalledScales(j)
             ElementConverterA(conv_buf, l_value, data_direction, converters_count)
