@@ -489,8 +489,7 @@ Public Class AlarmSetting
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         ' A conversion failure stops at that field. Fields before it already hold the new
-        ' values, later ones keep the old, and the message box is the only report.
-        ' AbortTransmit is not set here.
+        ' values, later ones keep the old; the message box reports it and AbortTransmit is set.
         Try
             m_objAlarmSettingParameters.Alarm_Delay = CType(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Alarm_Delay"), Int16)
             m_objAlarmSettingParameters.Alarm_Reminder = CType(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Alarm_Reminder"), Byte)
@@ -519,6 +518,7 @@ Public Class AlarmSetting
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "AlarmSetting::UpdateStructVer9")
+            AbortTransmit = True
         End Try
     End Sub
 

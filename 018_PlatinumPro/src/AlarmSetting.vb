@@ -687,6 +687,7 @@ Public Class AlarmSetting
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "AlarmSetting::UpdateStructVer9")
+            AbortTransmit = True
         End Try
     End Sub
 
