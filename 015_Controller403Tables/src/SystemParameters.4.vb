@@ -15,8 +15,8 @@ Partial Public Class SystemParameters
     ''' </summary>
     Public Overridable Sub UpdateStructPrecision(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         Dim temp As Integer = 0
-        ' Failures are only logged below and never rethrown, so the caller cannot tell a full
-        ' update from a partial one.
+        ' Failures are logged below and then rethrown, so the caller can tell a full update
+        ' from a partial one.
         Try
             With dg_table
                 'Sys_TempCurve_Struct -----------------------------------------------------------
@@ -152,6 +152,7 @@ Partial Public Class SystemParameters
             ' The two leading arguments are passed empty, so the log entry is identified only by
             ' controller ID, table command ID and the exception text.
             WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
     End Sub
 End Class
