@@ -848,14 +848,12 @@ Partial Public Class SystemParameters
         aa(row_index, 1) = Language("PP_Yes_No" & Me.m_objSys_Alarm_Setting.AlarmMode)
         aa(row_index, 2) = "Sys_Alarm_Setting_Struct.Advanced"
         aa(row_index, 3) = row_index
-        ' This is the last row. row_index is not advanced after it.
-        Utilities.define_grid_cell_combo(row_index, 1, "PP_Yes_No", combo_rows)
+        ' This is the last row; row_index moves past it.
+        Utilities.define_grid_cell_combo(Utilities.increase(row_index), 1, "PP_Yes_No", combo_rows)
 
         ' This clears only the local alias. dg_table and its rows are unaffected.
         aa = Nothing
-        ' Because row_index was not advanced after the alarm row, this stores that row's index:
-        ' one less than the number of rows added. A row added after the alarm row must advance
-        ' row_index before this line.
+        ' row_index was advanced after the alarm row, so this stores the number of rows added.
         Me.m_intTableTotalRows = row_index
     End Sub
 

@@ -698,11 +698,8 @@ Partial Public Class SystemParameters
         dg(intTableTotalRow, CNS_VALUE, GRID) = Me.Language.Item("PP_Yes_No" & Me.m_objSys_Alarm_Setting.AlarmMode)
         dg(intTableTotalRow, CNS_COL_NAME_LANG_KEY, GRID) = "Sys_Alarm_Setting_Struct.Advanced"
         dg(intTableTotalRow, CNS_CONTROL_TYPE, GRID) = intTableTotalRow
-        ' This combo call receives the row counter without advancing it, unlike every other block.
-        ' The counter therefore stays on this last row, and m_intTableTotalRows below gets that
-        ' row's index rather than a row count. A block appended after this one would write into
-        ' this same row unless the counter moves on first.
-        define_grid_cell_combo(intTableTotalRow, CNS_VALUE, "PP_Yes_No", combo_rows)
+        ' The counter moves past this last row, so m_intTableTotalRows below gets the row count.
+        define_grid_cell_combo(increase(intTableTotalRow), CNS_VALUE, "PP_Yes_No", combo_rows)
         ' end
 
         m_intTableTotalRows = intTableTotalRow

@@ -634,14 +634,12 @@ Partial Public Class SystemParameters
 		table(intRowindex, 1) = Language("PP_Yes_No" & m_objSys_Alarm_Setting.AlarmMode)
 		table(intRowindex, 2) = "Sys_Alarm_Setting_Struct.Advanced"
 		table(intRowindex, 3) = intRowindex
-		' Unlike the other drop-down rows, intRowindex is not advanced here. A row added after
-		' this one would have to advance it first, or it would write over the alarm row.
-		define_grid_cell_combo(intRowindex, 1, "PP_Yes_No", combo_rows, Nothing, Nothing)
+		define_grid_cell_combo(utilities.increase(intRowindex), 1, "PP_Yes_No", combo_rows, Nothing, Nothing)
 
 		' This clears only the local alias; dg_table and the rows written to it remain.
 		table = Nothing
-		' Because the call above leaves intRowindex unadvanced, this stores the alarm row's own
-		' index, one less than the number of rows added.
+		' The call above advances intRowindex past the alarm row, so this stores the number of
+		' rows added.
 		m_intTableTotalRows = intRowindex
 	End Sub
 

@@ -293,9 +293,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
             .Item(row_num, 1) = Language("PP_Yes_No" & m_objSys_Alarm_Setting.AlarmMode)
             .Item(row_num, 2) = "Sys_Alarm_Setting_Struct.Advanced"
             .Item(row_num, 3) = row_num
-            ' row_num is not advanced here, so it still points at the advanced-mode row when the
-            ' method returns.
-            define_grid_cell_combo(row_num, 1, "PP_Yes_No", combo_rows)
+            define_grid_cell_combo(increase(row_num), 1, "PP_Yes_No", combo_rows)
         End With
     End Sub
 
