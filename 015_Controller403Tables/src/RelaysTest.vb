@@ -344,7 +344,8 @@ Public Class RelaysTest
         Dim idx As Integer = 1
 
         For idx1 As Integer = 0 To _RelaysData.Length - 1
-            idx = 1
+            ' idx starts at this byte's first relay's layout slot: byte k holds relays 2k+1, 2k+2.
+            idx = idx1 * 2 + 1
             For Each part As String In New String() {"Low", "High"}
                 Dim relay_info As New Relay_Info
                 GetRelayInfo(_RelaysData(idx1), part, relay_info)
