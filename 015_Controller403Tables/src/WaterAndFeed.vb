@@ -44,7 +44,7 @@ Public Class WaterAndFeed
         m_intTableCommandID = 39
         _ShowColumnsHeader = True
         enable_send_to = True
-        m_intRecordSize = Len(m_structWaterFeed(0))
+        m_intRecordSize = Len(m_structWaterFeed(0)) + 1
     End Sub
 
 
