@@ -27,7 +27,7 @@ Public Class TestAnalogInput
         For i As Integer = 0 To m_intTableTotalColumns - 1
             dg_display.TheDataGrid.Columns(i).HeaderText = "(" & (i + 1).ToString() & ")"
             dg_display.ColumnAlignment(i) = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
-            dg_display.ColumnFormat(i) = "{0.0}"
+            dg_display.ColumnFormat(i) = "{0:0.0}"
         Next
         ' This condition must match SetRowsAndColsNum, which creates the fourth column. Without
         ' it, Columns(3) does not exist.
