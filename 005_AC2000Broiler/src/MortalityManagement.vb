@@ -99,12 +99,18 @@ Public Class MaleFemaleCurve
     ''' <remarks>MUST be overridden</remarks>
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         For i As Integer = 0 To m_intTableTotalRows - 1
-            ' Val reads the cell text with '.' as the decimal separator in any culture, and gives
-            ' 0 for text that does not start with a number: "1.250" becomes 1250.
-            _Curve(i) = CType(Val(dg_table(i, 1)) * 1000, Single)
-            m_objCurveMale(i) = CType(Val(dg_table(i, 2)) * 1000, Single)
+            ' Numeric text is read in the current culture, as the grid shows it; other text falls
+            ' back to Val, which gives 0 for text that does not start with a number: "1.250"
+            ' becomes 1250.
+            _Curve(i) = CType(ParseCell(dg_table(i, 1)) * 1000, Single)
+            m_objCurveMale(i) = CType(ParseCell(dg_table(i, 2)) * 1000, Single)
         Next
     End Sub
+
+    Private Shared Function ParseCell(ByVal cell As Object) As Double
+        If IsNumeric(cell) Then Return CDbl(cell)
+        Return Val(cell)
+    End Function
 
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
         Dim ret As Boolean
