@@ -511,8 +511,9 @@ Public Class Configuration
 
         Dim i As Integer
 
-        ' empty_house becomes 1 only when the cell text is exactly "Yes". Any other text stores 0.
-        If dg_table(0, 1, -1).ToString = "Yes" Then
+        ' empty_house becomes 1 only when the cell text is exactly the Ac2_Yes_No0 text. Any other
+        ' text stores 0.
+        If dg_table(0, 1, -1).ToString = CType(Language("Ac2_Yes_No0"), String) Then
             m_structConfig.empty_house = CType("1", Byte)
         Else
             m_structConfig.empty_house = CType("0", Byte)
@@ -545,7 +546,7 @@ Public Class Configuration
 
         Dim i As Integer
 
-        If dg_table(0, 1, -1).ToString = "Yes" Then
+        If dg_table(0, 1, -1).ToString = CType(Language("Ac2_Yes_No0"), String) Then
             m_structConfig.empty_house = CType("1", Byte)
         Else
             m_structConfig.empty_house = CType("0", Byte)
