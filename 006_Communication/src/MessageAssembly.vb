@@ -317,15 +317,16 @@ Public Class MessageAssembly
 
     ''' <summary>
     ''' Milliseconds since local midnight: 01:02:03.456 gives 456 + 3000 + 120000 + 3600000 =
-    ''' 3723456. DateTime.Now is read four times, so the parts can come from different instants, and
-    ''' the value restarts at 0 at midnight.
+    ''' 3723456. DateTime.Now is read once, so all parts come from the same instant, and the value
+    ''' restarts at 0 at midnight.
     ''' </summary>
     Private Function CurrentTimeInMiliSecond() As Long
         Dim CurrTime As Long
-        CurrTime = System.DateTime.Now.Millisecond
-        CurrTime += ((System.DateTime.Now.Second) * 1000)
-        CurrTime += ((System.DateTime.Now.Minute) * 60000)
-        CurrTime += ((System.DateTime.Now.Hour) * 60 * 60000)
+        Dim _Now As DateTime = System.DateTime.Now
+        CurrTime = _Now.Millisecond
+        CurrTime += ((_Now.Second) * 1000)
+        CurrTime += ((_Now.Minute) * 60000)
+        CurrTime += ((_Now.Hour) * 60 * 60000)
         Return CurrTime
     End Function
 
