@@ -244,7 +244,8 @@ L0:
 
         ' This is milliseconds since midnight, e.g. 01:02:03.004 gives 3,723,004. The maximum of
         ' 86,399,999 fits in a Long.
-        ms = Now.Millisecond + Now.Second * 1000 + Now.Minute * 60000 + Now.Hour * 60 * 60000
+        Dim _Now As DateTime = Now
+        ms = _Now.Millisecond + _Now.Second * 1000 + _Now.Minute * 60000 + _Now.Hour * 60 * 60000
         Return ms
     End Function
 
