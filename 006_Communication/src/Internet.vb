@@ -156,6 +156,10 @@ Public Class Internet
                 Return False
             End If
 
+            If m_objFifo.Count < NumberOfBytesToRead Then
+                Return False
+            End If
+
             For intC = 0 To NumberOfBytesToRead - 1
                 Data(intC) = CByte(m_objFifo.Dequeue())
             Next
