@@ -284,7 +284,8 @@ Public Class Modem : Inherits BaseTransport
             EmptyPortBuffers()
             m_objSerialComm.Write(Data, 0, Data.Length)
             Return True
-        Catch
+        Catch ex As Exception
+            Log("[SendData],[" & ex.ToString & "]", True, False)
             Return False
         End Try
     End Function
