@@ -259,6 +259,7 @@ Public Class ReciveOnce : Inherits cPlatinumTable
         ElementConverterA(conv_buf, m_structReceiveOnce.reminder, data_direction, startIndex)
 
         'Emergency Card Slot Location
+        m_intArrayEmergencyCardSlotLocation.Clear()
         If m_structReceiveOnce.pci.IBus.Emergency_1 > 0 Then
             m_intArrayEmergencyCardSlotLocation.Add(m_structReceiveOnce.pci.IBus.Emergency_1)
         End If
