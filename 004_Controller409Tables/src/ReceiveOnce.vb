@@ -108,6 +108,7 @@ Public Class ReceiveOnce
         'Special Elements Assignment
         'Case 4.01 -Support for emergency cards slot
 
+        m_intArrayEmergencyCardSlotLocation.Clear()
         If pciConfig.IBus.Emergency_1 > 0 Then
             ' A value of 0 adds no emergency slot.
             m_intArrayEmergencyCardSlotLocation.Add(pciConfig.IBus.Emergency_1)
