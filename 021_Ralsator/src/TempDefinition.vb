@@ -148,17 +148,21 @@ Public Class TempDefinition
         m_intTableTotalColumns = NOF_SENSORS + 1
         m_intTableTotalRows = 0
         If Table_Version = 6 Or Table_Version = 70 Then
-            ' Record 0 is never shown. Grid row i maps to record i + 1, and the grid fill stops at
-            ' the first empty device.
+            ' Record 0 is never shown. Grid row i maps to record i + 1, and the count, like the
+            ' grid fill, stops at the first empty device.
             For i As Integer = 1 To ARRAY_SIZE - 1
                 If temp_definition(i).Temp_Definition(0) > 0 Then
                     m_intTableTotalRows += 1
+                Else
+                    Exit For
                 End If
             Next
         ElseIf Table_Version = 7 Then
             For i As Integer = 1 To ARRAY_SIZE - 1
                 If temp_definition_ver7(i).device > 0 Then
                     m_intTableTotalRows += 1
+                Else
+                    Exit For
                 End If
             Next
         End If
