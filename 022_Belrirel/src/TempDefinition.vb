@@ -88,12 +88,14 @@ Public Class TempDefinition
             ' Column 0 names the output; columns 1 to 13 are sensor check boxes.
             m_intTableTotalColumns = 14
             m_intTableTotalRows = 0
-            ' Record 0 is never shown or edited; row r maps to record r + 1. The count
-            ' includes every positive id, but the grid stops at the first non-positive one, so
-            ' used records must be contiguous from record 1.
+            ' Record 0 is never shown or edited; row r maps to record r + 1. The count, like
+            ' the grid, stops at the first non-positive id, so only the records contiguous from
+            ' record 1 are shown and rewritten.
             For i As Integer = 1 To ARRAY_SIZE - 1
                 If temp_definition(i).Temp_Definition(0) > 0 Then
                     m_intTableTotalRows += 1
+                Else
+                    Exit For
                 End If
             Next
         End If
