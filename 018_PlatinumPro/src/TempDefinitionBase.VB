@@ -25,6 +25,7 @@ Public Class TempDefinitionBase
         Dim intRecordIndex As UInteger
         Dim intSensorPointer As UInteger
         Dim bytTempSensorNumber As Byte
+        m_listStructTempDefinition.Clear()
         For intRecordIndex = 1 To m_intTableTotalRows
             m_structTempDefinition = New structTempDefinition
             Try
