@@ -265,9 +265,7 @@ Public Class RelayLayout_PCI
         P_Relay_Layout(0).Func = 10
 
         For row As Integer = 0 To m_intTableTotalRows - 1
-            ' CByte throws when the cell value is not a number from 0 to 255, and nothing here
-            ' catches it.
-            P_Relay_Layout(row + 1).Func = CByte(dg_display.Item(row, 1))
+            ' Column 1 shows the function's name, so Func keeps its loaded code.
             If m_enumVentMode = VentMode.NEW_VENT Then
                 If dg_table(row, 2) = "True" Then
                     tmp_mode(0) = 1
