@@ -560,7 +560,7 @@ Public Class DigitalSensors
         Get
             ' Valid numbers are 1 to 8; others show a message and read as 0.
             If index >= 1 And index <= ARRAY_SIZE - 1 Then
-                Return digital_sensors(index - 1)
+                Return digital_sensors(index)
             Else
                 MessageBox.Show("No sensor " & CStr(index))
                 Return 0
