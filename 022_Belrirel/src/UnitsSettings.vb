@@ -267,7 +267,7 @@ Public Class DigitalSensors
         Get
             ' An index outside 1 to 8 shows a message and returns 0 instead of throwing.
             If ((index >= 1) And index <= ARRAY_SIZE - 1) Then
-                Return digital_sensors(index - 1)
+                Return digital_sensors(index)
             Else
                 MessageBox.Show("No sensor " & index)
                 Return (0)
