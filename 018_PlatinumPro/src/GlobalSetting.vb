@@ -85,8 +85,7 @@ Public Class GlobalSetting
 		' so reordering, adding or removing a call shifts every later field.
 		Dim index As Integer = 1
 
-		' An exception stops the sequence silently, leaving earlier fields converted and later
-		' ones unchanged.
+		' An exception stops the sequence and goes on to the caller.
 		Try
 			Utilities.ElementConverterA(conv_buf, m_structGlobalSetting.SexedOrMixed, m_enumDataDirection, index)
 			Utilities.ElementConverterA(conv_buf, m_structGlobalSetting.UniformityRange, m_enumDataDirection, index)
@@ -104,6 +103,7 @@ Public Class GlobalSetting
 			Utilities.ElementConverterA(conv_buf, m_structGlobalSetting.EndTime, m_enumDataDirection, index)
 
 		Catch ex As Exception
+			Throw
 		End Try
 	End Sub
 
