@@ -102,9 +102,9 @@ Partial Friend Class clsSite
 
 			ControllersVersions.Clear()
 			For Each controller_attr In HousesControllersAttribute
-				' The parts are joined with no separator: major 1, minor 12, revision 3 gives
-				' "1123", the same text as 11, 2, 3.
-				Dim ver = controller_attr.ControllerVersionMajor.ToString & controller_attr.ControllerVersionMinor.ToString & controller_attr.ControllerVersionRevision.ToString
+				' The parts are joined with dots: major 1, minor 12, revision 3 gives "1.12.3".
+				' ControllerVersionExistInImage must build the same form.
+				Dim ver = controller_attr.ControllerVersionMajor.ToString & "." & controller_attr.ControllerVersionMinor.ToString & "." & controller_attr.ControllerVersionRevision.ToString
 				ControllersVersions.Add(ver)
 			Next
 

@@ -481,9 +481,9 @@ Partial Class clsSite
         End Function
 
         Public Function ControllerVersionExistInImage(ByVal ControllerVersion As Integer()) As Boolean
-            ' The three parts are joined with no separator, so {1,23,4} and {12,3,4} both give
-            ' "1234". The array needs at least three elements.
-            Dim strVersionNum = ControllerVersion(0).ToString & ControllerVersion(1).ToString & ControllerVersion(2).ToString
+            ' The three parts are joined with dots, so {1,23,4} gives "1.23.4". The array needs at
+            ' least three elements.
+            Dim strVersionNum = ControllerVersion(0).ToString & "." & ControllerVersion(1).ToString & "." & ControllerVersion(2).ToString
             Return Me.ControllersVersions.Contains(strVersionNum)
         End Function
     End Structure
