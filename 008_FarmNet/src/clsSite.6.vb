@@ -579,9 +579,9 @@ Partial Class clsSite
         m_enumListAvailableLangauges.Clear()
         Dim blnFirstController As Boolean = True
         While (nodeTmp IsNot Nothing)
-            ' The version key joins major, minor and revision with no separator; for example, 2,
-            ' 13 and 5 give "2135".
-            If (Not Me(nodeTmp.Value.ControlType) Or Not Me.ControllerVersionExistInSite(New String() {nodeTmp.Value.CtrlVerMajor.ToString() + nodeTmp.Value.CtrlVerMinor.ToString() + nodeTmp.Value.CtrlVerRevision.ToString()})) Then 'condition for adding if write if only one controller is in the site or the Shortened controller with below reversion coes not existing in the list
+            ' The version key joins major, minor and revision with dots; for example, 2, 13 and 5
+            ' give "2.13.5".
+            If (Not Me(nodeTmp.Value.ControlType) Or Not Me.ControllerVersionExistInSite(New String() {nodeTmp.Value.CtrlVerMajor.ToString() + "." + nodeTmp.Value.CtrlVerMinor.ToString() + "." + nodeTmp.Value.CtrlVerRevision.ToString()})) Then 'condition for adding if write if only one controller is in the site or the Shortened controller with below reversion coes not existing in the list
 
                 ' Platinum controllers pass their own ControllerInfo, while AC family controllers
                 ' are loaded as Alpha with their own version numbers.
@@ -610,7 +610,7 @@ Partial Class clsSite
                     m_enumListSiteControllersTypes.Add(nodeTmp.Value.ControlType)
                 End If
 
-                m_strListSiteControllersVersion.Add(nodeTmp.Value.CtrlVerMajor.ToString() + nodeTmp.Value.CtrlVerMinor.ToString() + nodeTmp.Value.CtrlVerRevision.ToString())
+                m_strListSiteControllersVersion.Add(nodeTmp.Value.CtrlVerMajor.ToString() + "." + nodeTmp.Value.CtrlVerMinor.ToString() + "." + nodeTmp.Value.CtrlVerRevision.ToString())
             End If
 
             ' Languages are gathered for every controller, including ones skipped by the condition
