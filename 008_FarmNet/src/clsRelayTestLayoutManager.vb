@@ -128,9 +128,9 @@ Public Class clsRelayTestLayoutManager
 
                 ' The folder and file name are joined by plain concatenation, so ConfigFolder must
                 ' end with a directory separator.
-                Dim writer As New StreamWriter(m_objConfigFolder.FullName & m_strConfigFileName)
-                x.Serialize(writer, Me)
-                writer.Close()
+                Using writer As New StreamWriter(m_objConfigFolder.FullName & m_strConfigFileName)
+                    x.Serialize(writer, Me)
+                End Using
             Catch ex As Exception
                 WriteErrorToFile("clsXML", "RelayDisplaySetting - Save", 0, 0, ex.ToString)
             End Try
