@@ -872,6 +872,8 @@ Public Class cControl_403
                 Next
 
                 'Create Analog Output Currnet Array For Next Use
+                ' Cleared first so a repeated read does not add a second set of eight outputs.
+                m_arrayObjAnalogOutput.Clear()
                 For i = 0 To 7
                     ' The table holds 8 analog outputs, indices 0 to 7, and each is appended to
                     ' m_arrayObjAnalogOutput.
