@@ -255,6 +255,8 @@ Public Class cControl_408
                 Next
 
                 'Populate Analog Outputs Layout
+                ' Cleared first so a repeated read does not add a second set of eight outputs.
+                m_arrayObjAnalogOutput.Clear()
                 For i = 0 To 7
                     ' Eight analog outputs, indices 0 to 7, are added and then handed to the
                     ' configurator as an array.
