@@ -850,9 +850,9 @@ Public Class cControl_403
                 m_objTablesConfigurator.CurveSelector = table_obj.CurveSelector
                 m_objTablesConfigurator.ScaleMode = table_obj.ScaleMode
                 m_objTablesConfigurator.LevelControl = table_obj.LevelControl
-                ' LevelControl must be copied before this check. This is the only place here where
-                ' hot key 7 is added without first checking whether the key already exists.
-                If m_objTablesConfigurator.LevelControl = Controller_403_Tables.modConsts.LevelControl.by_weight Then m_listStrHotHeysCaptionKeys.Add(7, "HK_AirStatus")
+                ' LevelControl must be copied before this check. The ContainsKey check keeps a
+                ' repeated load from adding hot key 7 twice.
+                If m_objTablesConfigurator.LevelControl = Controller_403_Tables.modConsts.LevelControl.by_weight AndAlso Not m_listStrHotHeysCaptionKeys.ContainsKey(7) Then m_listStrHotHeysCaptionKeys.Add(7, "HK_AirStatus")
 
                 Try
                     _PCI = New Controller_403_Tables.PCI_Info(table_obj.PCI)
