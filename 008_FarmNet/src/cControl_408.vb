@@ -218,10 +218,10 @@ Public Class cControl_408
                 ' CreateRequestedHotKey.
                 If Me.IsBreeder = True Then
                     m_objTablesConfigurator.ProductionType = PP_ProductionType.PP_Breeder_Production2
-                    m_listStrHotHeysCaptionKeys.Add(10, "PP_EggRoom")
+                    If Not m_listStrHotHeysCaptionKeys.ContainsKey(10) Then m_listStrHotHeysCaptionKeys.Add(10, "PP_EggRoom")
                 End If
 
-                If m_objTablesConfigurator.LevelControl = Controller_403_Tables.modConsts.LevelControl.By_Weight Then
+                If m_objTablesConfigurator.LevelControl = Controller_403_Tables.modConsts.LevelControl.By_Weight AndAlso Not m_listStrHotHeysCaptionKeys.ContainsKey(7) Then
                     m_listStrHotHeysCaptionKeys.Add(7, "HK_AirStatus")
                 End If
 
