@@ -386,10 +386,11 @@ Public Class cControl_406
                 _TableRelatedObjectList.Add(New Controller_406_Tables.MainScreen)
 
             Case "Relay Current Setting"
-                ' On success the key is not cleared, so the base also receives "Relay Current
-                ' Setting".
+                ' On success the key is cleared, so the base does not replace this table with
+                ' its own.
                 If RelayCurrentCardExist() Then
                     TableObj = New Controller_406_Tables.RelayCurrent
+                    RequestedTableKey = ""
                 Else
                     MessageBox.Show(m_objLanguageControl("PP_MessageCurrentCardExist"), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Returns before the base call when the current card is missing.
