@@ -181,7 +181,7 @@ Public Class cControl_PlatinumPigs
         Catch ex As Exception
             ' Errors are logged and not rethrown; if the failure happens before the base call, the
             ' base call is skipped.
-            Utilities.WriteErrorToFile("PlatinumPigs", "CreateRequestedHotKey", Me.m_intControllerNumber, ex.ToString)
+            Utilities.WriteErrorToFile("PlatinumPigs", "CreateRequestedHotKey", Me.m_intControllerNumber, , ex.ToString)
         End Try
 
     End Sub
