@@ -726,8 +726,8 @@ Public Class cControl_403
         ' The Set button is disabled for every history table opened here.
         g_frmMainForm.btnSet.Enabled = False
         CType(_TableObj, SolnoLio.cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
-        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         CType(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
+        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
         PrepareToShowTable()
     End Sub
