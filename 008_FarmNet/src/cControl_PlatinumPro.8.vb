@@ -61,8 +61,8 @@ Partial Public Class cControl_PlatinumPro
 
         g_frmMainForm.btnSet.Enabled = False
         CType(_TableObj, cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
-        CType(_TableObj, cHistoryTable).StartReadProcess()
         CType(_TableObj, cHistoryTable).LogReadHistory = m_boolLogReadHistory
+        CType(_TableObj, cHistoryTable).StartReadProcess()
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
         PrepareToShowTable()
     End Sub
