@@ -240,8 +240,8 @@ Public Class cControl_RFS6
         ' The cast to cHistoryTable needs a table from the cases above; an unknown key leaves the
         ' caller's object.
         CType(_TableObj, SolnoLio.cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
-        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
         CType(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
+        CType(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
 
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
         PrepareToShowTable()
