@@ -591,8 +591,8 @@ Public Class cControl_AC2000Broiler
 
         ' History reading is positioned at the current growth day held by the configurator.
         CType(_TableObj, cHistoryTable).CurrentControllerTableIndex = m_objTablesConfigurator.GrowthDay
-        CType(_TableObj, cHistoryTable).StartReadProcess()
         CType(_TableObj, cHistoryTable).LogReadHistory = m_boolLogReadHistory
+        CType(_TableObj, cHistoryTable).StartReadProcess()
         CType(_TableObj, cHistoryTable).IsBreeder = IIf(m_enumACType = AC2000Type.BREEDER, True, False)     'enables timer value to be shown 
         Me.InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
 
