@@ -1395,11 +1395,11 @@ Public Class cControl2_82
 
         End Select
         InitializeRequestedTableObject(_TableObj, m_strRequestedTableMultiLanguageName)
-        ' The controller table index is set before the read starts, and LogReadHistory after it.
+        ' The controller table index and LogReadHistory are set before the read starts.
         DirectCast(_TableObj, SolnoLio.cHistoryTable).CurrentControllerTableIndex = m_intRequestedControlleHistoryTableCurrentIndex
+        DirectCast(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
         DirectCast(_TableObj, SolnoLio.cHistoryTable).StartReadProcess()
 
-        DirectCast(_TableObj, SolnoLio.cHistoryTable).LogReadHistory = m_boolLogReadHistory
         PrepareToShowTable()
 
     End Sub
