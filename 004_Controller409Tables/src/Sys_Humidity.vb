@@ -249,12 +249,7 @@ Public Class Sys_Humidity
 
             ' Fan holds 0, 1 or a relay code, never a combo position. A relay code missing from
             ' m_strComboList, such as a fan not in the current layout, makes the lookup throw.
-            Select Case m_structHumidty_New.Fan
-                Case 0 To 1
-                    m_strSelectedDevice = m_strComboList(m_structHumidty_New.Fan)
-                Case Else
-                    m_strSelectedDevice = m_strComboList(m_structHumidty_New.Fan)
-            End Select
+            m_strSelectedDevice = m_strComboList(m_structHumidty_New.Fan)
         End If
 
     End Sub
