@@ -153,8 +153,8 @@ Public Class MinMaxLevel
     ''' <param name="dg_table">Table data structure</param>
     ''' <param name="dg_display">Grid display data structure</param>
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        ' AbortTransmit is not passed on, so it keeps the caller's value.
-        m_objActiveMinMaxLevelObject.UpdateStruct(dg_table, dg_display)
+        ' AbortTransmit is passed on, so the active table can ask for the transmit to be aborted.
+        m_objActiveMinMaxLevelObject.UpdateStruct(dg_table, dg_display, AbortTransmit)
 
 
     End Sub
