@@ -264,6 +264,7 @@ Public Class MinMaxLevelDay
                                         End If
                                     End If
                                 End If
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
 
                             End If
 
@@ -282,6 +283,7 @@ Public Class MinMaxLevelDay
                             If Val(valueToCheck) > Val(dg_table(row_num, 2)) Then
                                 dg_table(row_num, 2) = dg_table(row_num, col_num)
                                 help_array(row_num, 2) = dg_table(row_num, col_num)
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                             Else
                                 help_array(row_num, col_num) = dg_table(row_num, col_num)
                             End If
@@ -356,6 +358,7 @@ Public Class MinMaxLevelDay
                                         End If
                                     End If
                                 End If
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                             End If
 
                         Else
