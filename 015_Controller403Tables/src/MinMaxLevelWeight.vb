@@ -138,6 +138,7 @@ Public Class MinMaxLevelWeight
 
 
                         If CheckMinMaxValue(value, from_value, to_value) Then
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
 
                             If Val(dg_table(row_num, col_num)) = 0 Then
                                 For i = 1 To m_intTableTotalColumns - 1
@@ -173,6 +174,7 @@ Public Class MinMaxLevelWeight
 
                                 dg_table(row_num, 4) = dg_table(row_num, col_num)
                                 help_array(row_num, 4) = dg_table(row_num, col_num)
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
 
 
                             Else
