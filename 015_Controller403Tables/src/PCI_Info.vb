@@ -123,6 +123,7 @@ Public Class PCI_Info
 
         ' The derived lists are rebuilt from the freshly copied fields.
         UpdateCardsStatus()
+        UpdateCardsSlotPostion()
         ParseRelayCardsInfoFromBuffer()
         UpdateSwitchCardType()
     End Sub
