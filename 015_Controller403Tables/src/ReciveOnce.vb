@@ -255,6 +255,7 @@ Public Class ReciveOnce : Inherits cPlatinumTable
 
         If Table_Version = 13 Then ElementConverterA(conv_buf, m_structReceiveOnce.LevelControl, data_direction, startIndex)
         ElementConverterA(conv_buf, m_structReceiveOnce.thermostat_temp, data_direction, startIndex)
+        If Table_Version = 9 Then m_structReceiveOnce.temp = m_structReceiveOnce.thermostat_temp
         ElementConverterA(conv_buf, m_structReceiveOnce.zero_pressure, data_direction, startIndex)
         ElementConverterA(conv_buf, m_structReceiveOnce.reminder, data_direction, startIndex)
 
