@@ -365,13 +365,13 @@ Public Class Sys_VentAndCurtainLevels
         m_structSysCurtain.MaxTempForAttic = Me.TempToTransmit(CSng(Utilities.GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.MaxTempForAttic")))
     End Sub
     ''' <summary>
-    ''' The list is NONE followed by TUN_FAN1 through RADIANT16IGNITION in enum order; entries are
+    ''' The list is NONE followed by TUN_FAN1 through EXH_FAN10 in enum order; entries are
     ''' appended, so this order is the order the user sees.
     ''' </summary>
     Protected Overridable Sub SetAtticStopFanDeviceCombo(ByVal AtticStopFanRow As Integer, ByRef dg_display As datagridDisplay)
 
         dg_display.ComboCellList(AtticStopFanRow, 1) = MyBase.GetRelayLanguageString(Relays.NONE)
-        For Entry As Relays = Relays.TUN_FAN1 To Relays.RADIANT16IGNITION
+        For Entry As Relays = Relays.TUN_FAN1 To Relays.EXH_FAN10
             dg_display.ComboCellList(AtticStopFanRow, 1) = MyBase.GetRelayLanguageString(Entry)
         Next
 
