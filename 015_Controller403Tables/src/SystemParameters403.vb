@@ -112,7 +112,8 @@ Partial Public Class SystemParameters
         m_boolUpdateSilo = False
         ' Every table copies its form values into its structure. FeedQuantityUpdate is copied but
         ' not transmitted. A table that throws is skipped, the rest are still sent, and the result
-        ' is True either way.
+        ' is False if any table threw.
+        Dim allSent As Boolean = True
         For Each tbl As SolnoLio.cTable In _RelatedObjects
             Try
                 tbl.CopyData(DalnoMex.DataDirection.FormToStruct)
@@ -120,10 +121,10 @@ Partial Public Class SystemParameters
                     tbl.TransmitData(Primery, offset)
                 End If
             Catch ex As Exception
-
+                allSent = False
             End Try
         Next
-        Return True
+        Return allSent
     End Function
 
     Public Overrides Sub UpdateVariables(ByRef VariablesList As List(Of Object))

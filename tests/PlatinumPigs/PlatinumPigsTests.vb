@@ -301,7 +301,7 @@ Public Class PlatinumPigsTests
             New Controller_405_Tables.Sys_STDFoggers, New Controller_405_Tables.Sys_STDVar_Speed,
             heater_table}
         For Each related_table As cTable In related
-            If related_table IsNot heater_table Then related_table.InitializeTable(prefs)
+            If related_table IsNot heater_table Then related_table.InitializeTable(prefs) : related_table.ConvertSettingHexStringToByteBuffer(New String("0"c, 512))
         Next
         table.InitializeTable(prefs, New List(Of Object)(related))
         table.SetRowsAndColsNum()
