@@ -70,6 +70,9 @@ Public Class VentAndCurtainLevels
         Dim relays_bit As Byte = 0
 
         Try
+            Me.m_structVentAndCurtain.Clear()
+            Me.m_strListColumnHeader.Clear()
+
             For i = 0 To 7
 
                 Dim d As New VentAndCurtain
@@ -83,8 +86,9 @@ Public Class VentAndCurtainLevels
 
                 If d.VentType <> Relays.NONE Then
 
-                    ' Read only to step past the relays byte of the slot. The value is not kept.
+                    ' Read the relays byte of the slot. The value is kept with the device.
                     ut.ElementConverterA(conv_buf, relays_bit, data_direction, start_pos)
+                    d.VentRelays = relays_bit
 
                     'Add Column header
                     m_strListColumnHeader.Add(Me.GetGridColumnHeaderString(d.VentType))
@@ -119,6 +123,8 @@ Public Class VentAndCurtainLevels
         Dim cur As New VentAndCurtain
 
         Try
+            If Me.m_structVentAndCurtain.Count = 0 Then Exit Sub
+
             For i = 0 To 7
 
                 If i < Me.m_structVentAndCurtain.Count Then cur = Me.m_structVentAndCurtain.Item(i)
@@ -131,6 +137,7 @@ Public Class VentAndCurtainLevels
 
                 If cur.VentType <> Relays.NONE Then
 
+                    relays_bit = cur.VentRelays
                     ut.ElementConverterA(conv_buf, relays_bit, data_direction, start_pos)
 
                     For j = 0 To 29
@@ -398,6 +405,7 @@ Public Class VentAndCurtainLevels
     Public Structure VentAndCurtain
         Dim VentTypePositionInBuffer As Integer
         Dim VentType As Byte
+        Dim VentRelays As Byte
         Dim VentPosition() As Byte
 
         Public Sub New(ByVal arraySize As Short)

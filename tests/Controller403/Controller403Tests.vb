@@ -41,6 +41,7 @@ Public Class Controller403Tests
                     <Table Command="49" Size="12"/>
                     <Table Command="121" Size="300"/>
                     <Table Command="50" Size=<%= RELAY_LAYOUT_SIZE %>/>
+                    <Table Command="55" Size="256"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -271,6 +272,27 @@ Public Class Controller403Tests
         table.TableDB = stored
         Assert.Equal("0.000", table.TableDB.Rows(1)("Scale1Female1_DailyGain"))
         Assert.Equal("0.065", table.TableDB.Rows(1)("Scale2Male1_DailyGain"))
+    End Sub
+
+    ''' <summary>
+    ''' Vent And Curtain Levels sends each used slot back with the relays byte it was read with.
+    ''' </summary>
+    <Fact>
+    Public Sub VentAndCurtainLevelsSendsTheRelaysByteItRead()
+        Dim bytes(255) As Byte
+        bytes(0) = CByte(Controller_403_Tables.modConsts.Relays.TUN_FAN1)
+        bytes(1) = 3
+        bytes(2) = 40
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(55).Bytes = bytes
+        Dim table As New Controller_403_Tables.VentAndCurtainLevels()
+        table.InitializeTable(Preferences(55, 256, 4), New List(Of Object) From {New Controller_403_Tables.Sys_VentilationLevels})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(55).Bytes
+        Assert.Equal(New Byte() {bytes(0), 3, 40}, sent.Take(3).ToArray())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
