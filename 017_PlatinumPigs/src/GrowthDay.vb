@@ -78,8 +78,8 @@ Public Class GrowthDay
         End If
     End Sub
     ''' <summary>
-    ''' The growth day goes into element 1 of conv_buf. On send, the value reported through
-    ''' UpdateVariables is kept equal to the day just converted.
+    ''' The growth day goes into element 1 of conv_buf. On receive, the value reported through
+    ''' UpdateVariables is set to the day just converted.
     ''' </summary>
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         Try
@@ -88,7 +88,7 @@ Public Class GrowthDay
                 ReDim conv_buf(2)
             End If
             Utilities.ElementConverter(conv_buf, m_intGrowthDay, data_direction, 1)
-            If data_direction = DataDirection.SendDataFromPcToSPU3000 Then
+            If data_direction <> DataDirection.SendDataFromPcToSPU3000 Then
                 m_intControllerGrowthDay = m_intGrowthDay
             End If
         Catch ex As Exception
