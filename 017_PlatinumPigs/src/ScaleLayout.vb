@@ -55,6 +55,7 @@ Public Class ScaleLayout
         Dim i As Integer
         Dim tmp_par As Byte
         Try
+            m_boolSiloSelected = False
             For i = 0 To m_arrScaleLayout.Length - 1
                 If data_direction = DataDirection.SendDataFromPcToSPU3000 Then
                     ' Loaded only on send. On receive, the converter fills tmp_par.
@@ -63,8 +64,8 @@ Public Class ScaleLayout
                 ' Each channel is one byte, at element i+1 of conv_buf.
                 Utilities.ElementConverter(conv_buf, tmp_par, data_direction, i + 1)
                 m_arrScaleLayout(i) = tmp_par
-                ' Values above 2 are bins (3 to 6). The flag is cleared only in the constructor,
-                ' so it stays True once any bin is seen.
+                ' Values above 2 are bins (3 to 6). The flag is cleared before the loop,
+                ' so it is True only when some channel currently has a bin.
                 If m_arrScaleLayout(i) > 2 Then
                     m_boolSiloSelected = True
                 End If
