@@ -120,8 +120,9 @@ Partial Public Class SystemParameters
             End With
         Catch ex As Exception
             ' The exception is written to the error file with the controller and table command IDs
-            ' and is not rethrown, so the caller gets no sign that part of the update was skipped.
+            ' and is then rethrown, so the caller knows that part of the update was skipped.
             WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
     End Sub
 

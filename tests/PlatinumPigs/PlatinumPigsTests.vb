@@ -303,6 +303,8 @@ Public Class PlatinumPigsTests
         For Each related_table As cTable In related
             If related_table IsNot heater_table Then related_table.InitializeTable(prefs) : related_table.ConvertSettingHexStringToByteBuffer(New String("0"c, 512))
         Next
+        table.NumberOfSilos = 4
+        table.FeedInventory = New List(Of Single)(New Single(3) {})
         table.InitializeTable(prefs, New List(Of Object)(related))
         table.SetRowsAndColsNum()
         Dim dg_table As New datagridTable()
