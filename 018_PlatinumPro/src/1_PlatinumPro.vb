@@ -413,6 +413,8 @@ Public Class WaterCalibration
 
         Utilities.ElementConverterA(conv_buf, m_intWaterCalib_Cool, data_direction, array_dimms)
 
+        m_listWaterCalib.Clear()
+
         For i As Integer = 0 To m_intMaxWaterMeterInGroup - 1
             Utilities.ElementConverterA(conv_buf, counter, data_direction, array_dimms)
             m_listWaterCalib.Add(counter)
