@@ -3,7 +3,7 @@ Imports DalnoMex
 Public Class AlarmSettingNew
     Inherits cPlatinumProTable
     ''' <summary>
-    ''' Holds only the records flagged for display, in controller order.
+    ''' Holds every record in controller order; only those flagged for display are shown.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
     Private m_objSysAlarmSetting As Sys_Alarm_Setting
@@ -70,11 +70,9 @@ Public Class AlarmSettingNew
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromByteToElement, a)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromByteToElement, a)
 
-                ' Only records with IsDisplay = 1 are kept; the others are dropped here and are
-                ' never written back by CopyDataForTransmit.
-                If (m_objAlarmSettingParameters.IsDisplay = 1) Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept so CopyDataForTransmit writes all of them back; only records
+                ' with IsDisplay = 1 are shown in the grid.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
 
         Catch ex As Exception
@@ -556,7 +554,7 @@ Public Class AlarmSettingNew
             With dg_table
                 For i As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(i)
-                    If (m_listStructAlarmSetting(i).IsDisplay = 1) Then
+                    If (m_listStructAlarmSetting(i).IsDisplay = 1) AndAlso Not IsSkippedInPigLayout(m_listStructAlarmSetting(i).Type) Then
                         Select Case m_objAlarmSettingParameters.Title
                             Case 0
 
@@ -602,6 +600,16 @@ Public Class AlarmSettingNew
 
 
     End Sub
+    ''' <summary>
+    ''' True for types whose row the pig layout does not set, so they have no grid row to read.
+    ''' </summary>
+    Private Function IsSkippedInPigLayout(ByVal type As EnumAlarmSetting) As Boolean
+        Select Case m_enumPlatinumType
+            Case ControllerType.PP_PigsWeaner, ControllerType.PP_PigsLarge
+                Return type >= EnumAlarmSetting.Pig_Scale_Usage_Setting_Header AndAlso type <= EnumAlarmSetting.Alarm_Feeding_System_59_Time_2
+        End Select
+        Return False
+    End Function
     ''' <summary>
     ''' Field order Type, Num, Value, Title, IsDisplay matches the converter order. row holds the
     ''' grid row and is not part of the controller record.

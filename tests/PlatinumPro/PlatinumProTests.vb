@@ -33,6 +33,7 @@ Public Class PlatinumProTests
                     <Table Command="28" Size="44"/>
                     <Table Command="312" Size="9"/>
                     <Table Command="58" Size="14"/>
+                    <Table Command="59" Size="48"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -261,6 +262,46 @@ Public Class PlatinumProTests
         Assert.Equal(30, table.Delay)
         Assert.Equal(120, table.MinOffTime)
         Assert.Equal(CByte(1), table.BelowHeat)
+    End Sub
+
+    ''' <summary>
+    ''' Alarm Setting (memory versions 4 to 15), three 16-byte records (type, number, value, title,
+    ''' shown) of which the controller hides the second: it goes back in its own place, the shown
+    ''' ones in theirs with the edit.
+    ''' </summary>
+    <Fact>
+    Public Sub AlarmSettingSendsTheHiddenRecordBackInItsPlace()
+        Dim bytes As New List(Of Byte)
+        For Each record As Single() In {New Single() {1, 5, 1}, New Single() {2, 7, 0}, New Single() {3, 9, 1}}
+            bytes.AddRange(BitConverter.GetBytes(CInt(record(0))))
+            bytes.AddRange(BitConverter.GetBytes(0))
+            bytes.AddRange(BitConverter.GetBytes(record(1)))
+            bytes.AddRange(BitConverter.GetBytes(0S))
+            bytes.AddRange(BitConverter.GetBytes(CShort(record(2))))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes = bytes.ToArray()
+        Dim table As New PlatinumPro.AlarmSettingNew
+
+        table.InitializeTable(Preferences(59, 48, 1))
+        table.TableSize = 48
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal(2, dg_table.GetDataTable.Rows.Count)
+        dg_table(1, 1) = "4"
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes
+        Assert.Equal(5.0F, BitConverter.ToSingle(sent, 8))
+        Assert.Equal(7.0F, BitConverter.ToSingle(sent, 24))
+        Assert.Equal(CShort(0), BitConverter.ToInt16(sent, 30))
+        Assert.Equal(4.0F, BitConverter.ToSingle(sent, 40))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
