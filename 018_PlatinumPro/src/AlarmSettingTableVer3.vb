@@ -363,6 +363,13 @@ Public Class AlarmSettingTableVer3
                                     dg_table(param_row_index, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                     dg_table(param_row_index, 3, -1) = param_row_index
                                     define_grid_cell_combo(param_row_index, 2, "AlarmSetting_FeederOffDuringOvertime_Combo", combo_rows, Nothing, Nothing)
+                                Case EnumAlarmSettingTableVer3.Feed_Run_Time_Limit
+                                    .AddRow()
+                                    dg_table(param_row_index, 0, -1) = Language.Item("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
+                                    dg_table(param_row_index, 1, -1) = Language.Item("PP_PerMinOrHour" & m_objAlarmSettingParameters.Value)
+                                    dg_table(param_row_index, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
+                                    dg_table(param_row_index, 3, -1) = param_row_index
+                                    define_grid_cell_combo(param_row_index, 1, "PerMinOrHour", combo_rows, Nothing, Nothing)
                                 ' These types add no row in the pig layout and appear in the skip
                                 ' list below.
                                 Case EnumAlarmSettingTableVer3.Stop_Feeding_On_Blackout, EnumAlarmSettingTableVer3.More_Water_Regardless_Feeding
@@ -598,6 +605,23 @@ Public Class AlarmSettingTableVer3
         param_row_number = datarow(param_index)(3)
         Return param_value
     End Function
+    ''' <summary>
+    ''' True for types that add no grid row in the pig and piglet layout, matching its skip list.
+    ''' </summary>
+    Private Function IsHiddenInPigsLayout(ByVal type As EnumAlarmSettingTableVer3) As Boolean
+        Select Case type
+            Case EnumAlarmSettingTableVer3.Sprinkler_Setting, EnumAlarmSettingTableVer3.Right_Ventilation, EnumAlarmSettingTableVer3.Rejection_Valve, _
+                EnumAlarmSettingTableVer3.Stop_Feeding_On_Blackout, EnumAlarmSettingTableVer3.More_Water_Regardless_Feeding, _
+                EnumAlarmSettingTableVer3.Hopper1_Level_Empty, EnumAlarmSettingTableVer3.Hopper2_Level_Empty, EnumAlarmSettingTableVer3.Hopper_Change_Limit, _
+                EnumAlarmSettingTableVer3.Max_Pressure_Diff, EnumAlarmSettingTableVer3.Min_Temp_For_Heat, _
+                EnumAlarmSettingTableVer3.Hopper1_Min_Temp, EnumAlarmSettingTableVer3.Hopper2_Min_Temp, EnumAlarmSettingTableVer3.Second_Phase_Rotation_Fail_Alarm, _
+                EnumAlarmSettingTableVer3.Third_Phase_Rotation_Fail_Alarm, EnumAlarmSettingTableVer3.Sick_Bay_Temparature_Max, _
+                EnumAlarmSettingTableVer3.Feeder_Duration_Verificatio_Min, EnumAlarmSettingTableVer3.Water_Stop_After_Feed, _
+                EnumAlarmSettingTableVer3.Num_Of_Minutes_To_Overrun_Alarm, EnumAlarmSettingTableVer3.Time_Limit_for_reach_Max_Temp_Alarm
+                Return True
+        End Select
+        Return False
+    End Function
     Private Function GetRowNumFromGridByName(ByVal dg_table As datagridTable, ByVal param_name As String, Optional ByVal param_index As Integer = 0) As Object
         Dim param_value As Object = Nothing
         Dim datarow() As DataRow = dg_table.GetDataTable.Select("Column3='" & Replace(param_name, "'", "''") & "'")
@@ -624,6 +648,9 @@ Public Class AlarmSettingTableVer3
                     If Not m_listStructAlarmSetting(j).IsDisplay = 1 Then
                         Continue For
 
+                    End If
+                    If (m_enumPlatinumType = ControllerType.Pigs_Platinum Or m_enumPlatinumType = ControllerType.Piglets_Platinum) AndAlso IsHiddenInPigsLayout(m_objAlarmSettingParameters.Type) Then
+                        Continue For
                     End If
                     Select Case m_objAlarmSettingParameters.Title
 
