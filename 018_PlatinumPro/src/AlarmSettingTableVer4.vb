@@ -144,7 +144,8 @@ Public Class AlarmSettingTableVer4
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.ToByteArray, byteOffset)
             Next
         Catch ex As Exception
-
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForTransmit", m_intControllerID, 0, ex.ToString, 0, False, "", False)
+            Throw
         End Try
     End Sub
 
@@ -601,6 +602,15 @@ Public Class AlarmSettingTableVer4
         Return res
     End Function
 
+    Private Function SkippedInPigLayout(ByVal type As EnumAlarmSettingTableVer4) As Boolean
+        If m_enumPlatinumType <> ControllerType.PlatinumPrefill AndAlso m_enumPlatinumType <> ControllerType.PlatinumSolar Then Return False
+        Select Case type
+            Case EnumAlarmSettingTableVer4.OverTime_3 To EnumAlarmSettingTableVer4.HeatingSetPoint, EnumAlarmSettingTableVer4.HumiditySetPoint To EnumAlarmSettingTableVer4.BypassEndTime
+                Return True
+        End Select
+        Return False
+    End Function
+
     ''' <summary>
     ''' Each edited value goes back through the inverse of the conversion used for display, so the
     ''' record holds controller units again.
@@ -611,7 +621,7 @@ Public Class AlarmSettingTableVer4
                 For index_struct As Short = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(index_struct)
                     ' Only displayed records have a stored row. Others are written back unchanged.
-                    If m_listStructAlarmSetting(index_struct).IsDisplay = 1 Then
+                    If m_listStructAlarmSetting(index_struct).IsDisplay = 1 AndAlso Not SkippedInPigLayout(m_objAlarmSettingParameters.Type) Then
                         Select Case m_objAlarmSettingParameters.Title
 
                             Case 0
