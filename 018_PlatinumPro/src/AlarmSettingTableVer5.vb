@@ -103,6 +103,7 @@ Public Class AlarmSettingTableVer5
         ' Value, Title, IsDisplay. Changing the order in one place and not the other shifts every
         ' field after the change.
         Dim offset As Integer = 1
+        m_listStructAlarmSetting.Clear()
         Try
             For i As Integer = 0 To m_intMaxAlarmsParameter - 1
                 m_objAlarmSettingParameters = New AlarmSetting_Struct
@@ -128,8 +129,8 @@ Public Class AlarmSettingTableVer5
                                                            m_objAlarmSettingParameters.IsDisplay, _
                                                            DalnoMex.DataDirection.FromBufferToVariable, _
                                                            offset)
-                ' Only records with IsDisplay equal to 1 are kept, and they are appended to
-                ' whatever the list already holds. Transmit walks this list, so records dropped
+                ' Only records with IsDisplay equal to 1 are kept, in the order received, in a
+                ' list emptied before reading. Transmit walks this list, so records dropped
                 ' here are not written back.
                 If m_objAlarmSettingParameters.IsDisplay = 1 Then
                     m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
@@ -138,7 +139,11 @@ Public Class AlarmSettingTableVer5
             Next
             offset = 64
         Catch ex As Exception
-
+            DalnoMex.Utilities.WriteErrorToFile("NewAlaramSetting", _
+                                                 "CopyDataForReceive", _
+                                                 m_intControllerID, _
+                                                 0, _
+                                                 ex.ToString())
         End Try
     End Sub
 
@@ -179,7 +184,11 @@ Public Class AlarmSettingTableVer5
             Next
 
         Catch ex As Exception
-
+            DalnoMex.Utilities.WriteErrorToFile("NewAlaramSetting", _
+                                                 "CopyDataForTransmit", _
+                                                 m_intControllerID, _
+                                                 0, _
+                                                 ex.ToString())
         End Try
 
     End Sub
@@ -508,6 +517,7 @@ Public Class AlarmSettingTableVer5
                             DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_CPUTempHI, _
                             DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_SpecificFuelConsumption, _
                             DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_TurbAxialSpeed, _
+                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BTUGroup, _
                             DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_EvacTime, _
                             DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqDelayTime, _
                             DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootBatteryLow, _
