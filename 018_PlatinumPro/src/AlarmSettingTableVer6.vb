@@ -50,10 +50,9 @@ Public Class AlarmSettingTableVer6
             ' m_intRecordSize is set only in InitializeTable. A TableSize assigned before that
             ' leaves m_intMaxAlarmsParameter at 0, and CopyDataForReceive then reads no records.
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
-                ' / yields a Double, and the Integer assignment rounds to nearest instead of
-                ' truncating. For example, 240 bytes at a record size of 12 gives 20 records,
-                ' while 250 bytes gives 21.
-                m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+                ' \ truncates, so a partial trailing record is not counted. For example, 240
+                ' bytes at a record size of 12 gives 20 records, and 250 bytes also gives 20.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property
@@ -576,7 +575,9 @@ Public Class AlarmSettingTableVer6
                 For index = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(index)
 
-                    If (m_listStructAlarmSetting(index).IsDisplay = 1) Then
+                    ' On the two FREESENSE models, types in the range skipped while building the table
+                    ' got no grid row, so Value keeps what was received.
+                    If (m_listStructAlarmSetting(index).IsDisplay = 1) AndAlso Not ((m_enumPlatinumType = ControllerType.FREESENSE_FCX_1106 OrElse m_enumPlatinumType = ControllerType.FREESENSE_FCX_1117) AndAlso m_objAlarmSettingParameters.Type >= EnumAlarmSettingTableVer6.Pump0_INT AndAlso m_objAlarmSettingParameters.Type <= EnumAlarmSettingTableVer6.FreezeProtection_Temp_F5_4_CSC2) Then
 
                         Select Case m_objAlarmSettingParameters.Title
                             Case 0
