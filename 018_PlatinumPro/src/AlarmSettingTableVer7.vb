@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports DalnoMex
 
 ''' <summary>
-''' Alarm-settings table. It decodes controller records, keeps the ones marked for display, gives
+''' Alarm-settings table. It decodes controller records, shows the ones marked for display, gives
 ''' each one grid row, and writes the edited values back in the same order.
 ''' </summary>
 Public Class AlarmSettingTableVer7
@@ -94,11 +94,9 @@ Public Class AlarmSettingTableVer7
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Receive, addr)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, addr)
 
-                ' Only records with IsDisplay = 1 are kept, so records with any other value are
-                ' never shown or sent back.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    Me.m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept so that the whole table is sent back; only records with
+                ' IsDisplay = 1 are shown.
+                Me.m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
 
             Next
 
@@ -106,7 +104,7 @@ Public Class AlarmSettingTableVer7
             addr = 68 '272 /4
 
         Catch ex As Exception
-
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForReceive", m_intControllerID, , ex.ToString())
         End Try
 
 
@@ -118,8 +116,8 @@ Public Class AlarmSettingTableVer7
 
         Try
 
-            ' Only the kept records are written, in list order, so the transmitted buffer holds
-            ' only the displayed parameters.
+            ' All records are written, in list order, so the transmitted buffer holds the whole
+            ' table.
             For i = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(i)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Type, DataDirection.Transmit, addr)
@@ -450,6 +448,12 @@ Public Class AlarmSettingTableVer7
                                         Me.m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
                                         row += 1
                                 End Select
+                            Case 60, 61
+                                If HasGridRow(m_objAlarmSettingParameters) Then
+                                    m_objAlarmSettingParameters.row = row
+                                    Me.m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                                    row += 1
+                                End If
                             Case Else
                                 m_objAlarmSettingParameters.row = row
                                 Me.m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
@@ -531,6 +535,21 @@ Public Class AlarmSettingTableVer7
         Return ret_val
     End Function
 
+    Private Function HasGridRow(p As AlarmSetting_Struct) As Boolean
+        Select Case p.Type
+            Case 26 To 42, 44 To 46
+                Select Case m_enumPlatinumType
+                    Case ControllerType.G3, ControllerType.G4_TABLET
+                        Return False
+                End Select
+            Case 60, 61
+                If p.Title = 3 AndAlso m_enumPlatinumType <> ControllerType.G3E AndAlso m_enumPlatinumType <> ControllerType.G3H Then
+                    Return False
+                End If
+        End Select
+        Return True
+    End Function
+
     Private Structure combo_def
         Dim grid_row As Integer
         Dim nof_combo_rows As Integer
@@ -549,7 +568,7 @@ Public Class AlarmSettingTableVer7
 
                 For i As Short = 0 To Me.m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = Me.m_listStructAlarmSetting(i)
-                    If Me.m_listStructAlarmSetting(i).IsDisplay = 1 Then
+                    If Me.m_listStructAlarmSetting(i).IsDisplay = 1 AndAlso HasGridRow(m_objAlarmSettingParameters) Then
                         Select Case m_objAlarmSettingParameters.Title
                             Case 0
                                 Select Case m_listStructAlarmSetting(i).Type
