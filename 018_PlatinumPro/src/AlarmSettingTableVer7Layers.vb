@@ -89,11 +89,9 @@ Public Class AlarmSettingTableVer7Layers
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromByteArray, index)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromByteArray, index)
 
-                ' Only records flagged for display are kept. CopyDataForTransmit writes back just
-                ' these kept records, packed one after another in the order they were received.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' All records are kept, flagged for display or not. CopyDataForTransmit writes
+                ' them all back, one after another in the order they were received.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
 
             Next
 
@@ -121,7 +119,8 @@ Public Class AlarmSettingTableVer7Layers
             Next
 
         Catch ex As Exception
-
+            WriteErrorToFile("NewAlaramSetting", "CopyDataForTransmit", m_intControllerID, 0, ex.ToString)
+            Throw
         End Try
 
     End Sub
@@ -263,8 +262,8 @@ Public Class AlarmSettingTableVer7Layers
                                         .set(index, 3) = index
 
                                     ' On other controller types no row is added here. The row
-                                    ' counter below advances for these types unless the controller
-                                    ' is LT_2000 or LM_2000.
+                                    ' counter below advances for these types only when the
+                                    ' controller is MV or NX.
                                     Case EnumAlarmSettingTableVer7_Layers.AlarmCriticalProximity, EnumAlarmSettingTableVer7_Layers.AlarmWarningProximity
                                         Select Case m_enumPlatinumType
                                             Case ControllerType.PlatinumPro_MV, ControllerType.PlatinumPro_NX
@@ -339,7 +338,7 @@ Public Class AlarmSettingTableVer7Layers
 
                                         .set(index, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString())
                                         .set(index, 1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        .set(index, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        .set(index, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()
                                         .set(index, 3) = index
                                         define_grid_cell_combo(index, 1, "COMBO_NO_YES", combo_rows)
 
@@ -403,8 +402,7 @@ Public Class AlarmSettingTableVer7Layers
                         Select Case m_listStructAlarmSetting(i).Type
                             Case EnumAlarmSettingTableVer7_Layers.GroupDisplayTitle, EnumAlarmSettingTableVer7_Layers.TemperatureInAscSilenceTime, EnumAlarmSettingTableVer7_Layers.StillNotOperatedTime, EnumAlarmSettingTableVer7_Layers.AlarmCriticalProximity, EnumAlarmSettingTableVer7_Layers.AlarmWarningProximity
                                 Select Case m_enumPlatinumType
-                                    Case ControllerType.LT_2000, ControllerType.LM_2000
-                                    Case Else
+                                    Case ControllerType.PlatinumPro_MV, ControllerType.PlatinumPro_NX
                                         ' The structure is a value type, so the updated copy has
                                         ' to be stored back into the list. Otherwise the row
                                         ' number is lost. The row field is a Byte, so this holds
@@ -413,6 +411,7 @@ Public Class AlarmSettingTableVer7Layers
                                         m_objAlarmSettingParameters.row = index
                                         m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
                                         index += 1
+                                    Case Else
                                 End Select
                             Case Else
                                 m_objAlarmSettingParameters.row = index
