@@ -126,6 +126,9 @@ Public Class AlarmSettingTableVer8
             Next
             t_index = 71
         Catch ex As Exception
+            ' A partly read buffer is not kept, so an incomplete record list is never used.
+            m_listStructAlarmSetting.Clear()
+            Call WriteErrorToFile("NewAlaramSetting", "CopyDataForReceive", m_intControllerID, 0, ex.ToString())
         End Try
     End Sub
 
@@ -379,7 +382,7 @@ Public Class AlarmSettingTableVer8
                                                 dg_table.AddRow()
                                                 .Item(row_index, 0) = Language.Item("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                                 .Item(row_index, 1) = Language.Item("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                                .Item(row_index, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                                .Item(row_index, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                                 .Item(row_index, 3) = row_index
 
                                                 define_grid_cell_combo(row_index, 1, "COMBO_NO_YES", combo_rows)
@@ -400,7 +403,7 @@ Public Class AlarmSettingTableVer8
                                         dg_table.AddRow()
                                         .Item(row_index, 0) = Language.Item("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                         .Item(row_index, 1) = Language.Item("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        .Item(row_index, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        .Item(row_index, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         .Item(row_index, 3) = row_index
 
                                         define_grid_cell_combo(row_index, 1, "COMBO_NO_YES", combo_rows)
@@ -489,6 +492,13 @@ Public Class AlarmSettingTableVer8
                                         m_listStructAlarmSetting.Item(t_index) = m_objAlarmSettingParameters
                                         row_index = row_index + 1
                                 End Select
+                            Case EnumAlarmSettingTableVer8.RefrigerantLeakDetectionPresWaitTime, EnumAlarmSettingTableVer8.SopTuningTime
+                                Select Case m_enumPlatinumType
+                                    Case ControllerType.Platinum_Fridge_1600, ControllerType.Platinum_Fridge_64
+                                        m_objAlarmSettingParameters.row = row_index
+                                        m_listStructAlarmSetting.Item(t_index) = m_objAlarmSettingParameters
+                                        row_index = row_index + 1
+                                End Select
                             Case Else
                                 m_objAlarmSettingParameters.row = row_index
                                 m_listStructAlarmSetting.Item(t_index) = m_objAlarmSettingParameters
@@ -559,6 +569,27 @@ Public Class AlarmSettingTableVer8
         GetRowNumFromGridByName = rows(param_index)(3)
     End Function
 
+    Private Function IsRowSkipped(ByVal t_type As EnumAlarmSettingTableVer8) As Boolean
+        ' Mirrors the types that ConvertDataFromStructureToDataTableAll gives no grid row.
+        Select Case t_type
+            Case EnumAlarmSettingTableVer8.SopPid, EnumAlarmSettingTableVer8.CondenserFloodingActivated,
+                EnumAlarmSettingTableVer8.AlarmCountCondensingTempValueLessThan, EnumAlarmSettingTableVer8.AlarmCountPressureStabilityValueMoreThan,
+                EnumAlarmSettingTableVer8.AlarmCountEvaporatingTempValueMoreThan, EnumAlarmSettingTableVer8.AlarmCountPressureStabilityValueLessThan,
+                EnumAlarmSettingTableVer8.CommandDefrostHot, EnumAlarmSettingTableVer8.AlarmCountEvaporatingTempValueLessThan,
+                EnumAlarmSettingTableVer8.RefrigerantLeakDetectionPresSampleTime, EnumAlarmSettingTableVer8.CommandDefrostWaterCooled,
+                EnumAlarmSettingTableVer8.TurbineAfterLoadPid, EnumAlarmSettingTableVer8.CondenserFloodingActivateWaitTime,
+                EnumAlarmSettingTableVer8.CondenserFloodingReActivateWaitTime, EnumAlarmSettingTableVer8.EvaporatorFloodingActivated,
+                EnumAlarmSettingTableVer8.DischargeTempMin, EnumAlarmSettingTableVer8.HotWaterSystemAlarmPerMinOrPerHour,
+                EnumAlarmSettingTableVer8.HotWaterSuperHeat, EnumAlarmSettingTableVer8.TurbineNoLoadPid,
+                EnumAlarmSettingTableVer8.EvaporatorFloodingActivateWaitTime, EnumAlarmSettingTableVer8.EvaporatorFloodingReActivateWaitTime
+                Return m_enumPlatinumType = ControllerType.Platinum_Fridge OrElse m_enumPlatinumType = ControllerType.Empty_Controller
+            Case EnumAlarmSettingTableVer8.RefrigerantLeakDetectionPresWaitTime, EnumAlarmSettingTableVer8.SopTuningTime
+                Return Not (m_enumPlatinumType = ControllerType.Platinum_Fridge_1600 OrElse m_enumPlatinumType = ControllerType.Platinum_Fridge_64)
+            Case Else
+                Return False
+        End Select
+    End Function
+
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay,
                                       Optional ByRef AbortTransmit As Boolean = False)
         Try
@@ -566,7 +597,7 @@ Public Class AlarmSettingTableVer8
                 For index As Short = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting.Item(index)
 
-                    If m_listStructAlarmSetting.Item(index).IsDisplay = 1 Then
+                    If m_listStructAlarmSetting.Item(index).IsDisplay = 1 AndAlso Not IsRowSkipped(m_listStructAlarmSetting.Item(index).Type) Then
                         Select Case m_objAlarmSettingParameters.Title
                             Case 0
                                 Select Case m_listStructAlarmSetting.Item(index).Type
