@@ -88,18 +88,15 @@ Public Class AlarmSettingTableVer8Layers
                 Utilities.ElementConverterA(Me.conv_buf, m_objAlarmSettingParameters.Value, DataDirection.FromByteArrayToStructure, count)
                 Utilities.ElementConverterA(Me.conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromByteArrayToStructure, count)
                 Utilities.ElementConverterA(Me.conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromByteArrayToStructure, count)
-                ' Only records whose IsDisplay is exactly 1 are kept. Every record is still
-                ' parsed, so the buffer position advances past the hidden ones.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    ' Hidden records never reach the list, so CopyDataForTransmit packs only the
-                    ' displayed records, in received order.
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, hidden ones included, so CopyDataForTransmit packs all
+                ' records in received order. Only records whose IsDisplay is exactly 1 get a row.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
 
             count = 71
         Catch ex As Exception
-
+            Utilities.WriteErrorToFile("NewAlaramSetting", "CopyDataForReceive", m_intControllerID, , ex.ToString)
+            Throw
         End Try
     End Sub
 
@@ -118,7 +115,8 @@ Public Class AlarmSettingTableVer8Layers
                 Utilities.ElementConverterA(Me.conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromStructureToByteArray, count)
             Next
         Catch ex As Exception
-
+            Utilities.WriteErrorToFile("NewAlaramSetting", "CopyDataForTransmit", m_intControllerID, , ex.ToString)
+            Throw
         End Try
 
     End Sub
@@ -392,14 +390,16 @@ Public Class AlarmSettingTableVer8Layers
                         ' List(Of T) returns a copy of a structure, so the changed record must be
                         ' stored back into the list. Otherwise UpdateStruct would read from a
                         ' stale row.
-                        m_objAlarmSettingParameters.row = row
-                        m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
-                        row += 1
+                        If dg_table.GetDataTable.Rows.Count > row Then
+                            m_objAlarmSettingParameters.row = row
+                            m_listStructAlarmSetting(i) = m_objAlarmSettingParameters
+                            row += 1
+                        End If
                     End If
                 Next
             End With
             ' The row count comes from the row counter, not from the list length, since hidden
-            ' records were never added.
+            ' records get no row.
             m_intTableTotalRows = row
             UpdateHelpArray(dg_table)
         Catch ex As Exception
