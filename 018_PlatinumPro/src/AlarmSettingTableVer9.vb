@@ -455,6 +455,12 @@ Public Class AlarmSettingTableVer9
                                         intRowIndex += 1
 
                                 End Select
+                            Case 61, 62
+                                If HasGridRow(m_objAlarmSettingParameters) Then
+                                    m_objAlarmSettingParameters.row = intRowIndex
+                                    m_listStructAlarmSetting(intLoopIndex) = m_objAlarmSettingParameters
+                                    intRowIndex += 1
+                                End If
                             Case Else
                                 m_objAlarmSettingParameters.row = intRowIndex
                                 m_listStructAlarmSetting(intLoopIndex) = m_objAlarmSettingParameters
@@ -530,6 +536,19 @@ Public Class AlarmSettingTableVer9
     End Function
 
     ''' <summary>
+    ''' True when ConvertDataFromStructureToDataTableAll gives this record its own grid row.
+    ''' </summary>
+    Private Function HasGridRow(ByVal rec As AlarmSetting_Struct) As Boolean
+        Select Case rec.Type
+            Case 26 To 42, 44 To 46
+                Return m_enumPlatinumType <> ControllerType.S20 AndAlso m_enumPlatinumType <> ControllerType.IM_3100
+            Case 61, 62
+                Return rec.Title <> 3 OrElse m_enumPlatinumType = CType(1113, ControllerType) OrElse m_enumPlatinumType = CType(1116, ControllerType)
+        End Select
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Each displayed record is read back from the grid row stored during
     ''' ConvertDataFromStructureToDataTableAll. That method must have run on this same list first.
     ''' </summary>
@@ -539,7 +558,7 @@ Public Class AlarmSettingTableVer9
             With dg_table
                 For intLoopIndex As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(intLoopIndex)
-                    If m_listStructAlarmSetting(intLoopIndex).IsDisplay = 1 Then
+                    If m_listStructAlarmSetting(intLoopIndex).IsDisplay = 1 AndAlso HasGridRow(m_objAlarmSettingParameters) Then
                         Select Case m_objAlarmSettingParameters.Title
                             Case 0
                                 Select Case m_listStructAlarmSetting(intLoopIndex).Type
