@@ -93,12 +93,9 @@ Public Class AlarmSettingTableVer9Layers
                 Call Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.down, index)
                 Call Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.down, index)
                 Call Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.down, index)
-                ' Only displayed records are kept, so the list can be shorter than
-                ' m_intMaxAlarmsParameter, and only these records are packed for transmit. Any
-                ' exception ends the loop silently, and records read before it stay in the list.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, displayed or not, so all of them are packed for transmit.
+                ' Any exception ends the loop silently, and records read before it stay in the list.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             index = 72
         Catch ex As Exception
@@ -417,7 +414,9 @@ Public Class AlarmSettingTableVer9Layers
                         Me.m_objAlarmSettingParameters.row = rows
                         Me.m_listStructAlarmSetting(CurrentRow) = m_objAlarmSettingParameters
 
-                        rows += 1
+                        If dg_table.GetDataTable.Rows.Count > rows Then
+                            rows += 1
+                        End If
 
                     End If
 

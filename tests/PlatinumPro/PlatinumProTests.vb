@@ -265,22 +265,26 @@ Public Class PlatinumProTests
     End Sub
 
     ''' <summary>
-    ''' Alarm Setting (memory versions 4 to 15), three 16-byte records (type, number, value, title,
-    ''' shown) of which the controller hides the second: it goes back in its own place, the shown
-    ''' ones in theirs with the edit.
+    ''' Alarm Setting (59), memory versions 4 to 15 and from 24, broiler and layer: a record the
+    ''' controller hides (IsDisplay 0) is sent back in its place, and an edit of the shown record
+    ''' after it lands in that record's place.
     ''' </summary>
-    <Fact>
-    Public Sub AlarmSettingSendsTheHiddenRecordBackInItsPlace()
+    <Theory>
+    <InlineData(GetType(PlatinumPro.AlarmSettingNew))>
+    <InlineData(GetType(PlatinumPro.AlarmSettingTableVer9))>
+    <InlineData(GetType(PlatinumPro.AlarmSettingTableVer9Layers))>
+    Public Sub AlarmSettingSendsTheHiddenRecordsBackInPlace(tableType As Type)
+        ' Records of type, number, value (Single), title (0: a plain value) and shown flag.
         Dim bytes As New List(Of Byte)
-        For Each record As Single() In {New Single() {1, 5, 1}, New Single() {2, 7, 0}, New Single() {3, 9, 1}}
-            bytes.AddRange(BitConverter.GetBytes(CInt(record(0))))
+        For Each rec As Integer() In {New Integer() {1, 5, 1}, New Integer() {2, 7, 0}, New Integer() {3, 9, 1}}
+            bytes.AddRange(BitConverter.GetBytes(rec(0)))
             bytes.AddRange(BitConverter.GetBytes(0))
-            bytes.AddRange(BitConverter.GetBytes(record(1)))
+            bytes.AddRange(BitConverter.GetBytes(CSng(rec(1))))
             bytes.AddRange(BitConverter.GetBytes(0S))
-            bytes.AddRange(BitConverter.GetBytes(CShort(record(2))))
+            bytes.AddRange(BitConverter.GetBytes(CShort(rec(2))))
         Next
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes = bytes.ToArray()
-        Dim table As New PlatinumPro.AlarmSettingNew
+        Dim table As cTable = CType(Activator.CreateInstance(tableType), cTable)
 
         table.InitializeTable(Preferences(59, 48, 1))
         table.TableSize = 48
@@ -291,17 +295,15 @@ Public Class PlatinumProTests
         dg_table.Initialize(New DataTable())
         table.AddRowsAndColumnsToDatatable(dg_table)
         table.ConvertDataFromStructureToDataTable(dg_table)
-        Assert.Equal(2, dg_table.GetDataTable.Rows.Count)
-        dg_table(1, 1) = "4"
+        Assert.Equal("9", dg_table(1, 1).ToString)
+        dg_table(1, 1) = "11"
         table.UpdateStruct(dg_table, Nothing)
         table.CopyData(DataDirection.TO_BYTES)
         Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
 
         Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes
-        Assert.Equal(5.0F, BitConverter.ToSingle(sent, 8))
-        Assert.Equal(7.0F, BitConverter.ToSingle(sent, 24))
-        Assert.Equal(CShort(0), BitConverter.ToInt16(sent, 30))
-        Assert.Equal(4.0F, BitConverter.ToSingle(sent, 40))
+        Assert.Equal({1, 2, 3}, {BitConverter.ToInt32(sent, 0), BitConverter.ToInt32(sent, 16), BitConverter.ToInt32(sent, 32)})
+        Assert.Equal({5.0F, 7.0F, 11.0F}, {BitConverter.ToSingle(sent, 8), BitConverter.ToSingle(sent, 24), BitConverter.ToSingle(sent, 40)})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
