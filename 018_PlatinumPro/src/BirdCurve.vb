@@ -384,9 +384,9 @@ Public Class BirdCurve
 
                         End If
                     End If
-                    Do While m_objDtForDownGrid.Rows(0)(col_num) = 1 And i >= 0
-                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(i)(col_num))
+                    Do While m_objDtForDownGrid.Rows(0)(col_num) = 1 And i > 1
                         i -= 1
+                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(i - 1)(col_num) + (my_key))
                     Loop
                 End If
 
@@ -405,9 +405,9 @@ Public Class BirdCurve
 
                         End If
                     End If
-                    Do While m_objDtForDownGrid.Rows(0)(col_num) = 1 And i >= 0
-                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(i)(col_num))
+                    Do While m_objDtForDownGrid.Rows(0)(col_num) = 1 And i > 1
                         i -= 1
+                        m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(i - 1)(col_num) + (my_key))
                     Loop
                 End If
             End If
