@@ -318,6 +318,10 @@ Public Class BirdInventory
                     com_bird_inv.Add_Moved(i - 1) = dg_table(2, i)
                     com_bird_inv.Initial_Chicks(i - 1) = dg_table(3, i)
                 Next
+                bird_inv.Total_Mortality(2) = com_bird_inv.Add_Mortality(0) + bird_inv.Total_Mortality(0) + com_bird_inv.Add_Mortality(1) + bird_inv.Total_Mortality(1)
+                bird_inv.Total_Culled(2) = com_bird_inv.Add_Culled(0) + bird_inv.Total_Culled(0) + com_bird_inv.Add_Culled(1) + bird_inv.Total_Culled(1)
+                bird_inv.Total_Moved(2) = com_bird_inv.Add_Moved(0) + bird_inv.Total_Moved(0) + com_bird_inv.Add_Moved(1) + bird_inv.Total_Moved(1)
+                bird_inv.Initial_Chicks(2) = com_bird_inv.Initial_Chicks(0) + com_bird_inv.Initial_Chicks(1)
             Else
                 For i = 1 To 2
                     Com_Bird_Inv_New.Add_Mortality(i - 1) = dg_table(0, i)
