@@ -285,8 +285,10 @@ Partial Public Class BirdScaleSetting
                             ' returns 0 for any index above its Reference_Size.
                             dg_table.Value(4, 1) = WeightToView(m_objReferenceWeight.Weight(1), False)
                             dg_table.Value(5, 1) = WeightToView(m_objReferenceWeight.Weight(2), False)
-                            dg_table.Value(6, 1) = WeightToView(m_objReferenceWeight.Weight(3), False)
-                            dg_table.Value(7, 1) = WeightToView(m_objReferenceWeight.Weight(4), False)
+                            If PP_Pro_Only Then
+                                dg_table.Value(6, 1) = WeightToView(m_objReferenceWeight.Weight(3), False)
+                                dg_table.Value(7, 1) = WeightToView(m_objReferenceWeight.Weight(4), False)
+                            End If
 
                         Case ScaleMode.Mixed  'MIXED
 
@@ -380,8 +382,10 @@ Partial Public Class BirdScaleSetting
                             m_structGlobalSetting.LowRangeForSexed = dg_display.Item(3, 1)
                             m_objReferenceWeight.Weight(1) = WeightToTransmit(dg_table.Value(4, 1))
                             m_objReferenceWeight.Weight(2) = WeightToTransmit(dg_table.Value(5, 1))
-                            m_objReferenceWeight.Weight(3) = WeightToTransmit(dg_table.Value(6, 1))
-                            m_objReferenceWeight.Weight(4) = WeightToTransmit(dg_table.Value(7, 1))
+                            If PP_Pro_Only Then
+                                m_objReferenceWeight.Weight(3) = WeightToTransmit(dg_table.Value(6, 1))
+                                m_objReferenceWeight.Weight(4) = WeightToTransmit(dg_table.Value(7, 1))
+                            End If
 
 
                         Case ScaleMode.Mixed   'MIXED
