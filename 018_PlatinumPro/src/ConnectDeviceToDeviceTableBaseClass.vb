@@ -69,6 +69,9 @@ Public Class ConnectDeviceToDeviceTableBaseClass
         ' Passed by reference to every row, so any advance the converter makes carries into the
         ' next row.
         Dim devNo As Integer = 1
+        m_listStructTableSetup.Clear()
+        m_listintSelecteSelaveDeviceNumbers.Clear()
+        m_listAvailbleSlaveDevicesNumber = New SortedSet(Of Short)(m_listExistSlaveDevicesNumber)
         For i = 0 To Me.m_intTableTotalRows - 1
             m_structTableSetup = New structChaneDevicesSetup
             ReadChaneData(m_structTableSetup, devNo)
@@ -193,7 +196,7 @@ Public Class ConnectDeviceToDeviceTableBaseClass
         If ChaneDataStruct.mSlaveDeviceNumber = 0 Then
             dg_table.AddData(NONE_STRING, row, SLAVE_DEVICE_SELECT_COLUMN)
         Else
-            dg_table.AddData(m_strSlaveDeviceGroupName, row, SLAVE_DEVICE_SELECT_COLUMN)
+            dg_table.AddData(m_strSlaveDeviceGroupDisplayName, row, SLAVE_DEVICE_SELECT_COLUMN)
         End If
         dg_table.AddData(ChaneDataStruct.mSlaveDeviceNumber, row, SLAVE_DEVICE_NUMBER_COLUMN)
     End Sub
@@ -272,7 +275,12 @@ Public Class ConnectDeviceToDeviceTableBaseClass
                     dg_table.Data(row_num, col_num) = Me.help_array(row_num, col_num)
                     Exit Sub
                 End If
-                ' The sets are updated here, before the min/max check below runs.
+                If CheckMinMaxValue(changed_value, lMinimum_Value, lMaximum_Value) = False Then
+                    ShowMinMaxMsg(Language.Item("PP_Message5"), lMinimum_Value, lMaximum_Value)
+                    dg_table.Data(row_num, col_num) = Me.help_array(row_num, col_num)
+                    Exit Sub
+                End If
+                ' The sets are updated here, once the number has passed the min/max check.
                 m_listintSelecteSelaveDeviceNumbers.Add(changed_value)
                 m_listAvailbleSlaveDevicesNumber.Remove(changed_value)
                 ' The row's previous non-zero number goes back to the free set when a different
@@ -322,7 +330,7 @@ Public Class ConnectDeviceToDeviceTableBaseClass
                 ' keeps it.
                 dg_table.Data(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = m_listAvailbleSlaveDevicesNumber(0)
                 help_array(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = m_listAvailbleSlaveDevicesNumber(0)
-                help_array(row_num, SLAVE_DEVICE_SELECT_COLUMN) = m_strSlaveDeviceGroupName
+                help_array(row_num, SLAVE_DEVICE_SELECT_COLUMN) = m_strSlaveDeviceGroupDisplayName
                 m_listintSelecteSelaveDeviceNumbers.Add(m_listAvailbleSlaveDevicesNumber(0))
                 ' col_num + 1 is the number column that was just filled.
                 m_listAvailbleSlaveDevicesNumber.Remove(dg_table.Data(row_num, col_num + 1))
@@ -334,6 +342,7 @@ Public Class ConnectDeviceToDeviceTableBaseClass
                 m_listintSelecteSelaveDeviceNumbers.Remove(capturedSlave)
                 m_listAvailbleSlaveDevicesNumber.Add(capturedSlave)
                 dg_table.Data(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = 0
+                help_array(row_num, SLAVE_DEVICE_NUMBER_COLUMN) = 0
                 help_array(row_num, col_num) = NONE_STRING
             End If
         End If
