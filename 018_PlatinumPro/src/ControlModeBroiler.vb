@@ -265,7 +265,7 @@ Public Class ControlModeBroiler
                     Else
                         dg_table.AddData(Language("PP_On_Off1"), 2, 1)
                     End If
-                    dg_table.AddData(Language("PP_On_Off" & m_structControlMode.Min_Vent), 3, 1)
+                    dg_table.AddData(Language(If(m_structControlMode.Min_Vent = 0, "PP_CONTROL_MODE10", "PP_On_Off1")), 3, 1)
                     dg_table.AddData(Language("PP_CONTROL_MODE" & m_structControlMode.Tunnel + 7), 4, 1)
             End Select
         End If
