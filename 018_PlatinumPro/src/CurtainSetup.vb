@@ -337,7 +337,7 @@ Public Class CurtainSetup
             ValidateSlaveComboSelection(row_num, col_num, dg_table)
         Else
 
-            ' The stop fan column is 6 in version 3 off Platinum2021_Ver3_11, otherwise 5. Edits
+            ' The stop fan column is 6 in version 3 off Platinum2021_Ver3_11, and 5 on it. Edits
             ' there are reverted for groups whose name contains "Vent" or "Attic", and the method
             ' returns before the range checks.
             If Table_Version = 3 And Not (PlatinumType = DalnoMex.ControllerType.Platinum2021_Ver3_11) Then
@@ -346,7 +346,7 @@ Public Class CurtainSetup
                     Exit Sub
                 End If
 
-            Else
+            ElseIf Table_Version = 3 Then
                 If col_num = 5 Then
                     If strMasterDeviceGroupName.Contains("Vent") Or strMasterDeviceGroupName.Contains("Attic") Then dg_table.Item(row_num, 5) = help_array(row_num, 5)
                     Exit Sub
@@ -379,11 +379,12 @@ Public Class CurtainSetup
                                 Exit Sub
                             End If
                             ' The new number moves from the free list to the selected list. The
-                            ' old number goes back to the free list unless it was 0 or the same
-                            ' number.
+                            ' old number moves back from the selected list to the free list unless
+                            ' it was 0 or the same number.
                             m_listintSelecteSelaveDeviceNumbers.Add(lngOldValue)
                             m_listAvailbleSlaveDevicesNumber.Remove(lngOldValue)
                             If help_array(row_num, col_num) <> 0 And help_array(row_num, col_num) <> lngOldValue Then
+                                m_listintSelecteSelaveDeviceNumbers.Remove(help_array(row_num, col_num))
                                 m_listAvailbleSlaveDevicesNumber.Add(help_array(row_num, col_num))
                             End If
                         Case 5
