@@ -252,7 +252,7 @@ Partial Public Class Dashboard
                 Return "- - -"
             End If
 
-            tmpValue = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure)
+            tmpValue = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
 
             Return CStr(tmpValue)
 
@@ -358,7 +358,7 @@ Partial Public Class Dashboard
                 End If
 
             Catch ex As Exception
-
+                ResultString = "-1"
             End Try
             Return ResultString
         End Get
