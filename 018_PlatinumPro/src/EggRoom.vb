@@ -163,7 +163,8 @@ Public Class EggRoom
         End If
 
         ' Temperature limits are 0.2 to 50 as stored, converted to the display unit. Humidifier ON
-        ' is capped at 98 so that OFF pushed to ON + 2 stays within 100.
+        ' is capped at 98 so that OFF pushed to ON + 2 stays within 100, and humidifier OFF is
+        ' floored at 2 so that ON pushed to OFF - 2 stays within 0.
         If (row_num < HUMIDIFIER_ROW) Then
             min = TempToView(0.2, False)
             max = TempToView(50, False)
@@ -172,12 +173,22 @@ Public Class EggRoom
             max = 100
             If col_num = ON_COL Then
                 max = 98
+            Else
+                min = 2
             End If
 
         End If
 
         ' Minimum gap between ON and OFF on the temperature rows, in display units.
         diff = Val(DiffToView(0.2))
+        ' Narrow the edited cell's range by diff on the side where the paired value is pushed.
+        If (row_num < HUMIDIFIER_ROW) Then
+            If (row_num = HEATER_ROW) = (col_num = ON_COL) Then
+                max = Val(max) - diff
+            Else
+                min = Val(min) + diff
+            End If
+        End If
 
         Select Case row_num
             ' OFF must stay at least diff above ON. Editing ON raises OFF; editing OFF lowers ON.
