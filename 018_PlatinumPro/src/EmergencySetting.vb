@@ -218,7 +218,7 @@ Public Class EmergencySetting
                         dg_display.TheDataGrid.Rows(i).Cells(OPERATE_COLUMN).Style.BackColor = Color.LightGray
                     Case RelayGroup.COOL
                         dg_display.TheDataGrid.Rows(i).Cells(OPERATE_COLUMN).ReadOnly = True
-                        dg_display.TheDataGrid.Rows(i).Cells(DIFF_COLUMN).ReadOnly = False
+                        dg_display.TheDataGrid.Rows(i).Cells(DAY_COLUMN).ReadOnly = True
                         dg_display.TheDataGrid.Rows(i).Cells(DAY_COLUMN).Style.BackColor = Color.LightGray
                         dg_display.TheDataGrid.Rows(i).Cells(OPERATE_COLUMN).Style.BackColor = Color.LightGray
                     Case RelayGroup.OTHER
