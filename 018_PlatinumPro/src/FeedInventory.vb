@@ -17,7 +17,7 @@ Public Class FeedInventory
 
     Private ARRAY_SIZE As Integer = 100
     Private m_objArrayFeedInv(ARRAY_SIZE - 1) As FeedInventory_Struct
-    Protected curr_date As Date = New Date
+    Protected curr_date As Date = Date.Today
     Private _WeekOfFlock As WeekOfFlock
     Private m_objActiveFeedBin As ActiveSilo
     Private m_enumActiveFeedBin As ActiveFeedBin
@@ -344,10 +344,13 @@ Public Class FeedInventory
     Private Sub UpdateActiveFeedBin()
         m_objDtForDownGrid.Rows(0)(0) = ""
         m_objDtForDownGrid.Rows(0)(1) = Language("PP_Update_Feed")
-        m_objDtForDownGrid.Rows(1)(1) = Language("PP_Active")
 
         If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.BIN_VALUE) Then
             m_objDtForDownGrid.Rows(1)(0) = ""
+            m_objDtForDownGrid.Rows(1)(1) = Language("PP_Active")
+            For index = 2 To m_objDtForDownGrid.Columns.Count - 1
+                m_objDtForDownGrid.Rows(1)(index) = ""
+            Next
         End If
 
         If Not m_boolSiloSelected Then ' First Feed - any feed in the FarmTable
