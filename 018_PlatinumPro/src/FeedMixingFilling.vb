@@ -193,9 +193,10 @@ Public Class FeedMixingFilling
         ' Auger type 0 locks the whole column. A Serial auger locks the first CurrentIn row and
         ' the first Weight row and leaves later ones editable. A CurrentIn or Weight auger is
         ' editable only on rows of the same type, and the first such row is locked. ValueDone1 and
-        ' ValueDone2 are reset once before this loop, not per column. ValueDone2 is shared by the
-        ' Weight and CurrentIn cases.
+        ' ValueDone2 are reset for each column and track CurrentIn and Weight rows respectively.
         For j = 0 To 3
+            ValueDone1 = False
+            ValueDone2 = False
             If (m_ListMixingFilling(j).Auger_Type(j) = 0) Then
                 dg_display.TheDataGrid.Columns(AUGER_START_COL + j).ReadOnly = True
             Else
@@ -222,9 +223,9 @@ Public Class FeedMixingFilling
                             End Select
                         Case MIXING_FEED_TYPE.CurrentIn
                             If m_ListMixingFilling(i).Auger_Type(j) = m_ListMixingFilling(i).Time_Type Then
-                                If ValueDone2 = False Then
+                                If ValueDone1 = False Then
                                     dg_display.TheDataGrid.Rows(i).Cells(AUGER_START_COL + j).ReadOnly = True
-                                    ValueDone2 = True
+                                    ValueDone1 = True
                                 Else
                                     dg_display.TheDataGrid.Rows(i).Cells(AUGER_START_COL + j).ReadOnly = False
 
@@ -286,55 +287,59 @@ Public Class FeedMixingFilling
             ValueDone1 = False
             ValueDone2 = False
             For j = 0 To 3
-                ' This block checks only row 4+j for column j, not every row. With m_intTotalAuger
-                ' of 8, the target columns are 7 to 10.
+                ' The column lock checks row 4+j, and the per-cell rules cover every row. With
+                ' m_intTotalAuger of 8, the target columns are 7 to 10.
                 If (m_ListMixingFilling(AUGER_START_COL + 1 + j).Auger_Type(AUGER_START_COL + 1 + j) = 0) Then
                     dg_display.TheDataGrid.Columns(m_intTotalAuger - 1 + j).ReadOnly = True
                 Else
-                    Select Case m_ListMixingFilling(AUGER_START_COL + 1 + j).Auger_Type(AUGER_START_COL + 1 + j)
-                        Case MIXING_FEED_TYPE.Serial
-                            Select Case m_ListMixingFilling(AUGER_START_COL + 1 + j).Time_Type
-                                Case MIXING_FEED_TYPE.CurrentIn
+                    ValueDone1 = False
+                    ValueDone2 = False
+                    For i = 0 To m_intTableTotalRows - 1
+                        Select Case m_ListMixingFilling(i).Auger_Type(AUGER_START_COL + 1 + j)
+                            Case MIXING_FEED_TYPE.Serial
+                                Select Case m_ListMixingFilling(i).Time_Type
+                                    Case MIXING_FEED_TYPE.CurrentIn
+                                        If ValueDone1 = False Then
+                                            dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
+                                            ValueDone1 = True
+                                        Else
+                                            dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
+                                        End If
+                                    Case MIXING_FEED_TYPE.Weight
+                                        If ValueDone2 = False Then
+                                            dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
+                                            ValueDone2 = True
+                                        Else
+                                            dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
+
+                                        End If
+                                End Select
+                            Case MIXING_FEED_TYPE.CurrentIn
+                                If m_ListMixingFilling(i).Auger_Type(AUGER_START_COL + 1 + j) = m_ListMixingFilling(i).Time_Type Then
                                     If ValueDone1 = False Then
-                                        dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
+                                        dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
                                         ValueDone1 = True
                                     Else
-                                        dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
+                                        dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
                                     End If
-                                Case MIXING_FEED_TYPE.Weight
+                                Else
+                                    dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
+                                End If
+                            Case MIXING_FEED_TYPE.Weight
+                                If (m_ListMixingFilling(i).Auger_Type(AUGER_START_COL + 1 + j) = m_ListMixingFilling(i).Time_Type) Then
                                     If ValueDone2 = False Then
-                                        dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
+                                        dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
                                         ValueDone2 = True
                                     Else
-                                        dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
-
+                                        dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
                                     End If
-                            End Select
-                        Case MIXING_FEED_TYPE.CurrentIn
-                            If m_ListMixingFilling(AUGER_START_COL + 1 + j).Auger_Type(AUGER_START_COL + 1 + j) = m_ListMixingFilling(AUGER_START_COL + 1 + j).Time_Type Then
-                                If ValueDone2 = False Then
-                                    dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
-                                    ValueDone2 = True
                                 Else
-                                    dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
+                                    dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
                                 End If
-                            Else
-                                dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
-                            End If
-                        Case MIXING_FEED_TYPE.Weight
-                            If (m_ListMixingFilling(AUGER_START_COL + 1 + j).Auger_Type(AUGER_START_COL + 1 + j) = m_ListMixingFilling(AUGER_START_COL + 1 + j).Time_Type) Then
-                                If ValueDone2 = False Then
-                                    dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
-                                    ValueDone2 = True
-                                Else
-                                    dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = False
-                                End If
-                            Else
-                                dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
-                            End If
-                        Case MIXING_FEED_TYPE.None
-                            dg_display.TheDataGrid.Rows(AUGER_START_COL + 1 + j).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
-                    End Select
+                            Case MIXING_FEED_TYPE.None
+                                dg_display.TheDataGrid.Rows(i).Cells(m_intTotalAuger - 1 + j).ReadOnly = True
+                        End Select
+                    Next
                 End If
             Next
             ' ConvertDataFromStructureToDataTableVer1 and UpdateStructVer1 use the same 11 and 7
