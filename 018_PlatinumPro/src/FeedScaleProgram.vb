@@ -169,10 +169,10 @@ Public Class FeedScaleProgram
                     Exit Sub
                 End If
 
-            ' Newer table versions skip this check for the day column, because their day range
+            ' Newer table versions skip this check for a numeric day, because their day range
             ' allows negative values.
             Case Else
-                If col_num <> 0 Then
+                If col_num <> 0 Or Not IsNumeric(Value) Then
                     If Not DalnoMex.Utilities.CheckMinus(Value) Or Not IsNumeric(Value) Then
                         dg_table.Data(row_num, col_num) = help_array(row_num, col_num)
                         Exit Sub

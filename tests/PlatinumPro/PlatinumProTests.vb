@@ -34,6 +34,7 @@ Public Class PlatinumProTests
                     <Table Command="312" Size="9"/>
                     <Table Command="58" Size="14"/>
                     <Table Command="59" Size="48"/>
+                    <Table Command="194" Size="484"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -304,6 +305,34 @@ Public Class PlatinumProTests
         Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes
         Assert.Equal({1, 2, 3}, {BitConverter.ToInt32(sent, 0), BitConverter.ToInt32(sent, 16), BitConverter.ToInt32(sent, 32)})
         Assert.Equal({5.0F, 7.0F, 11.0F}, {BitConverter.ToSingle(sent, 8), BitConverter.ToSingle(sent, 24), BitConverter.ToSingle(sent, 40)})
+    End Sub
+
+    ''' <summary>
+    ''' Scale / Feed Scale Program from table version 2: a day that is no number is refused and the
+    ''' row's day comes back, as in every other column.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(PlatinumPro.FeedScaleProgram), 484)>
+    Public Sub TheFeedScaleProgramRefusesADayThatIsNoNumber(tableType As Type, size As Integer)
+        ' The 20 rows (a day and five Singles each) close the table; row 0's day is 5.
+        Dim bytes(size - 1) As Byte
+        BitConverter.GetBytes(5).CopyTo(bytes, size - 480)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(194).Bytes = bytes
+        Dim table As cTable = CType(Activator.CreateInstance(tableType), cTable)
+
+        table.InitializeTable(Preferences(194, size, 2))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("5", dg_table(0, 0).ToString)
+
+        dg_table(0, 0) = "abc"
+        Validate(table, 0, 0, dg_table)
+        Assert.Equal("5", dg_table(0, 0).ToString)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
