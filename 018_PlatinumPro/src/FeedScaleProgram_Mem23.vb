@@ -292,6 +292,9 @@ Public Class FeedScaleProgram_Mem23
                         dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
                         Exit Sub
                     End If
+                ElseIf Not (IsNumeric(cell_value)) Then
+                    dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
+                    Exit Sub
                 End If
         End Select
 

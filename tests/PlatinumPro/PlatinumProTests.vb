@@ -313,6 +313,7 @@ Public Class PlatinumProTests
     ''' </summary>
     <Theory>
     <InlineData(GetType(PlatinumPro.FeedScaleProgram), 484)>
+    <InlineData(GetType(PlatinumPro.FeedScaleProgram_Mem23), 496)>
     Public Sub TheFeedScaleProgramRefusesADayThatIsNoNumber(tableType As Type, size As Integer)
         ' The 20 rows (a day and five Singles each) close the table; row 0's day is 5.
         Dim bytes(size - 1) As Byte
