@@ -219,6 +219,7 @@ Public Class GrowthDay
                 m_objFlockNum.FlockNumber = dg_table(1, 1, -1)
                 m_intGrowthDay = dg_table(0, 1, -1)
                 m_intControllerGrowthDay = m_intGrowthDay
+                m_objNewFlock.jg = 0
             End If
         Catch ex As Exception
             Utilities.WriteErrorToFile("GrowthDay & Flock", "UpdateStruct", m_intControllerID, m_intTableCommandID, ex.ToString())
@@ -317,7 +318,7 @@ Public Class GrowthDay
             Return result
         Catch ex As Exception
             Utilities.WriteErrorToFile("GrowthDay & Flock", "TransmitData", m_intControllerID, m_intTableCommandID, ex.ToString())
-            Return True
+            Return False
         End Try
     End Function
 

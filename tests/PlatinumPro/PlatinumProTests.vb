@@ -35,6 +35,9 @@ Public Class PlatinumProTests
                     <Table Command="58" Size="14"/>
                     <Table Command="59" Size="48"/>
                     <Table Command="194" Size="484"/>
+                    <Table Command="11" Size="2"/>
+                    <Table Command="13" Size="4"/>
+                    <Table Command="94" Size="1" Data="02"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -334,6 +337,49 @@ Public Class PlatinumProTests
         dg_table(0, 0) = "abc"
         Validate(table, 0, 0, dg_table)
         Assert.Equal("5", dg_table(0, 0).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Growth Day And Flock: an edit of the day alone sends the new-flock table no code, also where
+    ''' an earlier edit of the open table had set one.
+    ''' </summary>
+    <Fact>
+    Public Sub AGrowthDayEditSendsNoNewFlockCode()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(11).Bytes = BitConverter.GetBytes(12S)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(13).Bytes = BitConverter.GetBytes(41)
+        Dim prefs As TablesPreferencesInitiator = Preferences(11, 2, 1)
+        prefs.ControllerID = CONTROLLER_ID
+        prefs.m_objControllerCommandsSet.Add(<Command_13><Size>4</Size><Version>1</Version></Command_13>,
+                                             <Command_94><Size>1</Size><Version>1</Version></Command_94>)
+        Dim flock As New PlatinumPro.FlockNum
+        Dim new_flock As New PlatinumPro.NewFlock
+        flock.InitializeTable(prefs)
+        new_flock.InitializeTable(prefs)
+        Dim table As New PlatinumPro.GrowthDay
+
+        table.InitializeTable(prefs, New List(Of Object) From {flock, new_flock})
+        Assert.True(table.ReadRelatedTables())
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        Assert.Equal("12", dg_table(0, 1).ToString)
+
+        ' The code (start at day 0) an earlier new-flock edit of this table sent.
+        new_flock.jg = 2
+        dg_table(0, 1) = "20"
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Assert.Equal(20S, BitConverter.ToInt16(m_objStandIn.Controllers(CONTROLLER_ID).Tables(11).Bytes, 0))
+        Assert.Equal(41, BitConverter.ToInt32(m_objStandIn.Controllers(CONTROLLER_ID).Tables(13).Bytes, 0))
+        Assert.Equal(CByte(0), m_objStandIn.Controllers(CONTROLLER_ID).Tables(94).Bytes(0))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
