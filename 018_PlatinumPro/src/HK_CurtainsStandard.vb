@@ -15,7 +15,7 @@ Public Class HK_CurtainsStandard
   Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
     ' This branch names only three columns, which matches the 3-column table from version 17.
     ' Position moves to column 1 and step to column 2.
-    If m_intMemoryVersion >= 17 And m_enumVentMode = VentMode.CurtainMode Then 'Different Headers and display
+    If m_intMemoryVersion >= 17 Then 'Different Headers and display
       dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
       dg_display.ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
       dg_display.TheDataGrid.ReadOnly = True
@@ -53,14 +53,14 @@ Public Class HK_CurtainsStandard
       dg_table(intLoopIndex + m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelOpen", TypeOfIO.Relay), 0) = Language("VentMode_Tunnel") & " " & intLoopIndex + 1
     Next
 
-    dg_table(8, 0) = ""
-    dg_table(9, 0) = Language("FirstVent")
-    dg_table(10, 0) = Language("SecondVent")
-    dg_table(11, 0) = Language("Sys_Param_Attic_Header")
-
     ' Version 17+ layout: rows 0-3 curtains, 4-7 tunnels, 8 spacer, 9-10 first and second inlet,
     ' 11 attic. Column 1 is position and column 2 is step.
     If (m_intMemoryVersion >= 17) Then
+      dg_table(8, 0) = ""
+      dg_table(9, 0) = Language("FirstVent")
+      dg_table(10, 0) = Language("SecondVent")
+      dg_table(11, 0) = Language("Sys_Param_Attic_Header")
+
       intLoopIndex = 0
 
       For curtain = CurtainsDevices.Curtain_1 To CurtainsDevices.Curtain_4
