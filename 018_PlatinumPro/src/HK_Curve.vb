@@ -525,7 +525,7 @@ Public Class HK_Curve
                 dg_table(5, lines_num) = Language("HK_CurveLowAlarmTemperature")
                 dg_table(6, lines_num) = Language("HK_CurveHiAlarmTemperature")
                 ' Row 7 shows TunnelAlarmTemp, which exists only after V3_15.
-                dg_table(7, lines_num) = Language("HK_CurveTunnelTemperature")
+                dg_table(7, lines_num) = Language("PP_Temp_Curve6")
                 dg_table(9, lines_num) = Language("HK_CurveTargetPressure")
                 dg_table(11, lines_num) = Language("MinLevel")
                 dg_table(12, lines_num) = Language("MaxLevel")
