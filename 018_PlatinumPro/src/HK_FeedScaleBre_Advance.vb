@@ -211,18 +211,19 @@ Public Class HK_FeedScaleBre_Advance
                 End Select
         End Select
 
-        ' The division by 2 is floating-point, which is why counter is a Double. With 24 valves
+        ' The left column takes the larger half when the count is odd. With 24 valves
         ' both loops run 0 to 11: the left column shows hoppers 1 to 12 from indices 0 to 11, and
         ' the right column shows hoppers 13 to 24 from indices 12 to 23.
         Dim counter As Double
-        For counter = 0 To m_intTotalLineHopperValve / 2 - 1
+        Dim half As Integer = (CInt(m_intTotalLineHopperValve) + 1) \ 2
+        For counter = 0 To half - 1
             dg_table(6 + counter, 0) = Language("PP_LineHopper") & " " & (counter + 1)
             dg_table(6 + counter, 1) = WeightToViewHotKey(m_structHK.LineHoppersWeights(counter))
         Next
 
-        For counter = 0 To m_intTotalLineHopperValve / 2 - 1
-            dg_table(6 + counter, 2) = Language("PP_LineHopper") & " " & (m_intTotalLineHopperValve / 2 + 1 + counter)
-            dg_table(6 + counter, 3) = WeightToViewHotKey(m_structHK.LineHoppersWeights(m_intTotalLineHopperValve / 2 + counter))
+        For counter = 0 To m_intTotalLineHopperValve - half - 1
+            dg_table(6 + counter, 2) = Language("PP_LineHopper") & " " & (half + 1 + counter)
+            dg_table(6 + counter, 3) = WeightToViewHotKey(m_structHK.LineHoppersWeights(half + counter))
         Next
 
 
