@@ -57,6 +57,8 @@ Public Class HK_Natural
     Private m_structHK As p
     Private m_IsNatural As Byte
     Private m_NaturalAsTunnel As Byte
+    Private m_BuiltIsNatural As Byte
+    Private m_BuiltNaturalAsTunnel As Byte
 
     Private m_objDownGridProperties As GridProperties
 
@@ -276,6 +278,13 @@ Public Class HK_Natural
         Dim indexCurtainSet As Byte = 0
         Dim indexDatatableRows As Byte = 0
 
+        ' The layout depends on the natural and tunnel flags, so it is built again when they change.
+        If Not Refresh_Grid AndAlso (m_IsNatural <> m_BuiltIsNatural OrElse m_NaturalAsTunnel <> m_BuiltNaturalAsTunnel) Then
+            m_objDtForDownGrid.Rows.Clear()
+            m_objDtForDownGrid.Columns.Clear()
+            Refresh_Grid = True
+        End If
+
         ' Outside natural mode the lower grid lists the entry conditions: 2 columns (label, value)
         ' and 5 rows.
         If m_IsNatural = 0 Then
@@ -399,9 +408,11 @@ Public Class HK_Natural
 
         End If
 
-        ' Once the layout is built it is reused. Later calls only fill cells, relying on the row
-        ' and column counts created here.
+        ' Once the layout is built it is reused while the flags stay the same. Later calls only fill
+        ' cells, relying on the row and column counts created here.
         Refresh_Grid = False
+        m_BuiltIsNatural = m_IsNatural
+        m_BuiltNaturalAsTunnel = m_NaturalAsTunnel
 
         ' Errors from the lower-grid update are written to the error file instead of being raised
         ' to the caller.
