@@ -53,17 +53,20 @@ Public Class HK_WaterMeter
     End Function
     Public Overrides Sub SetRowsAndColsNum()
         m_intTableTotalColumns = 4
-        ' Division gives a Double that is rounded into the row count, e.g. 20 meters give 10 rows.
-        m_intTableTotalRows = m_objDevicesGroupsManager.MaxDevicesInGroup("WaterMeter", CType(0, TypeOfIO)) / 2
+        ' Half the meter count, rounded up so an odd count keeps its last meter, e.g. 20 meters give 10 rows.
+        m_intTableTotalRows = (m_objDevicesGroupsManager.MaxDevicesInGroup("WaterMeter", CType(0, TypeOfIO)) + 1) \ 2
     End Sub
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
-        For i As Double = 0 To (m_strListWaterMeter.Count / 2) - 1
+        Dim half As Integer = (m_strListWaterMeter.Count + 1) \ 2
+        For i As Integer = 0 To half - 1
             dg_table(i, 0, -1) = m_strListWaterMeter(i)
             dg_table(i, 1, -1) = String.Format("{0:0}", m_structHK.WaterMeter(i))
-            ' The right pair uses a fixed offset of 10, which matches the second half only with 20
-            ' meters.
-            dg_table(i, 2, -1) = m_strListWaterMeter(i + 10)
-            dg_table(i, 3, -1) = String.Format("{0:0}", m_structHK.WaterMeter(i + 10))
+            ' The right pair shows the second half of the meters; with an odd count the last row
+            ' has no right pair.
+            If i + half < m_strListWaterMeter.Count Then
+                dg_table(i, 2, -1) = m_strListWaterMeter(i + half)
+                dg_table(i, 3, -1) = String.Format("{0:0}", m_structHK.WaterMeter(i + half))
+            End If
         Next
     End Sub
 End Class
