@@ -381,7 +381,7 @@ Public Class HistoryScalesBreNew
         m_objChart.InitializeChart()
         m_objChart.ShowChart()
         'choose the scales
-        Dim columns_arr() As Integer = {1, 5, 9, 13, 17}
+        Dim columns_arr() As Integer = {1, 4, 7, 10, 13, 16}
 
         m_objChart.SetYAxisType(Dundas.Charting.WinControl.AxisType.Secondary, columns_arr)
 
