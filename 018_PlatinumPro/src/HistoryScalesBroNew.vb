@@ -118,10 +118,12 @@ Public Class HistoryScalesBroNew
 
             Catch ex As Exception
                 WriteErrorToFile("HistoryScale", "CopyData", m_intControllerID, m_intTableCommandID, ex.ToString())
+                DalnoMex.Utilities.DisposeObject(Me.m_objHistoryRecord)
+                Continue For
             End Try
 
-            ' A read failure above is only logged, so the record is still queued with whatever
-            ' fields were read. A queue failure is rethrown and ends the whole block.
+            ' A read failure above is logged and that record is not queued.
+            ' A queue failure is rethrown and ends the whole block.
             Try
                 ' This tracks the index of the last record received from the controller.
                 m_intCurrentPCIndex = m_objHistoryRecord.RecordIndex
@@ -152,6 +154,7 @@ Public Class HistoryScalesBroNew
 
         Catch ex As Exception
             WriteErrorToFile("HistoryScale", "GetScaleData", m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
 
     End Sub
