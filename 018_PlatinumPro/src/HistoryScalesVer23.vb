@@ -74,9 +74,9 @@ Public Class HistoryScalesVer23
         ' Scale1_Female1_Weight. The names must match those AddReceivedRecordToDB writes.
         Select Case m_enumScaleMode
             Case ScaleMode.EightScalesSexed, ScaleMode.EightScalesMixed
-                ' Eight-scales-sexed shows scales 0 to 3, and the mixed mode runs up to Common.
+                ' Eight-scales-sexed shows scales 0 to 3, and the mixed mode runs up to Male4.
                 m_enumToScale = ScalesTypes.Scale4_Male2
-                If m_enumScaleMode = ScaleMode.EightScalesMixed Then m_enumToScale = ScalesTypes.Common
+                If m_enumScaleMode = ScaleMode.EightScalesMixed Then m_enumToScale = ScalesTypes.Male4
                 For index As ScalesTypes = ScalesTypes.Common To ScalesTypes.Common
                     m_ListSngLastDailyGainValue(index) = 0
                     For i As Integer = 0 To m_listStrScaleTableColumnsSuffix.Count - 1
@@ -455,7 +455,7 @@ Public Class HistoryScalesVer23
     ''' </summary>
     Private Sub CalculateDailyGainLastRow(ByVal Scale As ScalesTypes)
         If m_objHistoryRecord.RecordIndex = 1 Then
-            m_ListSngLastWeightValue(Scale) = CSng(m_objHistoryRecord.ControllerScaleData(Scale).Weight - m_ListSngLastWeightValue(Scale))
+            m_ListSngLastWeightValue(Scale) = m_objHistoryRecord.ControllerScaleData(Scale).Weight
         Else
 
             ' A zero weight leaves the daily gain at 0 and keeps the previous last weight, so the
@@ -467,7 +467,7 @@ Public Class HistoryScalesVer23
                 ' WeightToViewNoFormat, so it is multiplied back by 1000 before subtracting.
                 ' Example: cell 1.520 and raw weight 1585 give a gain of 1585 - 1520 = 65.
                 m_objHistoryRecord.UpdateDailyGain(Scale, m_objHistoryRecord.ControllerScaleData(Scale).Weight - CSng(m_ListSngLastWeightValue(Scale) * 1000))
-                m_ListSngLastWeightValue(Scale) = m_objHistoryRecord.ControllerScaleData(Scale).Weight - CSng(m_ListSngLastWeightValue(Scale) * 1000)
+                m_ListSngLastWeightValue(Scale) = m_objHistoryRecord.ControllerScaleData(Scale).Weight
             Else
                 m_objHistoryRecord.UpdateDailyGain(Scale, m_objHistoryRecord.ControllerScaleData(Scale).Weight - m_ListSngLastWeightValue(Scale))
 
@@ -526,7 +526,7 @@ Public Class HistoryScalesVer23
     End Sub
     ''' <summary>
     ''' Runs only when a table with at least one row is assigned, so the last row always exists. For
-    ''' each scale shown in the current mode, it either adds a missing _Weight column right after
+    ''' each scale shown in the current mode, it either adds a missing _DailyGain column right after
     ''' that scale's _CV column or seeds the scale's last weight from the last row.
     ''' </summary>
     Private Sub CheckAndAddDailyGainColumns()
@@ -540,35 +540,35 @@ Public Class HistoryScalesVer23
 
         Select Case Me.m_enumScaleMode
             Case ScaleMode.EightScalesSexed
-                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale1_Female1.ToString & "_Weight") Then
+                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale1_Female1.ToString & "_DailyGain") Then
                     blnNOfChangesInColumnsNumber = True
-                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale1_Female1.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale1_Female1.ToString & "_CV") + 1)
+                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale1_Female1.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale1_Female1.ToString & "_CV") + 1)
                 Else
                     If Not IsDBNull(lastrowindex.Item(ScalesTypes.Scale1_Female1.ToString & "_Weight")) Then m_ListSngLastWeightValue(0) = lastrowindex.Item(ScalesTypes.Scale1_Female1.ToString & "_Weight")
                 End If
-                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale2_Male1.ToString & "_Weight") Then
+                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale2_Male1.ToString & "_DailyGain") Then
                     blnNOfChangesInColumnsNumber = True
-                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale2_Male1.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale2_Male1.ToString & "_CV") + 1)
+                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale2_Male1.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale2_Male1.ToString & "_CV") + 1)
                 Else
                     If Not IsDBNull(lastrowindex.Item(ScalesTypes.Scale2_Male1.ToString & "_Weight")) Then m_ListSngLastWeightValue(1) = lastrowindex.Item(ScalesTypes.Scale2_Male1.ToString & "_Weight")
                 End If
-                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale3_Female2.ToString & "_Weight") Then
+                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale3_Female2.ToString & "_DailyGain") Then
                     blnNOfChangesInColumnsNumber = True
-                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale3_Female2.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale3_Female2.ToString & "_CV") + 1)
+                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale3_Female2.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale3_Female2.ToString & "_CV") + 1)
                 Else
                     If Not IsDBNull(lastrowindex.Item(ScalesTypes.Scale3_Female2.ToString & "_Weight")) Then m_ListSngLastWeightValue(2) = lastrowindex.Item(ScalesTypes.Scale3_Female2.ToString & "_Weight")
                 End If
-                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale4_Male2.ToString & "_Weight") Then
+                If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Scale4_Male2.ToString & "_DailyGain") Then
                     blnNOfChangesInColumnsNumber = True
-                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale4_Male2.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale4_Male2.ToString & "_CV") + 1)
+                    m_dtObjTableDB.Columns.Add(ScalesTypes.Scale4_Male2.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Scale4_Male2.ToString & "_CV") + 1)
                 Else
                     If Not IsDBNull(lastrowindex.Item(ScalesTypes.Scale4_Male2.ToString & "_Weight")) Then m_ListSngLastWeightValue(3) = lastrowindex.Item(ScalesTypes.Scale4_Male2.ToString & "_Weight")
                 End If
             Case ScaleMode.EightScalesMixed
                 For index As ScalesTypes = ScalesTypes.Scale1_Female1 To ScalesTypes.Common
-                    If Not m_dtObjTableDB.Columns.Contains(index.ToString & "_Weight") Then
+                    If Not m_dtObjTableDB.Columns.Contains(index.ToString & "_DailyGain") Then
                         blnNOfChangesInColumnsNumber = True
-                        m_dtObjTableDB.Columns.Add(index.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(index.ToString & "_CV") + 1)
+                        m_dtObjTableDB.Columns.Add(index.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(index.ToString & "_CV") + 1)
                     Else
                         If Not IsDBNull(lastrowindex.Item(index.ToString & "_Weight")) Then m_ListSngLastWeightValue(index) = lastrowindex.Item(index.ToString & "_Weight")
                     End If
@@ -576,9 +576,9 @@ Public Class HistoryScalesVer23
                 Next
             Case ScaleMode.FourScalesSexed
                 For index As ScalesTypes = ScalesTypes.Scale1_Female1 To 6 Step 2
-                    If Not m_dtObjTableDB.Columns.Contains(index.ToString & "_Weight") Then
+                    If Not m_dtObjTableDB.Columns.Contains(index.ToString & "_DailyGain") Then
                         blnNOfChangesInColumnsNumber = True
-                        m_dtObjTableDB.Columns.Add(index.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(index.ToString & "_CV") + 1)
+                        m_dtObjTableDB.Columns.Add(index.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(index.ToString & "_CV") + 1)
                     Else
                         If Not IsDBNull(lastrowindex.Item(index.ToString & "_Weight")) Then m_ListSngLastWeightValue(index) = lastrowindex.Item(index.ToString & "_Weight")
                     End If
@@ -586,9 +586,9 @@ Public Class HistoryScalesVer23
                 Next
             Case ScaleMode.OneScaleSexed
                 For index As ScalesTypes = ScalesTypes.Scale2_Male1 To 7 Step 2
-                    If Not m_dtObjTableDB.Columns.Contains(index.ToString & "_Weight") Then
+                    If Not m_dtObjTableDB.Columns.Contains(index.ToString & "_DailyGain") Then
                         blnNOfChangesInColumnsNumber = True
-                        m_dtObjTableDB.Columns.Add(index.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(index.ToString & "_CV") + 1)
+                        m_dtObjTableDB.Columns.Add(index.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(index.ToString & "_CV") + 1)
                     Else
                         If Not IsDBNull(lastrowindex.Item(index.ToString & "_Weight")) Then m_ListSngLastWeightValue(index) = lastrowindex.Item(index.ToString & "_Weight")
                     End If
@@ -596,27 +596,27 @@ Public Class HistoryScalesVer23
                 Next
         End Select
         ' The Common scale is handled for every mode, outside the Select.
-        If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Common.ToString & "_Weight") Then
+        If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Common.ToString & "_DailyGain") Then
             blnNOfChangesInColumnsNumber = True
-            m_dtObjTableDB.Columns.Add(ScalesTypes.Common.ToString & "_Weight").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Common.ToString & "_CV") + 1)
+            m_dtObjTableDB.Columns.Add(ScalesTypes.Common.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Common.ToString & "_CV") + 1)
         Else
             If Not IsDBNull(lastrowindex.Item(ScalesTypes.Common.ToString & "_Weight")) Then m_ListSngLastWeightValue(ScalesTypes.Common) = lastrowindex.Item(ScalesTypes.Common.ToString & "_Weight")
         End If
 
-        ' Daily gain is recomputed only when some _Weight column was added. Row 0 is never
+        ' Daily gain is recomputed only when some _DailyGain column was added. Row 0 is never
         ' written, and the text always has three decimals, whatever the weight unit.
         If blnNOfChangesInColumnsNumber Then
             Try
                 Select Case Me.m_enumScaleMode
-                    Case ScaleMode.EightScalesMixed, ScaleMode.EightScalesSexed, ScaleMode.FourScalesSexed
-                        ' These are scratch slots: the eight- and four-scale modes use 0, 2, 4 and
+                    Case ScaleMode.EightScalesMixed, ScaleMode.EightScalesSexed
+                        ' These are scratch slots: the eight-scale modes use 0, 2, 4 and
                         ' 6, and the other modes use 1, 3, 5 and 7, with 8 for Common in both.
                         ' They are local to this method, so any distinct slots would do.
-                        listOflastWeightValues(0) = lastrowindex.Item(ScalesTypes.Scale1_Female1.ToString & "_Weight")
-                        listOflastWeightValues(2) = lastrowindex.Item(ScalesTypes.Scale2_Male1.ToString & "_Weight")
-                        listOflastWeightValues(4) = lastrowindex.Item(ScalesTypes.Scale3_Female2.ToString & "_Weight")
-                        listOflastWeightValues(6) = lastrowindex.Item(ScalesTypes.Scale4_Male2.ToString & "_Weight")
-                        listOflastWeightValues(8) = lastrowindex.Item(ScalesTypes.Common.ToString & "_Weight")
+                        listOflastWeightValues(0) = m_dtObjTableDB.Rows(0).Item(ScalesTypes.Scale1_Female1.ToString & "_Weight")
+                        listOflastWeightValues(2) = m_dtObjTableDB.Rows(0).Item(ScalesTypes.Scale2_Male1.ToString & "_Weight")
+                        listOflastWeightValues(4) = m_dtObjTableDB.Rows(0).Item(ScalesTypes.Scale3_Female2.ToString & "_Weight")
+                        listOflastWeightValues(6) = m_dtObjTableDB.Rows(0).Item(ScalesTypes.Scale4_Male2.ToString & "_Weight")
+                        listOflastWeightValues(8) = m_dtObjTableDB.Rows(0).Item(ScalesTypes.Common.ToString & "_Weight")
                         ' Each row's gain is its weight minus the held value, and its weight then
                         ' becomes the held value for the next row. Example: held 1.520 and row
                         ' weight 1.585 give "0.065".
@@ -639,24 +639,29 @@ Public Class HistoryScalesVer23
 
                         Next
                     Case Else
-                        listOflastWeightValues(1) = lastrowindex.Item(ScalesTypes.Scale1_Female1.ToString & "_Weight")
-                        listOflastWeightValues(3) = lastrowindex.Item(ScalesTypes.Scale2_Male1.ToString & "_Weight")
-                        listOflastWeightValues(5) = lastrowindex.Item(ScalesTypes.Scale3_Female2.ToString & "_Weight")
-                        listOflastWeightValues(7) = lastrowindex.Item(ScalesTypes.Scale4_Male2.ToString & "_Weight")
-                        listOflastWeightValues(8) = lastrowindex.Item(ScalesTypes.Common.ToString & "_Weight")
+                        ' Four-scales-sexed shows slots 0, 2, 4 and 6, and one-scale mode shows 1, 3,
+                        ' 5 and 7.
+                        Dim intFirstSlot As Integer = 1
+                        If Me.m_enumScaleMode = ScaleMode.FourScalesSexed Then intFirstSlot = 0
+                        Dim listColumnScales() As ScalesTypes = {CType(intFirstSlot, ScalesTypes), CType(intFirstSlot + 2, ScalesTypes), CType(intFirstSlot + 4, ScalesTypes), CType(intFirstSlot + 6, ScalesTypes)}
+                        listOflastWeightValues(1) = m_dtObjTableDB.Rows(0).Item(listColumnScales(0).ToString & "_Weight")
+                        listOflastWeightValues(3) = m_dtObjTableDB.Rows(0).Item(listColumnScales(1).ToString & "_Weight")
+                        listOflastWeightValues(5) = m_dtObjTableDB.Rows(0).Item(listColumnScales(2).ToString & "_Weight")
+                        listOflastWeightValues(7) = m_dtObjTableDB.Rows(0).Item(listColumnScales(3).ToString & "_Weight")
+                        listOflastWeightValues(8) = m_dtObjTableDB.Rows(0).Item(ScalesTypes.Common.ToString & "_Weight")
                         For index As Integer = 1 To m_dtObjTableDB.Rows.Count - 1
-                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale1_Female1.ToString & "_Weight") - listOflastWeightValues(1))
-                            m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale1_Female1.ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
-                            listOflastWeightValues(1) = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale1_Female1.ToString & "_Weight"))
-                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale2_Male1.ToString & "_Weight") - listOflastWeightValues(3))
-                            m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale2_Male1.ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
-                            listOflastWeightValues(3) = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale2_Male1.ToString & "_Weight"))
-                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale3_Female2.ToString & "_Weight") - listOflastWeightValues(5))
-                            m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale3_Female2.ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
-                            listOflastWeightValues(5) = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale3_Female2.ToString & "_Weight"))
-                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale4_Male2.ToString & "_Weight") - listOflastWeightValues(7))
-                            m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale4_Male2.ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
-                            listOflastWeightValues(7) = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Scale4_Male2.ToString & "_Weight"))
+                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(0).ToString & "_Weight") - listOflastWeightValues(1))
+                            m_dtObjTableDB.Rows(index).Item(listColumnScales(0).ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
+                            listOflastWeightValues(1) = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(0).ToString & "_Weight"))
+                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(1).ToString & "_Weight") - listOflastWeightValues(3))
+                            m_dtObjTableDB.Rows(index).Item(listColumnScales(1).ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
+                            listOflastWeightValues(3) = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(1).ToString & "_Weight"))
+                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(2).ToString & "_Weight") - listOflastWeightValues(5))
+                            m_dtObjTableDB.Rows(index).Item(listColumnScales(2).ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
+                            listOflastWeightValues(5) = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(2).ToString & "_Weight"))
+                            IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(3).ToString & "_Weight") - listOflastWeightValues(7))
+                            m_dtObjTableDB.Rows(index).Item(listColumnScales(3).ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
+                            listOflastWeightValues(7) = CSng(m_dtObjTableDB.Rows(index).Item(listColumnScales(3).ToString & "_Weight"))
                             IndexValue = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Common.ToString & "_Weight") - listOflastWeightValues(8))
                             m_dtObjTableDB.Rows(index).Item(ScalesTypes.Common.ToString & "_DailyGain") = String.Format("{0:0.000}", IndexValue)
                             listOflastWeightValues(8) = CSng(m_dtObjTableDB.Rows(index).Item(ScalesTypes.Common.ToString & "_Weight"))
