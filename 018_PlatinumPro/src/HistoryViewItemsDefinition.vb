@@ -304,6 +304,7 @@ Public Class HistoryViewItemsDefinition
         Try
             Dim m_objTempHistoryRecord As HistoryViewItemsDefinition_Struct
             Dim selection_bkp As YES_NO   ' For Backup purposes
+            m_boolSettingChanged = False
             For i = 0 To m_listStrHistoryViewItems.Count - 1
                 m_objTempHistoryRecord = m_objHistoryViewItemsDefinition(m_listStrHistoryViewItems(i))
                 selection_bkp = m_objTempHistoryRecord.ItemSelected
@@ -313,8 +314,8 @@ Public Class HistoryViewItemsDefinition
                 Else
                     m_objTempHistoryRecord.ItemSelected = YES_NO.NO
                 End If
-                ' The flag is only ever raised here, never cleared, so one differing row is enough
-                ' to ask for confirmation.
+                ' The flag is cleared at the start of each update and raised here, so one differing
+                ' row is enough to ask for confirmation.
                 If selection_bkp <> m_objTempHistoryRecord.ItemSelected And m_boolSettingChanged = False Then
                     m_boolSettingChanged = True
                 End If
@@ -351,7 +352,7 @@ Public Class HistoryViewItemsDefinition
                 AbortTransmit = True
             End If
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
     End Sub
     Public Overrides Sub ValueValidation(ByVal col_num As Integer, ByVal row_num As Integer, ByRef dg_table As datagridTable)
