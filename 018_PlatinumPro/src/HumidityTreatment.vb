@@ -60,6 +60,8 @@ Public Class HumidityTreatment
 
         Dim step_size As Integer = 1
 
+        m_listStructHumidityTreatment.Clear()
+
         ' The leading record is read into a fresh instance and never added to the list. Reading it
         ' keeps the row reads aligned behind it.
         m_structHumidityTreatment = New HumidityTreatment_Struct

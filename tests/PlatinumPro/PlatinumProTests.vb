@@ -38,6 +38,7 @@ Public Class PlatinumProTests
                     <Table Command="11" Size="2"/>
                     <Table Command="13" Size="4"/>
                     <Table Command="94" Size="1" Data="02"/>
+                    <Table Command="34" Size="168"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -380,6 +381,30 @@ Public Class PlatinumProTests
         Assert.Equal(20S, BitConverter.ToInt16(m_objStandIn.Controllers(CONTROLLER_ID).Tables(11).Bytes, 0))
         Assert.Equal(41, BitConverter.ToInt32(m_objStandIn.Controllers(CONTROLLER_ID).Tables(13).Bytes, 0))
         Assert.Equal(CByte(0), m_objStandIn.Controllers(CONTROLLER_ID).Tables(94).Bytes(0))
+    End Sub
+
+    ''' <summary>
+    ''' Control / Humidity Treatment (34: a leading record, then 20 rows of day, target, duration
+    ''' and on time) read a second time: the grid shows the rows of the second read.
+    ''' </summary>
+    <Fact>
+    Public Sub HumidityTreatmentReadAgainShowsTheNewRows()
+        Dim table As New PlatinumPro.HumidityTreatment
+        table.InitializeTable(Preferences(34, 168, 1))
+        For Each day As Short In {3S, 9S}
+            Dim bytes(167) As Byte
+            BitConverter.GetBytes(day).CopyTo(bytes, 8)   ' row 0's day, after the leading record
+            m_objStandIn.Controllers(CONTROLLER_ID).Tables(34).Bytes = bytes
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.CopyData(DataDirection.FromBufferToTable)
+        Next
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal(20, dg_table.GetDataTable.Rows.Count)
+        Assert.Equal("9", dg_table(0, 0).ToString)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
