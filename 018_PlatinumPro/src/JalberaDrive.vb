@@ -72,6 +72,7 @@ Public Class JalberaDrive
         ' The number of rows equals the number of AI card channels the configurator reports,
         ' not a count sent with the table.
         m_intTableTotalRows = m_objConfigurator.TotalCardChannels(DalnoMex.CARD_KIND.AI)
+        m_listStructJalberaDrive.Clear()
 
         For i = 0 To m_intTableTotalRows - 1
             ' The structure is cleared so that each row starts from default values before its
@@ -307,7 +308,7 @@ Public Class JalberaDrive
                 Select Case CStr(dg_table(row_num, 1))
                     Case "Exhaust Fan"
                         MaxRow = MaxValue
-                        If value_ < MaxValue AndAlso value_ >= MinValue Then
+                        If value_ <= MaxValue AndAlso value_ >= MinValue Then
                             index_in_connected_tunnel_fans_list = m_listConnectedExhaustFans.Find(Function(x) x = value_)
                             index_in_tunnel_fans_list = m_listDtJalberaDriveExhaustFans.Find(Function(x) x = value_)
                             If index_in_connected_tunnel_fans_list = 0 AndAlso index_in_tunnel_fans_list = 0 Then
@@ -324,7 +325,7 @@ Public Class JalberaDrive
                         End If
                     Case "Tunnel Fan"
                         MaxRow = MaxTunnelValue
-                        If value_ < MaxTunnelValue AndAlso value_ >= MinValue Then
+                        If value_ <= MaxTunnelValue AndAlso value_ >= MinValue Then
                             index_in_connected_tunnel_fans_list = m_listConnectedTunnelFans.Find(Function(x) x = value_)
                             index_in_tunnel_fans_list = m_listDtJalberaDriveTunnelFans.Find(Function(x) x = value_)
                             If index_in_connected_tunnel_fans_list = 0 AndAlso index_in_tunnel_fans_list = 0 Then
