@@ -271,6 +271,7 @@ Public Class LevelsOfVentilation
             Next
             SetRowsAndCols() 'OK
         Catch ex As Exception
+            WriteErrorToFile("LevelOfVentilation", "CopyDataForReceive", m_intControllerID, m_intTableCommandID, ex.ToString(), 0, False, "", False)
         End Try
     End Sub
     Protected Overloads Overrides Sub CopyDataForTransmit()
@@ -639,7 +640,7 @@ Public Class LevelsOfVentilation
                 ' new value.
                 m_objTableGridEventListObject(0).ActionColumns.AddRange(New Integer() {col, AIR_CAPACITY_COLUMN, WIND_CHILL_COLUMN})
                 m_objTableGridEventListObject(0).ActionRows.AddRange(New Integer() {row, row, row})
-                DirectCast(m_objTableGridEventListObject(0).ActionData, List(Of Object)).AddRange(New Object() {PutImages(state), m_structLevelCompleteInfo.LevelTotalCapacity, m_structLevelCompleteInfo.LevelChillRangeMax.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMin.ToString})
+                DirectCast(m_objTableGridEventListObject(0).ActionData, List(Of Object)).AddRange(New Object() {PutImages(state), m_structLevelCompleteInfo.LevelTotalCapacity, m_structLevelCompleteInfo.LevelChillRangeMin.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMax.ToString})
             End If
         Catch ex As Exception
             ' The level was already removed, so it is put back to keep 30 entries in row order.
@@ -709,9 +710,9 @@ Public Class LevelsOfVentilation
             state = m_structLevelCompleteInfo.DeviceCycleState(DeviceID)
             AirCapacity = CalculateDeviceAirCapacity(DeviceID)
             m_structLevelCompleteInfo.LevelTotalCapacity += AirCapacity
-            If ((state = FanCycleState.Rotate) And (AirCapacity)) Then
+            If ((state = FanCycleState.Rotate) And (CInt(m_objProgramSetup.FanCapacity(DeviceID)) <> 0)) Then
                 m_structLevelCompleteInfo.LevelContainsDevicesInRotateMode = True
-                m_structLevelCompleteInfo.LevelTotalRotatesCapacity += AirCapacity
+                m_structLevelCompleteInfo.LevelTotalRotatesCapacity += CInt(m_objProgramSetup.FanCapacity(DeviceID))
                 m_structLevelCompleteInfo.LevelTotalDeviceInRotateMode += 1
             End If
 
