@@ -370,6 +370,7 @@ Inherits cPlatinumProTable
             SetRowsAndCols()
 
         Catch ex As Exception
+            WriteErrorToFile("LevelOfVentilation", "CopyDataForReceive", m_intControllerID, m_intTableCommandID, ex.ToString)
         End Try
     End Sub
 
@@ -609,6 +610,7 @@ Inherits cPlatinumProTable
 
                 m_objListAllLevelsData.Insert(level_num, m_structLevelCompleteInfo)
             Catch ex As Exception
+                If Not m_objListAllLevelsData.Contains(m_structLevelCompleteInfo) Then m_objListAllLevelsData.Insert(level_num, m_structLevelCompleteInfo)
                 Throw
             End Try
         Next
@@ -635,7 +637,7 @@ Inherits cPlatinumProTable
                     ValidateOnOFF(row_num, col_num, dg_table, max_val)
 
                     ' Only On is written into the level here; Off reaches it through UpdateStruct.
-                    If col_num = ON_COLUMN Then m_objListAllLevelsData(row_num).LevelOnSeconds = tmp
+                    If col_num = ON_COLUMN Then m_objListAllLevelsData(row_num).LevelOnSeconds = dg_table(row_num, col_num)
                     Exit Sub
             End Select
 
@@ -760,7 +762,7 @@ Inherits cPlatinumProTable
 
             m_objTableGridEventListObject(0).ActionColumns.AddRange(New Integer() {col_num, AIR_CAPACITY_COLUMN, WIND_CHILL_COLUMN})
             m_objTableGridEventListObject(0).ActionRows.AddRange(New Integer() {row_num, row_num, row_num})
-            m_objTableGridEventListObject(0).ActionData.AddRange(New Object() {PutImages(m_enuFanCycleState), m_structLevelCompleteInfo.LevelTotalCapacity, (m_structLevelCompleteInfo.LevelChillRangeMax.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMin.ToString)})
+            m_objTableGridEventListObject(0).ActionData.AddRange(New Object() {PutImages(m_enuFanCycleState), m_structLevelCompleteInfo.LevelTotalCapacity, (m_structLevelCompleteInfo.LevelChillRangeMin.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMax.ToString)})
         Catch ex As Exception
             ' Putting the level back keeps the list at MAX_LEVEL_NEW entries.
             If level_data_removed Then m_objListAllLevelsData.Insert(row_num, m_structLevelCompleteInfo)
