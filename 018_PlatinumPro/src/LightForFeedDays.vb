@@ -56,6 +56,7 @@ Public Class LightForFeedDays
 
         ' Offsets start at 1, and receive and transmit must walk the fields in the same order.
         m_intIndex = 1
+        m_listRowsData = New Dictionary(Of Int16, RowLayout)
         For iRow As Integer = 0 To 49
             m_structRowLayout = New RowLayout(m_listColumnTemplate)
 
@@ -76,10 +77,9 @@ Public Class LightForFeedDays
                 m_structRowLayout.AddColumn(COLUMN_TYPE.FROM_TIME, Utilities.FromNumToTime(m_structLight.StartTime))
                 m_structRowLayout.AddColumn(COLUMN_TYPE.LIGHT, m_structLight.LightDeviceInfo)
                 m_structRowLayout.AddColumn(COLUMN_TYPE.LIGHT_DIMMER, m_listDevicesValues)
-                m_listRowsData.Add(iRow, m_structRowLayout)
+                m_listRowsData(iRow) = m_structRowLayout
             Catch ex As Exception
-
-
+                Throw
             End Try
         Next
     End Sub
