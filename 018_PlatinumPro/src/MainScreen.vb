@@ -350,7 +350,7 @@ Public Class MainScreen
             If Table_Version > 1 Then
                 Return m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindDir
             Else
-                Return ""
+                Return Nothing
             End If
         End Get
     End Property
@@ -360,9 +360,9 @@ Public Class MainScreen
             ' A raw wind speed of -1 marks a missing reading. Other values pass through
             ' WindSpeedView and get one decimal.
             If Table_Version > 1 Then
-                Return IIf(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed = -1, "- - -", String.Format("{0:0.0}", WindSpeedView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed)))
+                Return IIf(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed = -1, -1, String.Format("{0:0.0}", WindSpeedView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_WindSpeed)))
             Else
-                Return ""
+                Return -1
             End If
 
         End Get
@@ -425,8 +425,8 @@ Public Class MainScreen
                 Return "- - -"
             End If
             Dim RetVal As Object
-            ' Unlike Target_Pressure, the raw value is passed here without the division by 100.
-            RetVal = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure)
+            ' As in Target_Pressure, the raw value is divided by 100 here.
+            RetVal = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
             Return RetVal
         End Get
     End Property
@@ -548,12 +548,12 @@ Public Class MainScreen
 
     ''' <summary>
     ''' DeviceNumber is compared as given, without the -1 shift used by DeviceValue, so it is
-    ''' 0-based here. A missing entry makes FirstOrDefault return Nothing, and reading IsActive on
-    ''' it throws.
+    ''' 0-based here. A missing entry makes FirstOrDefault return Nothing, and then False is
+    ''' returned.
     ''' </summary>
     Public ReadOnly Property IsGroupDevicActive(ByVal DeviceGroupName As String, ByVal DeviceNumber As Short) As Boolean
         Get
-            Return m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(x) x.DeviceGroupName = DeviceGroupName And x.DeviceNumber = DeviceNumber).IsActive
+            Return If(m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(x) x.DeviceGroupName = DeviceGroupName And x.DeviceNumber = DeviceNumber)?.IsActive, False)
         End Get
     End Property
 
