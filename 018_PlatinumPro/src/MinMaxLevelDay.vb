@@ -277,6 +277,7 @@ Public Class MinMaxLevelDay
                                     End If
                                 End If
                             End If
+                            CType(help_array, Object(,))(row_num, col_num) = dg_table(row_num, col_num)
                         End If
                     Else
                         Utilities.ShowMinMaxMsg(Language("PB_Message5"), min_val, max_val)
@@ -378,6 +379,7 @@ Public Class MinMaxLevelDay
                                     End If
                                 End If
                             End If
+                            CType(help_array, Object(,))(row_num, col_num) = dg_table(row_num, col_num)
                         End If
                     Else
                         Utilities.ShowMinMaxMsg(Language("PB_Message5"), min_val, max_val)
