@@ -241,6 +241,7 @@ Public Class MinMaxLevelWeight
 						If Val(cellValue) > Val(dg_table(row_num, maxLevelCol)) Then
 							dg_table(row_num, maxLevelCol) = dg_table(row_num, col_num)
 							help_array(row_num, maxLevelCol) = dg_table(row_num, col_num)
+							help_array(row_num, col_num) = dg_table(row_num, col_num)
 						Else
 							help_array(row_num, col_num) = dg_table(row_num, col_num)
 						End If
