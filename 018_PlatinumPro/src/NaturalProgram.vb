@@ -51,6 +51,7 @@ Public Class NaturalProgram
 
 
     Dim m_structNaturalProgram As NATURAL_PROGRAM
+    Private m_blnStructReadFailed As Boolean
     Public Sub New()
         m_intTableCommandID = 224
         _ShowColumnsHeader = False
@@ -359,8 +360,10 @@ Public Class NaturalProgram
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         ' The two halves run independently. An exception inside one does not stop the other.
+        m_blnStructReadFailed = False
         UpdateStructCondition(dg_table, dg_display)
         UpdateStructOperation(dg_table, dg_display)
+        If m_blnStructReadFailed Then AbortTransmit = True
     End Sub ' UpdateStruct
 
     Protected Overridable Sub UpdateStructCondition(ByRef dg_table As datagridTable, ByVal dg_display As datagridDisplay)
@@ -387,6 +390,7 @@ Public Class NaturalProgram
                 m_structNaturalProgram.NATURAL_CONDITIONS.Min_Speed_For_Tunnel_Temp = WindSpeedTransmit(GetValueFromGridByName(dg_table, "NatCondition.Min_Speed_For_Tunnel_Temp", row_num))
             End With
         Catch ex As Exception
+            m_blnStructReadFailed = True
         End Try
     End Sub
     Protected Overridable Sub UpdateStructOperation(ByRef dg_table As datagridTable, ByVal dg_display As datagridDisplay)
@@ -416,6 +420,7 @@ Public Class NaturalProgram
 
             End With
         Catch ex As Exception
+            m_blnStructReadFailed = True
         End Try
     End Sub
 
