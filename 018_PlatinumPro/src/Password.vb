@@ -128,7 +128,11 @@ Public Class Password
         If Not handled And Me.CurrentUserPassword <> PasswordLevel.OwnerPassword And Me.CurrentUserPassword <> PasswordLevel.NoAccess Then
 
             dg_table(counter, 0) = Language("PP_Password" & Me.CurrentUserPassword)
-            dg_table(0, 1) = m_listIntUsersPaswwords(Me.CurrentUserPassword - 1)
+            If Me.CurrentUserPassword >= PasswordLevel.IstUserPassord And Me.CurrentUserPassword <= PasswordLevel.VthUserPassord Then
+                dg_table(0, 1) = m_listIntUsersPaswwords(Me.CurrentUserPassword - 1)
+            ElseIf Me.CurrentUserPassword = PasswordLevel.VISITOR Then
+                dg_table(0, 1) = m_intVisitorPassword
+            End If
             handled = True
 
         End If
@@ -225,6 +229,9 @@ Public Class Password
 
         ElseIf Me.CurrentUserPassword = PasswordLevel.VthUserPassord Then
             m_listIntUsersPaswwords(4) = passwords(0)
+
+        ElseIf Me.CurrentUserPassword = PasswordLevel.VISITOR Then
+            m_intVisitorPassword = passwords(0)
 
         End If
 

@@ -39,6 +39,7 @@ Public Class PlatinumProTests
                     <Table Command="13" Size="4"/>
                     <Table Command="94" Size="1" Data="02"/>
                     <Table Command="34" Size="168"/>
+                    <Table Command="18" Size="14"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -405,6 +406,34 @@ Public Class PlatinumProTests
         table.ConvertDataFromStructureToDataTable(dg_table)
         Assert.Equal(20, dg_table.GetDataTable.Rows.Count)
         Assert.Equal("9", dg_table(0, 0).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' Password (18: owner, users 1 to 5, visitor) as the visitor sees it: one row with the
+    ''' visitor's password, sent back into the visitor's slot.
+    ''' </summary>
+    <Fact>
+    Public Sub TheVisitorSeesAndSendsItsOwnPassword()
+        Dim bytes(13) As Byte
+        BitConverter.GetBytes(1111S).CopyTo(bytes, 2)   ' user 1
+        BitConverter.GetBytes(4321S).CopyTo(bytes, 12)  ' visitor
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(18).Bytes = bytes
+        Dim table As New PlatinumPro.Password With {.CurrentUserPassword = PasswordLevel.VISITOR}
+        table.InitializeTable(Preferences(18, 14, 1))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("4321", dg_table(0, 1).ToString)
+
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(18).Bytes
+        Assert.Equal({1111S, 4321S}, {BitConverter.ToInt16(sent, 2), BitConverter.ToInt16(sent, 12)})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
