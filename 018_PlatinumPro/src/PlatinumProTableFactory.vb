@@ -1418,7 +1418,7 @@ LExit:
                     Case Else
                         m_objTable = New Sys_VentAndCurtainLevelsNew()
                 End Select
-            Case 18, 23
+            Case 18 To 23
                 m_objTable = New Sys_VentAndCurtainLevelsTableVer5()
             Case Else
                 m_objTable = New Sys_VentAndCurtainLevelsTableVer7()
