@@ -27,6 +27,7 @@ Public Class FailSave
     Protected Overrides Sub CopyDataForReceive()
         Dim x As Integer = 1
         ' One byte is read per alarm type, in enum order, starting at offset 1 of conv_buf.
+        m_listenumAlarmsTypeFailSaveState.Clear()
         For i As Byte = 0 To AlarmsTypeForFailSave.TotalAlarmsForSaveFail - 1
             Utilities.ElementConverterA(conv_buf, m_enumFailSaveState, DataDirection.receive, x)
             m_listenumAlarmsTypeFailSaveState.Add(m_enumFailSaveState)
@@ -37,7 +38,7 @@ Public Class FailSave
         For i As Byte = 0 To AlarmsTypeForFailSave.TotalAlarmsForSaveFail - 1
             m_enumFailSaveState = m_listenumAlarmsTypeFailSaveState(i)
             Utilities.ElementConverterA(conv_buf, m_enumFailSaveState, DataDirection.transmit, x)
-            m_listenumAlarmsTypeFailSaveState.Add(m_enumFailSaveState)
+            m_listenumAlarmsTypeFailSaveState(i) = m_enumFailSaveState
         Next
     End Sub
 
