@@ -50,7 +50,7 @@ Public Class ProgramConfig
             Case 11 To 14
                 m_enumTableVersion = TableVersion._11_To_14
 
-            Case 15, 17
+            Case 15 To 17
                 m_enumTableVersion = TableVersion._15_To_17
 
             Case 18 To 19
