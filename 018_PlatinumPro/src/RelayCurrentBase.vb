@@ -57,6 +57,7 @@ Public Class RelayCurrentBase
 		Dim current_index As Integer = 1
 		Try
 			m_objListRelayCurrent.Clear()
+			m_boolDeviceConnectedInCard = False
 			For i1 As Integer = 0 To m_intTableTotalRows - 1
 				'init
 				m_objRelayCurrentData = New CompleteRelayCurrentRecord
