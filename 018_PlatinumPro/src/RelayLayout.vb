@@ -135,8 +135,8 @@ Public Class RelayLayoutBase
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
         m_listObjRelayDataForTransmit.Clear()
-        ' Only connected channels get records. The NC flag is read from row i, which is the
-        ' position in the connected list, not the channel number.
+        ' Only connected channels get records. The NC flag is read from the row of the channel,
+        ' which is the channel number minus one.
         For i As Integer = 0 To m_objHelper.NumberOfConnectedChannels - 1
             m_structRelayDataForTransmit = Nothing
             m_intChannelNumber = m_objHelper.ConnectedChannels(i)
@@ -145,7 +145,7 @@ Public Class RelayLayoutBase
             m_structRelayDataForTransmit.IsNormalyClose = 0
 
             ' Any cell text other than "False" or "0" marks the relay as normally closed.
-            If dg_table(i, NC_COLUMM) <> "False" And dg_table(i, NC_COLUMM) <> "0" Then
+            If dg_table(m_intChannelNumber - 1, NC_COLUMM) <> "False" And dg_table(m_intChannelNumber - 1, NC_COLUMM) <> "0" Then
                 m_structRelayDataForTransmit.IsNormalyClose = 1
             End If
 
