@@ -71,7 +71,7 @@ Public Class ScaleCalibration
                     Dim TotalCards As Int16 = m_objConfigurator.TotalCards(CARD_KIND.DIGITAL_INPUT) - 1
                     Dim CardSubType As Byte
 
-                    For i As Byte = 0 To TotalCards
+                    For i As Int16 = 0 To TotalCards
                         CardSubType = m_objConfigurator.CardSubType(CARD_KIND.DIGITAL_INPUT, i)
                         ' Only subtype 1 (6 channels) and subtypes 104/105 (2 channels) hold
                         ' records, and other cards add nothing. For example, one subtype-1 card
@@ -185,8 +185,8 @@ Public Class ScaleCalibration
                 m_intTableTotalColumns = 4
                 m_intTableTotalRows = m_objConfigurator.TotalCardChannels(CARD_KIND.DIGITAL_INPUT)
             Case Else
-                ' At table version 3 and up, the 301 Classic always gets three columns.
-                If (m_enumPlatinumType = ControllerType.PLATINUM_301Classic) Then
+                ' At table version 3 and up, the 301 Classic gets three columns when no offset is shown.
+                If (m_enumPlatinumType = ControllerType.PLATINUM_301Classic) And Not AddOffset Then
                     m_intTableTotalColumns = 3
                     m_intTableTotalRows = m_objConfigurator.TotalCardChannels(CARD_KIND.DIGITAL_INPUT)
                 Else
