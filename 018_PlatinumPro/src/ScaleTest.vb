@@ -84,9 +84,10 @@ Public Class ScaleTest
                     ' earlier count. It later sets both the number of records read and the number
                     ' of grid columns.
                     TotalChannel = 0
+                    m_intTotalTableDataSize = 0
                     num = m_objConfigurator.TotalCards(4) - 1
 
-                    For i As Byte = 0 To num
+                    For i As Int16 = 0 To num
                         SubType = m_objConfigurator.CardSubType(4, i)
 
                         If SubType = 1 Then
@@ -109,8 +110,8 @@ Public Class ScaleTest
 
     Protected Overrides Sub CopyDataForReceive()
 
-        ' Any exception while reading ends the receive quietly, and the list then holds only the
-        ' records added before it.
+        ' Any exception while reading is passed on to the caller, so a partial list is not
+        ' shown as a completed receive.
         Try
             Dim index As Integer = 1
 
@@ -173,7 +174,7 @@ Public Class ScaleTest
 
             End Select
         Catch ex As Exception
-
+            Throw
         End Try
 
 
