@@ -750,15 +750,17 @@ Public Class Setup
 
                 ' WindSpeedUnit
 
-                dg_display.set_CellPresentation(m_intWindSpeedRow, 1, New DataGridViewComboBoxCell)
-                If m_intMemoryVersion >= 9 Then
-                    For i = 0 To 5 - 1
-                        dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
-                    Next
-                Else
-                    For i = 0 To 4 - 1
-                        dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
-                    Next
+                If m_intWindSpeedRow <> 0 Then
+                    dg_display.set_CellPresentation(m_intWindSpeedRow, 1, New DataGridViewComboBoxCell)
+                    If m_intMemoryVersion >= 9 Then
+                        For i = 0 To 5 - 1
+                            dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
+                        Next
+                    Else
+                        For i = 0 To 4 - 1
+                            dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
+                        Next
+                    End If
                 End If
 
         End Select
@@ -969,15 +971,17 @@ Public Class Setup
 
                 ' WindSpeedUnit
 
-                dg_display.set_CellPresentation(m_intWindSpeedRow, 1, New DataGridViewComboBoxCell)
-                If m_intMemoryVersion >= 9 Then
-                    For i = 0 To 5 - 1
-                        dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
-                    Next
-                Else
-                    For i = 0 To 4 - 1
-                        dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
-                    Next
+                If m_intWindSpeedRow <> 0 Then
+                    dg_display.set_CellPresentation(m_intWindSpeedRow, 1, New DataGridViewComboBoxCell)
+                    If m_intMemoryVersion >= 9 Then
+                        For i = 0 To 5 - 1
+                            dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
+                        Next
+                    Else
+                        For i = 0 To 4 - 1
+                            dg_display.set_ComboCellList(m_intWindSpeedRow, 1, Language("PP_WindSpeedUnit" & i))
+                        Next
+                    End If
                 End If
 
         End Select
@@ -1032,7 +1036,7 @@ Public Class Setup
                                 m_intTableTotalRows = 12
                             End If
                         Else
-                            m_intTableTotalRows = 11
+                            m_intTableTotalRows = If(Me.PlatinumType = ControllerType.PP_3G OrElse Me.PlatinumType = ControllerType.PP_C, 11, 12)
                         End If
 
                     Case ControllerType.PP_3AC, ControllerType.PP_3AC_18, ControllerType.PP_3V_FLAT, ControllerType.PP_6
@@ -1130,7 +1134,7 @@ Public Class Setup
                 dg_table.AddData(Language("PP_Install_Setup_His_Res" & m_objProgramSetup.HistoryResolution), m_intHistoryResolutionRow, 1)
 
             Case ControllerType.PP_3, ControllerType.PP_3AC, ControllerType.PP_3ACC, _
-                ControllerType.PP_3V_FLAT, ControllerType.PP_3G
+                ControllerType.PP_3V_FLAT
 
                 ' Memory version picks the label list: from version 17 there are 12 labels
                 ' including natural ventilation, below it 11 without.
@@ -1172,7 +1176,7 @@ Public Class Setup
                     dg_table.AddData(Language("PP_Install_Setup_His_Res" & m_objProgramSetup.HistoryResolution), m_intHistoryResolutionRow, 1)
                 End If
 
-            Case ControllerType.PP_C
+            Case ControllerType.PP_C, ControllerType.PP_3G
 
                 For i = 0 To m_strListParamLanguage_3G.Count - 1
                     dg_table.AddData(Language.Item(m_strListParamLanguage_3G.Item(i)), i, 0)
@@ -1238,7 +1242,7 @@ Public Class Setup
 
                 dg_table.AddData(Language("PP_Install_Setup_His_Res" & m_objProgramSetup.HistoryResolution), m_intHistoryResolutionRow, 1)
 
-            Case ControllerType.PP_3, ControllerType.PP_3G, ControllerType.PP_3ACC
+            Case ControllerType.PP_3, ControllerType.PP_3ACC
 
                 For i = 0 To m_strListParamLanguage_ALL.Count - 1
                     dg_table.AddData(Language.Item(m_strListParamLanguage_ALL.Item(i)), i, 0)
@@ -1279,7 +1283,7 @@ Public Class Setup
                 dg_table.AddData(Language("PP_Yes_No" & m_objProgramSetup.FeedArea), m_intFeedArea, 1)
                 dg_table.AddData(Language("PP_Install_Setup_His_Res" & m_objProgramSetup.HistoryResolution), m_intHistoryResolutionRow, 1)
 
-            Case ControllerType.PP_C
+            Case ControllerType.PP_C, ControllerType.PP_3G
                 For i = 0 To m_strListParamLanguage_3G.Count - 1
                     dg_table.AddData(Language.Item(m_strListParamLanguage_3G.Item(i)), i, 0)
                 Next
@@ -1446,7 +1450,7 @@ Public Class Setup
                     .LengthUnit = CByte(dg_display.Item(m_intLengthUnitRow, 1))
                     .CapacityUnit = CByte(dg_display.Item(m_intFanAirCapacityUnitRow, 1))
                     .WeightUnit = CByte(dg_display.Item(m_intWeightUnitRow, 1))
-                    .SpeedUnit = CByte(dg_display.Item(m_intWindSpeedRow, 1))
+                    If m_intWindSpeedRow <> 0 Then .SpeedUnit = CByte(dg_display.Item(m_intWindSpeedRow, 1))
                 End With
 
 
@@ -1527,7 +1531,7 @@ Public Class Setup
                     .LengthUnit = CByte(dg_display.Item(m_intLengthUnitRow, 1))
                     .CapacityUnit = CByte(dg_display.Item(m_intFanAirCapacityUnitRow, 1))
                     .WeightUnit = CByte(dg_display.Item(m_intWeightUnitRow, 1))
-                    .SpeedUnit = CByte(dg_display.Item(m_intWindSpeedRow, 1))
+                    If m_intWindSpeedRow <> 0 Then .SpeedUnit = CByte(dg_display.Item(m_intWindSpeedRow, 1))
                 End With
 
 
