@@ -54,6 +54,8 @@ Public Class SetupBroiler
                     Else
                         dg_table.AddData(Language("PP_NaturalVentCombo" + CStr(m_objProgramSetup.NaturalVentilation)), m_intNaturalVentilationRow, 1)
                     End If
+                Else
+                    dg_table.AddData(Language("PP_Yes_No" + CStr(m_objProgramSetup.NaturalVentilation)), m_intNaturalVentilationRow, 1)
                 End If
         End Select
 
