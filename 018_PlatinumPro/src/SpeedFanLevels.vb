@@ -181,6 +181,8 @@ Public Class SpeedFanLevels
 
         Try
 
+            m_intTableTotalColumns -= m_listStrColumnsHeaders.Count
+            m_listStrColumnsHeaders.Clear()
             m_listObjFansData.Clear()
             m_listPressureList.Clear()
             m_listObjFansCode.Clear()
@@ -277,7 +279,7 @@ Public Class SpeedFanLevels
 
         Try
 
-            If m_objConfigurator.CardExist(CARD_KIND.THREE_D_TUNNEL_FAN) Then
+            If m_enumTableVersion >= TableVersion.Ver_3 AndAlso m_objConfigurator.CardExist(CARD_KIND.THREE_D_TUNNEL_FAN) Then
 
                 For i As Integer = 0 To 29
 
