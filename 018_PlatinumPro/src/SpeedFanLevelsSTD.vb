@@ -68,6 +68,8 @@ Public Class SpeedFanLevelsSTD
 
       Try
 
+         m_listObjSpeedFanLevels.Clear()
+
          For i = 0 To m_intTotalSpeedFan - 1
 
             m_objSpeedFanLevels = New SpeedLevelSTDStruct
@@ -275,6 +277,7 @@ Public Class SpeedFanLevelsSTD
                   dg_table(row_num, col_num + 1) = Val(val_str)
                   help_array(row_num, col_num + 1) = Val(dg_table(row_num, col_num + 1))
                End If
+               help_array(row_num, col_num) = val_str
             End If
 
          Case 2
