@@ -104,9 +104,9 @@ Public Class HK_StirFanBase
         For i As Byte = 0 To m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", CType(1, TypeOfIO), True).Count - 1
             ' Every ID in the group passes this test, so every variable fan gets a column.
             If m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", CType(1, TypeOfIO), True).Contains(m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", CType(1, TypeOfIO), True)(i)) Then
-                devices_index = Utilities.RelayIndex(m_intVarFanList.ToArray, i)
+                devices_index = Utilities.RelayIndex(m_intVarFanList.ToArray, m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", CType(1, TypeOfIO), True)(i))
                 m_listIntExistVarFanIndexInLevelArray.Add(CByte(devices_index))
-                m_listEnumExistVarSpeed.Add(CType(i, Analog_Outputs))
+                m_listEnumExistVarSpeed.Add(CType(Analog_Outputs.VARIABLE_STIR_FAN_1 - 1 + m_objDevicesGroupsManager.DeviceNumber(m_objDevicesGroupsManager.GroupDevicesIDs("VarStirFan", CType(1, TypeOfIO), True)(i)), Analog_Outputs))
                 m_ListIntExistVarSpeedFanColumnsIdx.Add(rowindex)
                 rowindex += 1S
             End If
