@@ -207,6 +207,7 @@ Partial Public Class StirFanLevels
             TotalStirrFans = m_intTotalStirFan + m_intTotalStirFanAnalog
         End If
         m_intColumnCounter = 1
+        m_listStructStirDeviceData.Clear()
         Try
             For num_of_bytes = 1 To TotalStirrFans
                 Utilities.ElementConverterA(conv_buf, bv_convert_value, DataDirection.ByteArrayToVariable, ConvertIndex)
