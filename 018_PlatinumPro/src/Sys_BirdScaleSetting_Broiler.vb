@@ -23,7 +23,7 @@ Public Class Sys_BirdScaleSetting_Broiler
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         Call Utilities.ElementConverterA(conv_buf, SysSetting.Upper, data_direction, 1)
-        Call Utilities.ElementConverterA(conv_buf, SysSetting.Lower, data_direction, 1)
+        Call Utilities.ElementConverterA(conv_buf, SysSetting.Lower, data_direction, 3)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

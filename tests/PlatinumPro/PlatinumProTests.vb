@@ -436,6 +436,26 @@ Public Class PlatinumProTests
         Assert.Equal({1111S, 4321S}, {BitConverter.ToInt16(sent, 2), BitConverter.ToInt16(sent, 12)})
     End Sub
 
+    ''' <summary>
+    ''' The broiler Bird Scale Setting (142, two UInt16s): the upper limit, then the lower one.
+    ''' </summary>
+    <Fact>
+    Public Sub TheBroilerBirdScaleSettingShowsItsUpperAndLowerLimits()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(142) = New ControllerStandIn.Table With {.Command = 142, .Bytes = {40, 0, 10, 0}}
+        Dim table As New PlatinumPro.Sys_BirdScaleSetting_Broiler
+
+        table.InitializeTable(Preferences(142, 4, 1))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("40", dg_table(0, 1).ToString)
+        Assert.Equal("10", dg_table(1, 1).ToString)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each shown As Form In m_listForms
             shown.Dispose()
