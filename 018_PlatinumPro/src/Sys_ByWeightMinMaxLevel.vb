@@ -77,6 +77,7 @@ Public Class Sys_ByWeightMinMaxLevel
         Utilities.ElementConverterA(conv_buf, CType(m_StructMinMaxLevel, Sys_ByWeightMinMaxLevel_StructVer2).NumOfCurvePoints, data_direction, temp_len)
 
         m_strTableCaption = Language(m_listStrParamsNamesVer2(0))
+        m_enumByWeightCurvePoint = CType(m_StructMinMaxLevel, Sys_ByWeightMinMaxLevel_StructVer2).NumOfCurvePoints
     End Sub
     Public Sub CopyDataVer3(ByVal data_direction As DalnoMex.DataDirection)
         Dim temp_len As Integer = 1
@@ -146,7 +147,7 @@ Public Class Sys_ByWeightMinMaxLevel
 
     Public Sub ConvertDataFromStructureToDataTableVer1(ByRef dg_table As datagridTable)
         'Fil the first col with Names
-        For i As Integer = 1 To (m_listStrParamsNames.Count - 1)
+        For i As Integer = 1 To Me.m_intTableTotalRows
             dg_table(i - 1, 0, -1) = Language(m_listStrParamsNames(i))
         Next
 
