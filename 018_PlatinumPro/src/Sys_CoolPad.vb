@@ -221,6 +221,7 @@ Partial Public Class Sys_CoolPad
             'Build datagrid
             dg_display.CellFormat(0, 1) = "{0:0.0}"
             dg_display.CellFormat(1, 1) = "{0:0}"
+            dg_display.CellFormat(2, 1) = "{0:00:00}"
             dg_display.CellFormat(3, 1) = "{0:0}"
             dg_display.CellFormat(4, 1) = "{0:0.0}"
             dg_display.CellFormat(5, 1) = "{0:0}"
