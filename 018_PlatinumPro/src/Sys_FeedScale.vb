@@ -152,6 +152,16 @@ Public Class Sys_FeedScale
         SysFeedScale.Feed_Tare = dg_table.Item(10, 1)
     End Sub
 
+    Public Overrides Sub ValueValidation(row_num As Integer, col_num As Integer, ByRef dg_table As datagridTable)
+        ' Max auger time (row 2) and valve close time (row 9) are Byte fields.
+        If (row_num = 2 Or row_num = 9) And Not Utilities.CheckMinMaxValue(dg_table(row_num, col_num), 0, 255) Then
+            Utilities.ShowMinMaxMsg(Language("PP_Message5"), 0, 255)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
+            Exit Sub
+        End If
+        help_array(row_num, col_num) = dg_table(row_num, col_num)
+    End Sub
+
 #End Region
 
 End Class

@@ -456,6 +456,38 @@ Public Class PlatinumProTests
         Assert.Equal("10", dg_table(1, 1).ToString)
     End Sub
 
+    ''' <summary>
+    ''' Feed Scale (286): the max auger time (row 2) is a byte, so 300 is refused and the last value
+    ''' comes back; 30 is taken and sent.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFeedScaleRefusesAnAugerTimeAboveAByte()
+        Dim bytes(28) As Byte
+        bytes(11) = 20
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(286) = New ControllerStandIn.Table With {.Command = 286, .Bytes = bytes}
+        Dim table As New PlatinumPro.Sys_FeedScale
+
+        table.InitializeTable(Preferences(286, 29, 1))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        dg_table(2, 1) = "300"
+        Validate(table, 2, 1, dg_table)
+        Assert.Equal("20", dg_table(2, 1).ToString)
+        dg_table(2, 1) = "30"
+        Validate(table, 2, 1, dg_table)
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(CByte(30), m_objStandIn.Controllers(CONTROLLER_ID).Tables(286).Bytes(11))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each shown As Form In m_listForms
             shown.Dispose()
