@@ -47,8 +47,8 @@ Public Class Sys_MinimumVentAndRampingTimer
         ElementConverterA(conv_buf, m_objStruct.MinimumOff, data_direction, i)         'n248-n249
         ElementConverterA(conv_buf, m_objStruct.RampEnable, data_direction, i)  'n250
         ' Fills the alarm-enable byte so the record stays complete. Its value is not kept in the
-        ' structure, and this local starts at 0 on every call.
-        Dim Alarm_Enable As Byte
+        ' structure; this local keeps the last value read from the device across calls.
+        Static Alarm_Enable As Byte
         ElementConverterA(conv_buf, Alarm_Enable, data_direction, i) 'n251
     End Sub
 

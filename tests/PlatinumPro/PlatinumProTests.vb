@@ -488,6 +488,26 @@ Public Class PlatinumProTests
         Assert.Equal(CByte(30), m_objStandIn.Controllers(CONTROLLER_ID).Tables(286).Bytes(11))
     End Sub
 
+    ''' <summary>
+    ''' Minimum Vent And Ramping Timer (157): the alarm-enable byte after the ramp flag goes back as
+    ''' the controller holds it.
+    ''' </summary>
+    <Fact>
+    Public Sub TheMinimumVentTimerSendsTheAlarmEnableItRead()
+        Dim bytes(11) As Byte
+        bytes(11) = 1
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(157) = New ControllerStandIn.Table With {.Command = 157, .Bytes = bytes}
+        Dim table As New PlatinumPro.Sys_MinimumVentAndRampingTimer
+
+        table.InitializeTable(Preferences(157, 12, 1))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(157).Bytes(11) = 0
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(CByte(1), m_objStandIn.Controllers(CONTROLLER_ID).Tables(157).Bytes(11))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each shown As Form In m_listForms
             shown.Dispose()
