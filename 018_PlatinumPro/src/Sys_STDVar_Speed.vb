@@ -101,7 +101,7 @@ Public Class Sys_STDVar_Speed
             Case 1, 2
                 dg_table.item(1, 1) = m_objSetVarSpeedFan.MV_Day
             Case Else
-                dg_table.item(1, 1) = m_objSetVarSpeedFan.MV_Day_New
+                dg_table.item(1, 1) = BitConverter.ToInt16(BitConverter.GetBytes(m_objSetVarSpeedFan.MV_Day_New), 0)
         End Select
 
         UpdateHelpArray(dg_table)
@@ -119,7 +119,7 @@ Public Class Sys_STDVar_Speed
                 ' 24.
                 m_objSetVarSpeedFan.MV_Day = CByte(dg_display.Item(1, 1))
             Case Else
-                m_objSetVarSpeedFan.MV_Day_New = CUShort(dg_display.Item(1, 1))
+                m_objSetVarSpeedFan.MV_Day_New = CUShort(CInt(dg_display.Item(1, 1)) And &HFFFF)
         End Select
 
     End Sub

@@ -508,6 +508,35 @@ Public Class PlatinumProTests
         Assert.Equal(CByte(1), m_objStandIn.Controllers(CONTROLLER_ID).Tables(157).Bytes(11))
     End Sub
 
+    ''' <summary>
+    ''' STD Variable Speed (163, table version 3, memory version 24): the day (-7 to 999) is a
+    ''' 16-bit word; -7 shows as -7 and an edit to -7 is sent as F9 FF.
+    ''' </summary>
+    <Fact>
+    Public Sub TheStdVariableSpeedTakesANegativeDay()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(163) = New ControllerStandIn.Table With {.Command = 163, .Bytes = {0, 0, 0, 0, &HF9, &HFF}}
+        Dim table As New PlatinumPro.Sys_STDVar_Speed
+        Dim prefs As TablesPreferencesInitiator = Preferences(163, 6, 3)
+        prefs.MemoryVersion = 24S
+
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("-7", dg_table(1, 1).ToString)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(163).Bytes = New Byte(5) {}
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal({CByte(&HF9), CByte(&HFF)}, m_objStandIn.Controllers(CONTROLLER_ID).Tables(163).Bytes.Skip(4).ToArray())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each shown As Form In m_listForms
             shown.Dispose()
