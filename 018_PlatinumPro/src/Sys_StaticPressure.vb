@@ -435,8 +435,8 @@ Public Class Sys_StaticPressure
     End Sub
 
     ''' <summary>
-    ''' This method is not split by table version. In standard mode it writes SecondPressureFanVer2
-    ''' and never Motor or SecondPressureFan. Row numbers here must match the rows filled in
+    ''' In standard mode, version 1 writes Motor (its 9 rows end there), and other versions write
+    ''' SecondPressureFanVer2. Row numbers here must match the rows filled in
     ''' ConvertDataFromStructureToDataTable.
     ''' </summary>
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
@@ -472,8 +472,12 @@ Public Class Sys_StaticPressure
             m_structSysPressure.STD_MinTunLevel = dg_table(6, 1)
             m_structSysPressure.TR_Start_Fan = dg_table(7, 1)
 
-            ' The combo index selects the key at that position, so index 0 stores NONE_DEVICE_ID.
-            m_structSysPressure.SecondPressureFanVer2 = CType(m_listTunnelFan.Keys(dg_display.Item(8, 1)), Integer)
+            If Me.Table_Version = 1 Then
+                m_structSysPressure.Motor = dg_display.Item(8, 1)
+            Else
+                ' The combo index selects the key at that position, so index 0 stores NONE_DEVICE_ID.
+                m_structSysPressure.SecondPressureFanVer2 = CType(m_listTunnelFan.Keys(dg_display.Item(8, 1)), Integer)
+            End If
 
         End If
 
@@ -704,8 +708,9 @@ Public Class Sys_StaticPressure
     End Sub
 
     ''' <summary>
-    ''' 0 means none, 1 to 20 are tunnel fans, and 21 to 30 are exhaust fans. The raw stored number
-    ''' is appended in both ranges, so 23 shows as the exhaust label followed by 23. Any value above
+    ''' 0 means none, 1 to 20 are tunnel fans, and 21 to 30 are exhaust fans. Tunnel fans show the
+    ''' stored number and exhaust fans their number within the group, so 23 shows as the exhaust
+    ''' label followed by 3. Any value above
     ''' 30 gives an empty string.
     ''' </summary>
     Protected Overridable Function Get2ndPressureString() As String
@@ -719,7 +724,7 @@ Public Class Sys_StaticPressure
                 Get2ndPressureString = Language.Item("Relay_layout_TunnelFan") & m_structSysPressure.SecondPressureFan
 
             Case 21 To 30
-                Get2ndPressureString = Language.Item("Relay_layout_ExhFan") & m_structSysPressure.SecondPressureFan
+                Get2ndPressureString = Language.Item("Relay_layout_ExhFan") & (m_structSysPressure.SecondPressureFan - 20)
 
             Case Else
                 'pass
