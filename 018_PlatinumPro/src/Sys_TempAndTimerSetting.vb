@@ -59,6 +59,8 @@ Public Class Sys_TempAndTimerSetting
                             m_objSysStirFan = _RelatedObjects(i)
                         Case "Sys_VentAndCurtainLevels"
                             m_objSysVentAndCurtainLevels = _RelatedObjects(i)
+                        Case "Sys_RadiantHeaters"
+                            m_objSysRadiantHeaters = _RelatedObjects(i)
                     End Select
                 Next
             ' Version 17 uses the New vent-and-curtain levels object, versions 18 to 23 use
@@ -182,6 +184,21 @@ Public Class Sys_TempAndTimerSetting
                 If Not m_objSysSTD_Curtain.TransmitData(Primery, offset) Then Return False
                 If Not m_objSysTemperatureCurve.TransmitData(Primery, offset) Then Return False
 
+
+            Case 18 To 23
+                m_objSysRadiantHeaters.CopyData(DataDirection.WindowsToDevice)
+                m_objSysVentilationLevels.CopyData(DataDirection.WindowsToDevice)
+                m_objSysStirFan.CopyData(DataDirection.WindowsToDevice)
+                m_objSysTemperatureCurve.CopyData(DataDirection.WindowsToDevice)
+                m_objSysVentAndCurtainLevelsTableVer5.CopyData(DataDirection.WindowsToDevice)
+                m_objSysSTD_Curtain.CopyData(DataDirection.WindowsToDevice)
+
+                If Not m_objSysRadiantHeaters.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysVentilationLevels.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysStirFan.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysVentAndCurtainLevelsTableVer5.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysSTD_Curtain.TransmitData(Primery, offset) Then Return False
+                If Not m_objSysTemperatureCurve.TransmitData(Primery, offset) Then Return False
 
             Case Else
                 m_objSysRadiantHeaters.CopyData(DataDirection.WindowsToDevice)
@@ -401,7 +418,7 @@ Public Class Sys_TempAndTimerSetting
     ''' view units on the way.
     ''' </summary>
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
-        If Not MemoryVersion < 17 Then
+        If True Then
             dg_table.Item(0, 0, -1) = Language("Sys_Param_Temp_And_Timer_Header")                                  'Temperature And Timer
             dg_table.Item(1, 0, -1) = Language("Sys_TempCurve_Struct.Min_Tun_Fan_On")                               'Min_Tun_Fan_On ()
             dg_table.Item(2, 0, -1) = Language("Sys_VentLevels_Struct.Tunnel_Exit_Delay")                           'Tunnel_Exit_Delay()
