@@ -98,6 +98,8 @@ Public Class Sys_TemperatureCurve
                 m_objSysCycleHeater.CopyData(DataDirection.StructToArr)
                 If Not m_objSysCycleHeater.TransmitData(Primery, offset) Then Return False
             End If
+        Else
+            Return False
         End If
         Return True
     End Function
@@ -152,9 +154,9 @@ Public Class Sys_TemperatureCurve
             dg_display.ComboCellList(6, 1) = Language.Item("PP_Min_Vent_Combo1")
             dg_display.ComboCellList(6, 1) = Language.Item("PP_Min_Vent_Combo2")
             ' Memory version 8 has its own case with the same body as this one, so changes here
-            ' need the same change there. Version 0 falls to Case Else in this method.
+            ' need the same change there. Version 0 uses this case as well.
             Select Case m_intMemoryVersion
-                Case 1 To 5, 7, 9 To 10
+                Case 0 To 5, 7, 9 To 10
                     Select Case m_enumPlatinumType
                         Case ControllerType.EXPRESSHP4, ControllerType.EXPRESSHP5
                             dg_display.SetRowAsHeader(7, 0)
@@ -829,7 +831,7 @@ Public Class Sys_TemperatureCurve
                         m_objSysFloorHeater.Mode = dg_display.Item(19, 1)
                         m_objSysFloorHeater.ResponseTime = dg_table(20, 1)
 
-                    Case ControllerType.ROTEMGEM, ControllerType.ROTEMGEMP
+                    Case ControllerType.ROTEMGEM, ControllerType.ROTEMGEMP, ControllerType.PLATINUMPRO, ControllerType.G5COMMBOX
                         'Main struct
                         m_structSysTempCurve.Offset = DiffToTransmit(dg_table(0, 1))
                         m_structSysTempCurve.Reminder = DiffToTransmit(dg_table(1, 1))
@@ -1362,7 +1364,7 @@ Public Class Sys_TemperatureCurve
                                     HiLim = DiffToView(18)
                                 Case 18, 22
                                     LowLim = 0
-                                    HiLim = 240
+                                    HiLim = 999
                             End Select
                         End If
                     Case Else
