@@ -325,7 +325,7 @@ Public Class Sys_VentAndCurtainLevels
         Utilities.ElementConverterA(conv_buf, m_structSysCurtain.Step_Size, data_direction, i)
         Utilities.ElementConverterA(conv_buf, m_structSysCurtain.Curtain_Step, data_direction, i)
         Utilities.ElementConverterA(conv_buf, m_structSysCurtain.Stage_Delay, data_direction, i)
-        Utilities.ElementConverterA(conv_buf, m_structSysCurtain.CurtRelayLock, data_direction, i)
+        Utilities.ElementConverterA(conv_buf, m_structSysCurtain.Curt_Relay_Lock, data_direction, i)
         Utilities.ElementConverterA(conv_buf, m_structSysCurtain.Attic_To_Level, data_direction, i)
         Utilities.ElementConverterA(conv_buf, m_structSysCurtain.Inlet2_Level, data_direction, i)
         Utilities.ElementConverterA(conv_buf, m_structSysCurtain.Inlet2_Calib, data_direction, i)
@@ -517,9 +517,8 @@ Public Class Sys_VentAndCurtainLevels
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language.Item("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            ' The dictionary indexer throws KeyNotFoundException when the stored ID is not among
-            ' the listed fans.
-            .Item(row_num, 1) = m_listFans.Item(m_structSysCurtain.Attic_Stop_Fan_New)
+            ' When the stored ID is not among the listed fans, the none entry is shown.
+            .Item(row_num, 1) = If(m_listFans.ContainsKey(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans.Item(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans.Item(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3) = row_num
             utilities.define_grid_cell_combo(row_num.increase(), m_listFans.Count() - 1, "Attic_Stop_Fan", combo_rows, Nothing, Nothing)
@@ -535,8 +534,9 @@ Public Class Sys_VentAndCurtainLevels
         Dim device_number As UInteger = 0
         If m_structSysCurtain.Attic_Stop_Fan > 0 Then
             device_number = m_objDevicesGroupsManager.DeviceNumber(m_structSysCurtain.Attic_Stop_Fan)
+        Else
+            device_number += m_structSysCurtain.Attic_Stop_Fan
         End If
-        device_number += m_structSysCurtain.Attic_Stop_Fan
         Return GetRelayLanguageString(device_number)
     End Function
 
