@@ -86,7 +86,7 @@ Public Class Sys_VentAndCurtainLevelsLayer
             ' dg_table, and is cast to Byte.
             .IsByPosition = CType(dg_display(DalnoMex.Utilities.GetRowNumFromGridByName(dg_table, "m_structZoneInletSet.IsByPosition"), 1), Byte)
             If m_intMemoryVersion >= 1 AndAlso m_intMemoryVersion <= 10 Then
-                .NumStepsToCalib = DalnoMex.Utilities.GetValueFromGridByName(dg_table, "m_structZoneInletSet.NumStepsToCalib")
+                .NumStepsToCalib = DalnoMex.Utilities.GetValueFromGridByName(dg_table, "m_structZoneInletSet.numStepsToCalib")
             End If
 
         End With
