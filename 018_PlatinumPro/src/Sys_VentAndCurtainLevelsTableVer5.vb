@@ -310,6 +310,9 @@ Public Class Sys_VentAndCurtainLevelsTableVer5
     ''' UpdateStruct must branch the same way so the names it looks up exist.
     ''' </summary>
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
+        header_rows_list.Clear()
+        combo_rows.Clear()
+        Decimal_rows.Clear()
         If m_enumVentMode = DalnoMex.VentMode.TunnelVentMode Then
             ConvertDataPrecision(dg_table)
         Else
@@ -443,16 +446,14 @@ Public Class Sys_VentAndCurtainLevelsTableVer5
     End Sub
 
     ''' <summary>
-    ''' For an ID of zero the text is relay 0. For a positive ID, the relay number is the device
-    ''' number plus the ID itself. A negative ID skips the lookup and is added straight to the
-    ''' UInteger.
+    ''' For an ID of zero or below the text is relay 0. For a positive ID, the relay number is the
+    ''' device number.
     ''' </summary>
     Protected Overridable Function GetAtticStopFanDeviceString() As String
         Dim bit_num As UInteger = 0
         If (m_structSysCurtain.Attic_Stop_Fan_New > 0) Then
             bit_num = m_objDevicesGroupsManager.DeviceNumber(m_structSysCurtain.Attic_Stop_Fan_New)
         End If
-        bit_num += m_structSysCurtain.Attic_Stop_Fan_New
         Return GetRelayLanguageString(bit_num)
     End Function
 
@@ -636,6 +637,7 @@ Public Class Sys_VentAndCurtainLevelsTableVer5
         ' attic header, min temp, max temp, from time, to time, then stop fan at row 8. Adding a
         ' row before it in UpdateCurtainSetInGridStandard must move this number.
         m_structSysCurtain.Attic_Stop_Fan_New = m_listFans.Keys(dg_display.Item(8, 1))
+        m_structSysCurtain.Temp_Choice = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Temp_Choice"), 1))
 
     End Sub
 
