@@ -200,10 +200,10 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
 
     Public Property AbsMinPosition As Byte
         Get
-            Return m_structSysCurtain.AbsMinPosition
+            Return m_structZoneInletSet.AbsMinPosition
         End Get
         Set(ByVal value As Byte)
-            m_structSysCurtain.AbsMinPosition = value
+            m_structZoneInletSet.AbsMinPosition = value
         End Set
     End Property
 
@@ -574,13 +574,13 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
                 Case 0 To 23
                     .AddRow()
                     .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Inlet2_Day")
-                    .Item(row_num, 1) = m_structSysCurtain.Inlet2_Day
+                    .Item(row_num, 1) = m_structSysCurtain.Inlet2_Day(0)
                     .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Inlet2_Day"
                     .Item(row_num, 3, True) = Utilities.increase(row_num)
 
                     .AddRow()
                     .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Inlet2_Level")
-                    .Item(row_num, 1) = m_structSysCurtain.Inlet2_Level
+                    .Item(row_num, 1) = m_structSysCurtain.Inlet2_Level(0)
                     .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Inlet2_Level"
                     .Item(row_num, 3, True) = Utilities.increase(row_num)
 
@@ -786,8 +786,8 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
     Protected Overridable Sub UpdateTunnelCurtainsStruct(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         Select Case Me.m_intMemoryVersion
             Case 0 To 23
-                m_structSysCurtain.Inlet2_Day = CType(Utilities.GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Day", 0, 0, Nothing), Short)
-                m_structSysCurtain.Inlet2_Level = CType(Utilities.GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Level", 0, 0, Nothing), Byte)
+                m_structSysCurtain.Inlet2_Day(0) = CType(Utilities.GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Day", 0, 0, Nothing), Short)
+                m_structSysCurtain.Inlet2_Level(0) = CType(Utilities.GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Level", 0, 0, Nothing), Byte)
             Case Else
                 Select Case m_enumPlatinumType
                     Case ControllerType._1500Jr, ControllerType._1500Sr, ControllerType._2000PC,
