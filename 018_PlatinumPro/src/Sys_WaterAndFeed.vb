@@ -84,7 +84,7 @@ Partial Public Class Sys_WaterAndFeed
     Public Overrides ReadOnly Property DownGridProperties As GridProperties
         Get
             ' In daily mode the last properties are returned unchanged.
-            If Not m_enumCycleDays = CycleDays.Daily Then
+            If Not m_enumCycleMode = FeedCycleModes.DAILY Then
                 m_objDownGridProperties.TotalColumns = m_objDtForDownGrid.Columns.Count
                 m_objDownGridProperties.TotalRows = m_objDtForDownGrid.Rows.Count
                 m_objDownGridProperties.Data = m_objDtForDownGrid
@@ -328,6 +328,7 @@ Partial Public Class Sys_WaterAndFeed
         UpdateHelpArray(dt)
 
         dgp.IsReadOnly = False
+        m_objMoreGridData.Clear()
         m_objMoreGridData.Add(dgp)
     End Sub
     Public Overrides Sub SetRowsAndColsNum()
@@ -416,7 +417,7 @@ Partial Public Class Sys_WaterAndFeed
 
             m_objDtForDownGrid.TableName = Language("DaysCycleHeader")
 
-            ' Appends the water-window grid to m_objMoreGridData. UpdateStruct reads the first
+            ' Replaces the contents of m_objMoreGridData with the water-window grid. UpdateStruct reads the first
             ' entry of that list.
             PrepareWaterOnNoFeedDaysGridForDisplay()
 
