@@ -224,6 +224,8 @@ Public Class Sys_WaterAndFeed_Breeder
         Dim combo_row_index As Integer = 0
         Dim header_row_index As Integer = 0
         Dim Decimal_row_index As Integer = 0
+        header_rows_list.Clear()
+        Decimal_rows.Clear()
         UpdateDataGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         ' row_num has been advanced once per added row, so it now equals the number of rows built.
         m_intTableTotalRows = row_num
@@ -431,8 +433,9 @@ Public Class Sys_WaterAndFeed_Breeder
 
             End With
         Catch ex As Exception
-            ' Errors are only logged, not rethrown, and AbortTransmit is never set in this method,
-            ' so the caller sees the value it passed in.
+            ' Errors are only logged, not rethrown, and AbortTransmit is set so the caller does
+            ' not transmit the partly updated structure.
+            AbortTransmit = True
             Utilities.WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString, 0, False, "", False)
         End Try
     End Sub
