@@ -337,7 +337,7 @@ Partial Public Class Sys_WaterAndFeed_BreederNew
 
         ' FeedCycle is the option index and cycle length is FeedCycle + 1. For example, 1 gives
         ' _2_Days, 5 gives _6_Days and 6 gives Week (7).
-        m_enumCycleDays = m_structWaterAndFeed.FeedCycle + 1
+        m_enumCycleDays = If(m_structWaterAndFeed.FeedCycle = 0, CycleDays.Daily, CType(m_structWaterAndFeed.FeedCycle + 1, CycleDays))
 
         m_boolFeedCycleInCycle = False
         If m_structWaterAndFeed.FeedCycle > 0 Then
@@ -383,7 +383,7 @@ Partial Public Class Sys_WaterAndFeed_BreederNew
             Utilities.ElementConverter(conv_buf, m_structWaterAndFeed.WaterTo(index), DataDirection.FromElementToConverter, num_of_bytes, IsBigEndian)
         Next
 
-        m_enumCycleDays = m_structWaterAndFeed.FeedCycle + 1
+        m_enumCycleDays = If(m_structWaterAndFeed.FeedCycle = 0, CycleDays.Daily, CType(m_structWaterAndFeed.FeedCycle + 1, CycleDays))
 
         m_boolFeedCycleInCycle = False
         If m_structWaterAndFeed.FeedCycle > 0 Then
@@ -519,7 +519,8 @@ Partial Public Class Sys_WaterAndFeed_BreederNew
         UpdateHelpArray(DtDownGrid)
 
         objDownGridData.IsReadOnly = False
-        ' This is appended, not replaced; UpdateStruct reads only entry 0.
+        ' The list is cleared and refilled in place; UpdateStruct reads only entry 0.
+        m_objMoreGridData.Clear()
         m_objMoreGridData.Add(objDownGridData)
 
     End Sub
