@@ -128,8 +128,12 @@ Public Class Sys_WaterOnDemand
         dg_table(1, 0) = Language("m_structSysWaterOnDemand.DeviceId")
 
         dg_table(0, 1) = PressureToView(m_structSysWaterOnDemand.FlushPressure)
-        ' DeviceId must be a key of m_listWOD, or the lookup throws.
-        dg_table(1, 1) = m_listWOD(m_structSysWaterOnDemand.DeviceId)
+        ' A DeviceId that is not a key of m_listWOD (device not connected) is shown as NONE.
+        If m_listWOD.ContainsKey(CInt(m_structSysWaterOnDemand.DeviceId)) Then
+            dg_table(1, 1) = m_listWOD(CInt(m_structSysWaterOnDemand.DeviceId))
+        Else
+            dg_table(1, 1) = m_listWOD(m_objDevicesGroupsManager.NONE_DEVICE_ID)
+        End If
 
         UpdateHelpArray(dg_table)
 

@@ -1037,6 +1037,27 @@ Public Class PlatinumProHouseTests
     End Sub
 
     ''' <summary>
+    ''' The water on demand set point (239, the Set window of Water On Demand) naming a valve the
+    ''' house does not have (valve 5) shows NONE in its valve row rather than failing the table.
+    ''' </summary>
+    <Fact>
+    Public Sub TheWaterOnDemandSetPointShowsAnUnknownValveAsNone()
+        Dim valve5 As Integer = 74 Or (5 << 8) Or (1 << 24)
+        m_objProgram.StandIn.Controllers(ID).Tables(WATER_ON_DEMAND).Bytes = BitConverter.GetBytes(1.5F).Concat(BitConverter.GetBytes(valve5)).ToArray()
+        Dim factory As Object = GetType(cControl_PlatinumPro).GetField("m_objTablesFactory", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_objControl)
+        Dim table As SolnoLio.cTable = CType(factory.CreateTable("SET POINT", "WaterOnDemand"), SolnoLio.cTable)
+        m_objControl.InitializeRequestedTableObject(table, "WaterOnDemand")
+        Assert.True(table.ReadData(ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal(m_objControl.LanguageControl("PP_NONE").ToString, dg_table(1, 1).ToString)
+    End Sub
+
+    ''' <summary>
     ''' In the standard vent mode, memory version 26, the grid's attic rows come from the Ver7 vent
     ''' and curtain set point (110); the stand-in's fans are none (-1): the second pressure fan
     ''' (105, after two floats) and the attic stop fan (110, after the zone inlet and two floats).
