@@ -115,7 +115,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
                     .Item(row_num, 1) = m_strListActiveFeeder.Item(m_objActiveSilo.ActiveFeedBin)
                     .Item(row_num, 2) = "Sys_FeedInv_Struct.Active_Silo"
                     .Item(row_num, 3) = row_num
-                    .Item(row_num, 3) = increase(row_num)
+                    define_grid_cell_combo(increase(row_num), m_intNumberOfSilos, "PP_ActiveFeedBin", combo_rows)
                 End If
             End If
 
