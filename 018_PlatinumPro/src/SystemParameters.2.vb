@@ -230,14 +230,14 @@ Partial Public Class SystemParameters
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
         ' Reset on every transmit, before any table is sent.
         m_boolUpdateSilo = False
+        Dim boolResult As Boolean = True
         '12/02/2018, TASK# 313807-Table 18-Exception Value out of range
         'We need evaluate FeedQuantityUpdate has last since table18(FeedQuantityUpdate)= 60 value.  
         'Exception throws when SDSPaletteUC transmiting TA _11719 and the reason: The set point changed in the silo code (which is in the silo interface). Only when we change a set point of a silo, we update FeedQuantityUpdate.
         'and then updating FeedQuantity with SetNumberOfSilos = 4 in the sys_Param.cvs = 62 value to Silo class and again to FeedQuantityUpdate.
         For Each objTable As SolnoLio.cTable In _RelatedObjects
             ' Each table gets its own Try so one failing table does not stop the others;
-            ' exceptions are dropped without logging, and only a False return from TransmitData
-            ' reaches the error file.
+            ' exceptions are logged to the error file and make the function return False.
             Try
                 ' Runs before the transmit so each table sends its current values (packed as
                 ' Sys_TemperatureCurve packs its heaters; ToMemory, the direction AirWeightConvertor
@@ -252,11 +252,13 @@ Partial Public Class SystemParameters
                     End If
                 End If
             Catch ex As Exception
+                WriteErrorToFile("SystemParameters", "TransmitData", Primery, 0, "Exception in table: " & objTable.GetType.Name & " - " & ex.Message, 0, False, "", False)
+                boolResult = False
             End Try
         Next
-        ' Returns True even when tables failed, so callers cannot detect a failed send from the
-        ' result.
-        Return True
+        ' Returns True when a table's TransmitData returned False, so such failures cannot be
+        ' detected from the result; an exception in any table returns False.
+        Return boolResult
     End Function
 
 End Class
