@@ -23,7 +23,7 @@ Partial Public Class SystemParameters
     Protected Overridable Sub UpdateStructPrecision(ByRef dg_table As datagridTable, ByVal dg_display As datagridDisplay)
         ' Must Have - The Sub name, if not sure do not change only check input parameter!!!
         Dim intLineNum As Integer = 0
-        ' Any exception in this block is logged and swallowed, so the caller cannot tell that the
+        ' Any exception in this block is logged and then thrown again, so the caller can tell that the
         ' update failed. Fields assigned before the failing line keep their new values and all
         ' later ones keep their old values, so the structures can be left half updated. The
         ' SoftMin update below is then skipped as well.
@@ -217,7 +217,7 @@ Partial Public Class SystemParameters
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.ColdTemperature = TempToTransmit(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.ColdTemperature"))
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.AirChange = AirWeightConvertor(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.AirChange"), DataDirection.ToMemory)
                             ' CShort accepts -32768 to 32767. A larger value throws
-                            ' OverflowException, which the Catch below swallows.
+                            ' OverflowException, which the Catch below logs and throws again.
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.CycleTime = CShort(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.CycleTime"))
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.OnTime = CShort(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.OnTime"))
                             m_objSys_VentilationLevelsByWeight.m_StructMinMaxLevel.OffTime = CShort(Utilities.GetValueFromGridByName(dg_table, "Sys_VentilationLevelsByWeight_Struct.OffTime"))
@@ -410,6 +410,7 @@ Partial Public Class SystemParameters
             ' The controller id and the table command id are written with the exception text so
             ' that the log entry can be traced to the table that failed.
             Utilities.WriteErrorToFile(, , m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
     End Sub 'UpdateStructPrecision
 #End Region
