@@ -356,9 +356,10 @@ Partial Public Class SystemParameters
 			End With
 
 		Catch ex As Exception
-			' The exception is only logged, not rethrown. The caller cannot tell a full update
-			' from a partial one, so the settings may be sent half updated.
+			' The exception is logged and then rethrown, so the caller can tell a partial
+			' update from a full one.
 			Utilities.WriteErrorToFile(, , m_intControllerID, m_intTableCommandID, ex.ToString)
+			Throw
 		End Try
 	End Sub
 
