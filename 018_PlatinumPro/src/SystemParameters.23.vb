@@ -355,10 +355,11 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
 
             End With
         Catch ex As Exception
-            ' Errors are only logged and never rethrown, so the caller cannot tell a partial read
+            ' Errors are logged and then rethrown, so the caller can tell a partial read
             ' from a complete one. Fields assigned before the failing line hold the new grid
             ' values. Fields after it keep their old values.
             DalnoMex.Utilities.WriteErrorToFile("", "", m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
     End Sub
 #End Region
