@@ -94,7 +94,7 @@ Public Class TempFactor
         For J As Integer = 0 To m_intNOFInstalledTempSensor - 1
             m_structTempRead = m_listObjTempRead(J)
 
-            If m_objDevicesGroupsManager.IsDeviceConnected(CUInt(m_structTempRead.DeviceID)) Then
+            If Not m_objDevicesGroupsManager.IsDeviceConnected(CUInt(m_structTempRead.DeviceID)) Then
                 dg_display.TheDataGrid.Rows(J).Cells(2).Style.BackColor = System.Drawing.Color.LightGray
 
             End If
