@@ -454,7 +454,11 @@ Public Class TemperatureCurve
                             Select Case MyBase.m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("FloorHeat", TypeOfIO.Relay)
 
                                 Case 1
-                                    dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1, False), i, TUN_HI_COL)
+                                    If (m_objDevicesGroupsManager.ConnectedDeviceNumber("FloorHeat") = 1) Then
+                                        dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1, False), i, TUN_HI_COL)
+                                    Else
+                                        dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat2, False), i, TUN_HI_COL)
+                                    End If
 
                                 Case 2
                                     dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1, False), i, TUN_HI_COL)
@@ -497,7 +501,11 @@ Public Class TemperatureCurve
                             Select Case MyBase.m_objDevicesGroupsManager.NumberOfDevicesConnectedInGroup("FloorHeat", TypeOfIO.Relay)
 
                                 Case 1
-                                    dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1, False), i, TUN_HI_COL + 1)
+                                    If (m_objDevicesGroupsManager.ConnectedDeviceNumber("FloorHeat") = 1) Then
+                                        dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1, False), i, TUN_HI_COL + 1)
+                                    Else
+                                        dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat2, False), i, TUN_HI_COL + 1)
+                                    End If
 
                                 Case 2
                                     dg_table.AddData(TempToView(m_objTemperatureCurve.floorVarHeat1, False), i, TUN_HI_COL + 1)
@@ -925,6 +933,10 @@ Public Class TemperatureCurve
                                 If (Val(new_value) > Val(dg_table(row_num, TUNNEL_COL))) Then
                                     dg_table(row_num, TUNNEL_COL) = new_value
                                     help_array(row_num, TUNNEL_COL) = new_value
+                                    If (Val(new_value) > Val(dg_table(row_num, (TUNNEL_COL + 1)))) Then
+                                        dg_table(row_num, (TUNNEL_COL + 1)) = new_value
+                                        help_array(row_num, (TUNNEL_COL + 1)) = new_value
+                                    End If
                                 End If
 
                                 help_array(row_num, col_num) = new_value
@@ -1056,6 +1068,10 @@ Public Class TemperatureCurve
                                 If (Val(new_value) > Val(dg_table(row_num, HI_ALARM_COL))) Then
                                     dg_table(row_num, HI_ALARM_COL) = new_value
                                     help_array(row_num, HI_ALARM_COL) = new_value
+                                    If (Val(new_value) > Val(dg_table(row_num, TUN_HI_COL))) Then
+                                        dg_table(row_num, TUN_HI_COL) = new_value
+                                        help_array(row_num, TUN_HI_COL) = new_value
+                                    End If
                                 End If
 
                                 help_array(row_num, col_num) = new_value
