@@ -100,7 +100,9 @@ Public Class Time
             ' the Tag = 1 set below is the marker that handler checks.
             dg_display.TheDataGrid.Rows(1).Cells(1).ReadOnly = True
             dg_display.CellPresentation(1, 1) = New DateTimePickerCell
-            dg_display.TheDataGrid.Rows(2).Cells(1).ReadOnly = True
+            If dg_display.TheDataGrid.Rows.Count > 2 Then
+                dg_display.TheDataGrid.Rows(2).Cells(1).ReadOnly = True
+            End If
 
             grid = dg_display.TheDataGrid
             grid.Rows(1).Cells(1).Tag = 1
