@@ -150,6 +150,7 @@ Public Class VentAndCurtainLevelsBro
 
             If structDevice.VentType = NOT_CONNECTED_IO Then
                 bytColIndex = DEVICES_START_COLUMN
+                strGroup = ""
             Else
                 strGroup = m_objDevicesGroupsManager.GroupKeyName(structDevice.VentType)
             End If
