@@ -273,6 +273,7 @@ Public Class VentAndCurtainLevelsLayer
         Dim byte02 As Byte
         Dim structDevice As VentAndCurtain
         Dim bytColIndex As Byte = DEVICES_START_COLUMN
+        Dim bytAtticCount As Byte = 0
         Dim strGroup As String = ""
 
 
@@ -301,7 +302,8 @@ Public Class VentAndCurtainLevelsLayer
 
                 Case GroupsKeywordsForSendToMenu.AtticOpen
 
-                    bytColIndex = DEVICES_START_COLUMN + m_intNumberOfZoneInlet
+                    bytColIndex = DEVICES_START_COLUMN + m_intNumberOfZoneInlet + bytAtticCount
+                    bytAtticCount += 1
 
                 Case GroupsKeywordsForSendToMenu.InletOpen
 
@@ -468,7 +470,7 @@ Public Class VentAndCurtainLevelsLayer
 
     Public Overrides Sub ValueValidation(row_num As Integer, col_num As Integer, ByRef dg_table As datagridTable)
 
-        Dim intValue00 As Byte = 0
+        Dim intValue00 As Integer = 0
         Dim minValue As Object = 0
         Dim maxValue As Object = 100
 
