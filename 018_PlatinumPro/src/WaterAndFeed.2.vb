@@ -85,6 +85,8 @@ Public Class WaterAndFeed
 
             m_listDevicesValues = New List(Of Single)
 
+            Dim intRowStart As Integer = m_intIndex
+
             Try
 
 
@@ -113,9 +115,9 @@ Public Class WaterAndFeed
                 If m_objProgramSetup.FeedByQuantity = 0 Then m_structRowLayout.AddColumn(COLUMN_TYPE.AUGER, m_structWaterFeed.AugerDeviceInfo)
                 If m_objProgramSetup.FeedByQuantity = 1 Then m_structRowLayout.AddColumn(COLUMN_TYPE.SILO, m_listDevicesValues)
 
-                m_listRowsData.Add(iRow, m_structRowLayout)
+                m_listRowsData(iRow) = m_structRowLayout
             Catch ex As Exception
-
+                m_intIndex = intRowStart + m_intRecordSize
 
             End Try
         Next
