@@ -187,8 +187,7 @@ Public Class WaterAndFeedBreederVer24
 
             'Replace also the new ColumnTemplate and enter the struct values
             m_structRowLayout = New RowLayout(m_listColumnTemplate)
-            ' If reading a row throws, that row is left out of m_listRowsData and the loop goes on
-            ' to the next row.
+            ' If reading a row throws, the exception is passed on to the caller.
             Try
                 'Do special RowLayour handling to 
                 'Copy the times from  rx buffer to Data Structure
@@ -208,9 +207,9 @@ Public Class WaterAndFeedBreederVer24
                     m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
                 Next
                 'Add the row to the data array
-                m_listRowsData.Add(byteRowIndex, m_structRowLayout)
+                m_listRowsData(byteRowIndex) = m_structRowLayout
             Catch ex As Exception
-
+                Throw
             End Try
         Next byteRowIndex
 
@@ -325,7 +324,7 @@ Public Class WaterAndFeedBreederVer24
         Dim Feed As Int16 = 1
         Dim intDevicesUpdatedInRow As Integer
         m_intIndex = 1
-        ' Any exception stops the writing, and the rest of the buffer is left as it was.
+        ' Any exception stops the writing and is passed on to the caller.
         Try
             For intRowIndex = 0 To TOTAL_ROWS - 1
                 m_structRowLayout = m_listRowsData(CShort(intRowIndex))
@@ -348,7 +347,7 @@ Public Class WaterAndFeedBreederVer24
                 Next
             Next intRowIndex
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
