@@ -124,20 +124,23 @@ Partial Public Class WaterAndFeedVer24
                         If Not m_objProgramSetup.FeedScaleFlag Then
                             m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
                             m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.AUGER)
+                            m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.Output)
+                            m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.ABS_FEED_CARD)
                         End If
                     Case Else
                         m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
                         m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.AUGER)
+                        m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.Output)
+                        m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.ABS_FEED_CARD)
 
                 End Select
             Else
                 m_listStrTableDevicesGroup.Insert(m_intIndex, "Auger")
                 m_listenumTableDevicesGroup.Insert(m_intIndex, COLUMN_TYPE.AUGER)
+                m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.Output)
+                m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.ABS_FEED_CARD)
 
             End If
-
-            m_listenumTableGroupsTypeOfIO.Insert(m_intIndex, TypeOfIO.Output)
-            m_listenumTableGroupsCardsKind.Insert(m_intIndex, CARD_KIND.ABS_FEED_CARD)
 
         End If
 
