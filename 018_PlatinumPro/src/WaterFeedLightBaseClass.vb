@@ -115,7 +115,7 @@ Public Class WaterFeedLightBaseClass
         ''' 1,0,1 give 1 + 4 = 5.
         ''' </summary>
         Private Sub ParseDeviceLayoutOutputData()
-            Dim byteActivatedDevices As Short = 0
+            Dim byteActivatedDevices As Integer = 0
 
             '' Update the byte array device layout for this row colum
             '' But first read it from the raw data dictionary
@@ -129,7 +129,7 @@ Public Class WaterFeedLightBaseClass
             mlistRawGroupsLayout.Remove(mColumnData.mDeviceName)
 
             '' Recreate
-            mlistRawGroupsLayout.Add(mColumnData.mDeviceName, byteActivatedDevices)
+            mlistRawGroupsLayout.Add(mColumnData.mDeviceName, BitConverter.ToInt16(BitConverter.GetBytes(byteActivatedDevices), 0))
         End Sub
 
         ''' <summary>
