@@ -173,7 +173,7 @@ Public Class WaterFeedLightBaseClassNew
         Dim _columnIndex As Integer
         Dim _indexColumnList As Integer
 
-        For _indexColumnList = 0 To m_listRowsData.Count - 1
+        For _indexColumnList = 0 To TABLE_TOTAL_ROWS - 1
             ' A failing row is skipped, and the rows after it are still added.
             Try
                 m_structRowLayout = m_listRowsData.Item(CShort(_indexColumnList))
@@ -216,15 +216,18 @@ Public Class WaterFeedLightBaseClassNew
                 Utilities.ElementConverterA(conv_buf, m_structDeviceData.Day, DataDirection.FromByteArrayToElement, m_intIndex)
                 Utilities.ElementConverterA(conv_buf, m_structDeviceData.StartTime, DataDirection.FromByteArrayToElement, m_intIndex)
                 Utilities.ElementConverterA(conv_buf, m_structDeviceData.EndTime, DataDirection.FromByteArrayToElement, m_intIndex)
-                m_structRowLayout.AddColumn(COLUMN_TYPE.DAY, m_structDeviceData.Day)
-                m_structRowLayout.AddColumn(COLUMN_TYPE.FROM_TIME, Utilities.FromNumToTime(m_structDeviceData.StartTime))
-                ' TO_TIME is added only when feed by quantity is 1 and the table is not one of the
-                ' three named types. Otherwise the EndTime already read is ignored.
-                If m_objProgramSetup.FeedByQuantity = 1 Then
-                    If (Me.GetType.Name <> "LightForFeedDaysNew" And Me.GetType.Name <> "LightForNoFeedDaysNew" And Me.GetType.Name <> "WaterAndFeedNew") Then
-                        m_structRowLayout.AddColumn(COLUMN_TYPE.TO_TIME, Utilities.FromNumToTime(m_structDeviceData.EndTime))
+                Try
+                    m_structRowLayout.AddColumn(COLUMN_TYPE.DAY, m_structDeviceData.Day)
+                    m_structRowLayout.AddColumn(COLUMN_TYPE.FROM_TIME, Utilities.FromNumToTime(m_structDeviceData.StartTime))
+                    ' TO_TIME is added only when feed by quantity is 1 and the table is not one of the
+                    ' three named types. Otherwise the EndTime already read is ignored.
+                    If m_objProgramSetup.FeedByQuantity = 1 Then
+                        If (Me.GetType.Name <> "LightForFeedDaysNew" And Me.GetType.Name <> "LightForNoFeedDaysNew" And Me.GetType.Name <> "WaterAndFeedNew") Then
+                            m_structRowLayout.AddColumn(COLUMN_TYPE.TO_TIME, Utilities.FromNumToTime(m_structDeviceData.EndTime))
+                        End If
                     End If
-                End If
+                Catch ex As Exception
+                End Try
 
                 ' With zero connected devices no pairs are read, and the row holds only day and
                 ' time columns.
@@ -232,7 +235,10 @@ Public Class WaterFeedLightBaseClassNew
                     Utilities.ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.FromByteArrayToElement, m_intIndex)
                     Utilities.ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.FromByteArrayToElement, m_intIndex)
 
-                    m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Try
+                        m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Catch ex As Exception
+                    End Try
                 Next
 
                 m_listRowsData.Add(CShort(_indexRows), m_structRowLayout)
@@ -252,7 +258,9 @@ Public Class WaterFeedLightBaseClassNew
         ' _indexColumn is the last day/time column, 1 for FROM_TIME or 2 when a TO_TIME column
         ' exists. Device columns follow it, so with TO_TIME the first device is column 3.
         If (Me.GetType.Name <> "LightForFeedDaysNew" And Me.GetType.Name <> "LightForNoFeedDaysNew" And Me.GetType.Name <> "WaterAndFeedNew") Then
-            m_structDeviceData.EndTime = Utilities.FromTimeToNum(CStr(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn)))
+            If m_objProgramSetup.FeedByQuantity = 1 AndAlso m_intTableCommandID <> 206 AndAlso m_intTableCommandID <> 207 AndAlso m_listRowsData.ContainsKey(CShort(0)) Then
+                m_structDeviceData.EndTime = Utilities.FromTimeToNum(CStr(m_listRowsData.Item(CShort(0)).GetColumsData("TO_TIME", m_intEndTimeColumn)))
+            End If
 
             _indexColumn += 1
 
@@ -294,6 +302,7 @@ Public Class WaterFeedLightBaseClassNew
                     m_structDeviceData.Value = CShort(m_structRowLayout.mRowColumnsData.Item(CShort(_indexColumn + _indexConnectedDevices)).mValue)
                 End If
 
+                m_structDeviceData.DeviceInfo = m_structRowLayout.mRowColumnsData.Item(CShort(_indexColumn + _indexConnectedDevices)).mDeviceID
                 Utilities.ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.FromElementToByteArray, m_intIndex)
                 Utilities.ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.FromElementToByteArray, m_intIndex)
             Next
