@@ -354,13 +354,6 @@ Public Class WaterFeedLightBaseClassVer24
         ' key 3. Renaming any of these classes changes this silently, and CopyDataForReceive tests
         ' the same names and feed by quantity.
         If m_objProgramSetup.FeedByQuantity <> 0 And Me.GetType.Name <> "LightForFeedDaysVer24" And Me.GetType.Name <> "LightForNoFeedDaysVer24" And Me.GetType.Name <> "WaterAndFeedVer24" Then
-            Select Case m_enumPlatinumType
-                Case ControllerType.PX3, ControllerType.PX3_Plus, ControllerType.PX3_Lite
-                    m_structDeviceData.EndTime = CInt(FromTimeHHMMSS_ToNumNew(CStr(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn))))
-                Case Else
-                    m_structDeviceData.EndTime = FromTimeToNum(CStr(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn)))
-            End Select
-
             intDeviceNoFromList += CShort(1)
         End If
         For intTransmitPosition = 0 To TABLE_TOTAL_ROWS - 1
