@@ -284,7 +284,7 @@ Public Class WaterOnDemand
         If Me.Table_Version = 1 Then
             UpdateStructVer1(dg_table, dg_display, False)
         Else
-            UpdateStructVer2(dg_table, dg_display, False)
+            UpdateStructVer2(dg_table, dg_display, AbortTransmit)
         End If
 
 
@@ -315,7 +315,6 @@ Public Class WaterOnDemand
         Try
             For i As Integer = 0 To 49
                 m_structWaterOnDemand = m_listStructWaterOnDemandVer2(i)
-                m_listStructWaterOnDemandVer2.RemoveAt(i)
 
                 m_structWaterOnDemand.Day = CShort(dg_table.Data(i, 0))
                 m_structWaterOnDemand.FromTime = Utilities.FromTimeToNum(dg_table.Data(i, 1))
@@ -338,12 +337,13 @@ Public Class WaterOnDemand
                     DirectCast(m_structWaterOnDemand, WaterOnDemand_Struct_Ver2).Pressure = PressureToTransmit(dg_table.Data(i, bytCol))
                 End If
 
+                m_listStructWaterOnDemandVer2.RemoveAt(i)
                 m_listStructWaterOnDemandVer2.Insert(i, m_structWaterOnDemand)
             Next
 
 
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
 
     End Sub
