@@ -194,9 +194,11 @@ Public Class WorkRoom
                 End If
         End Select
 
-        ' Only the entered value is range-checked. If it fails, the adjustment above is not
-        ' written, so both cells keep their old values.
-        If Utilities.CheckMinMaxValue(ival, min_val, max_val) = False Then
+        ' The entered value and a moved partner are range-checked. If either fails, the adjustment
+        ' above is not written, so both cells keep their old values.
+        If Utilities.CheckMinMaxValue(ival, min_val, max_val) = False _
+            OrElse (new_on <> dg_table(row_num, ON_COL) AndAlso Utilities.CheckMinMaxValue(new_on, min_val, max_val) = False) _
+            OrElse (new_off <> dg_table(row_num, OFF_COL) AndAlso Utilities.CheckMinMaxValue(new_off, min_val, max_val) = False) Then
             Utilities.ShowMinMaxMsg(CType(Language("PP_Message5"), String), min_val, max_val)
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub

@@ -40,6 +40,7 @@ Public Class PlatinumProTests
                     <Table Command="94" Size="1" Data="02"/>
                     <Table Command="34" Size="168"/>
                     <Table Command="18" Size="14"/>
+                    <Table Command="143" Size="32"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -535,6 +536,39 @@ Public Class PlatinumProTests
         table.CopyData(DataDirection.TO_BYTES)
         Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
         Assert.Equal({CByte(&HF9), CByte(&HFF)}, m_objStandIn.Controllers(CONTROLLER_ID).Tables(163).Bytes.Skip(4).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Control / Work Room: heater 1's ON raised so far that its OFF, kept 0.2 above it, would pass
+    ''' the 50 degree limit is refused, and the pair goes out as the controller held it.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkRoomRefusesAnOnThatPushesItsOffPastTheLimit()
+        Dim bytes As New List(Of Byte)
+        For Each value As Single In {20.0F, 22.0F, 20.0F, 22.0F, 25.0F, 23.0F, 25.0F, 23.0F}
+            bytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(143).Bytes = bytes.ToArray()
+        Dim table As cTable = New PlatinumPro.PlatinumProTableFactory(ControllerType.Pro_Xpress, 26, Nothing).CreateTable("Control", "Work Room")
+
+        table.InitializeTable(Preferences(143, 32, 1))
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        dg_table(0, 1) = "49.9"
+        Validate(table, 0, 1, dg_table)
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(143).Bytes
+        Assert.Equal({20.0F, 22.0F}, {BitConverter.ToSingle(sent, 0), BitConverter.ToSingle(sent, 4)})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
