@@ -240,7 +240,7 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
             ' count is only an estimate. Example: grid 400 px, text 250 px, "K" 10 px gives 15
             ' spaces. Only relay cards get padding, which puts the relay type at the left and
             ' the card/channel text at the right.
-            SpaceStr = New String(" "c, (m_intDownGridWidth - RelayTypeLength) / SpaceStringLength)
+            SpaceStr = New String(" "c, Math.Max(0, CInt((m_intDownGridWidth - RelayTypeLength) / SpaceStringLength)))
         End If
 
         ' The -1 and 1 widths add no padding. Spacing comes only from SpaceStr.
@@ -746,9 +746,9 @@ Public MustInherit Class cPlatinumProDevicesTableBaseClass
 
         If CardKind = CARD_KIND.SCALE_CARD And m_intMemoryVersion >= 23 And PRO_Controllers = True Then
             Dim sub_type As Byte = ScaleCardSublist.Item(row_num).SubType
-            If sub_type = 104 Then
-                ' Sub type 104 rows take the channel from row number plus one, because column
-                ' 0 holds only the per-card channel 1 or 2.
+            If sub_type = 104 Or sub_type = 1 Or sub_type = 105 Then
+                ' Scale rows take the channel from row number plus one, because column 0
+                ' holds only the per-card channel.
                 dev_channel = row_num + 1
             End If
         End If
