@@ -97,7 +97,7 @@ Public Class cPlatinumProIOBaseTable
     ''' <summary>
     ''' The row must already be in the tracker, or Item throws. Numeric cells are compared through
     ''' Val, so "2" and 2.0 count as equal. A DBNull cell counts as unchanged only when the snapshot
-    ''' holds "".
+    ''' holds "" or DBNull.
     ''' </summary>
     Protected Sub CheckChange(row As Short, dg_table As datagridTable)
 
@@ -132,7 +132,7 @@ Public Class cPlatinumProIOBaseTable
                         End If
                     End If
                 Else
-                    If objRowData(m_intMonitorTrackerDataColumnCounter) <> "" Then
+                    If Convert.ToString(objRowData(m_intMonitorTrackerDataColumnCounter)) <> "" Then
                         booldifferenceFound = True
                     End If
                 End If
