@@ -147,8 +147,8 @@ Public Class Sys_NewFeedInventory
             Utilities.ElementConverterA(conv_buf, m_objSiloData.DeviceID, CInt(DataDirection.READ_DATA), intOffset)
             Utilities.ElementConverterA(conv_buf, m_objSiloData.SiloChannel, CInt(DataDirection.READ_DATA), intOffset)
             Utilities.ElementConverterA(conv_buf, m_objSiloData.SiloWeight, CInt(DataDirection.READ_DATA), intOffset)
-            ' Add throws if the key already exists, so keys 1 to N must be absent when this runs.
-            m_listObjSiloData.Add(intCountSilos, m_objSiloData)
+            ' Assigning by key stores the record whether or not the key already exists.
+            m_listObjSiloData.Item(intCountSilos) = m_objSiloData
         Next
         ' Active FeedBin
         Utilities.ElementConverterA(conv_buf, m_intActiveSilo, CInt(DataDirection.READ_DATA), intOffset)
@@ -217,9 +217,9 @@ Public Class Sys_NewFeedInventory
         m_intTableTotalRows = m_intNumberOfSilos
         If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo") Then
             m_intTableTotalRows = m_intNumberOfSilos + 1
-        End If
-        If FeedScaleFlag Then
-            m_intTableTotalRows -= 1
+            If FeedScaleFlag Then
+                m_intTableTotalRows -= 1
+            End If
         End If
 
     End Sub
@@ -448,8 +448,8 @@ Public Class Sys_VariabletHeaters
 
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
-        ' Table_Version is read after the base initialization. Only versions 1 to 3 get a layout
-        ' here.
+        ' Table_Version is read after the base initialization. Every version other than 1 or 2
+        ' gets the version 3 layout, as in CopyData.
         Select Case Table_Version
             Case 1
                 m_structVariableHeaters = New Sys_VariableHeaters_Struct
@@ -457,7 +457,7 @@ Public Class Sys_VariabletHeaters
             Case 2
                 m_structVariableHeaters = New Sys_VariableHeaters_Struct_Ver2
 
-            Case 3
+            Case Else
                 m_structVariableHeaters = New Sys_VariableHeaters_Struct_Ver3
 
         End Select
