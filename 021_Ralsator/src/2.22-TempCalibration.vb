@@ -286,6 +286,8 @@ Public Class TempCalibrationVersion3
         Dim temp_Loop As Integer
 
         byte_index = 1
+        _factorsData.Clear()
+        _tempratureData.Clear()
 
         If _NofAnalogInputCards = 2 Then
             ' 18 / 2 gives 9 sensors per card.
@@ -336,6 +338,39 @@ Public Class TempCalibrationVersion3
         dg_display.TheDataGrid.ReadOnly = True
         Return DisplayDataGridVer3(dg_display)
     End Function
+
+    Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
+
+        UpdateStructVer3(dg_table)
+
+    End Sub
+
+    Private Sub UpdateStructVer3(ByVal dg_table As datagridTable)
+
+        Dim row As Integer
+        Dim col As Integer
+        Dim row_1 As Integer = 0
+        Dim Factor As Single
+        Dim factors() As Int16
+
+        For col = 0 To _factorsData.Count - 1
+            factors = DirectCast(_factorsData(col), Int16())
+            For row = 0 To 8
+                ' Non-numeric cells are skipped, so not-available sensors keep their previous factor.
+                If IsNumeric(dg_table.Item(row_1, 2)) Then
+                    Factor = CSng(dg_table.Item(row_1, 2))
+                    If m_enumTableVersion = 67 Then
+                        Factor = DiffToTransmit(Factor)
+                    ElseIf temp_unit = TempUnits.F Then
+                        Factor /= 2
+                    End If
+                    factors(row) = CShort(Factor * 1000)
+                End If
+                row_1 += 1
+            Next row
+        Next col
+
+    End Sub
 
     Private Function DisplayDataGridVer3(ByRef dg_display As datagridDisplay) As Boolean
         Dim col As Integer

@@ -34,6 +34,7 @@ Public Class RalsatorTests
                 <Controller ID="7" Type="23" ProtocolVersion="515" SubType="4" BigEndian="false">
                     <Table Command="110" Size="26"/>
                     <Table Command="39" Size="510"/>
+                    <Table Command="19" Size="54"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -206,6 +207,26 @@ Public Class RalsatorTests
 
         Assert.Equal("3", dg_table(0, 0).ToString)
         Assert.Equal("06:30", dg_table(0, 1).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' The 3.01 temperature calibration (command 19, one card) sends the factor edited in its grid.
+    ''' </summary>
+    <Fact>
+    Public Sub TempCalibrationVersion3SendsTheEditedFactor()
+        Dim bytes(53) As Byte
+        BitConverter.GetBytes(500S).CopyTo(bytes, 0)
+        BitConverter.GetBytes(2350S).CopyTo(bytes, 36)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(19).Bytes = bytes
+        Dim table As New TempCalibrationVersion3()
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(19, 54, 3))
+        Assert.Equal(1.0, CDbl(dg_table(0, 2)), 3)
+
+        dg_table(0, 2) = "3"
+        table.UpdateStruct(dg_table, ShowGrid(dg_table))
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(1500S, BitConverter.ToInt16(m_objStandIn.Controllers(CONTROLLER_ID).Tables(19).Bytes, 0))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
