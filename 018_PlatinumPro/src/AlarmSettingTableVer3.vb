@@ -5,8 +5,8 @@ Public Class AlarmSettingTableVer3
     Inherits cPlatinumProTable
 
     ''' <summary>
-    ''' Holds only records with IsDisplay = 1, in controller order. It is the source for both the
-    ''' grid and transmission.
+    ''' Holds every record in controller order; only those with IsDisplay = 1 are shown. It is the
+    ''' source for both the grid and transmission.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
 
@@ -24,7 +24,7 @@ Public Class AlarmSettingTableVer3
         ''' </summary>
         Dim Title As Short
         ''' <summary>
-        ''' Only records with a value of 1 are kept on receive.
+        ''' Only records with a value of 1 are shown.
         ''' </summary>
         Dim IsDisplay As Short
         ''' <summary>
@@ -149,11 +149,8 @@ Public Class AlarmSettingTableVer3
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.Receive, byte_offset)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Receive, byte_offset)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, byte_offset)
-                ' Only displayed records are kept. The list can therefore be shorter than the
-                ' controller's table, and only these records are written back on transmit.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept so that all of them are written back on transmit.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
         Catch ex As Exception
         End Try

@@ -112,11 +112,8 @@ Public Class AlarmSettingTableVer4
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, DataDirection.FromByteArray, byteOffset)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromByteArray, byteOffset)
                 ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromByteArray, byteOffset)
-                ' Only records flagged for display are kept, so transmit writes back only these,
-                ' in this order.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, so transmit writes back all of them, in this order.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
         Catch ex As Exception
         End Try

@@ -52,7 +52,7 @@ Public Class AlarmSettingTableVer5
         Dim row As Byte
     End Structure
     ''' <summary>
-    ''' Displayed records in the order received; the same order is sent back.
+    ''' All records in the order received; the same order is sent back.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
     Private m_objSysAlarmSetting As Sys_Alarm_Setting
@@ -129,12 +129,9 @@ Public Class AlarmSettingTableVer5
                                                            m_objAlarmSettingParameters.IsDisplay, _
                                                            DalnoMex.DataDirection.FromBufferToVariable, _
                                                            offset)
-                ' Only records with IsDisplay equal to 1 are kept, in the order received, in a
-                ' list emptied before reading. Transmit walks this list, so records dropped
-                ' here are not written back.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, in the order received, in a list emptied before reading.
+                ' Transmit walks this list, so all records are written back.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
 
             Next
             offset = 64

@@ -19,8 +19,8 @@ Partial Public Class AlarmSettingTableVer5Layers
     End Structure
 
     ''' <summary>
-    ''' Holds only records with IsDisplay = 1, in controller order. A list index is not a grid row;
-    ''' each record's row field links the two.
+    ''' Holds every record in controller order; only those with IsDisplay = 1 are shown. A list
+    ''' index is not a grid row; each record's row field links the two.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
 
@@ -111,11 +111,9 @@ Partial Public Class AlarmSettingTableVer5Layers
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.FromControllerToObject, i)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.FromControllerToObject, i)
 
-                ' Records whose IsDisplay is not 1 are dropped here, so neither the grid nor
-                ' CopyDataForTransmit ever sees them.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept so CopyDataForTransmit writes all of them back; records
+                ' whose IsDisplay is not 1 get no grid row.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             i = 64
 
@@ -132,7 +130,7 @@ Partial Public Class AlarmSettingTableVer5Layers
         Dim i As Integer = 1
         Dim x As Byte = 0
         Try
-            ' Only the records kept at receive time are written, in list order, using the same
+            ' All records kept at receive time are written, in list order, using the same
             ' field order as CopyDataForReceive. row is not sent.
             For J As Integer = 0 To m_listStructAlarmSetting.Count - 1
                 m_objAlarmSettingParameters = m_listStructAlarmSetting(J)

@@ -8,8 +8,8 @@ Imports System.Data
 Public Class AlarmSettingTableVer6
     Inherits cPlatinumProTable
     ''' <summary>
-    ''' Holds the received records with IsDisplay = 1, in buffer order. This same list is displayed,
-    ''' edited and transmitted.
+    ''' Holds every received record, in buffer order; those with IsDisplay = 1 are displayed and
+    ''' edited, and all are transmitted.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
     Private m_objSysAlarmSetting As Sys_Alarm_Setting
@@ -80,12 +80,8 @@ Public Class AlarmSettingTableVer6
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Receive, converter_stage)
 
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, converter_stage)
-                ' Only records flagged IsDisplay = 1 are kept. CopyDataForTransmit writes just
-                ' this list, so records dropped here are absent from the transmitted buffer, and
-                ' the list can be shorter than m_intMaxAlarmsParameter.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, so CopyDataForTransmit writes all of them back.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             converter_stage = 67
         Catch ex As Exception

@@ -7,8 +7,8 @@ Public Class AlarmSettingTableVer6Layers
 
 
     ''' <summary>
-    ''' This holds only records with IsDisplay = 1, in received order. It is also the set that is
-    ''' transmitted.
+    ''' This holds every record, in received order; only those with IsDisplay = 1 are shown. It is
+    ''' also the set that is transmitted.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
     Dim m_objSysAlarmSetting As Sys_Alarm_Setting
@@ -94,11 +94,9 @@ Public Class AlarmSettingTableVer6Layers
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, DataDirection.Receive, VarTempIndexer)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, VarTempIndexer)
 
-                ' Only records flagged for display are kept. Hidden records never reach the grid,
-                ' and CopyDataForTransmit never sends them back.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept. Hidden records never reach the grid, and
+                ' CopyDataForTransmit sends them back unchanged.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
 
 
             Next

@@ -25,7 +25,7 @@ Public Class AlarmSettingTableVer8
     End Structure
 
     ''' <summary>
-    ''' This holds only the displayed records, in controller order. It is the source for both the
+    ''' This holds every record, in controller order. It is the source for both the
     ''' grid and the transmit buffer.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
@@ -118,11 +118,8 @@ Public Class AlarmSettingTableVer8
                 ' add IsDisplay
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, DataDirection.Receive, t_index)
 
-                ' Records with IsDisplay other than 1 are not kept, so CopyDataForTransmit writes
-                ' back only the kept records.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, so CopyDataForTransmit writes all of them back.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             t_index = 71
         Catch ex As Exception
