@@ -36,9 +36,9 @@ Public Class AlarmSettingNew
             ' The record size check avoids a divide by zero when the size arrives before
             ' InitializeTable has set m_intRecordSize; the count then keeps its previous value.
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
-                ' VB / divides in floating point and the assignment rounds to the nearest integer,
-                ' with ties to even. For example, 105 / 10 = 10.5 gives 10, and 107 / 10 gives 11.
-                m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+                ' \ truncates, so a partial trailing record is not counted. For example, 105 / 10
+                ' and 107 / 10 both give 10.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
 
             End If
         End Set

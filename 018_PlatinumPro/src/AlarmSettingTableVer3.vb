@@ -114,10 +114,9 @@ Public Class AlarmSettingTableVer3
             ' With a record size of 0 the division is skipped, and the count keeps its previous
             ' value.
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
-                ' "/" gives a Double that is rounded, not truncated, when stored in an Integer.
-                ' For example, with a record size of 13, a size of 136 gives 10.46, stored as 10,
-                ' while 137 gives 10.54, stored as 11.
-                m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+                ' "\" truncates, so a partial trailing record is not counted. For example, with a
+                ' record size of 13, a size of 136 and a size of 137 both give 10.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property

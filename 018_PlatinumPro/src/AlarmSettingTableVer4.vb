@@ -77,8 +77,8 @@ Public Class AlarmSettingTableVer4
             m_intTotalTableDataSize = value
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
                 ' Record count is total bytes over bytes per record, for example 200 / 20 = 10
-                ' records. "/" is floating division and is rounded on the assignment to Integer.
-                m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+                ' records. "\" truncates, so a partial trailing record is not counted.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property

@@ -26,10 +26,9 @@ Public Class AlarmSettingTableVer5
         Set(ByVal value As Integer)
             m_intTotalTableDataSize = value
             ' The record count is the byte size reported by the controller divided by the record
-            ' size. CInt rounds to the nearest value, with halves going to even, and does not
-            ' truncate. With a record size of 13, 130 bytes gives 10 records, 136 (10.46) gives 10
-            ' and 137 (10.54) gives 11.
-            If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then m_intMaxAlarmsParameter = CInt(m_intTotalTableDataSize / m_intRecordSize)
+            ' size. \ truncates, so a partial trailing record is not counted. With a record size
+            ' of 13, 130, 136 and 137 bytes all give 10 records.
+            If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
         End Set
     End Property
 

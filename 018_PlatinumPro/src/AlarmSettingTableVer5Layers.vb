@@ -65,11 +65,10 @@ Partial Public Class AlarmSettingTableVer5Layers
             m_intTotalTableDataSize = value
 
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
-                ' CInt rounds the quotient to the nearest whole number, with halves going to even,
-                ' so a partial record at the end can count as a full one. For example, 100 bytes
-                ' with 15-byte records gives 6.67, which is read as 7. Without a record size the
-                ' count stays 0 and CopyDataForReceive reads nothing.
-                m_intMaxAlarmsParameter = CInt(m_intTotalTableDataSize / m_intRecordSize)
+                ' \ truncates, so a partial record at the end is not counted. For example, 100
+                ' bytes with 15-byte records gives 6. Without a record size the count stays 0 and
+                ' CopyDataForReceive reads nothing.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
 
         End Set

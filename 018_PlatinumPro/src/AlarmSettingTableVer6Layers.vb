@@ -51,7 +51,7 @@ Public Class AlarmSettingTableVer6Layers
                 ' This is the number of records in the received table, e.g. 120 bytes at 12 bytes
                 ' per record gives 10. It is only computed once InitializeTable has set
                 ' m_intRecordSize; a size set before that leaves the count unchanged.
-                m_intMaxAlarmsParameter = (m_intTotalTableDataSize / m_intRecordSize)
+                m_intMaxAlarmsParameter = (m_intTotalTableDataSize \ m_intRecordSize)
             End If
         End Set
     End Property

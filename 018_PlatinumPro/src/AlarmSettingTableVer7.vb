@@ -48,9 +48,9 @@ Public Class AlarmSettingTableVer7
             ' also avoids dividing by zero. Before that the count keeps its earlier value, which
             ' is 0 at start, so nothing is read.
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
-                ' "/" yields a Double and CInt rounds to the nearest integer. For example, 1500
-                ' bytes / 15 gives 100 records, and 1507 / 15 ≈ 100.47 also gives 100.
-                m_intMaxAlarmsParameter = CInt(m_intTotalTableDataSize / m_intRecordSize)
+                ' "\" truncates, so a partial trailing record is not counted. For example, 1500
+                ' bytes / 15 gives 100 records, and 1514 / 15 also gives 100.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property

@@ -54,9 +54,9 @@ Public Class AlarmSettingTableVer7Layers
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
                 ' This is the number of records in the controller's table. For example, 200 bytes
                 ' with 20-byte records gives 10. While m_intRecordSize is still 0 the count is
-                ' left as it was, so there is no division by zero. CInt rounds if the size is not
-                ' an exact multiple.
-                m_intMaxAlarmsParameter = CInt((m_intTotalTableDataSize) / (m_intRecordSize))
+                ' left as it was, so there is no division by zero. \ drops a partial trailing
+                ' record if the size is not an exact multiple.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property

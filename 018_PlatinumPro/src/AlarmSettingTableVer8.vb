@@ -83,10 +83,9 @@ Public Class AlarmSettingTableVer8
             m_intTotalTableDataSize = value
 
             ' The count is derived from the byte size. For example, 1100 bytes with a record size
-            ' of 11 gives 100 records. VB "/" gives a Double, and assigning it to Integer rounds
-            ' rather than truncates. Before InitializeTable sets the record size, the count keeps
-            ' its old value.
-            If m_boolReadTableSizeFromController = True And m_intRecordSize > 0 Then m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+            ' of 11 gives 100 records. VB "\" truncates, so a partial trailing record is not
+            ' counted. Before InitializeTable sets the record size, the count keeps its old value.
+            If m_boolReadTableSizeFromController = True And m_intRecordSize > 0 Then m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
         End Set
     End Property
 

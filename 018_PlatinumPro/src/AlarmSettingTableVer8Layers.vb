@@ -57,11 +57,10 @@ Public Class AlarmSettingTableVer8Layers
         Set(value As Integer)
             m_intTotalTableDataSize = value
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
-                ' Assigning a Double result to an Integer rounds to the nearest integer, with ties
-                ' going to the even one, rather than truncating. For example, 700 / 14 = 50 and
-                ' 707 / 14 = 50.5 both give 50. If the record size is not yet positive, the count
+                ' "\" truncates, so a partial trailing record is not counted. For example, 700 / 14
+                ' and 713 / 14 both give 50. If the record size is not yet positive, the count
                 ' keeps its old value.
-                m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property
