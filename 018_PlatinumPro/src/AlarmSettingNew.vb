@@ -451,7 +451,7 @@ Public Class AlarmSettingNew
                                         dg_table.AddRow()
                                         .Item(a, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                         .Item(a, 1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        .Item(a, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        .Item(a, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         .Item(a, 3) = a
                                         define_grid_cell_combo(a, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
 

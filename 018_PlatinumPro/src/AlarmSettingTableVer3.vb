@@ -522,7 +522,7 @@ Public Class AlarmSettingTableVer3
                                     dg_table.AddRow()
                                     dg_table(param_row_index, 0, -1) = Language.Item("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                     dg_table(param_row_index, 1, -1) = Language.Item("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                    dg_table(param_row_index, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                    dg_table(param_row_index, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                     dg_table(param_row_index, 3, -1) = param_row_index
                                     define_grid_cell_combo(param_row_index, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
                                 Case EnumAlarmSettingTableVer3.Dosing_Type

@@ -378,7 +378,7 @@ Public Class AlarmSettingTableVer6
 
                                                 .Item(rowIndex, 0) = Language.Item("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                                 .Item(rowIndex, 1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                                .Item(rowIndex, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                                .Item(rowIndex, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                                 .Item(rowIndex, 3) = rowIndex
                                                 define_grid_cell_combo(rowIndex, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
                                         End Select
@@ -401,7 +401,7 @@ Public Class AlarmSettingTableVer6
 
                                         .Item(rowIndex, 0) = Language.Item("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                         .Item(rowIndex, 1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        .Item(rowIndex, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        .Item(rowIndex, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         .Item(rowIndex, 3) = rowIndex
                                         define_grid_cell_combo(rowIndex, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
 

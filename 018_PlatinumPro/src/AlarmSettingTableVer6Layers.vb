@@ -376,7 +376,7 @@ Public Class AlarmSettingTableVer6Layers
                                         dg_table.AddRow()
                                         dg_table(Local_Total_Row, 0, -1) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                         dg_table(Local_Total_Row, 1, -1) = Language("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        dg_table(Local_Total_Row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        dg_table(Local_Total_Row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         dg_table(Local_Total_Row, 3, -1) = Local_Total_Row
                                         Utilities.define_grid_cell_combo(Local_Total_Row, 1, "COMBO_NO_YES", combo_rows, Nothing, Nothing)
 

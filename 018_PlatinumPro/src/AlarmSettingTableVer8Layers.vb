@@ -332,9 +332,7 @@ Public Class AlarmSettingTableVer8Layers
                                         dg_table.AddRow()
                                         .Item(row, 0, -1) = Me.Language.Item("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString)
                                         .Item(row, 1, -1) = Me.Language.Item("PP_Yes_No" & m_objAlarmSettingParameters.Value)
-                                        ' Here Type is concatenated without ToString, so the key
-                                        ' holds the enum's numeric value rather than its name.
-                                        .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type
+                                        .Item(row, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString
                                         .Item(row, 3, -1) = row
                                         Utilities.define_grid_cell_combo(row, 1, "COMBO_NO_YES", combo_rows)
 
