@@ -403,7 +403,7 @@ Partial Public Class AlarmSettingTableVer5Layers
                                     Case EnumAlarmSettingTableVer5_Layers.AlarmLayerMemorizeOutputAirVaccumParameter, EnumAlarmSettingTableVer5_Layers.AlarmLayerMemorizeInputAirVaccumParameter
                                         ' A row is added only when m_enumPlatinumType equals
                                         ' Aquatemp_LT and differs from IcePro. Otherwise nothing
-                                        ' is added, but i still advances below.
+                                        ' is added, and i does not advance below.
                                         If ((m_enumPlatinumType <> ControllerType.Aquatemp_LT) Or (m_enumPlatinumType = ControllerType.IcePro)) Then
                                         Else
                                             dg_table.AddRow()
@@ -443,19 +443,18 @@ Partial Public Class AlarmSettingTableVer5Layers
                                 ' do nothing
                         End Select
 
-                        ' row is a Byte, so once i reaches 256 this assignment throws
-                        ' OverflowException and the catch stops the conversion. UpdateStruct finds
-                        ' each record's cell only through this field.
-                        m_objAlarmSettingParameters.row = i
-                        ' AlarmSetting_Struct is a value type, so the list holds copies. The
-                        ' changed copy must be written back, or the row number is lost.
-                        m_listStructAlarmSetting(J) = m_objAlarmSettingParameters
-
-                        ' i advances once for every displayed record, whether or not a branch
-                        ' added a row, and it is the row index for the next AddRow. Each displayed
-                        ' record must therefore add exactly one row, or labels, values and stored
-                        ' row numbers drift apart.
-                        i = i + 1
+                        ' i advances only when a branch above added a row, and it is the row
+                        ' index for the next AddRow.
+                        If dg_table.GetDataTable.Rows.Count > i Then
+                            ' row is a Byte, so once i reaches 256 this assignment throws
+                            ' OverflowException and the catch stops the conversion. UpdateStruct
+                            ' finds each record's cell only through this field.
+                            m_objAlarmSettingParameters.row = i
+                            ' AlarmSetting_Struct is a value type, so the list holds copies. The
+                            ' changed copy must be written back, or the row number is lost.
+                            m_listStructAlarmSetting(J) = m_objAlarmSettingParameters
+                            i = i + 1
+                        End If
                     End If
                 Next
             End With
@@ -591,7 +590,8 @@ Partial Public Class AlarmSettingTableVer5Layers
                                     Case EnumAlarmSettingTableVer5_Layers.AlarmLayerMemorizeOutputAirVaccumParameter, _
                                     EnumAlarmSettingTableVer5_Layers.AlarmLayerMemorizeInputAirVaccumParameter
 
-                                        m_objAlarmSettingParameters.Value = FromTimeToNum(dg_table(m_objAlarmSettingParameters.row, 1))
+                                        ' Only Aquatemp_LT shows these rows.
+                                        If m_enumPlatinumType = ControllerType.Aquatemp_LT Then m_objAlarmSettingParameters.Value = FromTimeToNum(dg_table(m_objAlarmSettingParameters.row, 1))
 
                                     Case Else
                                         m_objAlarmSettingParameters.Value = FromTimeToNum(dg_table(m_objAlarmSettingParameters.row, 1))

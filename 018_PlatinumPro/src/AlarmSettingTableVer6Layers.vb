@@ -440,11 +440,12 @@ Public Class AlarmSettingTableVer6Layers
                         ' AlarmSetting_Struct is a value type, so row is set on a copy, and the
                         ' next line must store the copy back or the grid position is lost. row is
                         ' a Byte: grid row 256 or higher overflows and ends in the catch below.
-                        m_objAlarmSettingParameters.row = Local_Total_Row  'real row in the grid of this structure 
-                        m_listStructAlarmSetting(Entry) = m_objAlarmSettingParameters
-
-                        ' The counter advances once for each displayed record, headers included.
-                        Local_Total_Row += 1
+                        ' The counter advances once for each row added, headers included.
+                        If dg_table.GetDataTable.Rows.Count > Local_Total_Row Then
+                            m_objAlarmSettingParameters.row = Local_Total_Row  'real row in the grid of this structure 
+                            m_listStructAlarmSetting(Entry) = m_objAlarmSettingParameters
+                            Local_Total_Row += 1
+                        End If
 
                     End If
 
@@ -575,7 +576,8 @@ Public Class AlarmSettingTableVer6Layers
                                     Case EnumAlarmSettingTableVer6_Layers.AlarmTempControlPIDTime,
                                          EnumAlarmSettingTableVer6_Layers.AlarmPresControlPIDTime
 
-                                        m_objAlarmSettingParameters.Value = Utilities.FromTimeToNum(dg_table(m_objAlarmSettingParameters.row, 1, -1))
+                                        ' Only PLATINUM_R32 shows these rows.
+                                        If m_enumPlatinumType = ControllerType.PLATINUM_R32 Then m_objAlarmSettingParameters.Value = Utilities.FromTimeToNum(dg_table(m_objAlarmSettingParameters.row, 1, -1))
 
                                     Case Else
 
