@@ -609,6 +609,44 @@ Public Class AlarmSettingTableVer5
         m_obj_ret = dr_array(param_index).Item(3)
         Return m_obj_ret
     End Function
+    ''' <summary>
+    ''' True for the types that get no grid row on C1106_PP and CRV1117_PP, the same list the row
+    ''' counter in ConvertDataFromStructureToDataTableAll skips.
+    ''' </summary>
+    Private Function HasNoRowOn1106(ByVal type As DalnoMex.EnumAlarmSettingTableVer5) As Boolean
+        If m_enumPlatinumType <> DalnoMex.ControllerType.C1106_PP AndAlso m_enumPlatinumType <> DalnoMex.ControllerType.CRV1117_PP Then Return False
+        Select Case type
+            Case DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_MAXPress, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_MINPress, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_OilTempHI, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqMinHI, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_HourMeters, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_SkipSensorPass, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_WaterTempHI, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_CoolantHI, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_ExhTempHI, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_ExhTempLo, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_Humidity, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_CPUTempHI, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_SpecificFuelConsumption, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_TurbAxialSpeed, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BTUGroup, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_EvacTime, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqDelayTime, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootBatteryLow, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunBatteryCheckHour, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunBatteryLow, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootIsRelated, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootStarterTime, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootBatteryCheckHour, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunIsRelated, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunStarterTime, DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BoxTemp, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqMinOrPress, DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqLearnTimer, _
+            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqIsUse, DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RTC_SRV_CopySpare
+                Return True
+        End Select
+        Return False
+    End Function
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
         Try
 
@@ -616,7 +654,7 @@ Public Class AlarmSettingTableVer5
 
                 For I As Short = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(I)
-                    If m_listStructAlarmSetting(I).IsDisplay = 1 Then
+                    If m_listStructAlarmSetting(I).IsDisplay = 1 AndAlso Not HasNoRowOn1106(m_listStructAlarmSetting(I).Type) Then
 
                         ' Each Title reads its row back through the counterpart of the call that
                         ' filled it: WeightToTransmit, PsiToTransmit, FromTimeToNum,
