@@ -460,9 +460,9 @@ Public Class BirdCurve
                             m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.00}", (m_objDtForDownGrid.Rows(0).Item(col_num) + ((((TheGridDt.Rows(curve_index).Item(col_num) - TheGridDt.Rows(curve_index - 1).Item(col_num)) * ((m_intGrowthDay + (m_objTime.GetTime / 1440)) - TheGridDt.Rows(curve_index - 1).Item(0))) / (TheGridDt.Rows(curve_index).Item(0) - TheGridDt.Rows(curve_index - 1).Item(0))))))
                         End If
                     End If
-                    While ((m_objDtForDownGrid.Rows(0).Item(col_num) = 1) And (curve_index >= 0))
-                        m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(curve_index).Item(col_num))
+                    While ((m_objDtForDownGrid.Rows(0).Item(col_num) = 1) And (curve_index > 1))
                         curve_index -= 1
+                        m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(curve_index - 1).Item(col_num))
                     End While
                 End If
             Else    'weight_unit = WeightUnits.KG
@@ -481,9 +481,9 @@ Public Class BirdCurve
                             m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.000}", (m_objDtForDownGrid.Rows(0).Item(col_num) + ((((TheGridDt.Rows(curve_index).Item(col_num) - TheGridDt.Rows(curve_index - 1).Item(col_num)) * ((m_intGrowthDay + (m_objTime.GetTime / 1440)) - TheGridDt.Rows(curve_index - 1).Item(0))) / (TheGridDt.Rows(curve_index).Item(0) - TheGridDt.Rows(curve_index - 1).Item(0))))))
                         End If
                     End If
-                    While ((m_objDtForDownGrid.Rows(0).Item(col_num) = 1) And (curve_index >= 0))
-                        m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(curve_index).Item(col_num))
+                    While ((m_objDtForDownGrid.Rows(0).Item(col_num) = 1) And (curve_index > 1))
                         curve_index -= 1
+                        m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(curve_index - 1).Item(col_num))
                     End While
                 End If
             End If
