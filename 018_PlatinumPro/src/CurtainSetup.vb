@@ -378,6 +378,11 @@ Public Class CurtainSetup
                                 dg_table.Item(row_num, col_num) = help_array(row_num, col_num)
                                 Exit Sub
                             End If
+                            If DalnoMex.Utilities.CheckMinMaxValue(lngOldValue, lngMinValueToCheck, lngMaxValueToCheck) = False Then
+                                DalnoMex.Utilities.ShowMinMaxMsg(Language("PP_Message5"), lngMinValueToCheck, lngMaxValueToCheck)
+                                dg_table.Item(row_num, col_num) = help_array(row_num, col_num)
+                                Exit Sub
+                            End If
                             ' The new number moves from the free list to the selected list. The
                             ' old number moves back from the selected list to the free list unless
                             ' it was 0 or the same number.
@@ -432,7 +437,7 @@ Public Class CurtainSetup
             Else
                 dg_table.Item(row_num, 2) = m_listAvailbleSlaveDevicesNumber.ElementAtOrDefault(0)
                 help_array(row_num, 2) = m_listAvailbleSlaveDevicesNumber.ElementAtOrDefault(0)
-                help_array(row_num, 1) = m_strSlaveDeviceGroupName
+                help_array(row_num, 1) = m_strSlaveDeviceGroupDisplayName
                 m_listintSelecteSelaveDeviceNumbers.Add(m_listAvailbleSlaveDevicesNumber.ElementAtOrDefault(0))
                 ' This reads column 2, written just above, so it must stay after that write.
                 m_listAvailbleSlaveDevicesNumber.Remove(dg_table.Item(row_num, col_num + 1))
@@ -444,6 +449,7 @@ Public Class CurtainSetup
                 m_listintSelecteSelaveDeviceNumbers.Remove(lngMasterDeviceNumber)
                 m_listAvailbleSlaveDevicesNumber.Add(lngMasterDeviceNumber)
                 dg_table.Item(row_num, 2) = 0
+                help_array(row_num, 2) = 0
                 help_array(row_num, col_num) = NONE_STRING
             End If
         End If
