@@ -6,7 +6,7 @@ Public Class AlarmSettingTableVer9
     Inherits cPlatinumProTable
 
     ''' <summary>
-    ''' Holds only records received with IsDisplay = 1, in controller order. This same list is sent
+    ''' Holds every record received, displayed or not, in controller order. This same list is sent
     ''' back on transmit.
     ''' </summary>
     Protected m_listStructAlarmSetting As New List(Of AlarmSetting_Struct)
@@ -82,12 +82,9 @@ Public Class AlarmSettingTableVer9
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Value, 1, intReceiveByteIndex)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.Title, 1, intReceiveByteIndex)
                 Utilities.ElementConverterA(conv_buf, m_objAlarmSettingParameters.IsDisplay, 1, intReceiveByteIndex)
-                ' Records with IsDisplay other than 1 are dropped. The list, and so what
-                ' CopyDataForTransmit writes back, holds only displayed records, packed from index
-                ' 1.
-                If m_objAlarmSettingParameters.IsDisplay = 1 Then
-                    m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
-                End If
+                ' Every record is kept, displayed or not, so CopyDataForTransmit writes all of
+                ' them back in place.
+                m_listStructAlarmSetting.Add(m_objAlarmSettingParameters)
             Next
             intReceiveByteIndex = 72
         Catch ex As Exception
@@ -202,7 +199,7 @@ Public Class AlarmSettingTableVer9
                 For intLoopIndex As Int16 = 0 To m_listStructAlarmSetting.Count - 1
                     m_objAlarmSettingParameters = m_listStructAlarmSetting(intLoopIndex)
 
-                    ' Records added by CopyDataForReceive always pass this test.
+                    ' Hidden records get no row.
                     If m_listStructAlarmSetting(intLoopIndex).IsDisplay = 1 Then
                         AlarmSettingTitle = m_objAlarmSettingParameters.Title
 
