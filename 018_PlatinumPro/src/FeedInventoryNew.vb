@@ -22,7 +22,7 @@ Public Class FeedInventoryNew
 
 	Private m_objArrayFeedInv(ARRAY_SIZE - 1) As FeedInventory_Struct
 
-	Protected curr_date As New DateTime
+	Protected curr_date As DateTime = DateTime.Today
 
 	Private _WeekOfFlock As WeekOfFlock
 

@@ -25,7 +25,7 @@ Public Class FeedInventory
     ''' Record 0 is copied to and from the buffer but never shown; grid row i maps to record i + 1.
     ''' </summary>
     Private m_objArrayFeedInv(ARRAY_SIZE - 1) As FeedInventory_Struct
-    Protected curr_date As Date = Nothing
+    Protected curr_date As Date = Date.Today
     Private _WeekOfFlock As WeekOfFlock
     Private m_objActiveFeedBin As ActiveSilo
     Private m_objMainScreen As Object

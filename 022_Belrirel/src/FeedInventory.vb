@@ -30,7 +30,7 @@ Public Class FeedInventory
     Private t_feed(1) As Integer
     Private f1 As Integer
     Private f2 As Integer
-    Private curr_date As DateTime = New DateTime()
+    Private curr_date As DateTime = DateTime.Today
 
     Private m_objWeekOfFlock As WeekOfFlock
     Private m_objSys_FeedInv As Sys_FeedInv
