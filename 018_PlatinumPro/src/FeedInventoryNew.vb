@@ -334,6 +334,9 @@ Public Class FeedInventoryNew
 		If Not m_objDevicesGroupsManager.AtLeastOneDeviceInGroupIsConnected("Silo", TypeOfIO.Output) Then
 			m_objDtForDownGrid.Rows.Item(1)(0) = ""
 			m_objDtForDownGrid.Rows.Item(1)(1) = Language("PP_Active")
+			For n As Integer = 2 To m_objDtForDownGrid.Columns.Count() - 1
+				m_objDtForDownGrid.Rows.Item(1)(n) = ""
+			Next
 		End If
 
 		Dim k As Int16

@@ -339,6 +339,9 @@ Public Class FeedInventory
     Private Sub UpdateActiveFeedBin()
         m_objDtForDownGrid.Rows(0).Item(0) = Language("PP_Update_Feed")
         m_objDtForDownGrid.Rows(1).Item(0) = ""
+        For x As Integer = 1 To m_objDtForDownGrid.Columns.Count - 1
+            Me.m_objDtForDownGrid.Rows(1).Item(x) = ""
+        Next
         If Not Me.m_boolSiloSelected Then
             ' Zero marks every silo column. Otherwise the enum value is the column index, so bin 2
             ' marks column 2.

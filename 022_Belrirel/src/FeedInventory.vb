@@ -353,6 +353,8 @@ Public Class FeedInventory
 
         m_objDtForDownGrid.Rows(0)(0) = Language("PPE_Feed_Inv4")
         m_objDtForDownGrid.Rows(1)(0) = ""
+        m_objDtForDownGrid.Rows(1)(1) = ""
+        m_objDtForDownGrid.Rows(1)(2) = ""
         ' Active markers come from Sys_FeedInv only when no scale is laid out as a silo. None
         ' marks both silos. Otherwise row 1 is not written.
         If Not m_boolFeedBinSelect Then
