@@ -227,6 +227,7 @@ Public Class GrowthDay
                 m_objFlockNum.FlockNumber = CInt(dg_table.Item(1, 1, -1))
                 m_intGrowthDay = CShort(dg_table.Item(0, 1, -1))
                 m_intControllerGrowthDay = Me.m_intGrowthDay
+                m_objNewFlock.w = 0
 
             End If
 
