@@ -186,9 +186,10 @@ Public Class HistoryScalesBreNew
                 GetScaleData(m_objHistoryRecord.ControllerScaleData(ScalesTypes.Female), index)
 
             Catch ex As Exception
-                ' A read failure is only logged. The partly filled record is still queued
-                ' below.
+                ' A read failure is logged and that record is not queued.
                 WriteErrorToFile("HistoryScale", "CopyData", m_intControllerID, m_intTableCommandID, ex.ToString)
+                DisposeObject(m_objHistoryRecord)
+                Continue For
             End Try
 
             Try
@@ -222,6 +223,7 @@ Public Class HistoryScalesBreNew
 
         Catch ex As Exception
             WriteErrorToFile("HistoryScale", "GetScaleData", m_intControllerID, m_intTableCommandID, ex.ToString)
+            Throw
         End Try
 
     End Sub
