@@ -94,9 +94,10 @@ Public Class HistoryScalesAC2000
                 GetScaleData(m_objHistoryRecord.ControllerScaleData(ScalesTypes.Common), index)
             Catch ex As Exception
                 WriteErrorToFile("HistoryScale", "CopyData", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0)
+                DisposeObject(m_objHistoryRecord)
+                Continue For
             End Try
-            ' This block runs even after a conversion failure, so a partly filled record is still
-            ' queued.
+            ' A record whose conversion failed is not queued.
             Try
                 Me.m_intCurrentPCIndex = m_objHistoryRecord.RecordIndex
                 Me.m_objRecordsQueue.Enqueue(m_objHistoryRecord)
@@ -119,6 +120,7 @@ Public Class HistoryScalesAC2000
             ElementConverterA(conv_buf, OutputRecordData.DailyGain, DataDirection.Incoming, index)
         Catch ex As Exception
             WriteErrorToFile("HistoryScale", "GetScaleData", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0)
+            Throw
         End Try
     End Sub
     Public Overrides Sub SetRowsAndColsNum()
