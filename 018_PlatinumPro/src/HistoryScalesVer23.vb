@@ -179,9 +179,10 @@ Public Class HistoryScalesVer23
                     End If
                 Next
             Catch ex As Exception
-                ' A read failure is logged and not rethrown, and the partly filled record is still
-                ' queued.
+                ' A read failure is logged and that record is not queued.
                 WriteErrorToFile("HistoryScale", "CopyData", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0, False, "", False)
+                DisposeObject(m_objHistoryRecord)
+                Continue For
             End Try
             Try
                 ' After the loop this holds the RecordIndex of the last record read.
@@ -218,6 +219,8 @@ Public Class HistoryScalesVer23
                 Next
             Catch ex As Exception
                 WriteErrorToFile("HistoryScale", "CopyData", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0, False, "", False)
+                DisposeObject(m_objHistoryRecord)
+                Continue For
             End Try
             Try
                 Me.m_intCurrentPCIndex = m_objHistoryRecord.RecordIndex
@@ -238,7 +241,7 @@ Public Class HistoryScalesVer23
     ''' <summary>
     ''' Field order must match the controller's byte layout. index is ByRef, so the caller's offset
     ''' advances. It always converts from bytes to record, whatever direction CopyData was given,
-    ''' and failures are logged and swallowed.
+    ''' and failures are logged and thrown on.
     ''' </summary>
     Private Sub GetScaleData(ByRef OutputRecordData As ControllerScaleHistoryData, ByRef index As Integer)
         Try
@@ -250,6 +253,7 @@ Public Class HistoryScalesVer23
             ElementConverterA(conv_buf, OutputRecordData.Weight, DataDirection.FromByteArrayToRecord, index)
         Catch ex As Exception
             WriteErrorToFile("HistoryScale", "GetScaleData", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0, False, "", False)
+            Throw
         End Try
     End Sub
     Public Overrides Sub SetRowsAndColsNum()
