@@ -51,6 +51,8 @@ Public Class HumidityTreatment_STD
 
         Dim step_size As Integer = 1
 
+        m_listStructHumidityTreatment.Clear()
+
         ' Unlike the base table, there is no leading record, so row data starts at the beginning
         ' of the buffer.
         For i = 0 To m_intTableTotalRows - 1
