@@ -325,6 +325,7 @@ Public Class HistoryViewItemsDefinition
         Dim item_selected As DalnoMex.YES_NO
 
         Try
+            m_boolSettingChanged = False
 
             For obj = modConsts.HISTORY_VIEW_ITEMS.GROWTH_DAY To modConsts.HISTORY_VIEW_ITEMS.LEVEL
                 new_record = m_objHistoryViewItemsDefinition.Item(obj)
@@ -365,6 +366,7 @@ Public Class HistoryViewItemsDefinition
             End If
 
         Catch ex As Exception
+            AbortTransmit = True
         End Try
 
         Return
