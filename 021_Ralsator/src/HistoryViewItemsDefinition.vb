@@ -287,6 +287,7 @@ Public Class HistoryViewItemsDefinition
         Dim TheMsg As String = Language("PP_History_Setup_Msg0") + vbCrLf + Language("PP_History_Setup_Msg1")
         Dim TheMsgHeader As String = Language("Menu_Item_57")
         Try
+            m_boolSettingChanged = False
             ' The items read (the column list is emptied by the display's dispose before a send).
             For history_item = HISTORY_VIEW_ITEMS.GROWTH_DAY To m_objHistoryViewItemsDefinition.Count - 1
                 Dim read_data As HistoryViewItemsDefinition_Struct = m_objHistoryViewItemsDefinition.Item(history_item)
@@ -316,7 +317,7 @@ Public Class HistoryViewItemsDefinition
                 AbortTransmit = True
             End If
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
     End Sub
 
