@@ -304,6 +304,7 @@ Public Class HistoryViewItemsDefinition
         Dim msgContent As String = Language("PPE_Message6").ToString.Replace(",", "." & vbNewLine)
         Dim msgTitle As String = CStr(Language("Menu_Item_61"))
         Try
+            m_boolSettingChanged = False
             For index = HISTORY_VIEW_ITEMS.LEVEL To 62
                 Dim tempObj As HistoryViewItemsDefinition_Struct = m_objHistoryViewItemsDefinition.Item(index)
                 Dim tempCurrentSetting As YES_NO = tempObj.ItemSelected
@@ -317,8 +318,8 @@ Public Class HistoryViewItemsDefinition
                 Else
                     tempObj.ItemSelected = YES_NO.NO
                 End If
-                ' The flag is only ever set in this class, never cleared, so once any edit has
-                ' been seen, every later call asks for confirmation again.
+                ' The flag is cleared at the start of each update, so only an edit in this call
+                ' asks for confirmation.
                 If (Not tempCurrentSetting = tempObj.ItemSelected And Not m_boolSettingChanged) Then m_boolSettingChanged = True
                 m_objHistoryViewItemsDefinition.Add(index, tempObj)
                 lngIndex += 1
@@ -334,7 +335,7 @@ Public Class HistoryViewItemsDefinition
                 AbortTransmit = True
             End If
         Catch ex As Exception
-
+            AbortTransmit = True
         End Try
     End Sub
 #End Region
