@@ -779,7 +779,7 @@ Public Class LevelsOfVentilation
                 ' row's capacity and chill cells get the recalculated values.
                 Me.m_objTableGridEventListObject(0).ActionColumns.AddRange({ColumnIndex, AIR_CAPACITY_COLUMN, WIND_CHILL_COLUMN})
                 Me.m_objTableGridEventListObject(0).ActionRows.AddRange({RowIndex, RowIndex, RowIndex})
-                CType(Me.m_objTableGridEventListObject(0).ActionData, List(Of Object)).AddRange({PutImages(fanNewMode), m_structLevelCompleteInfo.LevelTotalCapacity, (m_structLevelCompleteInfo.LevelChillRangeMax.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMin.ToString)})
+                CType(Me.m_objTableGridEventListObject(0).ActionData, List(Of Object)).AddRange({PutImages(fanNewMode), m_structLevelCompleteInfo.LevelTotalCapacity, (m_structLevelCompleteInfo.LevelChillRangeMin.ToString & "-" & m_structLevelCompleteInfo.LevelChillRangeMax.ToString)})
             End If
 
         Catch ex As Exception
