@@ -498,7 +498,7 @@ Public Class LevelsOfVentilation
 				m_objListAllLevelsData.Insert(r, LevelData)
 				m_objTableGridEventListObject(0).ActionColumns.AddRange(New Integer() {c, AIR_CAPACITY_COLUMN, WIND_CHILL_COLUMN})
 				m_objTableGridEventListObject(0).ActionRows.AddRange(New Integer() {r, r, r})
-				m_objTableGridEventListObject(0).ActionData.AddRange(New Object() {PutImages(FanMode), LevelData.LevelTotalCapacity, LevelData.LevelChillRangeMax.ToString & "-" & LevelData.LevelChillRangeMin.ToString})
+				m_objTableGridEventListObject(0).ActionData.AddRange(New Object() {PutImages(FanMode), LevelData.LevelTotalCapacity, LevelData.LevelChillRangeMin.ToString & "-" & LevelData.LevelChillRangeMax.ToString})
 
 			End If
 		Catch ex As Exception
