@@ -171,7 +171,11 @@ Public Class Password
 
             ' i has not been assigned yet, so it is 0 and this labels row 0.
             dg_table(i, 0) = Language("PPE_Login_Password13")
-            dg_table(0, 1) = pass.User(current_user_password_level - 1)
+            If current_user_password_level = PasswordLevel.VISITOR Then
+                dg_table(0, 1) = pass.Visitor
+            Else
+                dg_table(0, 1) = pass.User(current_user_password_level - 1)
+            End If
 
             bDataConverted = True
 
@@ -269,6 +273,8 @@ Public Class Password
             pass.User(3) = CountRows(0)
         ElseIf current_user_password_level = PasswordLevel.Level5 Then
             pass.User(4) = CountRows(0)
+        ElseIf current_user_password_level = PasswordLevel.VISITOR Then
+            pass.Visitor = CountRows(0)
 
         End If
     End Sub
