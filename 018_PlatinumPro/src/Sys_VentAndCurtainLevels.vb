@@ -417,6 +417,9 @@ Public Class Sys_VentAndCurtainLevels
     ''' UpdateStruct makes the same split, so the row names it looks up exist.
     ''' </summary>
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
+        header_rows_list.Clear()
+        combo_rows.Clear()
+        Decimal_rows.Clear()
         If m_enumVentMode = VentMode.TrueEnv Then
             ConvertDataPrecision(dg_table)
         Else
