@@ -321,6 +321,9 @@ Protected header_rows As Byte()
     ''' back, or the names looked up will not be in the grid.
     ''' </summary>
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
+        header_rows_list.Clear()
+        combo_rows.Clear()
+        Decimal_rows.Clear()
         If m_enumVentMode = DalnoMex.VentMode.VentMode_tunnel Then
             ConvertDataPrecision(dg_table)
         Else
