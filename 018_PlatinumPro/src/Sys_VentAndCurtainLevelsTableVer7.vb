@@ -387,6 +387,9 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
     End Function
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
+        header_rows_list.Clear()
+        combo_rows.Clear()
+        Decimal_rows.Clear()
 
         ' UpdateStruct dispatches on the same m_enumVentMode. The two layouts use different lookup
         ' names, for example AtticMinTemp and AtticMinTemp_STD, so the mode must not change
