@@ -419,9 +419,8 @@ Protected header_rows As Byte()
 
             .AddRow()
             .Cell(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            ' Indexing by the stored device ID throws KeyNotFoundException when that ID is not
-            ' among the fans collected in InitializeTable.
-            .Cell(row_num, 1) = m_listFans(m_structSysCurtain.Attic_Stop_Fan_New)
+            ' When the stored ID is not among the listed fans, the none entry is shown.
+            .Cell(row_num, 1) = If(m_listFans.ContainsKey(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Cell(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Cell(row_num, 3) = row_num
 
