@@ -423,9 +423,8 @@ Public Class Sys_VentAndCurtainLevelsTableVer5
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            ' Dictionary lookup throws KeyNotFoundException if the record holds an ID not offered
-            ' in m_listFans.
-            .Item(row_num, 1) = m_listFans(m_structSysCurtain.Attic_Stop_Fan_New)
+            ' When the stored ID is not among the listed fans, the none entry is shown.
+            .Item(row_num, 1) = If(m_listFans.ContainsKey(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3) = row_num
             ' Last index, not count. For example, None plus 2 tunnel fans plus 3 exhaust fans
