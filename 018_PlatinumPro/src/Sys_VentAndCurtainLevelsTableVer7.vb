@@ -517,9 +517,8 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
 
             .AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            ' Looks up the stored device id. An id that is neither NONE nor one of the current
-            ' tunnel or exhaust fans raises KeyNotFoundException.
-            .Item(row_num, 1) = m_listFans(m_structSysCurtain.Attic_Stop_Fan_New)
+            ' When the stored ID is not among the listed fans, the none entry is shown.
+            .Item(row_num, 1) = If(m_listFans.ContainsKey(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans(m_structSysCurtain.Attic_Stop_Fan_New), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3, True) = row_num
             ' The last index is Count - 1, so every entry of m_listFans is offered.
