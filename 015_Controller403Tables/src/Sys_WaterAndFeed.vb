@@ -238,7 +238,8 @@ Partial Public Class Sys_WaterAndFeed
         GridProperties.Data = TmpDt
         MyBase.UpdateHelpArray(TmpDt)
         GridProperties.IsReadOnly = False
-        ' This appends to the list rather than replacing it. UpdateStruct only reads entry 0.
+        ' This replaces the list's contents. UpdateStruct only reads entry 0.
+        m_objMoreGridData.Clear()
         m_objMoreGridData.Add(GridProperties)
     End Sub
 
