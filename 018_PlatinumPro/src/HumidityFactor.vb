@@ -87,11 +87,11 @@ Public Class HumidityFactor
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
         dg_display.TheDataGrid.Columns(1).ReadOnly = True
         dg_display.TheDataGrid.Columns(2).ReadOnly = True
-        ' Connected sensors get a grey factor cell. This assumes CopyData already filled one list
-        ' entry per row.
+        ' Sensors that are not connected get a grey factor cell. This assumes CopyData already
+        ' filled one list entry per row.
         For J As Integer = 0 To m_intNOFInstalledHumiditySensor - 1
             m_structHumidityRead = m_listObjHumidityRead(J)
-            If m_objDevicesGroupsManager.IsDeviceConnected(CUInt(m_structHumidityRead.DeviceID)) Then
+            If Not m_objDevicesGroupsManager.IsDeviceConnected(CUInt(m_structHumidityRead.DeviceID)) Then
                 dg_display.TheDataGrid.Rows(J).Cells(2).Style.BackColor = System.Drawing.Color.LightGray
 
             End If
