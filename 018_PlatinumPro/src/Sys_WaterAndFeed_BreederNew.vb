@@ -547,6 +547,8 @@ Partial Public Class Sys_WaterAndFeed_BreederNew
         combo_row_index = 0
         header_row_index = 0
         Decimal_row_index = 0
+        header_rows_list.Clear()
+        Decimal_rows.Clear()
 
         UpdateDataGrid(dg_table, row_num, combo_row_index, header_row_index, Decimal_row_index)
         m_intTableTotalRows = row_num
@@ -784,6 +786,7 @@ Partial Public Class Sys_WaterAndFeed_BreederNew
                 m_structWaterAndFeed.FeedCycle = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "WaterAndFeedBreeder.FeedCycle", 0, Nothing), 1))
             End With
         Catch ex As Exception
+            AbortTransmit = True
             Utilities.WriteErrorToFile("", "", CByte(m_intControllerID), m_intTableCommandID, ex.ToString, 0, False, "", False)
         End Try
         ' This runs even when the Try failed, so the masks edited in the down grid are always
