@@ -283,6 +283,7 @@ Public Class VentAndCurtainLevelsLayer
 
             If structDevice.VentType = NOT_CONNECTED_IO Then
                 bytColIndex = DEVICES_START_COLUMN
+                strGroup = ""
             Else
                 strGroup = m_objDevicesGroupsManager.GroupKeyName(structDevice.VentType)
             End If
