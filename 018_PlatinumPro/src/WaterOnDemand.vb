@@ -295,13 +295,13 @@ Public Class WaterOnDemand
                                  Optional ByRef AbortTransmit As Boolean = False)
         For i As Integer = 0 To 49
             m_structWaterOnDemand = m_listStructWaterOnDemand(i)
-            ' Removing and then reinserting at the same index keeps the row order and the count of
-            ' 50.
-            m_listStructWaterOnDemand.RemoveAt(i)
             m_structWaterOnDemand.Day = CShort(dg_table.Data(i, 0))
             m_structWaterOnDemand.FromTime = Utilities.FromTimeToNum(dg_table.Data(i, 1))
             m_structWaterOnDemand.ToTime = Utilities.FromTimeToNum(dg_table.Data(i, 2))
             m_structWaterOnDemand.Valve = CSng(dg_table.Data(i, 3))
+            ' Removing and then reinserting at the same index keeps the row order and the count of
+            ' 50.
+            m_listStructWaterOnDemand.RemoveAt(i)
             m_listStructWaterOnDemand.Insert(i, m_structWaterOnDemand)
         Next
 
