@@ -252,7 +252,7 @@ Public Class WaterFeedLightBaseClassVer24
         Dim intColIndex As Integer
 
 
-        For intRowIndex = 0 To m_listRowsData.Count - 1
+        For intRowIndex = 0 To TABLE_TOTAL_ROWS - 1
             Try
                 m_structRowLayout = m_listRowsData(CShort(intRowIndex))
                 ' Keys must run 0 to Count-1 without gaps. The first missing key ends this row
@@ -327,7 +327,10 @@ Public Class WaterFeedLightBaseClassVer24
                     ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.FromCardToMatrix, m_intIndex)
                     ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.FromCardToMatrix, m_intIndex)
 
-                    m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Try
+                        m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Catch ex As Exception
+                    End Try
                 Next
 
                 ' Rows are keyed by row number. An exception above is swallowed and that row is
