@@ -260,7 +260,10 @@ Public Class WaterAndFeedBreeder
                     Utilities.ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.ByteArrayToDataType, m_intIndex)
                     Utilities.ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.ByteArrayToDataType, m_intIndex)
 
-                    m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Try
+                        m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Catch ex As Exception
+                    End Try
                 Next iDevicesIndex
                 ' A row whose conversion throws is left out of m_listRowsData, so that row number
                 ' has no entry.
@@ -383,7 +386,7 @@ Public Class WaterAndFeedBreeder
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim Rowindex As Integer
-        For rowIndex = 0 To m_listRowsData.Count - 1
+        For rowIndex = 0 To TOTAL_ROWS - 1
             Try
                 m_structRowLayout = m_listRowsData.Item(rowIndex)
                 For ColIndex As Integer = 0 To m_structRowLayout.mRowColumnsData.Count - 1
