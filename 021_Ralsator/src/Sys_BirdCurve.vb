@@ -86,7 +86,7 @@ Public Class Sys_BirdCurve
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
         If Table_Version = 1 Then
             dg_table(0, 0) = Language("PP_S_Set_Points66")
-            dg_table(0, 1) = Language("PP_Yes_No0")
+            dg_table(0, 1) = Language("PP_Yes_No" & init_curve.ToString())
         End If
     End Sub
 
