@@ -65,7 +65,7 @@ Partial Public Class Sys_StirFanProgram
                     dg_display.CellFormat(i, 1) = "{0:0.0}"
                 ' These rows are shown in 00:00 form, which covers the From/To time rows filled
                 ' through FromNumToTime.
-                Case 6, 7, 16, 17, 24, 25, 26, 32, 38, 39
+                Case 6, 7, 16, 17, 24, 25, 31, 32, 38, 39
                     dg_display.CellFormat(i, 1) = "{0:00:00}"
                 Case Else
                     dg_display.CellFormat(i, 1) = "{0:0}"
