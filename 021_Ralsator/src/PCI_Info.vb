@@ -114,6 +114,7 @@ Public Class PCI_Info
         ' Status and relay grouping are rebuilt from the copied data so the table reflects the
         ' buffer just read or written.
         UpdateCardsStatus()
+        UpdateCardsSlotPostion()
         ParseRelayCardsInfoFromBuffer()
     End Sub
    
