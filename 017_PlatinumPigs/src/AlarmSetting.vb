@@ -505,11 +505,10 @@ Public Class AlarmSetting
             m_objAlarmSettingParameters.Alarm_Test_Sec = CType(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Alarm_Test_Sec"), Int16)
             m_objAlarmSettingParameters.Feed_OverFlow_Delay_min = CType(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Feed_OverFlow_Delay_min"), Byte)
             m_objAlarmSettingParameters.Feed_OverFlow_Relay = CType(dg_display.Item(CInt(GetRowNumFromGridByName(dg_table, "AlarmSettingParameters.Feed_OverFlow_Relay")), 1), Byte)
-            ' The value goes through Int16 first. A grid value above 32767, e.g. 40000, fails
-            ' that conversion even though the field is UInt16, and a negative value fails
+            ' The value is converted straight to UInt16, so a negative value fails
             ' CUShort.
-            m_objAlarmSettingParameters.Auger_Empty_Cond_Delay = CUShort(CType(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Cond_Delay"), Int16))
-            m_objAlarmSettingParameters.Auger_Empty_Alarm = CUShort(CType(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Alarm"), Int16))
+            m_objAlarmSettingParameters.Auger_Empty_Cond_Delay = CUShort(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Cond_Delay"))
+            m_objAlarmSettingParameters.Auger_Empty_Alarm = CUShort(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Alarm"))
 
             If (Me.m_intAlarmMode = ADVANCED) Then
                 UpdateStructAdvancedMode(dg_table, dg_display, AbortTransmit)

@@ -193,6 +193,41 @@ Public Class PlatinumPigsTests
         Assert.Equal(40S, BitConverter.ToInt16(Bytes(ALARM_SETTING), 14))
     End Sub
 
+    ''' <summary>
+    ''' An auger empty delay above 32767 (the fields are unsigned) goes back as read, and the
+    ''' record is not held back.
+    ''' </summary>
+    <Fact>
+    Public Sub AlarmSettingSendsAnAugerEmptyDelayAbove32767()
+        Dim alarms(ALARM_SETTING_SIZE - 1) As Byte
+        BitConverter.GetBytes(40000US).CopyTo(alarms, 44)
+        SetBytes(ALARM_SETTING, alarms)
+        SetBytes(ALARM_SET_POINTS, New Byte() {0})
+        Dim table As New PlatinumPigs.AlarmSetting() With {.NumberOfSilos = 2}
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(), New Ralsator.Sys_Alarm_Setting)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+
+        Dim abort As Boolean = False
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If shown.Modal AndAlso Not m_listForms.Contains(shown) Then shown.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            table.UpdateStruct(dg_table, dg_display, abort)
+        Finally
+            closer.Stop()
+            closer.Dispose()
+        End Try
+        Assert.False(abort)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(40000US, BitConverter.ToUInt16(Bytes(ALARM_SETTING), 44))
+    End Sub
+
     <Fact>
     Public Sub GrowthDayAndGroupSendTheEditedDayAndGroupNumber()
         SetBytes(GROWTH_DAY, BitConverter.GetBytes(12S))
