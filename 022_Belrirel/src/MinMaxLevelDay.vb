@@ -180,6 +180,8 @@ Public Class MinMaxLevelDay
                     high_limit1 = 999
 
                     If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
+                        Dim old_day As Object = help_array(row_num, 0)
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                         ' A day of 0 marks the row as unused and zeroes its levels. LoadChart
                         ' stops charting at the first such row.
                         If Val(dg_table(row_num, col_num)) = 0 Then
@@ -221,7 +223,7 @@ Public Class MinMaxLevelDay
                         ' Levels are copied from the earlier row only when this row had no day
                         ' before and the row above has a day, so editing the day of a filled row
                         ' keeps its levels.
-                        If help_array(row_num, 0) = 0 Then
+                        If old_day = 0 Then
                             If dg_table(row_num - 1, 0) <> 0 Then
                                 For j = 1 To 2
                                     dg_table(row_num, j) = dg_table(i, j)
@@ -248,6 +250,7 @@ Public Class MinMaxLevelDay
                         If Val(tmp1) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                             Exit Sub
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
@@ -284,6 +287,7 @@ Public Class MinMaxLevelDay
                     low_limit1 = 0
                     high_limit1 = 999
                     If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
+                        help_array(row_num, col_num) = dg_table(row_num, col_num)
                         If Val(dg_table(row_num, col_num)) = 0 Then
                             For i = 1 To 3
                                 dg_table(row_num, i) = 0
@@ -335,6 +339,7 @@ Public Class MinMaxLevelDay
                         If Val(tmp1) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
+                            help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         End If
