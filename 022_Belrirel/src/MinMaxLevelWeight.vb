@@ -235,6 +235,7 @@ Public Class MinMaxLevelWeight
                             mymin = 0
                             mymax = 999
                             If CheckMinMaxValue(tmp, mymin, mymax) = True Then
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 ' Day 0 marks an unused row, so its other cells are zeroed; the
                                 ' chart stops counting rows at the first day 0.
                                 If Val(dg_table(row_num, col_num)) = 0 Then 'if day = 0 cfm_lb=0 and max=0
@@ -295,6 +296,7 @@ Public Class MinMaxLevelWeight
                             mymin = 0
                             mymax = 999
                             If CheckMinMaxValue(tmp, mymin, mymax) = True Then
+                                help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 If Val(dg_table(row_num, col_num)) = 0 Then 'if day = 0 cfm_lb=0 and max=0
                                     For ii = 1 To 3
                                         dg_table(row_num, ii) = 0
