@@ -52,10 +52,9 @@ Public Class AlarmSettingTableVer9
             m_intTotalTableDataSize = value
             If m_boolReadTableSizeFromController And m_intRecordSize > 0 Then
                 ' This only runs once InitializeTable has set m_intRecordSize. If TableSize is set
-                ' earlier, the record count stays 0 and nothing is received. "/" gives a Double
-                ' that is rounded, not truncated, into the Integer; e.g. 120 bytes of 12-byte
-                ' records gives 20.
-                m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+                ' earlier, the record count stays 0 and nothing is received. "\" truncates, so a
+                ' partial trailing record is not counted; e.g. 120 bytes of 12-byte records gives 20.
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property

@@ -48,7 +48,7 @@ Public Class AlarmSettingTableVer9Layers
                 ' 240-byte table of 12-byte records gives 20. Without the flag and a positive
                 ' record size, the count keeps its previous value (initially 0) and the receive
                 ' loop reads nothing.
-                m_intMaxAlarmsParameter = m_intTotalTableDataSize / m_intRecordSize
+                m_intMaxAlarmsParameter = m_intTotalTableDataSize \ m_intRecordSize
             End If
         End Set
     End Property
