@@ -675,10 +675,10 @@ Public Class AlarmSetting
             ' was not built would throw.
             If m_enumPlatinumType <> 1103 Then
                 With m_objAlarmSettingParameters
-                    ' CShort accepts negatives, but the following UInt16 assignment then throws
-                    ' into the catch below.
-                    .Auger_Empty_Cond_Delay = CShort(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Cond_Delay"))
-                    .Auger_Empty_Alarm = CShort(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Alarm"))
+                    ' The value is converted straight to UInt16, so a negative value throws into
+                    ' the catch below.
+                    .Auger_Empty_Cond_Delay = CUShort(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Cond_Delay"))
+                    .Auger_Empty_Alarm = CUShort(GetValueFromGridByName(dg_table, "AlarmSettingParameters.Auger_Empty_Alarm"))
                 End With
             End If
             If m_intAlarmMode = ADVANCED Then
