@@ -239,6 +239,7 @@ Public Class GrowthDay
                 m_objFlockNum.FlockNumber = dg_table(GrowthDayDgv.FlockCol, GrowthDayDgv.ValueCol)
                 m_intGrowthDay = dg_table(GrowthDayDgv.DayCol, GrowthDayDgv.ValueCol)
                 m_intControllerGrowthDay = m_intGrowthDay
+                m_objNewFlock.NewFlock = 0
             End If
         Catch ex As Exception
             Utilities.WriteErrorToFile("GrowthDay & Flock", "UpdateStruct", m_intControllerID, m_intTableCommandID, ex.ToString)
