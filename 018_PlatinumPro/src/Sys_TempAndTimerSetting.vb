@@ -476,10 +476,8 @@ Public Class Sys_TempAndTimerSetting
                     ' FromTimeToNum.
                     dg_table.Item(15, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevels.AtticFromTime)             ' Attic_From_Time_STD
                     dg_table.Item(16, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevels.AtticToTime)               ' Attic_To_Time_STD
-                    ' Dictionary.Item throws KeyNotFoundException if the stored fan ID is neither
-                    ' None nor a tunnel or exhaust output ID present when InitializeTable last
-                    ' ran.
-                    dg_table.Item(17, 1, -1) = m_listFans.Item(m_objSysVentAndCurtainLevels.AtticStopFanNew)                                     ' Attic_Stop_Fan_STD
+                    ' When the stored ID is not among the listed fans, the none entry is shown.
+                    dg_table.Item(17, 1, -1) = If(m_listFans.ContainsKey(m_objSysVentAndCurtainLevels.AtticStopFanNew), m_listFans.Item(m_objSysVentAndCurtainLevels.AtticStopFanNew), m_listFans.Item(m_objDevicesGroupsManager.NONE_DEVICE_ID))                                     ' Attic_Stop_Fan_STD
 
                 Case 17
                     dg_table.Item(0, 0, -1) = Language("Sys_Param_Temp_And_Timer_Header")                      ' Temperature And Timer
@@ -537,7 +535,7 @@ Public Class Sys_TempAndTimerSetting
                     dg_table.Item(18, 1, -1) = TempToView(m_objSysVentAndCurtainLevelsNew.AtticMaxTemp, False)                         ' AtticMaxTemp_STD
                     dg_table.Item(19, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevelsNew.AtticFromTime)           ' Attic_From_Time_STD
                     dg_table.Item(20, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevelsNew.AtticToTime)             ' Attic_To_Time_STD
-                    dg_table.Item(21, 1, -1) = m_listFans.Item(m_objSysVentAndCurtainLevelsNew.AtticStopFanNew)                                   ' Attic_Stop_Fan_STD
+                    dg_table.Item(21, 1, -1) = If(m_listFans.ContainsKey(m_objSysVentAndCurtainLevelsNew.AtticStopFanNew), m_listFans.Item(m_objSysVentAndCurtainLevelsNew.AtticStopFanNew), m_listFans.Item(m_objDevicesGroupsManager.NONE_DEVICE_ID))                                   ' Attic_Stop_Fan_STD
 
                 Case 18 To 23
                     dg_table.Item(0, 0, -1) = Language("Sys_Param_Temp_And_Timer_Header")                      ' Temperature And Timer
@@ -595,7 +593,7 @@ Public Class Sys_TempAndTimerSetting
                     dg_table.Item(18, 1, -1) = TempToView(m_objSysVentAndCurtainLevelsTableVer5.AtticMaxTemp, False)                         ' AtticMaxTemp_STD
                     dg_table.Item(19, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevelsTableVer5.AtticFromTime)           ' Attic_From_Time_STD
                     dg_table.Item(20, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevelsTableVer5.AtticToTime)             ' Attic_To_Time_STD
-                    dg_table.Item(21, 1, -1) = m_listFans.Item(m_objSysVentAndCurtainLevelsTableVer5.AtticStopFanNew)                                   ' Attic_Stop_Fan_STD
+                    dg_table.Item(21, 1, -1) = If(m_listFans.ContainsKey(m_objSysVentAndCurtainLevelsTableVer5.AtticStopFanNew), m_listFans.Item(m_objSysVentAndCurtainLevelsTableVer5.AtticStopFanNew), m_listFans.Item(m_objDevicesGroupsManager.NONE_DEVICE_ID))                                   ' Attic_Stop_Fan_STD
                     ' TempChoice is used as a list position, so it must be 0 (average) or 1
                     ' (attic). Any other value throws ArgumentOutOfRangeException.
                     dg_table.Item(22, 1, -1) = m_strListTempChoice.Item(m_objSysVentAndCurtainLevelsTableVer5.TempChoice)  ' Temp_Choice
@@ -658,7 +656,7 @@ Public Class Sys_TempAndTimerSetting
                     dg_table.Item(18, 1, -1) = TempToView(m_objSysVentAndCurtainLevelsTableVer7.AtticMaxTemp, False)                         ' AtticMaxTemp_STD
                     dg_table.Item(19, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevelsTableVer7.AtticFromTime)           ' Attic_From_Time_STD
                     dg_table.Item(20, 1, -1) = Utilities.FromNumToTime(m_objSysVentAndCurtainLevelsTableVer7.AtticToTime)             ' Attic_To_Time_STD
-                    dg_table.Item(21, 1, -1) = m_listFans.Item(m_objSysVentAndCurtainLevelsTableVer7.AtticStopFanNew)                                   ' Attic_Stop_Fan_STD
+                    dg_table.Item(21, 1, -1) = If(m_listFans.ContainsKey(m_objSysVentAndCurtainLevelsTableVer7.AtticStopFanNew), m_listFans.Item(m_objSysVentAndCurtainLevelsTableVer7.AtticStopFanNew), m_listFans.Item(m_objDevicesGroupsManager.NONE_DEVICE_ID))                                   ' Attic_Stop_Fan_STD
                     dg_table.Item(22, 1, -1) = m_strListTempChoice.Item(m_objSysVentAndCurtainLevelsTableVer7.TempChoice)  ' Temp_Choice
 
             End Select

@@ -123,16 +123,15 @@ Partial Public Class SystemParameters
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            ' Dictionary lookup throws KeyNotFoundException when AtticStopFanNew is not a key in
-            ' m_listFans, so the fan list must be filled before this runs.
-            .Item(row_num, 1) = m_listFans(m_objSys_VentAndCurtainLevelsNew.AtticStopFanNew)
+            ' When the stored ID is not among the listed fans, the none entry is shown.
+            .Item(row_num, 1) = If(m_listFans.ContainsKey(m_objSys_VentAndCurtainLevelsNew.AtticStopFanNew), m_listFans(m_objSys_VentAndCurtainLevelsNew.AtticStopFanNew), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3) = row_num
             define_grid_cell_combo(Utilities.increase(row_num), m_listFans.Count - 1, "Attic_Stop_Fan_New", combo_rows, Nothing, Nothing)
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            .Item(row_num, 1) = m_listFans(m_objSys_VentAndCurtainLevels.AtticStopFanNew)
+            .Item(row_num, 1) = If(m_listFans.ContainsKey(m_objSys_VentAndCurtainLevels.AtticStopFanNew), m_listFans(m_objSys_VentAndCurtainLevels.AtticStopFanNew), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3) = row_num
             define_grid_cell_combo(Utilities.increase(row_num), m_listFans.Count - 1, "Attic_Stop_Fan_New", combo_rows, Nothing, Nothing)
