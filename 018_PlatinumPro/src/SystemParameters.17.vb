@@ -218,7 +218,7 @@ Partial Public Class SystemParameters
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            .Item(row_num, 1) = m_listTunnelFan(m_objSys_VentAndCurtainLevelsTableVer5.AtticStopFanNew)
+            .Item(row_num, 1) = If(m_listTunnelFan.ContainsKey(m_objSys_VentAndCurtainLevelsTableVer5.AtticStopFanNew), m_listTunnelFan(m_objSys_VentAndCurtainLevelsTableVer5.AtticStopFanNew), m_listTunnelFan(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3) = row_num
             ' The combo's second argument is the exhaust-fan relay count plus the tunnel-fan relay

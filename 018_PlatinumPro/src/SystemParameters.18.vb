@@ -91,9 +91,8 @@ Partial Public Class SystemParameters
 
             .AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            ' Dictionary lookup: a stored AtticStopFanNew that is not a key in m_listTunnelFan
-            ' throws KeyNotFoundException.
-            .Item(row_num, 1) = m_listTunnelFan(m_objSys_VentAndCurtainLevelsTableVer7.AtticStopFanNew)
+            ' When the stored ID is not among the listed fans, the none entry is shown.
+            .Item(row_num, 1) = If(m_listTunnelFan.ContainsKey(m_objSys_VentAndCurtainLevelsTableVer7.AtticStopFanNew), m_listTunnelFan(m_objSys_VentAndCurtainLevelsTableVer7.AtticStopFanNew), m_listTunnelFan(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3) = row_num
             ' Upper bound is exhaust fans plus tunnel fans plus one. For example, 4 exhaust and 2
