@@ -204,7 +204,10 @@ Public Class WaterAndFeedBreederVer24
                     Utilities.ElementConverterA(conv_buf, m_structDeviceData.DeviceInfo, DataDirection.FromDDBToObject, m_intIndex)
                     Utilities.ElementConverterA(conv_buf, m_structDeviceData.Value, DataDirection.FromDDBToObject, m_intIndex)
                     ' Each device column is keyed by the DeviceInfo read from the buffer.
-                    m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Try
+                        m_structRowLayout.AddColumn(m_structDeviceData.DeviceInfo, m_structDeviceData.Value)
+                    Catch ex As Exception
+                    End Try
                 Next
                 'Add the row to the data array
                 m_listRowsData(byteRowIndex) = m_structRowLayout

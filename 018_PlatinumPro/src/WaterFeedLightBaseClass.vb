@@ -496,9 +496,9 @@ Public Class WaterFeedLightBaseClass
         Dim colIndex As Integer
         Dim rowNumber As Integer
 
-        ' Rows are read by keys 0 to Count-1, and each row's columns by column number, so both
-        ' must run from 0 with no gaps.
-        For rowNumber = 0 To m_listRowsData.Count - 1
+        ' Rows are read by keys 0 to TABLE_TOTAL_ROWS - 1, a missing row's key throwing into the
+        ' Catch below, and each row's columns by column number, which must run from 0 with no gaps.
+        For rowNumber = 0 To TABLE_TOTAL_ROWS - 1
             ' An exception skips only the rest of that row. Cells already written stay, and later
             ' rows still load.
             Try 'To make sure that the row will be esay to recogized 
