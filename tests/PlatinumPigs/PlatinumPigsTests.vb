@@ -115,6 +115,13 @@ Public Class PlatinumPigsTests
     ''' Runs an edit's validation, closing the range message it may show (as the user would).
     ''' </summary>
     Private Sub Validate(table As cTable, row As Integer, col As Integer, dg_table As datagridTable)
+        CloseMessagesDuring(Sub() table.ValueValidation(row, col, dg_table))
+    End Sub
+
+    ''' <summary>
+    ''' Runs the work, closing any message box it shows (as the user would).
+    ''' </summary>
+    Private Sub CloseMessagesDuring(work As Action)
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
                                     For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -123,7 +130,7 @@ Public Class PlatinumPigsTests
                                 End Sub
         closer.Start()
         Try
-            table.ValueValidation(row, col, dg_table)
+            work()
         Finally
             closer.Stop()
             closer.Dispose()
@@ -209,19 +216,7 @@ Public Class PlatinumPigsTests
         Assert.True(table.PrepareGridForDisplay(dg_display))
 
         Dim abort As Boolean = False
-        Dim closer As New Timer With {.Interval = 200}
-        AddHandler closer.Tick, Sub()
-                                    For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                        If shown.Modal AndAlso Not m_listForms.Contains(shown) Then shown.Close()
-                                    Next
-                                End Sub
-        closer.Start()
-        Try
-            table.UpdateStruct(dg_table, dg_display, abort)
-        Finally
-            closer.Stop()
-            closer.Dispose()
-        End Try
+        CloseMessagesDuring(Sub() table.UpdateStruct(dg_table, dg_display, abort))
         Assert.False(abort)
         table.CopyData(DataDirection.TO_BYTES)
         Assert.True(table.TransmitData(CONTROLLER_ID, 0US))

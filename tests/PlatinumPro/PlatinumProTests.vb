@@ -143,6 +143,21 @@ Public Class PlatinumProTests
         Return prefs
     End Function
 
+    ''' <summary>
+    ''' Reads the table from the stand-in and shows it in a new settings grid, as the program opens it.
+    ''' </summary>
+    Private Function OpenTable(table As cTable, prefs As TablesPreferencesInitiator) As datagridTable
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Return dg_table
+    End Function
+
     Private Function ShowGrid(dg_table As datagridTable) As datagridDisplay
         Dim form As New Form
         Dim grid As New DataGridView
@@ -186,14 +201,7 @@ Public Class PlatinumProTests
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(NIPPLE_FLUSH).Bytes = bytes
         Dim table As cTable = New PlatinumPro.PlatinumProTableFactory(ControllerType.Pro_Xpress, 26, Nothing).CreateTable("Service", "Nipple Flushing")
 
-        table.InitializeTable(Preferences(NIPPLE_FLUSH, NIPPLE_FLUSH_SIZE, 1))
-        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
-        table.CopyData(DataDirection.FromBufferToTable)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(NIPPLE_FLUSH, NIPPLE_FLUSH_SIZE, 1))
         Assert.Equal("06:30", dg_table(1, 0).ToString)
         Assert.Equal("5", dg_table(1, 1).ToString)
         Assert.Equal("Auto", dg_table(1, 2).ToString)
@@ -327,14 +335,7 @@ Public Class PlatinumProTests
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(194).Bytes = bytes
         Dim table As cTable = CType(Activator.CreateInstance(tableType), cTable)
 
-        table.InitializeTable(Preferences(194, size, 2))
-        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
-        table.CopyData(DataDirection.FromBufferToTable)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(194, size, 2))
         Assert.Equal("5", dg_table(0, 0).ToString)
 
         dg_table(0, 0) = "abc"
@@ -420,14 +421,7 @@ Public Class PlatinumProTests
         BitConverter.GetBytes(4321S).CopyTo(bytes, 12)  ' visitor
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(18).Bytes = bytes
         Dim table As New PlatinumPro.Password With {.CurrentUserPassword = PasswordLevel.VISITOR}
-        table.InitializeTable(Preferences(18, 14, 1))
-        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
-        table.CopyData(DataDirection.FromBufferToTable)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(18, 14, 1))
         Assert.Equal("4321", dg_table(0, 1).ToString)
 
         table.UpdateStruct(dg_table, Nothing)
@@ -445,14 +439,7 @@ Public Class PlatinumProTests
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(142) = New ControllerStandIn.Table With {.Command = 142, .Bytes = {40, 0, 10, 0}}
         Dim table As New PlatinumPro.Sys_BirdScaleSetting_Broiler
 
-        table.InitializeTable(Preferences(142, 4, 1))
-        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
-        table.CopyData(DataDirection.FromBufferToTable)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(142, 4, 1))
         Assert.Equal("40", dg_table(0, 1).ToString)
         Assert.Equal("10", dg_table(1, 1).ToString)
     End Sub
@@ -468,14 +455,7 @@ Public Class PlatinumProTests
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(286) = New ControllerStandIn.Table With {.Command = 286, .Bytes = bytes}
         Dim table As New PlatinumPro.Sys_FeedScale
 
-        table.InitializeTable(Preferences(286, 29, 1))
-        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
-        table.CopyData(DataDirection.FromBufferToTable)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(286, 29, 1))
         Dim dg_display As datagridDisplay = ShowGrid(dg_table)
         Assert.True(table.PrepareGridForDisplay(dg_display))
         dg_table(2, 1) = "300"
@@ -520,14 +500,7 @@ Public Class PlatinumProTests
         Dim prefs As TablesPreferencesInitiator = Preferences(163, 6, 3)
         prefs.MemoryVersion = 24S
 
-        table.InitializeTable(prefs)
-        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
-        table.CopyData(DataDirection.FromBufferToTable)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_table As datagridTable = OpenTable(table, prefs)
         Assert.Equal("-7", dg_table(1, 1).ToString)
         Dim dg_display As datagridDisplay = ShowGrid(dg_table)
         Assert.True(table.PrepareGridForDisplay(dg_display))
@@ -551,14 +524,7 @@ Public Class PlatinumProTests
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(143).Bytes = bytes.ToArray()
         Dim table As cTable = New PlatinumPro.PlatinumProTableFactory(ControllerType.Pro_Xpress, 26, Nothing).CreateTable("Control", "Work Room")
 
-        table.InitializeTable(Preferences(143, 32, 1))
-        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
-        table.CopyData(DataDirection.FromBufferToTable)
-        table.SetRowsAndColsNum()
-        Dim dg_table As New datagridTable()
-        dg_table.Initialize(New DataTable())
-        table.AddRowsAndColumnsToDatatable(dg_table)
-        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_table As datagridTable = OpenTable(table, Preferences(143, 32, 1))
         Dim dg_display As datagridDisplay = ShowGrid(dg_table)
         Assert.True(table.PrepareGridForDisplay(dg_display))
         dg_table(0, 1) = "49.9"
