@@ -495,57 +495,17 @@ Public Class AlarmSettingTableVer5
                         ' X is the next grid row, and it advances only here, after the Select
                         ' above may or may not have added a row. For C1106_PP and CRV1117_PP a
                         ' listed type takes no row number. So the types skipped above and the
-                        ' types listed here have to name the same records, or the row stored for
-                        ' UpdateStruct points at a neighbouring grid line.
-                        Select Case m_listStructAlarmSetting(Y).Type
-
-                            Case DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_MAXPress, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_MINPress, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_OilTempHI, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqMinHI, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_HourMeters, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_SkipSensorPass, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_WaterTempHI, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_CoolantHI, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_ExhTempHI, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_ExhTempLo, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_Humidity, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_CPUTempHI, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_SpecificFuelConsumption, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_TurbAxialSpeed, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BTUGroup, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_EvacTime, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqDelayTime, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootBatteryLow, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunBatteryCheckHour, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunBatteryLow, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootIsRelated, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootStarterTime, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BootBatteryCheckHour, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunIsRelated, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RunStarterTime, DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_BoxTemp, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqMinOrPress, DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqLearnTimer, _
-                            DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_FreqIsUse, DalnoMex.EnumAlarmSettingTableVer5.AlarmSetParameters_RTC_SRV_CopySpare
-
-                                Select Case m_enumPlatinumType
-                                    Case DalnoMex.ControllerType.C1106_PP, DalnoMex.ControllerType.CRV1117_PP
-                                        '1106 and 1117 should not alter the rec size from 1113, so we don't add them in table.
-                                    Case Else
-                                        ' The row number is kept in the record so UpdateStruct can
-                                        ' read the edited value back from the same grid line.
-                                        ' List(Of Structure) returns a copy, so the changed copy
-                                        ' has to be stored back into the list.
-                                        m_objAlarmSettingParameters.row = X
-                                        m_listStructAlarmSetting(Y) = m_objAlarmSettingParameters
-                                        X += 1
-                                End Select
-
-                            Case Else
-                                m_objAlarmSettingParameters.row = X
-                                m_listStructAlarmSetting(Y) = m_objAlarmSettingParameters
-                                X += 1
-
-                        End Select
+                        ' types HasNoRowOn1106 lists have to name the same records, or the row
+                        ' stored for UpdateStruct points at a neighbouring grid line.
+                        If Not HasNoRowOn1106(m_listStructAlarmSetting(Y).Type) Then
+                            ' The row number is kept in the record so UpdateStruct can read the edited value
+                            ' back from the same grid line. List(Of Structure) returns a copy, so the changed
+                            ' copy has to be stored back into the list. 1106 and 1117 should not alter the rec
+                            ' size from 1113, so the listed types take no row there.
+                            m_objAlarmSettingParameters.row = X
+                            m_listStructAlarmSetting(Y) = m_objAlarmSettingParameters
+                            X += 1
+                        End If
 
 
                     End If
@@ -610,8 +570,8 @@ Public Class AlarmSettingTableVer5
         Return m_obj_ret
     End Function
     ''' <summary>
-    ''' True for the types that get no grid row on C1106_PP and CRV1117_PP, the same list the row
-    ''' counter in ConvertDataFromStructureToDataTableAll skips.
+    ''' True for the types that get no grid row on C1106_PP and CRV1117_PP: the row counter in
+    ''' ConvertDataFromStructureToDataTableAll skips them, and UpdateStruct reads no row for them.
     ''' </summary>
     Private Function HasNoRowOn1106(ByVal type As DalnoMex.EnumAlarmSettingTableVer5) As Boolean
         If m_enumPlatinumType <> DalnoMex.ControllerType.C1106_PP AndAlso m_enumPlatinumType <> DalnoMex.ControllerType.CRV1117_PP Then Return False
