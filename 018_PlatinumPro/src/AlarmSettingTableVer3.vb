@@ -293,8 +293,8 @@ Public Class AlarmSettingTableVer3
                                     dg_table(param_row_index, 2, -1) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString & " " & m_objAlarmSettingParameters.Num + 1
                                     ' Column 3 keeps the row's own index next to its key.
                                     dg_table(param_row_index, 3, -1) = param_row_index
-                                ' These types add no row in the pig layout and must stay in the
-                                ' skip list below.
+                                ' These types add no row in the pig layout and must stay in
+                                ' IsHiddenInPigsLayout.
                                 Case EnumAlarmSettingTableVer3.Hopper1_Level_Empty, EnumAlarmSettingTableVer3.Hopper2_Level_Empty, EnumAlarmSettingTableVer3.Hopper_Change_Limit, _
                                     EnumAlarmSettingTableVer3.Max_Pressure_Diff, EnumAlarmSettingTableVer3.Min_Temp_For_Heat
                                     'do nothing
@@ -330,7 +330,7 @@ Public Class AlarmSettingTableVer3
                         Case Is = 1
                             Select Case m_listStructAlarmSetting(j).Type
                                 ' These header types produce no row in the pig layout and appear
-                                ' in the skip list below.
+                                ' in IsHiddenInPigsLayout.
                                 Case Is = EnumAlarmSettingTableVer3.Sprinkler_Setting, EnumAlarmSettingTableVer3.Right_Ventilation, EnumAlarmSettingTableVer3.Rejection_Valve
                                 Case Else 'add row - if you add row remember that all the rows change indexes
                                     .AddRow()
@@ -374,7 +374,7 @@ Public Class AlarmSettingTableVer3
                         Case Is = 3
                             Select Case m_listStructAlarmSetting(j).Type
                                 ' These time types are hidden in the pig layout and appear in the
-                                ' skip list below.
+                                ' IsHiddenInPigsLayout.
                                 Case EnumAlarmSettingTableVer3.Feeder_Duration_Verificatio_Min, EnumAlarmSettingTableVer3.Water_Stop_After_Feed, _
                                     EnumAlarmSettingTableVer3.Num_Of_Minutes_To_Overrun_Alarm, EnumAlarmSettingTableVer3.Time_Limit_for_reach_Max_Temp_Alarm
                                 Case Else
@@ -404,22 +404,12 @@ Public Class AlarmSettingTableVer3
                     End Select
 
 
-                    ' Every type that adds no grid row above must be listed here. Continue For
+                    ' Every type that adds no grid row above must be in IsHiddenInPigsLayout. Continue For
                     ' skips the row assignment and the increment below, and that keeps
                     ' param_row_index equal to the number of rows added. A type missing from this
                     ' list would shift every later row by one. A listed type that did add a row
                     ' would have its row overwritten by the next record.
-                    Select Case m_listStructAlarmSetting(j).Type
-                        Case EnumAlarmSettingTableVer3.Sprinkler_Setting, EnumAlarmSettingTableVer3.Right_Ventilation, EnumAlarmSettingTableVer3.Rejection_Valve, _
-                            EnumAlarmSettingTableVer3.Stop_Feeding_On_Blackout, EnumAlarmSettingTableVer3.More_Water_Regardless_Feeding, _
-                            EnumAlarmSettingTableVer3.Hopper1_Level_Empty, EnumAlarmSettingTableVer3.Hopper2_Level_Empty, EnumAlarmSettingTableVer3.Hopper_Change_Limit, _
-                            EnumAlarmSettingTableVer3.Max_Pressure_Diff, EnumAlarmSettingTableVer3.Min_Temp_For_Heat, _
-                            EnumAlarmSettingTableVer3.Hopper1_Min_Temp, EnumAlarmSettingTableVer3.Hopper2_Min_Temp, EnumAlarmSettingTableVer3.Second_Phase_Rotation_Fail_Alarm, _
-                            EnumAlarmSettingTableVer3.Third_Phase_Rotation_Fail_Alarm, EnumAlarmSettingTableVer3.Sick_Bay_Temparature_Max, _
-                            EnumAlarmSettingTableVer3.Feeder_Duration_Verificatio_Min, EnumAlarmSettingTableVer3.Water_Stop_After_Feed, _
-                            EnumAlarmSettingTableVer3.Num_Of_Minutes_To_Overrun_Alarm, EnumAlarmSettingTableVer3.Time_Limit_for_reach_Max_Temp_Alarm
-                            Continue For
-                    End Select
+                    If IsHiddenInPigsLayout(m_listStructAlarmSetting(j).Type) Then Continue For
                     ' Structures come out of a List by value, so the row is set on the scratch
                     ' copy and the copy is written back. Without the write-back the row is lost,
                     ' and UpdateStruct reads row 0 for this record.
@@ -602,7 +592,8 @@ Public Class AlarmSettingTableVer3
         Return param_value
     End Function
     ''' <summary>
-    ''' True for types that add no grid row in the pig and piglet layout, matching its skip list.
+    ''' True for types that add no grid row in the pig and piglet layout: its row counter skips
+    ''' them, and UpdateStruct reads no row for them.
     ''' </summary>
     Private Function IsHiddenInPigsLayout(ByVal type As EnumAlarmSettingTableVer3) As Boolean
         Select Case type

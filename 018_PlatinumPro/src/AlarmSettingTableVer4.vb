@@ -367,18 +367,16 @@ Public Class AlarmSettingTableVer4
                                 Decimal_rows.Insert(increase(intCounterRowDecimal), intCounterRow)
                                 dg_table(intCounterRow, 3) = intCounterRow
                         End Select
-                        ' Types that added no row must fall in these ranges so the counter stays
-                        ' equal to the rows added. Otherwise the next record writes one row past
-                        ' the last AddRow. The ranges follow the enum order.
-                        Select Case m_listStructAlarmSetting(I).Type
-                            Case EnumAlarmSettingTableVer4.OverTime_3 To EnumAlarmSettingTableVer4.HeatingSetPoint, EnumAlarmSettingTableVer4.HumiditySetPoint To EnumAlarmSettingTableVer4.BypassEndTime
-                            Case Else
-                                ' The row is stored so UpdateStruct can read the edited value back
-                                ' from the same grid row.
-                                m_objAlarmSettingParameters.row = intCounterRow
-                                m_listStructAlarmSetting(I) = m_objAlarmSettingParameters
-                                intCounterRow += 1
-                        End Select
+                        ' Types that added no row must fall in SkippedInPigLayout's ranges so the
+                        ' counter stays equal to the rows added. Otherwise the next record writes
+                        ' one row past the last AddRow. The ranges follow the enum order.
+                        If Not SkippedInPigLayout(m_listStructAlarmSetting(I).Type) Then
+                            ' The row is stored so UpdateStruct can read the edited value back
+                            ' from the same grid row.
+                            m_objAlarmSettingParameters.row = intCounterRow
+                            m_listStructAlarmSetting(I) = m_objAlarmSettingParameters
+                            intCounterRow += 1
+                        End If
 
                     End If
 

@@ -460,47 +460,19 @@ Public Class AlarmSettingTableVer8
 
                         End Select
 
-                        ' This second Select decides whether row_index advances, apart from the
-                        ' first Select that adds the row. Its type list must match every type the
-                        ' first Select skips for Platinum_Fridge and Empty_Controller. Otherwise
+                        ' IsRowSkipped decides whether row_index advances, apart from the first
+                        ' Select that adds the row. Its type list must match every type the first
+                        ' Select skips for Platinum_Fridge and Empty_Controller. Otherwise
                         ' row_index drifts from the rows actually added, and every later row,
                         ' header and decimal index points at the wrong grid line.
-                        Select Case m_listStructAlarmSetting.Item(t_index).Type
-                            Case EnumAlarmSettingTableVer8.SopPid, EnumAlarmSettingTableVer8.CondenserFloodingActivated,
-                                EnumAlarmSettingTableVer8.AlarmCountCondensingTempValueLessThan, EnumAlarmSettingTableVer8.AlarmCountPressureStabilityValueMoreThan,
-                                EnumAlarmSettingTableVer8.AlarmCountEvaporatingTempValueMoreThan, EnumAlarmSettingTableVer8.AlarmCountPressureStabilityValueLessThan,
-                                EnumAlarmSettingTableVer8.CommandDefrostHot, EnumAlarmSettingTableVer8.AlarmCountEvaporatingTempValueLessThan,
-                                EnumAlarmSettingTableVer8.RefrigerantLeakDetectionPresSampleTime, EnumAlarmSettingTableVer8.CommandDefrostWaterCooled,
-                                EnumAlarmSettingTableVer8.TurbineAfterLoadPid, EnumAlarmSettingTableVer8.CondenserFloodingActivateWaitTime,
-                                EnumAlarmSettingTableVer8.CondenserFloodingReActivateWaitTime, EnumAlarmSettingTableVer8.EvaporatorFloodingActivated,
-                                EnumAlarmSettingTableVer8.DischargeTempMin, EnumAlarmSettingTableVer8.HotWaterSystemAlarmPerMinOrPerHour,
-                                EnumAlarmSettingTableVer8.HotWaterSuperHeat, EnumAlarmSettingTableVer8.TurbineNoLoadPid,
-                                EnumAlarmSettingTableVer8.EvaporatorFloodingActivateWaitTime, EnumAlarmSettingTableVer8.EvaporatorFloodingReActivateWaitTime
-                                Select Case m_enumPlatinumType
-                                    Case ControllerType.Platinum_Fridge, ControllerType.Empty_Controller
-                                    Case Else
-                                        ' The grid row is kept in the record so that UpdateStruct
-                                        ' reads the edited value back from this same line.
-                                        m_objAlarmSettingParameters.row = row_index
-                                        ' Item on a List(Of Structure) returns a copy, so the
-                                        ' updated row only sticks once the copy is stored back
-                                        ' into the list.
-                                        m_listStructAlarmSetting.Item(t_index) = m_objAlarmSettingParameters
-                                        row_index = row_index + 1
-                                End Select
-                            Case EnumAlarmSettingTableVer8.RefrigerantLeakDetectionPresWaitTime, EnumAlarmSettingTableVer8.SopTuningTime
-                                Select Case m_enumPlatinumType
-                                    Case ControllerType.Platinum_Fridge_1600, ControllerType.Platinum_Fridge_64
-                                        m_objAlarmSettingParameters.row = row_index
-                                        m_listStructAlarmSetting.Item(t_index) = m_objAlarmSettingParameters
-                                        row_index = row_index + 1
-                                End Select
-                            Case Else
-                                m_objAlarmSettingParameters.row = row_index
-                                m_listStructAlarmSetting.Item(t_index) = m_objAlarmSettingParameters
-                                row_index = row_index + 1
-
-                        End Select
+                        If Not IsRowSkipped(m_listStructAlarmSetting.Item(t_index).Type) Then
+                            ' The grid row is kept in the record so that UpdateStruct reads the edited value
+                            ' back from this same line. Item on a List(Of Structure) returns a copy, so the
+                            ' updated row only sticks once the copy is stored back into the list.
+                            m_objAlarmSettingParameters.row = row_index
+                            m_listStructAlarmSetting.Item(t_index) = m_objAlarmSettingParameters
+                            row_index = row_index + 1
+                        End If
                     End If
                 Next
             End With
@@ -566,7 +538,7 @@ Public Class AlarmSettingTableVer8
     End Function
 
     Private Function IsRowSkipped(ByVal t_type As EnumAlarmSettingTableVer8) As Boolean
-        ' Mirrors the types that ConvertDataFromStructureToDataTableAll gives no grid row.
+        ' The types that ConvertDataFromStructureToDataTableAll gives no grid row; its row counter and UpdateStruct both ask here.
         Select Case t_type
             Case EnumAlarmSettingTableVer8.SopPid, EnumAlarmSettingTableVer8.CondenserFloodingActivated,
                 EnumAlarmSettingTableVer8.AlarmCountCondensingTempValueLessThan, EnumAlarmSettingTableVer8.AlarmCountPressureStabilityValueMoreThan,
