@@ -70,6 +70,8 @@ Public Class EmergencySetting
         Next
 
         m_intArrayEmergencyCardSlotLocation.Clear()
+        m_boolEmergencyCardExistOnSlot6 = False
+        m_boolEmergencyCardExistOnSlot7 = False
         ' Switch card index 7 is the card on slot 6 and index 8 the card on slot 7. The list holds
         ' 0, 1 or 2 entries and sets the row count.
         If _SwitchCards(7) = DalnoMex.RelayCardType.Config_Emergency Then m_intArrayEmergencyCardSlotLocation.Add(7) : m_boolEmergencyCardExistOnSlot6 = True ' On Slot 6
