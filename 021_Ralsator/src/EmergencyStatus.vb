@@ -219,7 +219,7 @@ Public Class EmergencyStatus
         Else
             ' A single slot with an odd location number uses field 0; an even single slot falls to
             ' the else branch and uses field 1.
-            If m_intArrayEmergencyCardSlotLocation.Count = 1 And m_intArrayEmergencyCardSlotLocation(0) Mod 2 <> 0 Then
+            If m_intArrayEmergencyCardSlotLocation.Count = 1 AndAlso m_intArrayEmergencyCardSlotLocation(0) Mod 2 <> 0 Then
                 _one_dub = True
             End If
             If _one_dub Then
