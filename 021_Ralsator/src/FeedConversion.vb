@@ -83,8 +83,8 @@ Public Class FeedConversion
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim i As Integer
         ' Indexes run 0 to m_intTableTotalRows; index 0 stays unused and w_acc(n) holds feed
-        ' summed over days 1 to n. Being Long, each running total is rounded to a whole number.
-        Dim w_acc(m_intTableTotalRows) As Long
+        ' summed over days 1 to n. Being Double, each running total keeps its fractional part.
+        Dim w_acc(m_intTableTotalRows) As Double
 
 
         For i = 0 To m_intTableTotalRows - 1
