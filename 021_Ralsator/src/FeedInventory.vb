@@ -178,11 +178,11 @@ Public Class FeedInventory
         Dim Date_Val As Date = Nothing, curr_val As Object
         Try
             Try
-                ' yy counts years from 2000. An invalid flock date leaves curr_date at its
-                ' previous value.
+                ' yy counts years from 2000. An invalid flock date clears curr_date.
                 curr_date = New Date(2000 + _WeekOfFlock.yy, _WeekOfFlock.MM, _WeekOfFlock.dd)
             Catch ex As Exception
-
+                curr_date = Nothing
+                Utilities.WriteErrorToFile("FeedInventory", "ConvertDataFromStructureToDataTable", CType(m_intControllerID, Byte), m_intTableCommandID, ex.ToString)
             End Try
 
             ' j runs one ahead of i, so j - 1 equals i + 1, the same record as the date.
@@ -316,6 +316,10 @@ Public Class FeedInventory
 
 
                     If CheckMinMaxValue(DataValue, Min, Max) = True Then
+                        If dg_table.Item(row_num, 1, -1) = "-   -" AndAlso curr_date = Nothing Then
+                            dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
+                            Exit Sub
+                        End If
                         dg_table.Item(row_num, col_num, -1) = DataValue
                         help_array(row_num, col_num) = DataValue
                         ' Entering an amount in an undated row stamps it with the flock date from
