@@ -47,7 +47,7 @@ Public Class HumidityFactor
 
 #Region "************************* Prepare grid for display *********************"
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
-        dg_display.TheDataGrid.ReadOnly = True
+        dg_display.TheDataGrid.ReadOnly = False
         Dim col_num As New Integer
         For col_num = 0 To m_intTableTotalColumns - 1
             dg_display.ColumnAlignment(col_num) = DataGridViewContentAlignment.MiddleCenter
@@ -60,7 +60,7 @@ Public Class HumidityFactor
         dg_display.ColumnFormat(Column_Tags.Column2) = "{0:0.0}"
 		dg_display.TheDataGrid.Columns(Column_Tags.Column0).ReadOnly = True
 		dg_display.TheDataGrid.Columns(Column_Tags.Column1).ReadOnly = True
-        dg_display.TheDataGrid.Columns(Column_Tags.Column2).ReadOnly = True
+        dg_display.TheDataGrid.Columns(Column_Tags.Column2).ReadOnly = False
 
         ' From version 2 on, factor cells of sensors marked as not existing are shown gray.
         If Table_Version() > 1 Then
