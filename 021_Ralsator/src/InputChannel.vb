@@ -132,9 +132,8 @@ Public Class InputChannel
         dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
         dg_display.ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
 
-        ' The loop runs to ARRAY_SIZE inclusive, so it covers ARRAY_SIZE + 1 rows. With 5 that is
-        ' rows 0-5, the status rows of column 1.
-        For i As Integer = 0 To ARRAY_SIZE
+        ' The loop covers rows 0-5, the status rows of column 1.
+        For i As Integer = 0 To 5
             dg_display.CellPresentation(i, 1) = New DataGridViewCheckBoxCell()
         Next
         Return (True)
@@ -340,16 +339,16 @@ Public Class InputChannel
             totalresult6 = totalresult6 + i_result1(i)
         Next i
 
-        dg_table.AddData(totalresult5, 6, 1)
-        dg_table.AddData(totalResultCurrentvant, 7, 1)
-        dg_table.AddData(i_result2, 8, 1)
-        dg_table.AddData(totalresult3, 9, 1)
+        dg_table.AddData(totalResultCurrentvant, 6, 1)
+        dg_table.AddData(i_result2, 7, 1)
+        dg_table.AddData(totalresult3, 8, 1)
+        dg_table.AddData(totalresult5, 9, 1)
 
         ' Load is 5 per counted card: 3 loaded cards show 15.
-        dg_table.AddData(totalresult6 * 5, 6, 2)
-        dg_table.AddData(totalResultCurrentCooling * 5, 7, 2)
-        dg_table.AddData(totalResultCurrentHeating * 5, 8, 2)
-        dg_table.AddData(totalresult4 * 5, 9, 2)
+        dg_table.AddData(totalResultCurrentCooling * 5, 6, 2)
+        dg_table.AddData(totalResultCurrentHeating * 5, 7, 2)
+        dg_table.AddData(totalresult4 * 5, 8, 2)
+        dg_table.AddData(totalresult6 * 5, 9, 2)
 
     End Sub
     ''' <summary>
@@ -512,16 +511,16 @@ Public Class InputChannel
             i_result2 = i_result2 + i_result1(i)
         Next i
 
-        dg_table.AddData(ii, 6, 1)
-        dg_table.AddData(current_result1, 7, 1)
-        dg_table.AddData(t_result2, 8, 1)
-        dg_table.AddData(cur_result2, 9, 1)
+        dg_table.AddData(current_result1, 6, 1)
+        dg_table.AddData(t_result2, 7, 1)
+        dg_table.AddData(cur_result2, 8, 1)
+        dg_table.AddData(ii, 9, 1)
 
         ' Load is 5 per counted card, as in UpdateDataGridVer1: 4 cards show 20.
-        dg_table.AddData(i_result2 * 5, 6, 2)
-        dg_table.AddData(current_result * 5, 7, 2)
-        dg_table.AddData(t_result1 * 5, 8, 2)
-        dg_table.AddData(total_temp_result * 5, 9, 2)
+        dg_table.AddData(current_result * 5, 6, 2)
+        dg_table.AddData(t_result1 * 5, 7, 2)
+        dg_table.AddData(total_temp_result * 5, 8, 2)
+        dg_table.AddData(i_result2 * 5, 9, 2)
 
     End Sub
 
