@@ -144,7 +144,7 @@ Public Class PCI_Info
 
     End Function
     Public Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalRows = 11
+        m_intTableTotalRows = If(NumberOfAnalogInputCards = 2, 12, 11)
         m_intTableTotalColumns = 3
 
     End Sub
@@ -153,6 +153,7 @@ Public Class PCI_Info
         Dim idx As Short
         Dim i As Short
         Dim numOfSwitches, numOfCards As Integer
+        Dim row As Short = 0
 
 
         dg_table.AddData(Language("PP_AnalogInput") & " - 1", increase(idx), 0)
@@ -173,14 +174,18 @@ Public Class PCI_Info
         dg_table.AddData(Language("PP_VentBoard_CurtainCard"), increase(idx), 0)
         dg_table.AddData(Language("PP_CurrentSenseCard"), increase(idx), 0)
 
-        ' After this loop idx is 7, so relay card counts and switch totals continue from that row.
+        ' After this loop idx is the row after the last status row, so relay card counts and
+        ' switch totals continue from that row.
         For idx = 0 To 6
             ' Only the first seven status entries are shown; the eighth, for the extension card,
             ' is not displayed.
+            If idx = 1 AndAlso NumberOfAnalogInputCards <> 2 Then Continue For
             Dim ss As CARD_STATUS = _cardsStatus(idx)
-            dg_table.AddData(ss, idx, 1)
+            dg_table.AddData(ss, row, 1)
+            row += 1
 
         Next
+        idx = row
 
         For i = 0 To _cardOrder.Length - 1
             numOfCards = NumberOfCardsExist(_cardOrder(i))
