@@ -79,7 +79,7 @@ Public Class ReferenceWeight
             ElementConverter(conv_buf, reference_weight(0), data_direction, 1)
             ElementConverter(conv_buf, reference_weight(1), data_direction, 5)
         Catch ex As Exception
-
+            Throw
         End Try
 
 
