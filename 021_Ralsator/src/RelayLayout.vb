@@ -151,6 +151,7 @@ Public Class RelayLayout
 	Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
 		' Version 71 shares the version 7 layout and handling.
 		If MyBase.Table_Version = 7 Or MyBase.Table_Version = 71 Then
+			unconvert_relays()
 			CopyDataVer7(data_direction)
 			' Runs after the copy in either direction, so the structures always hold the shifted
 			' codes afterwards.
@@ -409,11 +410,11 @@ Public Class RelayLayout
 
 
 							' Only codes 1 to 172 must be unique; 0 and codes of 173 or more may
-							' repeat. The check compares against rows 0 to 78 and skips the edited
+							' repeat. The check compares against rows 0 to 79 and skips the edited
 							' row.
 							If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
 
-								For i = 1 To 79
+								For i = 1 To 80
 									If (Val(dg_table(row_num, col_num, -1)) = Val(dg_table(i - 1, col_num, -1))) And ((i - 1) <> row_num) Then
 										dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString()
 										Exit Sub
@@ -426,7 +427,7 @@ Public Class RelayLayout
 
 						Else
 							If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
-								For i = 1 To 79
+								For i = 1 To 80
 									If (Val(dg_table(row_num, col_num, -1)) = Val(dg_table(i - 1, col_num, -1))) And ((i - 1) <> row_num) Then
 										dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString()
 										Exit Sub
@@ -458,7 +459,7 @@ Public Class RelayLayout
 
 							If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
 
-								For i = 1 To 79
+								For i = 1 To 80
 									If (Val(dg_table(row_num, col_num, -1)) = Val(dg_table(i - 1, col_num, -1))) And ((i - 1) <> row_num) Then
 										dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString()
 										Exit Sub
@@ -468,7 +469,7 @@ Public Class RelayLayout
 							help_array(row_num, col_num) = GetRelayLanguageString(dg_table(row_num, col_num, -1))
 						Else
 							If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
-								For i = 1 To 79
+								For i = 1 To 80
 									If (Val(dg_table(row_num, col_num, -1)) = Val(dg_table(i - 1, col_num, -1))) And ((i - 1) <> row_num) Then
 										dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString()
 										Exit Sub
@@ -481,7 +482,7 @@ Public Class RelayLayout
 
 					Case Else
 						If Val(dg_table(row_num, col_num, -1)) <> 0 And Val(dg_table(row_num, col_num, -1)) < 173 Then
-							For i = 1 To 79
+							For i = 1 To 80
 								If (Val(dg_table(row_num, col_num, -1)) = Val(dg_table(i - 1, col_num, -1))) And ((i - 1) <> row_num) Then
 									dg_table(row_num, col_num, -1) = help_array(row_num, col_num).ToString()
 									Exit Sub
@@ -508,6 +509,21 @@ Public Class RelayLayout
 				P_Relay_Layout(i).Func = P_Relay_Layout(i).Func + 8
 			ElseIf P_Relay_Layout(i).Func >= 33 Then
 				P_Relay_Layout(i).Func = P_Relay_Layout(i).Func + 32
+			End If
+		Next
+	End Sub
+
+	''' <summary>
+	''' Undoes convert_relays, so the structures hold the unshifted codes during a version 7 copy.
+	''' </summary>
+	Private Sub unconvert_relays()
+		Dim i As Integer
+
+		For i = 0 To P_Relay_Layout.Length - 1
+			If P_Relay_Layout(i).Func >= 17 And P_Relay_Layout(i).Func <= 40 Then
+				P_Relay_Layout(i).Func = P_Relay_Layout(i).Func - 8
+			ElseIf P_Relay_Layout(i).Func >= 65 Then
+				P_Relay_Layout(i).Func = P_Relay_Layout(i).Func - 32
 			End If
 		Next
 	End Sub
