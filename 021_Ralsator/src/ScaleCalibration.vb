@@ -75,7 +75,7 @@ Public Class ScaleCalibration
 
         ' Offsets stay editable through the column settings below, except on Platinum 3.01 and up
         ' where factor and offset are locked too.
-        dg_display.TheDataGrid.ReadOnly = True
+        dg_display.TheDataGrid.ReadOnly = False
         dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Channel")
         dg_display.TheDataGrid.Columns(1).HeaderText = Language("PP_Type")
         dg_display.TheDataGrid.Columns(2).HeaderText = Language("PP_Factor")
