@@ -667,7 +667,7 @@ Public Class ScaleHistory
     End Sub
     Protected Function GetWeight_MIXED(ByVal growth_day As Integer, ByVal scale_device As Mixed_Devices) As Single
         Dim History As ScaleHistory_Struct
-        If growth_day > Me._scaleMixedHistoryData.GetNumberOfItemsInList(scale_device) Then
+        If growth_day >= Me._scaleMixedHistoryData.GetNumberOfItemsInList(scale_device) Then
             Return 0
         Else
             Me._scaleMixedHistoryData.GetItem(growth_day, History, scale_device)
