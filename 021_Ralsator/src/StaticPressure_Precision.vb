@@ -95,7 +95,7 @@ Public Class StaticPressure_Precision
             Case DalnoMex.PressureUnits.MilliBar
                 dg_display.ColumnFormat(1) = "{0:0.000}"
             Case DalnoMex.PressureUnits.Psi
-                dg_display.ColumnFormat(1) = "{0:0}"
+                dg_display.ColumnFormat(1) = "{0:0.000}"
             Case DalnoMex.PressureUnits.Kpa
                 dg_display.ColumnFormat(1) = "{0:0.000}"
             Case DalnoMex.PressureUnits.Atm
@@ -121,7 +121,7 @@ Public Class StaticPressure_Precision
             Case DalnoMex.PressureUnits.MilliBar
                 dg_display.ColumnFormat(1) = "{0:0.000}"
             Case DalnoMex.PressureUnits.Psi
-                dg_display.ColumnFormat(1) = "{0:0}"
+                dg_display.ColumnFormat(1) = "{0:0.000}"
             Case DalnoMex.PressureUnits.Kpa
                 dg_display.ColumnFormat(1) = "{0:0.000}"
             Case DalnoMex.PressureUnits.Atm
