@@ -241,7 +241,7 @@ Public Class StaticPressure_Standatd
                 Case PressureUnits.mmH2O
                     dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.00}"
             End Select
-            If dg_display.Item(Decimal_rows(i), 3).ToString.Contains("Attic") Then dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.000}"
+            If dg_display.Item(Decimal_rows(i), 2).ToString.Contains("Attic") Then dg_display.CellFormat(Decimal_rows(i), 1) = "{0:0.000}"
         Next
 
 
@@ -579,29 +579,32 @@ Public Class StaticPressure_Standatd
 
     End Sub
     Private Sub UpdateStructVer3(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
-        new_static_pressure_struct.mv_pressure.LowTarget(0) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_FirstLow"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.mv_pressure.HighTarget(0) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_FirstHigh"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.mv_pressure.LowTarget(1) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_SecondLow"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.mv_pressure.HighTarget(1) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_SecondHigh"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.mv_pressure.LowAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_LowAlarm_MV"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.mv_pressure.HighAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_HighAlarm_MV"), , , DataDirection.FromDataGrid)
+        new_static_pressure_struct.mv_pressure.LowTarget(0) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_FirstLow"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.mv_pressure.HighTarget(0) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_FirstHigh"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.mv_pressure.LowTarget(1) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_SecondLow"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.mv_pressure.HighTarget(1) = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_SecondHigh"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.mv_pressure.LowAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_LowAlarm_MV"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.mv_pressure.HighAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_HighAlarm_MV"), m_snlZeroPressure, , DataDirection.FromDataGrid)
 
-        new_static_pressure_struct.tunnel_pressure.LowTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_Low_Tunnel"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.tunnel_pressure.HighTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_High_Tunnel"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.tunnel_pressure.LowAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_LowAlarm_Tunnel"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.tunnel_pressure.HighAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_HighAlarm_Tunnel"), , , DataDirection.FromDataGrid)
+        new_static_pressure_struct.tunnel_pressure.LowTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_Low_Tunnel"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.tunnel_pressure.HighTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_High_Tunnel"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.tunnel_pressure.LowAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_LowAlarm_Tunnel"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.tunnel_pressure.HighAlarm = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_HighAlarm_Tunnel"), m_snlZeroPressure, , DataDirection.FromDataGrid)
 
-        new_static_pressure_struct.attic_pressure.LowTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_Low_Attic"), , , DataDirection.FromDataGrid)
-        new_static_pressure_struct.attic_pressure.HighTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_High_Attic"), , , DataDirection.FromDataGrid)
+        new_static_pressure_struct.attic_pressure.LowTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_Low_Attic"), m_snlZeroPressure, , DataDirection.FromDataGrid)
+        new_static_pressure_struct.attic_pressure.HighTarget = ConvertPressure(Utilities.GetValueFromGridByName(dg_table, "StaticPressure_High_Attic"), m_snlZeroPressure, , DataDirection.FromDataGrid)
 
     End Sub
 
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
-        ' Versions 2, 3 and 4 all use the row-number rules of ValueValidationVer2.
+        ' Version 2 uses the row-number rules of ValueValidationVer2; versions 3 and 4 use the
+        ' key-based rules of ValueValidationVer3.
         If Table_Version = 1 Then
             ValueValidationVer1(row_num, col_num, dg_table)
-        ElseIf Table_Version = 2 Or Table_Version = 3 Or Table_Version = 4 Then
+        ElseIf Table_Version = 2 Then
             ValueValidationVer2(row_num, col_num, dg_table)
+        ElseIf Table_Version = 3 Or Table_Version = 4 Then
+            ValueValidationVer3(row_num, col_num, dg_table)
         End If
     End Sub
     Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
@@ -733,17 +736,17 @@ Public Class StaticPressure_Standatd
                 maxval = 10.41
         End Select
 
-        ' In the 15-row grid of versions 3 and 4, rows 1, 3, 8 and 13 hold low targets, and the
+        ' In the 13-row grid of version 2, rows 1, 6 and 11 hold low targets, and the
         ' row right below each holds its high target. A low may rise to its high minus one step,
         ' and a high may drop to its low plus one step. Example in IWC: a high of 0.500 gives a
         ' low maximum of 0.465, and a low of 0.200 gives a high minimum of 0.235.
         Select Case row_num
-            Case 1, 3, 8, 13
+            Case 1, 6, 11
                 minval = 0
                 ' Formatting to three decimals and parsing back with CSng rounds the Single
                 ' difference, so 0.5 - 0.035 is shown and compared as 0.465.
                 maxval = CSng(String.Format("{0:0.000}", dg_table(row_num + 1, col_num, -1) - step_size))
-            Case 2, 4, 9, 14
+            Case 2, 7, 12
                 minval = CSng(String.Format("{0:0.000}", dg_table(row_num - 1, col_num, -1) + step_size))
         End Select
 
