@@ -115,8 +115,8 @@ Public Class Sys_Light
         light.Sunset = dg_table(1, 1)
         light.Increase_Day = dg_table(2, 1)
         light.Increase_Cycle = dg_table(3, 1)
-        light.Increase_Time = dg_display(4, 1)
-        light.Increase_Addition = dg_display(5, 1)
+        light.Increase_Time = dg_table(4, 1)
+        light.Increase_Addition = dg_table(5, 1)
     End Sub
 
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
