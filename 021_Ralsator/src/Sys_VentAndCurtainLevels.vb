@@ -872,9 +872,9 @@ Public Class Sys_VentAndCurtainLevels
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         If Table_Version = 3 Then
             Call ValueValidationVer3(row_num, col_num, dg_table)
-        ElseIf Table_Version = 4 Then
+        ElseIf Table_Version = 4 Or (Table_Version = 5 And m_enumVentMode = VentMode.PrecisionMode) Then
             Call ValueValidationVer4(row_num, col_num, dg_table)
-        ElseIf Table_Version = 6 Then
+        ElseIf Table_Version = 6 Or Table_Version = 5 Then
             Call ValueValidationVer6(row_num, col_num, dg_table)
         ElseIf Table_Version >= 7 Then
             Call ValueValidationVer7(row_num, col_num, dg_table)
@@ -1110,8 +1110,8 @@ Public Class Sys_VentAndCurtainLevels
 
             ' In Standard mode, rows 5 and 7 are the Yes/No and relay combos.
             If m_enumVentMode = VentMode.StandardMode And row_num = 5 Or (m_enumVentMode = VentMode.StandardMode And row_num = 7) Then Exit Sub
-            ' Row 8 is never range-checked. In Precision mode it is the Power_Up_Calib combo.
-            If row_num = 8 Then Exit Sub
+            ' In Precision mode row 8 is the Power_Up_Calib combo and is not range-checked.
+            If m_enumVentMode = VentMode.PrecisionMode And row_num = 8 Then Exit Sub
 
             If CheckMinus(val4chk) = False Or IsNumeric(val4chk) = False Then
 

@@ -177,6 +177,27 @@ Public Class RalsatorTests
         Assert.Equal("06:30", dg_table(ROW_ATTIC_FROM_TIME, 1).ToString)
     End Sub
 
+    ''' <summary>
+    ''' Versions 5 and 6 in the standard mode: the attic temperature (row 8) takes 0.5 to 70 °C, 32.9 to
+    ''' 158 °F here.
+    ''' </summary>
+    <Theory>
+    <InlineData(5)>
+    <InlineData(6)>
+    Public Sub CurtainLevelsInTheStandardModeKeepTheAtticTemperatureInItsRange(version As Integer)
+        Dim table As New Sys_VentAndCurtainLevels()
+        table.VentMode = VentMode.StandardMode
+        Dim dg_table As datagridTable = ShowTable(table, Preferences(CURTAIN_LEVELS, 26, version))
+        Dim loaded As String = dg_table(8, 1).ToString
+
+        dg_table(8, 1) = "200"
+        Validate(table, 8, dg_table)
+        Assert.Equal(loaded, dg_table(8, 1).ToString)
+        dg_table(8, 1) = "86"
+        Validate(table, 8, dg_table)
+        Assert.Equal("86", dg_table(8, 1).ToString)
+    End Sub
+
     <Fact>
     Public Sub CurtainLevelsKeepATemperatureTypedInFahrenheitAsCelsius()
         Dim table As New Sys_VentAndCurtainLevels()
