@@ -66,15 +66,15 @@ Partial Public Class SystemParameters
             .Item(15, 1) = Language("PP_Yes_No" & m_objSystemParameters.Humidity.Humidity_Below_heat)
             'Fan percent
             .Item(16, 1) = ""
-            ReDim Preserve header_rows(4)
-            header_rows(4) = 16
+            ReDim Preserve header_rows(3)
+            header_rows(3) = 16
             .Item(17, 1) = DiffToView(m_objSystemParameters.Min_Max_Level.Soft_Diff)
             ' Temp_Choice is used as a list index. A value outside m_listStrInOutAtticText throws
             ' ArgumentOutOfRangeException.
             .Item(18, 1) = m_listStrInOutAtticText(m_objSystemParameters.Min_Max_Level.Temp_Choice)
             .Item(19, 1) = ""
-            ReDim Preserve header_rows(5)
-            header_rows(5) = 19
+            ReDim Preserve header_rows(4)
+            header_rows(4) = 19
             .Item(20, 1) = m_objSystemParameters.Pressure.Wind_Gust
             .Item(21, 1) = Language("PP_Yes_No" & m_objSystemParameters.Pressure.Tunnel_press)
             .Item(22, 1) = Language("PP_Yes_No" & m_objSystemParameters.Pressure.TransitionTunnel)
@@ -87,8 +87,8 @@ Partial Public Class SystemParameters
             .Item(29, 1) = m_objSystemParameters.Pressure.Tunnel_Low_Press
             .Item(30, 1) = m_objSystemParameters.Pressure.Press_Produce_Time
             'PP_Vent_level
-            ReDim Preserve header_rows(6)
-            header_rows(6) = 31
+            ReDim Preserve header_rows(5)
+            header_rows(5) = 31
             .Item(31, 1) = ""
             .Item(32, 1) = m_objSystemParameters.Vent_Level.Max_levels
             .Item(33, 1) = m_objSystemParameters.Vent_Level.First_Tunnel_Level
@@ -100,8 +100,8 @@ Partial Public Class SystemParameters
             .Item(39, 1) = m_objSystemParameters.Vent_Level.Cycle_Time_Sec
             .Item(40, 1) = m_objSystemParameters.Vent_Level.Tunnel_Exit_Delay
             'inlets
-            ReDim Preserve header_rows(7)
-            header_rows(7) = 41
+            ReDim Preserve header_rows(6)
+            header_rows(6) = 41
             .Item(41, 1) = ""
             .Item(42, 1) = m_objSystemParameters.Curtains.Curtain_Step
             .Item(43, 1) = m_objSystemParameters.Curtains.TR_Curt_Stop_Fan
@@ -110,8 +110,8 @@ Partial Public Class SystemParameters
             .Item(46, 1) = m_objSystemParameters.Curtains.Inlet2_Calib
             'Inlet cooling
             .Item(47, 1) = ""
-            ReDim Preserve header_rows(8)
-            header_rows(8) = 47
+            ReDim Preserve header_rows(7)
+            header_rows(7) = 47
             .Item(48, 1) = DiffToView(m_objSystemParameters.Cool_Pad.Cool_Temp_Hyst)
             ' This shows one decimal place, so 12 displays as "12.0".
             .Item(49, 1) = String.Format("{0:0.0}", m_objSystemParameters.Cool_Pad.Cool_Hum_Hyst)
@@ -119,8 +119,8 @@ Partial Public Class SystemParameters
             .Item(51, 1) = m_objSystemParameters.Cool_Pad.Cool_Flush_Duration
             .Item(52, 1) = m_objSystemParameters.Cool_Pad.Cool_Min_Level
             'Going to foggers
-            ReDim Preserve header_rows(9)
-            header_rows(9) = 53
+            ReDim Preserve header_rows(8)
+            header_rows(8) = 53
             .Item(53, 1) = ""
             .Item(54, 1) = DiffToView(m_objSystemParameters.Foggers.Foog_Temp_Hyst)
             .Item(55, 1) = m_objSystemParameters.Foggers.Foog_Hum_Hyst
@@ -128,8 +128,8 @@ Partial Public Class SystemParameters
             .Item(57, 1) = m_objSystemParameters.Foggers.FoggMaxLevel
             'Going to day
             .Item(58, 1) = ""
-            ReDim Preserve header_rows(10)
-            header_rows(10) = 58
+            ReDim Preserve header_rows(9)
+            header_rows(9) = 58
             .Item(59, 1) = m_objSystemParameters.Light.Sunrise
             .Item(60, 1) = m_objSystemParameters.Light.Sunset
             .Item(61, 1) = m_objSystemParameters.Light.Increase_Day
@@ -137,8 +137,8 @@ Partial Public Class SystemParameters
             .Item(63, 1) = m_objSystemParameters.Light.Increase_Time
             .Item(64, 1) = m_objSystemParameters.Light.Increase_Addition
             'Feed_Position
-            ReDim Preserve header_rows(11)
-            header_rows(11) = 65
+            ReDim Preserve header_rows(10)
+            header_rows(10) = 65
             .Item(65, 1) = ""
             ' This reads inventory entries 0 and 1, so m_snlArrayFeedInventory needs at least two
             ' elements.
@@ -148,8 +148,8 @@ Partial Public Class SystemParameters
             ' this line throws.
             .Item(68, 1) = m_strListActiveFeeder(m_objSystemParameters.ActiveSilo)
             'Emergency
-            ReDim Preserve header_rows(12)
-            header_rows(12) = 69
+            ReDim Preserve header_rows(11)
+            header_rows(11) = 69
             .Item(69, 1) = ""
             .Item(70, 1) = DiffToView(m_objSystemParameters.Emergency.Back_High_Diff)
             .Item(71, 1) = DiffToView(m_objSystemParameters.Emergency.Backup_Low_Diff)
@@ -159,8 +159,8 @@ Partial Public Class SystemParameters
             .Item(75, 1) = m_objSystemParameters.Emergency.MV_Day_50_Off
             .Item(76, 1) = m_objSystemParameters.Emergency.Fans_Delay
             'Alarm mode
-            ReDim Preserve header_rows(13)
-            header_rows(13) = 77
+            ReDim Preserve header_rows(12)
+            header_rows(12) = 77
             .Item(77, 1) = ""
             .Item(78, 1) = Language("PP_Yes_No" & m_objSystemParameters.AlarmMode)
         End With
