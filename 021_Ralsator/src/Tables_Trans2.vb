@@ -135,9 +135,9 @@ Public Class AnalogOutput
         Dim min_value As Object = 0
         Dim max_value As Object = 0
         Dim the_value As Object = dg_table.Item(row_num, col_num)
-        the_value = [Enum].Parse(GetType(Analog_Outputs), the_value)
         Select Case col_num
             Case 1
+                the_value = [Enum].Parse(GetType(Analog_Outputs), the_value)
                 Dim variable_speed As Boolean = False
 
 
