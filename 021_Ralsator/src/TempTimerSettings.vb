@@ -292,8 +292,8 @@ Public Class TempTimerSettings
             jump = False
 
             ' Bubble sort by On temperature, highest first. Rows whose On is 0 are moved toward
-            ' the end. The compared pairs reach only index j - 2.
-            For i = 1 To j - 2
+            ' the end. The compared pairs reach index j - 1.
+            For i = 1 To j - 1
 
                 'Reverse array to  start with the set temp.
                 If P_Set(i - 1).P_On < P_Set(i).P_On Or P_Set(i - 1).P_On = 0 Then
@@ -336,12 +336,12 @@ Public Class TempTimerSettings
     End Function
 
     ''' <summary>
-    ''' Undoes ConvertRelayID, so 18 returns to 10 and 72 to 40. IDs 33 to 38 fall in the first
+    ''' Undoes ConvertRelayID, so 18 returns to 10 and 72 to 40. IDs 33 to 40 fall in the first
     ''' range, which is tested first.
     ''' </summary>
     Private Function ReverseConvertRelayID(ByVal sensor As Relays, Optional ByRef sensor_num As String = "") As Relays
         If Not _RelaysIDShiftVer300AndDown = 0 Then
-            If (CShort(sensor) >= 9) And (CShort(sensor) <= 38) Then
+            If (CShort(sensor) >= 9) And (CShort(sensor) <= 40) Then
                 sensor = CType(sensor - 8, Relays)
             ElseIf (CShort(sensor) >= 33) And (CShort(sensor) <= 168) Then
                 sensor = CType(sensor - _RelaysIDShiftVer300AndDown, Relays)
@@ -583,7 +583,7 @@ Public Class TempTimerSettings
                 Case 1 To 8, 9 To 16, 17 To 39, 41 To 63
                     Select Case col_num
                         Case 1
-                            If Val(dg_table(row_num, col_num)) > TempToView(m_intSetTemperature, False) Then
+                            If Val(dg_table(row_num, col_num)) > m_intSetTemperature Then
                                 dg_table(row_num, col_num) = help_array(row_num, col_num)
                                 MessageBox.Show(CStr(Language("PB_Message1")))
                                 Exit Sub

@@ -201,6 +201,49 @@ Public Class Controller403Tests
     End Sub
 
     ''' <summary>
+    ''' A 3.00 controller's relays at records 9 to 32 carry IDs 17 to 40 in the grid; relay 39 (record
+    ''' 31) goes back to its own record on a send, not to record 7.
+    ''' </summary>
+    <Fact>
+    Public Sub TempTimerSettingsSendRelay39BackToItsOwnRecord()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes = New Byte(11) {}
+        Dim stdBytes As New List(Of Byte)
+        For Each value As Single In {20.0F, 2.0F, 1.0F, 0.0F, 0.0F}
+            stdBytes.AddRange(BitConverter.GetBytes(value))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes = stdBytes.ToArray()
+        Dim records(1359) As Byte
+        records(31 * 10) = 1
+        BitConverter.GetBytes(1.0F).CopyTo(records, 31 * 10 + 2)
+        BitConverter.GetBytes(2.0F).CopyTo(records, 31 * 10 + 6)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_TIMER_SETTINGS).Bytes = records
+
+        Dim setupTable As New Controller_403_Tables.Setup()
+        ReadTable(setupTable, Preferences(SETUP, 12, 1))
+        Dim stdTable As New Ralsator.STD()
+        ReadTable(stdTable, Preferences(STD_TABLE, 20, 1))
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_TIMER_SETTINGS, 1360, 1)
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim table As New Controller_403_Tables.TempTimerSettings()
+        table.InitializeTable(prefs, New List(Of Object) From {stdTable, setupTable})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("Relay 39", dg_table(0, 0).ToString)
+
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(TEMP_TIMER_SETTINGS).Bytes
+        Assert.Equal({CByte(1), CByte(0)}, {sent(31 * 10), sent(7 * 10)})
+        Assert.Equal(1.0F, BitConverter.ToSingle(sent, 31 * 10 + 2), 3)
+    End Sub
+
+    ''' <summary>
     ''' FarmNet's main screen read of the 4.03 table: 0 (PROTOCOL_OK) and the day after the alarms,
     ''' flags, lights, curtains and 81 relays; a humidity of -100 is a missing sensor. A controller
     ''' that refuses the table gives a protocol error instead.
