@@ -58,11 +58,11 @@ Partial Public Class Time
 
         m_intControllerID = Primery
         'Since this is a primary table it is always transmitted by itself and the offset should be zero
-        MyBase.TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2)
+        success = MyBase.TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2)
         ' In time-only mode InitializeTable never resolves the week table, so it may be
-        ' Nothing here. In that mode the week table is not sent and the result stays False.
+        ' Nothing here. In that mode the week table is not sent and the result is the time's.
         If Not m_boolUpdateTimeOnly Then
-            success = _WeekOfFlock.TransmitData(Primery, 0)
+            success = _WeekOfFlock.TransmitData(Primery, 0) AndAlso success
         End If
         Return success
     End Function
@@ -278,7 +278,7 @@ Partial Public Class Time
                     End If
                 Else
                     mcal.Visible = False
-                    RemoveHandler grid.CellEnter, AddressOf ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf ShowCalendar2
                 End If
             Else
                 mcal.Visible = False
