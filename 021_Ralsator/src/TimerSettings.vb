@@ -61,8 +61,8 @@ Public Class TimerSettings
     Private Function DisplayDataGridVer1(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
         Dim i As Integer
         dg_display.TheDataGrid.Columns(0).HeaderText = Language("PP_Timer")
-        dg_display.TheDataGrid.Columns(1).HeaderText = Language("PP_ONN").ToString & " (" & Language("PP_Sec") & ")"
-        dg_display.TheDataGrid.Columns(2).HeaderText = Language("PP_OFF").ToString & " (" & Language("PP_Sec") & ")"
+        dg_display.TheDataGrid.Columns(1).HeaderText = Language("PP_OFF").ToString & " (" & Language("PP_Sec") & ")"
+        dg_display.TheDataGrid.Columns(2).HeaderText = Language("PP_ONN").ToString & " (" & Language("PP_Sec") & ")"
         For i = 0 To m_intTableTotalColumns - 1
             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
         Next i
