@@ -202,6 +202,7 @@ Public Class VentAndCurtainLevels
             Return True
         Catch ex As Exception
             'Error
+            MessageBox.Show(ex.Message, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
     End Function
@@ -229,6 +230,8 @@ Public Class VentAndCurtainLevels
             'Columns
             m_intTableTotalRows = 30
             m_intTableTotalColumns = 1
+            _MinPosTunnelColumnNumber = -1
+            _MinPosVentColumnNumber = -1
 
             'Check whether the Natural Vent radio is checked
             If _Setup.NaturalVent = NO Then 'Not Natural ventilation mode
@@ -240,7 +243,7 @@ Public Class VentAndCurtainLevels
                 'If the system mode is neither tunnel nor side mode
                 If _Setup.Tunnel = NO And _Sys_StaticPressure.SideVent = SIDE_VENT.Disable Then
                     _MinPosTunnelColumnNumber = -1
-                    _MinPosVentColumnNumber = 1
+                    _MinPosVentColumnNumber = -1
                     m_intTableTotalColumns -= 1
 
                 End If
