@@ -48,7 +48,7 @@ Public Class WaterCalibration
 
 #Region "************************ Preparing Grid for Display *******************"
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
-        dg_display.TheDataGrid.ReadOnly = True
+        dg_display.TheDataGrid.ReadOnly = False
         If Table_Version() = 5 Then
             PrepareGridForDisplay = DisplayDataGridVer5(dg_display)
         End If
@@ -117,7 +117,7 @@ Public Class WaterCalibration
 
 	Private Sub ValueValidationVer5(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
 		Dim MinValue = 0
-		Dim MaxValue = 0
+		Dim MaxValue As Double = 0
 		Dim value_to_check = dg_table(row_num, col_num)
 		' An emptied cell is restored from help_array before any numeric check.
 		If value_to_check.ToString = "" Then
