@@ -382,17 +382,17 @@ Public Class HistoryMortality
                 dg_table.Item(i, 2, -1) = his_mortality.Culled(0)
                 dg_table.Item(i, 3, -1) = his_mortality.Total(0)
                 ' The percentage is held in hundredths, e.g. 1234 shows as 12.34.
-                dg_table.Item(i, 4, -1) = String.Format(CStr(his_mortality.Precent(0) / 100), "{0.00}")
+                dg_table.Item(i, 4, -1) = String.Format("{0:0.00}", his_mortality.Precent(0) / 100)
                 dg_table.Item(i, 5, -1) = his_mortality.Update(0)
                 dg_table.Item(i, 6, -1) = his_mortality.Mortality(1)
                 dg_table.Item(i, 7, -1) = his_mortality.Culled(1)
                 dg_table.Item(i, 8, -1) = his_mortality.Total(1)
-                dg_table.Item(i, 9, -1) = String.Format(CStr(his_mortality.Precent(1) / 100), "{0.00}")
+                dg_table.Item(i, 9, -1) = String.Format("{0:0.00}", his_mortality.Precent(1) / 100)
                 dg_table.Item(i, 10, -1) = his_mortality.Update(1)
                 dg_table.Item(i, 11, -1) = his_mortality.Mortality(2)
                 dg_table.Item(i, 12, -1) = his_mortality.Culled(2)
                 dg_table.Item(i, 13, -1) = his_mortality.Total(2)
-                dg_table.Item(i, 14, -1) = String.Format(CStr(his_mortality.Precent(2) / 100), "{0.00}")
+                dg_table.Item(i, 14, -1) = String.Format("{0:0.00}", his_mortality.Precent(2) / 100)
                 dg_table.Item(i, 15, -1) = his_mortality.Update(2)
             Next
         Catch ex As Exception
