@@ -270,7 +270,15 @@ Partial Public Class AlarmSetting
 
 	Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 		If (Table_Version = 6) Then
-			UpdateStructVer6(dg_table, dg_display)
+			Dim saved As alarm_set_comm_Struct = alarm_set_comm
+			saved.Dry_Alarm_Relay = alarm_set_comm.Dry_Alarm_Relay.Clone()
+			saved.Scales_Fault = alarm_set_comm.Scales_Fault.Clone()
+			Try
+				UpdateStructVer6(dg_table, dg_display)
+			Catch
+				alarm_set_comm = saved
+				AbortTransmit = True
+			End Try
 		Else
 		End If
 	End Sub
@@ -281,7 +289,8 @@ Partial Public Class AlarmSetting
 	Private Sub UpdateStructVer6(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
 		Try
 			' If a cast throws (for example, a value over 255 going to a Byte), the fields
-			' assigned before it keep their new values and the rest keep their old ones.
+			' assigned before it keep their new values and the rest keep their old ones, until
+			' UpdateStruct restores the earlier values.
 			alarm_set_comm.Alarm_Delay = CShort(dg_display(0, 1))
 			alarm_set_comm.Alarm_Snooze = CByte(dg_display(1, 1))
 			' TempToTransmit reverses the TempToView conversion used when filling rows 3, 4 and
@@ -333,6 +342,7 @@ Partial Public Class AlarmSetting
 
 		Catch ex As Exception
 			MessageBox.Show(ex.Message, "AlarmSetting::UpdateStructVer2")
+			Throw
 		End Try
 	End Sub
 
