@@ -55,6 +55,7 @@ Public Class BirdScaleSetting
                 m_objActiveObject = CreateObjectReference("BirdScaleSetting_SEXED", False, True)
         End Select
 
+        _ActiveScaleSettingMode = m_objActiveObject
         Return m_objActiveObject
     End Function
 
@@ -252,8 +253,8 @@ lbl_exit:
             m_objScaleTimes.BeginTime = DalnoMex.Utilities.FromTimeToNum(dg_table(0, 1))
             m_objScaleTimes.EndTime = DalnoMex.Utilities.FromTimeToNum(dg_table(1, 1))
 
-            scale_sexed.Range(0) = dg_display.Item(2, 1)
-            scale_sexed.Range(1) = dg_display.Item(3, 1)
+            scale_sexed.Range(0) = dg_table(2, 1)
+            scale_sexed.Range(1) = dg_table(3, 1)
 
             m_objRefWeight(0) = WeightToTransmit(dg_table(4, 1))
             m_objRefWeight(1) = WeightToTransmit(dg_table(5, 1))
