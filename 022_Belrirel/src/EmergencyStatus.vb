@@ -180,7 +180,7 @@ Public Class EmergencyStatus
         ElseIf m_objSwitchCards(7) <> RelayCardType.RTD_CARD And m_objSwitchCards(8) = RelayCardType.RTD_CARD Then
             'm_objSwtich cards (8)= Sensor2=Cooling
             If emerg.temp(1) = 100 Then 'Errr=100 skip 
-                dg_table.AddData(Language("PP_H_Event0"), 1, 1)
+                dg_table.AddData(Language("PP_na"), 1, 1)
             Else
                 dg_table.AddData(TempToView(emerg.temp(1)), 1, 1)
             End If
