@@ -267,10 +267,10 @@ Public Class GrowthDay
                     min_val = -2
                     If CheckMinMaxValue(value, min_val, max_val) Then
                         dg_table.Item(row_num, col_num, -1) = value
-                        help_array(row_num, col_num) = value
                         If help_array(row_num, col_num) <> value Then
                             m_objMainFormSendButton.Enabled = True
                         End If
+                        help_array(row_num, col_num) = value
                     Else
                         ' MainFormSendBtn must have been called before validation runs.
                         m_objMainFormSendButton.Enabled = False
@@ -284,10 +284,10 @@ Public Class GrowthDay
                     max_val = 999999
                     min_val = 0
                     If CheckMinMaxValue(value, min_val, max_val) Then
-                        help_array(row_num, col_num) = value
                         If help_array(row_num, col_num) <> value Then
                             m_objMainFormSendButton.Enabled = True
                         End If
+                        help_array(row_num, col_num) = value
                     Else
                         m_objMainFormSendButton.Enabled = False
                         ShowMinMaxMsg(Language("PPE_Message3"), min_val, max_val)
@@ -309,12 +309,12 @@ Public Class GrowthDay
 
             Dim boolTransmitResult As Boolean
 
-            ' All three sends are always attempted, and each result overwrites the last, so only
-            ' the NewFlock result is returned.
+            ' All three sends are always attempted, and the results are combined, so success is
+            ' returned only if every send succeeded.
             boolTransmitResult = MyBase.TransmitData(Primery, offset)
 
-            boolTransmitResult = Me.m_objFlockNum.TransmitData(Primery, offset)
-            boolTransmitResult = Me.m_objNewFlock.TransmitData(Primery, offset)
+            boolTransmitResult = Me.m_objFlockNum.TransmitData(Primery, offset) And boolTransmitResult
+            boolTransmitResult = Me.m_objNewFlock.TransmitData(Primery, offset) And boolTransmitResult
 
             Return boolTransmitResult
 
