@@ -74,16 +74,16 @@ Public Class HK_CurveStatus
         ' The flag is set to Curve_Setup, read, copied into its struct and transmitted before the
         ' other reads, so those reads follow the controller receiving this layout.
         m_objHotKeyflag.flag = HotKeyLayout.Curve_Setup
-        m_objHotKeyflag.ReadData(Primary, offset)
+        If Not m_objHotKeyflag.ReadData(Primary, offset) Then Return False
         m_objHotKeyflag.CopyData(DataDirection.StructTable)
         m_objHotKeyflag.TransmitData(Primary)
 
-        m_objHotKeys.ReadData(Primary, offset)
-        m_objInstallSetup.ReadData(Primary, offset)
-        m_objZeroPressure.ReadData(Primary, offset)
-        m_objMainScreen.ReadData(Primary, offset)
+        If Not m_objHotKeys.ReadData(Primary, offset) Then Return False
+        If Not m_objInstallSetup.ReadData(Primary, offset) Then Return False
+        If Not m_objZeroPressure.ReadData(Primary, offset) Then Return False
+        If Not m_objMainScreen.ReadData(Primary, offset) Then Return False
 
-        ' Returns True whatever the reads did, so callers cannot detect a failed read from this
+        ' Returns False as soon as any read fails, so callers can detect a failed read from this
         ' result.
         Return True
     End Function
