@@ -220,7 +220,7 @@ Public Class HistoryFeed
                         ' For example, feed 500 with GetTime 720 gives 1000; against 800 the day
                         ' before, 1000 / 800 * 100 = 125, and 25 is shown. Both steps are rounded
                         ' to Integer. A GetTime of zero throws and ends the refresh in the catch.
-                        If m_intGrowthDay = row_index And his_feed(row_index - 1).Daily_Feed(0) <> 0 Then
+                        If m_intGrowthDay = row_index + first_day And his_feed(row_index - 1).Daily_Feed(0) <> 0 Then
                             current_time = (his_feed(row_index - 1).Daily_Feed(0) * 1440) / m_Time.GetTime
                             precent = (current_time / his_feed(row_index - 2).Daily_Feed(0)) * 100
                             dg_table(row_index - 1, 2) = precent - 100
@@ -242,7 +242,7 @@ Public Class HistoryFeed
                         dg_table(row_index - 1, 4) = Language("PP_na")
                     Else
                         ' Same rules as scale 1, on feed column 3 and change column 4.
-                        If m_intGrowthDay = row_index And his_feed(row_index - 1).Daily_Feed(1) <> 0 Then
+                        If m_intGrowthDay = row_index + first_day And his_feed(row_index - 1).Daily_Feed(1) <> 0 Then
                             current_time = (his_feed(row_index - 1).Daily_Feed(1) * 1440) / m_Time.GetTime
                             precent = (current_time / his_feed(row_index - 2).Daily_Feed(1)) * 100
                             dg_table(row_index - 1, 4) = precent - 100
@@ -262,7 +262,7 @@ Public Class HistoryFeed
                         dg_table(row_index - 1, 6) = Language("PP_na")
                     Else
                         ' Same rules as scale 1, on feed column 5 and change column 6.
-                        If m_intGrowthDay = row_index And his_feed(row_index - 1).Daily_Feed(2) <> 0 Then
+                        If m_intGrowthDay = row_index + first_day And his_feed(row_index - 1).Daily_Feed(2) <> 0 Then
 
                             current_time = (his_feed(row_index - 1).Daily_Feed(2) * 1440) / m_Time.GetTime
                             precent = (current_time / his_feed(row_index - 2).Daily_Feed(2)) * 100
