@@ -187,14 +187,14 @@ Public Class HK_TempAndHumidity
         ' The flag is set before it is read and then transmitted, and always with offset 0
         ' whatever offset was passed. The other tables are read only after that transmit.
         m_objHotKeyFlag.flag = 1
-        m_objHotKeyFlag.ReadData(Primary, offset)
+        If Not m_objHotKeyFlag.ReadData(Primary, offset) Then Return False
         m_objHotKeyFlag.CopyData(DataDirection.FromMaster)
-        m_objHotKeyFlag.TransmitData(Primary, 0)
-        m_objHotKeys.ReadData(Primary, offset)
-        m_objInstallSetup.ReadData(Primary, offset)
-        m_objZeroPress.ReadData(Primary, offset)
-        m_objMainScreen.ReadData(Primary, offset)
-        ' This returns True even when a table read fails.
+        If Not m_objHotKeyFlag.TransmitData(Primary, 0) Then Return False
+        If Not m_objHotKeys.ReadData(Primary, offset) Then Return False
+        If Not m_objInstallSetup.ReadData(Primary, offset) Then Return False
+        If Not m_objZeroPress.ReadData(Primary, offset) Then Return False
+        If Not m_objMainScreen.ReadData(Primary, offset) Then Return False
+        ' This returns True only when every table read and the flag transmit succeed.
         Return True
       End Function
 
