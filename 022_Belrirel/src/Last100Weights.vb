@@ -177,10 +177,10 @@ Public Class Last100Weights
                         ' slots, read from 99 down to 50, shown after the 50 newest.
                         new_weight_pointer(switch) = 100 - (m_objWeightPointer(switch) Mod 100)
                     End If
-                    If (m_objWeightPointer(switch) Mod 100) <> 0 Then
+                    If m_objWeightPointer(switch) > 100 Then
                         ' The reduced pointer is assigned back through m_objWeightPointer rather
-                        ' than kept in a local. A multiple of 100 is left as it is.
-                        m_objWeightPointer(switch) = m_objWeightPointer(switch) Mod 100
+                        ' than kept in a local. A wrapped multiple of 100 becomes 100.
+                        m_objWeightPointer(switch) = ((m_objWeightPointer(switch) - 1) Mod 100) + 1
                     End If
 
                     ' Rows run newest first: row 0 takes slot pointer - 1 and each following row
@@ -226,8 +226,8 @@ Public Class Last100Weights
                     If m_objWeightPointer(switch) > 100 Then
                         new_weight_pointer(switch) = 100 - (m_objWeightPointer(switch) Mod 100)
                     End If
-                    If (m_objWeightPointer(switch) Mod 100) <> 0 Then
-                        m_objWeightPointer(switch) = m_objWeightPointer(switch) Mod 100
+                    If m_objWeightPointer(switch) > 100 Then
+                        m_objWeightPointer(switch) = ((m_objWeightPointer(switch) - 1) Mod 100) + 1
                     End If
 
                     last_index = m_objWeightPointer(switch) - 1
@@ -262,8 +262,8 @@ Public Class Last100Weights
                 If m_objWeightPointer(0) > 100 Then
                     new_weight_pointer(0) = 100 - (m_objWeightPointer(0) Mod 100)
                 End If
-                If (m_objWeightPointer(0) Mod 100) <> 0 Then
-                    m_objWeightPointer(0) = m_objWeightPointer(0) Mod 100
+                If m_objWeightPointer(0) > 100 Then
+                    m_objWeightPointer(0) = ((m_objWeightPointer(0) - 1) Mod 100) + 1
                 End If
 
                 ' Static mode uses the same ring order. Scale 1 fills columns 0 and 1, and scale 2
@@ -299,8 +299,8 @@ Public Class Last100Weights
                 If m_objWeightPointer(1) > 100 Then
                     new_weight_pointer(1) = 100 - (m_objWeightPointer(1) Mod 100)
                 End If
-                If (m_objWeightPointer(1) Mod 100) <> 0 Then
-                    m_objWeightPointer(1) = m_objWeightPointer(1) Mod 100
+                If m_objWeightPointer(1) > 100 Then
+                    m_objWeightPointer(1) = ((m_objWeightPointer(1) - 1) Mod 100) + 1
                 End If
 
                 last_index = m_objWeightPointer(1) - 1
