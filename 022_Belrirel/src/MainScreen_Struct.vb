@@ -63,7 +63,7 @@ Public Structure MainScreen_Struct
     Public Sub Initialize()
         Net_Alarm = New cNetAlarm
         ReDim Light(1)
-        ReDim Curtains(13)
+        ReDim Curtains(11)
         ReDim Outputs(40)
         ReDim Temp_Sensors(12)
         ReDim Emrg_Temp(1)
