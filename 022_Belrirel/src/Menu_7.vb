@@ -121,6 +121,8 @@ Public Class HumidityCalibration
     Private Sub UpdateDataGridVer1(ByRef dg_table As DalnoMex.datagridTable)
         Dim i As Integer, j As Integer
 
+        Array.Clear(In_Out, 0, ARRAY_SIZE)
+
         For i = 1 To 2
             For j = 0 To 11
                 ' A sensor slot with code 15 enables row 0 and one with code 16 enables row 1.
