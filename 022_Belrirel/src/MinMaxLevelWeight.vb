@@ -284,7 +284,7 @@ Public Class MinMaxLevelWeight
                         Case 1
                             mymin = 1
                             mymax = 99.9
-                            If Val(tmp) < min_max_level(row_num).Cfm_Lb(0) Then min_max_level(row_num).Cfm_Lb(0) = CSng(Val(tmp))
+                            If Min_Max_Transmit(CSng(Val(tmp))) < min_max_level(row_num + 1).Cfm_Lb(0) Then min_max_level(row_num + 1).Cfm_Lb(0) = Min_Max_Transmit(CSng(Val(tmp)))
                         Case 2
                             mymin = 1
                             mymax = 30
