@@ -236,7 +236,11 @@ Partial Public Class NaturalConditions
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
         If Table_Version = 1 Then
-            UpdateStructVer1(dg_table, dg_display)
+            Try
+                UpdateStructVer1(dg_table, dg_display)
+            Catch ex As Exception
+                AbortTransmit = True
+            End Try
 
 
         ElseIf Table_Version = 2 Then
@@ -250,7 +254,7 @@ Partial Public Class NaturalConditions
     Private Sub UpdateStructVer1(ByVal dg_table As DalnoMex.datagridTable, ByVal dg_display As DalnoMex.datagridDisplay)
 
         ' A value that fails to convert stops the remaining assignments, and the exception is
-        ' swallowed. Later fields then keep their previous values.
+        ' passed to the caller, which cancels the transmission.
         Try
 
             ' The cell converts implicitly to Int16, so non-integer text throws here.
@@ -276,7 +280,7 @@ Partial Public Class NaturalConditions
             nat_con.Rain = dg_display(11, 1)
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
