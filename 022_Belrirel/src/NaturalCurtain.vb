@@ -233,6 +233,7 @@ CopyData_Error:
                         help_array(row_num, 5) = dg_table(row_num - 1, 5)
                         help_array(row_num, 6) = dg_table(row_num - 1, 6)
                     End If
+                    help_array(row_num, col_num) = curr_val
                 Else
                     ShowMinMaxMsg(CStr(Language("PPE_Message3")), min_val, max_val)
                     dg_table(row_num, col_num) = CType(help_array(row_num, col_num), Object)
