@@ -232,7 +232,7 @@ Partial Public Class Time
                     End If
                 Else
                     theCalendar.Visible = False
-                    RemoveHandler grid.CellEnter, AddressOf ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf ShowCalendar2
                 End If
             End If
         Catch ex As Exception
@@ -325,7 +325,7 @@ Public Class NewFlock
             Dim elem_index As Integer
 
             ' Two elements, indices 0 and 1.
-            ReDim conv_buf(1)
+            ReDim Preserve conv_buf(1)
             elem_index = 1
             Dim buf = new_flock
             ElementConverter(conv_buf, buf, data_direction, elem_index, IsBigEndian)
