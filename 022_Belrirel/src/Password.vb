@@ -355,7 +355,7 @@ Public Class Password
                             dg_table(row_num, col_num) = PASSROWD
                         End If
                     Else
-                        If dg_table(row_num, col_num) = 0 Then
+                        If dg_table(row_num, col_num).ToString = "0" Then
                             'The user enterd 0
                             dg_table(row_num, col_num) = NO_PASSROWD
                         End If
