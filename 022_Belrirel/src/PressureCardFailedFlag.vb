@@ -22,7 +22,7 @@ Public Class PressureCardFailedFlag
 
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
         'The state of what happen in board 2 when Ch1001 is failed 
-        Dim failed_flag As Byte
+        Dim failed_flag As Byte = CByte(m_enumPressureCardFailed)
 
         ' The flag is read from offset 1. The local variable is just a staging value for the
         ' base field.
