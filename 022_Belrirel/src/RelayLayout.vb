@@ -56,7 +56,7 @@ Public Class RelayLayout
 
     Public ReadOnly Property RelayPlace(ByVal number As Integer) As Integer
         Get
-            For i = 1 To 41
+            For i = 1 To 40
                 If P_Relay_Layout(i).Func = number Then
                     Return i
                 End If
