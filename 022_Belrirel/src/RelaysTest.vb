@@ -72,7 +72,7 @@ Public Class RelaysTest
                             Return 0 '(unknown closed/open) 
                     End Select
 
-                Case RelayCardType.OLIFTING Or RelayCardType.SLIDER
+                Case RelayCardType.OLIFTING, RelayCardType.SLIDER
 
                     ' Relays are grouped in fives. Position 0 is the combined relay, 1 and 3 are
                     ' manual/auto, and 2 and 4 are close/open; for example, index 7 is position 2.
@@ -141,7 +141,7 @@ Public Class RelaysTest
     Public ReadOnly Property ShowRelayLabels(relay_num As Integer, card_num As Integer) As Boolean
         Get
             Select Case Me.SwitchCardType(card_num)
-                Case RelayCardType.OLIFTING Or RelayCardType.SLIDER
+                Case RelayCardType.OLIFTING, RelayCardType.SLIDER
                     Select Case (relay_num Mod 5)
                         ' This is True for any non-negative relay number and False for a negative
                         ' one. Card types not listed always get False.
@@ -193,7 +193,7 @@ Public Class RelaysTest
                 Case RelayCardType.BIPOLAR_TYPE2, RelayCardType.LATCHED
                     Return "Off"
 
-                Case RelayCardType.BIPOLAR_TYPE1, RelayCardType.OLIFTING Or RelayCardType.SLIDER
+                Case RelayCardType.BIPOLAR_TYPE1, RelayCardType.OLIFTING, RelayCardType.SLIDER
                     Return "On"
 
                 Case Else
@@ -210,7 +210,7 @@ Public Class RelaysTest
             Select Case (Me.SwitchCardType(card_num))
                 Case RelayCardType.BIPOLAR_TYPE2, RelayCardType.LATCHED
                     Return "On"
-                Case RelayCardType.BIPOLAR_TYPE1, RelayCardType.OLIFTING Or RelayCardType.SLIDER
+                Case RelayCardType.BIPOLAR_TYPE1, RelayCardType.OLIFTING, RelayCardType.SLIDER
                     Return "Off"
                 Case Else
                     Return ""
