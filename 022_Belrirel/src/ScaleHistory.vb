@@ -452,11 +452,12 @@ Public Class ScaleHistory
             End If
             ReDim conv_buf(_BytesToRead)
             _scaleMixedHistoryData.InitItemBuffer(scale_device, _BytesToRead)
-            ' A failed device read leaves that buffer as initialised, and the loop goes on. The
-            ' returned value reflects only the last device read.
+            ' A failed device read stops the loop, and the function returns False.
             ok = ReadData(conv_buf, m_intControllerID, m_intTableCommandID, _BytesToRead, CUShort(_Offset), Table_Version)
             If ok Then
                 _scaleMixedHistoryData.SetItemBuffer(scale_device, conv_buf)
+            Else
+                Return False
             End If
             _Offset += DEVICE_SIZE_IN_BUFFER
         Next
@@ -591,13 +592,13 @@ Public Class ScaleHistory
     End Sub
     Public Function GetWeight_MIXED(ByVal growth_day As Integer, ByVal scale_device As Mixed_Devices) As Single
         Dim tmp_his_data As New ScaleHistory_Struct
-        ' Unlike the sexed version, this indexes the list with growth_day itself and returns the
-        ' stored weight without WeightToViewNoFormat.
+        ' As in the sexed version, growth_day is 1-based and the weight is converted with
+        ' WeightToViewNoFormat.
         If growth_day > _scaleMixedHistoryData.GetNumberOfItemsInList(scale_device) Then
             Return 0
         End If
-        _scaleMixedHistoryData.GetItem(growth_day, tmp_his_data, scale_device)
-        Dim weight As Single = tmp_his_data.Weight
+        _scaleMixedHistoryData.GetItem(growth_day - 1, tmp_his_data, scale_device)
+        Dim weight As Single = WeightToViewNoFormat(tmp_his_data.Weight)
         Return weight
     End Function
 
