@@ -244,7 +244,7 @@ Public Class Sys_MinMaxLevel
                     .Soft_Diff = DiffToTransmit(dg_table(2, 1))
                     .Temp_Choice = dg_display(3, 1)
                 Case LevelControl.CM_ByFlexWeight
-                    .Soft_Diff = DiffToTransmit(dg_display(2, 1))
+                    .Soft_Diff = DiffToTransmit(dg_table(2, 1))
             End Select
         End With
     End Sub
