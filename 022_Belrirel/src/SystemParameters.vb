@@ -327,7 +327,7 @@ Public Class SystemParameters
             .TheCellString(i, 3) = increase(i)
             .TheCellString(i, 0) = Language("Sys_TempCurve_Struct.High_Heater_Diff")
 
-            .TheCellString(i, 1) = m_structSystemParameters.temp_curve.High_Heater_Diff
+            .TheCellString(i, 1) = DiffToView(m_structSystemParameters.temp_curve.High_Heater_Diff)
             .TheCellString(i, 2) = "Sys_TempCurve_Struct.High_Heater_Diff"
             Decimal_rows.Insert(increase(z), i)
             .TheCellString(i, 3) = increase(i)
@@ -418,14 +418,16 @@ Public Class SystemParameters
             Decimal_rows.Insert(increase(z), i)
             .TheCellString(i, 3) = increase(i)
 
-            header_rows_list.Insert(increase(k), i)
-            .TheCellString(i, 0) = Language("Sys_Param_CO2_Header")
-            .TheCellString(increase(i), 1) = ""
-            .TheCellString(i, 0) = Language("Sys_CO2Level_Struct.CO2TreatmentBelowHeat")
-            .TheCellString(i, 1) = Language("PPE_Combo_Yes_No" & m_intCO2TreatmentBelowHeat)
-            .TheCellString(i, 2) = "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"
-            .TheCellString(i, 3) = i
-            define_grid_cell_combo(increase(i), 1, "PPE_Combo_Yes_No", combo_rows, Nothing, Nothing)
+            If m_boolDisplayCO2 Then
+                header_rows_list.Insert(increase(k), i)
+                .TheCellString(i, 0) = Language("Sys_Param_CO2_Header")
+                .TheCellString(increase(i), 1) = ""
+                .TheCellString(i, 0) = Language("Sys_CO2Level_Struct.CO2TreatmentBelowHeat")
+                .TheCellString(i, 1) = Language("PPE_Combo_Yes_No" & m_intCO2TreatmentBelowHeat)
+                .TheCellString(i, 2) = "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"
+                .TheCellString(i, 3) = i
+                define_grid_cell_combo(increase(i), 1, "PPE_Combo_Yes_No", combo_rows, Nothing, Nothing)
+            End If
 
             header_rows_list.Insert(increase(k), i)
             .TheCellString(i, 0) = Language("Sys_Param_Pressuer_Header")
@@ -810,10 +812,12 @@ Public Class SystemParameters
             ' FeedCon's default indexer, slots 1 and 2, takes the two bin weights after
             ' WeightToTransmit. The same values are mirrored into m_snlArrayFeedInventory(0) and
             ' (1), which UpdateVariables passes on.
-            m_objFeedCon(1) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin1", 0, 0, Nothing)))
-            m_snlArrayFeedInventory(0) = m_objFeedCon(1)
-            m_objFeedCon(2) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin2", 0, 0, Nothing)))
-            m_snlArrayFeedInventory(1) = m_objFeedCon(2)
+            If Not m_objFeedCon Is Nothing Then
+                m_objFeedCon(1) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin1", 0, 0, Nothing)))
+                m_snlArrayFeedInventory(0) = m_objFeedCon(1)
+                m_objFeedCon(2) = WeightToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_FeedInv_Struct.Total_Feed_In_Bin2", 0, 0, Nothing)))
+                m_snlArrayFeedInventory(1) = m_objFeedCon(2)
+            End If
             m_structSystemParameters.feed.Active_Silo = CByte(dg_display.Item(CInt(GetRowNumFromGridByName(dg_table, "Sys_FeedInv_Struct.Active_Silo", 0, Nothing)), 1))
 
             m_structSystemParameters.emergency.Back_High_Diff = DiffToTransmit(CSng(GetValueFromGridByName(dg_table, "Sys_EmergencySet_Struct.Back_High_Diff", 0, 0, Nothing)))
