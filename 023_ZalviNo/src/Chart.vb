@@ -56,9 +56,14 @@ Public Class Chart
     Sub New(ByVal data_table As DataTable, ByVal form_text As String, ByVal max_rows As Integer, _
            ByVal files_path As String, ByVal chart_title As String, ByVal tbl_index As Integer, Optional ByVal controller_id As Integer = 0)
         Me.max_rows = max_rows
-        ' The controller id is the text after the first ":" in form_text, converted to
-        ' Integer. "Controller:12" gives 12. Text that is not numeric there throws.
-        Me.controller_id = form_text.Substring(form_text.IndexOf(":") + 1, form_text.Length - (form_text.IndexOf(":") + 1))
+        ' Unless a nonzero controller_id is passed, the controller id is the text after the
+        ' first ":" in form_text, converted to Integer. "Controller:12" gives 12. Text that is
+        ' not numeric there throws.
+        If controller_id <> 0 Then
+            Me.controller_id = controller_id
+        Else
+            Me.controller_id = form_text.Substring(form_text.IndexOf(":") + 1, form_text.Length - (form_text.IndexOf(":") + 1))
+        End If
         InitializeObject(data_table, form_text, Me.max_rows, files_path, chart_title, tbl_index, True)
     End Sub
 
@@ -840,8 +845,8 @@ Public Class Chart
             new_series(i).Color = Color.Transparent
             new_series(i).BorderColor = Color.Transparent
             new_series(i).ChartArea = area2.Name
-            new_series(i)("PixelPointWidth") = chart_form.Chart.Series(i)("PixelPointWidth")
-            new_series(i)("DrawingStyle") = chart_form.Chart.Series(i)("DrawingStyle")
+            new_series(i)("PixelPointWidth") = chart_form.Chart.Series(series_number(i))("PixelPointWidth")
+            new_series(i)("DrawingStyle") = chart_form.Chart.Series(series_number(i))("DrawingStyle")
         Next
         area2.AxisX.LineWidth = 0
         area2.AxisX.MajorGrid.Enabled = False
