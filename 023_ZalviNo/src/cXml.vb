@@ -9,9 +9,10 @@ Class cXml
         Try
             Dim serializer As New System.Xml.Serialization.XmlSerializer(ObjType)
 
-            Dim myWriter As New System.IO.StreamWriter(file_name)
-            serializer.Serialize(myWriter, obj)
-            myWriter.Close()
+            Using myWriter As New System.IO.StreamWriter(file_name)
+                serializer.Serialize(myWriter, obj)
+                myWriter.Close()
+            End Using
         Catch ex As Exception
             Utilities.WriteErrorToFile("cXML", "SerializeObjectToXMLFile", Utilities.CommentType._Error, 0, ex.ToString(), 0, False, "", False)
         End Try
@@ -24,10 +25,10 @@ Class cXml
     Shared Sub DeserializeXMLFileToObject(ByVal ObjType As Type, ByRef obj As Object, ByVal file_name As String)
         Try
             Dim MyStreamReader As New System.Xml.Serialization.XmlSerializer(ObjType)
-            Dim myFileStream As New System.IO.FileStream(file_name, IO.FileMode.Open)
-
-            obj = MyStreamReader.Deserialize(myFileStream)
-            myFileStream.Close()
+            Using myFileStream As New System.IO.FileStream(file_name, IO.FileMode.Open)
+                obj = MyStreamReader.Deserialize(myFileStream)
+                myFileStream.Close()
+            End Using
         Catch ex As Exception
             Utilities.WriteErrorToFile("cXML", "DeserializeXMLFileToObject", Utilities.CommentType._Error, 0, ex.ToString(), 0, False, "", False)
         End Try
