@@ -47,13 +47,14 @@ Public Structure ControllerInfo
     End Sub
 
     ''' <summary>
-    ''' This overload sets strControllerType but never assigns the ControllerType field, so the two
-    ''' can disagree afterwards.
+    ''' This overload sets both strControllerType and the ControllerType field from the given type.
     ''' </summary>
     Public Sub New(ByVal ControllerType As ControllerType, ByVal ControlelrMajor As Integer,
                    ByVal ControlelrMinor As Integer, ByVal ControlelrRevision As Integer,
                    ByVal MainScreenIndex As Byte, ByVal MemoryVersion As Integer)
         Me.strControllerType = ControllerType.ToString
+        Me.ControllerType = ControllerType
+        Me.MainScreenIndex = MainScreenIndex
 
         Me.ControllerVersionMajor = ControlelrMajor
         Me.ControllerVersionMinor = ControlelrMinor
