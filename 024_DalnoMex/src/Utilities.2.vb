@@ -326,9 +326,10 @@ Partial Public Class Utilities
 
             cmdsVers = VersionsCol.ToList()
             Versions = VersionsNamesCol.ToList()
-            ' Only cmdsVers is sorted. Versions keeps file order, so Versions(i) names the entry
-            ' for cmdsVers(i) only when the file lists versions in ascending order.
+            ' Both lists are sorted by version number, so Versions(i) names the entry for
+            ' cmdsVers(i) whatever order the file lists them in.
             cmdsVers.Sort()
+            Versions = Versions.OrderBy(Function(n) CInt(n.Replace("Version_", "").Replace(".", ""))).ToList()
 
             If memoryVersion < 1 Then
                 ' Each part is padded to two digits, so 2.5.3 becomes "020503", which is 20503.
@@ -348,12 +349,12 @@ Partial Public Class Utilities
                 Next
                 commandsData = (From el In doc.Elements(ControlType.ToString()).Elements() Where el.Name = ds Select el)
             Else
-                ' Looks for the element named "Version_" plus memoryVersion, e.g. Version_7. The
-                ' query object is never Nothing, so the loop ends after its first pass.
+                ' Looks for the element named "Version_" plus memoryVersion, e.g. Version_7, and
+                ' steps down through lower versions until one is found.
                 For i As Integer = memoryVersion To 0 Step -1
-                    ds = "Version_" & memoryVersion
+                    ds = "Version_" & i
                     commandsData = (From el In doc.Elements(ControlType.ToString()).Elements() Where el.Name = ds Select el)
-                    If commandsData IsNot Nothing Then
+                    If commandsData.Any() Then
                         Exit For
                     End If
                 Next
@@ -367,11 +368,11 @@ Partial Public Class Utilities
         Catch ex As Exception
             WriteErrorToFile("Utilities", "GetControllerCommandsData", 0, 0, ex.ToString(), 0, False, "", False)
         End Try
-        cmdsVers.Clear()
-        Versions.Clear()
+        If cmdsVers IsNot Nothing Then cmdsVers.Clear()
+        If Versions IsNot Nothing Then Versions.Clear()
         ' RemoveAll detaches only doc's direct children. The selected version element keeps its
         ' own Command_ elements, so the returned set still holds them.
-        doc.RemoveAll()
+        If doc IsNot Nothing Then doc.RemoveAll()
         DisposeObject(cmdsVers)
         DisposeObject(Versions)
         DisposeObject(doc)
@@ -508,6 +509,7 @@ Partial Public Class Utilities
                             ' DataGridViewCellEventHandler, or DirectCast throws. The first field
                             ' that has handlers ends the search.
                             RemoveHandler DirectCast(eventSource, DataGridView).CellClick, DirectCast(eh, DataGridViewCellEventHandler)
+                            intCounter += 1
                         Next
                         Return intCounter
                     End If
