@@ -222,7 +222,7 @@ Partial Public Class Utilities
                 read_fd.Close()
                 ' A first line with three fields or fewer is not taken as a real header, so the
                 ' file is deleted and written again with a full header.
-                If header_line.Split(seperator).Length <= 3 Then
+                If header_line Is Nothing OrElse header_line.Split(seperator).Length <= 3 Then
                     My.Computer.FileSystem.DeleteFile(target_file)
                     write_header = True
                 End If
@@ -301,7 +301,7 @@ Partial Public Class Utilities
             header = ZortexCollectFileHeader
         End If
 
-        If AlarmsOnly And Not CSVCollectFileExist(AlarmFileName, True) Then
+        If AlarmsOnly AndAlso Not CSVCollectFileExist(AlarmFileName, True) Then
             alarms_data = ZortexCollectFileHeader
         End If
 
@@ -373,7 +373,10 @@ Partial Public Class Utilities
                     My.Computer.FileSystem.DeleteFile(NameOfFileToCheck)
                     Return False
                 Else
-                    If DeleteExist Then My.Computer.FileSystem.DeleteFile(NameOfFileToCheck)
+                    If DeleteExist Then
+                        My.Computer.FileSystem.DeleteFile(NameOfFileToCheck)
+                        Return False
+                    End If
                 End If
             End If
         Else
@@ -390,7 +393,7 @@ Partial Public Class Utilities
         Dim add_msg As Boolean = False
 
         Select Case ch
-            Case "\", "/", "<", ">", "|", "*", "?", Chr(34)
+            Case "\", "/", ":", "<", ">", "|", "*", "?", Chr(34)
                 ' msg is ByVal, so the caller's text is unchanged. The tooltip shows for 10
                 ' seconds, 5 pixels right of and 5 below the control.
                 msg = msg + "       \ / : ? """ & " < > | "
