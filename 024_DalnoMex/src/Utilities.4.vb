@@ -10,10 +10,10 @@ Partial Public Class Utilities
     ''' <returns>the size in bytes of the array or object you sent</returns>
     ''' <remarks></remarks>
     Public Shared Function obj_len(obj As Object) As String
+        If obj Is Nothing Then Return 0
         Dim arr_type As Type = obj.GetType     'get the stucture / array type
         Dim type_size As Integer = 0
 
-        If obj Is Nothing Then Return 0
         If arr_type.IsPrimitive = True Then
             Return Len(obj).ToString
         End If
@@ -79,6 +79,8 @@ Partial Public Class Utilities
                     'recursive
                     Dim TempObj As Object = DirectCast(member, FieldInfo).GetValue(obj)
                     ItemSize = obj_len(TempObj)
+                ElseIf DirectCast(member, FieldInfo).IsStatic = True Then
+                    ItemSize = 0
                 ElseIf DirectCast(member, FieldInfo).FieldType.IsNested = True Then
                     'recursive
                     Dim TempObj As Object = DirectCast(member, FieldInfo).GetValue(obj)
@@ -146,8 +148,8 @@ Partial Public Class Utilities
         Dim ColName As String = ""
         For Each member As MemberInfo In objRecord.GetType.GetFields  'member represent member in Record
             If DirectCast(member, FieldInfo).FieldType.IsPrimitive = True Then 'check if its number, Point, etc', they should come first
-                If NestedTypeName <> "" Then NestedTypeName &= "_"
-                ColName = NestedTypeName + member.Name  'the name of the column needs to be the name of the record + name of the record member
+                ColName = member.Name
+                If NestedTypeName <> "" Then ColName = NestedTypeName & "_" & member.Name  'the name of the column needs to be the name of the record + name of the record member
                 Dim NewColumn As DataColumn
                 ' Primitive members become String columns. Names containing "day"
                 ' (case-insensitive) and "RecordIndex" keep the field's own type.
@@ -428,8 +430,8 @@ Partial Public Class Utilities
 
     Public Shared Function GetGegionalDateFormat() As String
 
-        'Declares and instantiates a new DateTimeFormatInfo.
-        Dim dateFormatPattern As New DateTimeFormatInfo()
+        'Gets the DateTimeFormatInfo of the current culture.
+        Dim dateFormatPattern As DateTimeFormatInfo = CultureInfo.CurrentCulture.DateTimeFormat
 
         ' The result is month-first when the short date pattern puts "m/d" first, and day-first
         ' otherwise.
@@ -494,7 +496,7 @@ Partial Public Class Utilities
         ' DOS packed timestamp layout: bits 0-4 seconds field, 5-10 minutes, 11-15 hours, 16-20
         ' day, 21-24 month, 25-31 years since 1980. For example, a year field of 40, month 6 and
         ' day 15 give 15\6\2020.
-        Dim Second As Short = Time And &H1F
+        Dim Second As Short = (Time And &H1F) * 2
         Dim Minute As Short = (Time >> 5) And &H3F
         Dim Hour As Short = (Time >> 11) And &H1F
         Dim day As Short = (Time >> 16) And &H1F
