@@ -172,6 +172,7 @@ Partial Public Class Utilities
             i = InStr(Value, ":")
             If i > 0 Then
                 x = Mid(Value, 1, i - 1)
+                If i = 2 Then x = "0" & x
                 x = x & Mid(Value, i + 1)
                 Value = x
             End If
@@ -197,7 +198,7 @@ Partial Public Class Utilities
                         x = OldValue
                         ReturnBack = True
                     End If
-                    If y > 5 Then
+                    If y > 9 Then
                         y = OldValue
                         ReturnBack = True
                     End If
