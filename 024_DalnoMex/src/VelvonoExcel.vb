@@ -36,6 +36,7 @@ Public Class VelvonoExcel
             Return False
         End If
 
+        Try
         ' Adds an initial shared string.
         Try
             ' This string takes index 0 of the shared string table, so every cell string gets an
@@ -94,7 +95,9 @@ Public Class VelvonoExcel
                 End If
             End If
         Next
-        spreadsheet.Close()
+        Finally
+            spreadsheet.Close()
+        End Try
         Return True
     End Function
     Public Shared Function CreateWorkbook(fileName As String, ByRef spreadsheet As SpreadsheetDocument) As Boolean
@@ -430,11 +433,13 @@ Public Class VelvonoExcel
                                         ColumnLetter = ExcelColums(ColumnIndex).ToString & ExcelColums(TrueColumnIndex)
                                         TrueColumnIndex += 1
                                     ElseIf TrueColumnIndex > ExcelColums.Count - 1 Then
-                                        If ColumnIndex > ExcelColums.Count - 1 Then
+                                        If ColumnIndex >= ExcelColums.Count - 1 Then
                                             Return False
                                         End If
                                         ColumnIndex += 1
                                         TrueColumnIndex = 0
+                                        ColumnLetter = ExcelColums(ColumnIndex).ToString & ExcelColums(TrueColumnIndex)
+                                        TrueColumnIndex += 1
                                     End If
                                 Else
                                     ColumnLetter = ExcelColums(irCol)
@@ -442,7 +447,7 @@ Public Class VelvonoExcel
                                 Try
                                     CellValue = GetCellValue(theRow, ColumnLetter, irRow, stringTablePart.SharedStringTable)
                                 Catch ex As Exception
-
+                                    CellValue = ""
                                 End Try
                                 rwNew(irCol) = CellValue
 
@@ -487,11 +492,13 @@ Public Class VelvonoExcel
                     ColumnLetter = ExcelColums(ColumnIndex).ToString & ExcelColums(TrueColumnIndex)
                     TrueColumnIndex += 1
                 ElseIf TrueColumnIndex > ExcelColums.Count - 1 Then
-                    If ColumnIndex > ExcelColums.Count - 1 Then
+                    If ColumnIndex >= ExcelColums.Count - 1 Then
                         ExitWhile = False
                     Else
                         ColumnIndex += 1
                         TrueColumnIndex = 0
+                        ColumnLetter = ExcelColums(ColumnIndex).ToString & ExcelColums(TrueColumnIndex)
+                        TrueColumnIndex += 1
                     End If
                 End If
             Else
@@ -509,7 +516,7 @@ Public Class VelvonoExcel
                 Try
                     dt.Columns.Add(CellValue)
                 Catch ex As Exception
-
+                    dt.Columns.Add()
                 End Try
                 ColumnExcelIndex += 1
             Else
