@@ -59,7 +59,7 @@ Public Class cProgramConfigData
         Public m_intTempReminderFlag As Byte
         Public m_enumFeedScaleFlag As Boolean
         Public m_enumFeedArea As YES_NO
-        Public m_enumEnableChill As Boolean
+        Public m_enumEnableChill As YES_NO
         Public m_enumAdvanceFeed As Boolean
 
         Public Sub New()
