@@ -37,7 +37,11 @@ Public Class cVelvonoDB
         m_strDBFullName = m_strDBFolder & "\" & m_strDBFileName
         ' Collapses a doubled separator: folder "C:\Data\" and file "a.xml" give "C:\Data\\a.xml",
         ' which becomes "C:\Data\a.xml".
-        m_strDBFullName = m_strDBFullName.Replace("\\", "\")
+        If m_strDBFullName.StartsWith("\\") Then
+            m_strDBFullName = "\\" & m_strDBFullName.Substring(2).Replace("\\", "\")
+        Else
+            m_strDBFullName = m_strDBFullName.Replace("\\", "\")
+        End If
         'create a collection of the tables in the database
         m_objDSCollectDB = New DataSet
         m_bIsError = False
@@ -438,7 +442,9 @@ Public Class cVelvonoDB
 
             If ByQuery <> "" Then
                 m_objDv = New DataView(m_dtWorkingTable.Copy)
+                m_objDv.RowFilter = ByQuery
                 m_dtWorkingTable = m_objDv.ToTable(False, RequestedColumnName)
+                If GetAllRows Then ToRow = m_dtWorkingTable.Rows.Count - 1
             End If
 
             For intForI As Integer = FromRow To ToRow
