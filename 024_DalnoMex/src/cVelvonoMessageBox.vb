@@ -77,9 +77,9 @@ Public Class cVelvonoMessageBox
         ' FindWindow later matches this exact title, e.g. product name plus " Message". Another
         ' window with the same title would be matched instead.
         caption = My.Application.Info.ProductName & caption
-        ' The value is in seconds. The default -1, or 0, overrides the constructor's value and
+        ' The value is in seconds. The default -1 keeps the constructor's or property's value; 0
         ' disables the countdown.
-        message_time = message_display_time
+        If message_display_time <> -1 Then message_time = message_display_time
         message_text = text
         message_title = caption
         message_buttons = buttons
