@@ -346,9 +346,10 @@ Partial Public Class Utilities
             Dim x As New Xml.Serialization.XmlSerializer(ObjType)
             ' ".xml" is appended to file_name. Errors are logged and not rethrown, so the caller
             ' cannot tell whether the save failed.
-            Dim objStreamWriter As New IO.StreamWriter(file_name & ".xml")
-            x.Serialize(objStreamWriter, obj)
-            objStreamWriter.Close()
+            Using objStreamWriter As New IO.StreamWriter(file_name & ".xml")
+                x.Serialize(objStreamWriter, obj)
+                objStreamWriter.Close()
+            End Using
         Catch ex As Exception
             WriteErrorToFile("clsXml", "SerializeObjectToXMLFile", 0, 0, "In Saving " & file_name & " in " & ex.ToString, 0, False, "", False)
         End Try
@@ -357,9 +358,10 @@ Partial Public Class Utilities
     Public Shared Function DeserializeXMLFileToObject(ObjType As Type, ByRef obj As Object, file_name As String) As Boolean
         Try
             Dim x As New Xml.Serialization.XmlSerializer(ObjType)
-            Dim objStreamReader As New IO.FileStream(file_name & ".xml", IO.FileMode.Open)
-            obj = x.Deserialize(objStreamReader)
-            objStreamReader.Close()
+            Using objStreamReader As New IO.FileStream(file_name & ".xml", IO.FileMode.Open)
+                obj = x.Deserialize(objStreamReader)
+                objStreamReader.Close()
+            End Using
             Return True
         Catch ex As Exception
             ' XmlSerializer wraps parse errors in an InvalidOperationException, so the inner
@@ -383,9 +385,9 @@ Partial Public Class Utilities
             WriteErrorToFile("Functions", "SetBusyCursor", 0, 0, "Error loading cursor from file.", 0, False, "", False)
             Return Cursors.Default
         End Try
-        ' A copy of the default cursor is kept in SavedCursor on every call, including when the
+        ' The default cursor is kept in SavedCursor on every call, including when the
         ' file fails to load.
-        SavedCursor = System.Drawing.Icon.FromHandle(Cursors.Default.CopyHandle())
+        SavedCursor = System.Drawing.Icon.FromHandle(Cursors.Default.Handle)
         ' When the cursor file cannot be loaded, the failure is logged and the default cursor is
         ' returned instead of a busy cursor.
         If ptrCursor = IntPtr.Zero Then
@@ -476,9 +478,9 @@ Public Class MyCol
     Public Function update(ByVal Item As Object, ByVal Key As String) As Boolean
         Try
 
-            ' Only Key_Col is touched. A key already present makes Add throw, which is caught,
-            ' shown and logged.
-            Key_Col.Add(Key, Key)
+            ' Col and Key_Col are both set, so an existing key is replaced and a new key is added.
+            Col(Key) = Item
+            Key_Col(Key) = Key
             Return True
         Catch ex As Exception
             MessageBox.Show("{Update}Error in Language file !" & vbCrLf & "(key: " & Key & "  item: " & Item.ToString & ")", My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -521,9 +523,9 @@ Public Class MyCol
     ''' </summary>
     ''' <remarks></remarks>
     Function GetKey(ByVal index As Integer) As String
-        ' ElementAt is zero-based, so index n returns the entry at position n in insertion order.
+        ' ElementAt is zero-based, so the one-based index n returns the n-th entry in insertion order.
         If index = 0 Then Return "" 'There isn't 0 index.
-        Return Key_Col.ElementAt(index).Value
+        Return Key_Col.ElementAt(index - 1).Value
     End Function
     ''' <summary>
     ''' returns index of a key.
@@ -532,7 +534,7 @@ Public Class MyCol
     Function GetIndex(ByVal key As String) As String
         Dim l As Integer
         For l = 1 To Key_Col.Count
-            If Key_Col.Item(l) = key Then Return l
+            If Key_Col.ElementAt(l - 1).Value = key Then Return l
         Next
         Return -1
     End Function
@@ -553,7 +555,7 @@ Public Class MyCol
     Default Public Overridable ReadOnly Property Item(ByVal index As Integer) As Object
         Get
             If index = 0 Then Return "" 'There isn't 0 index.
-            Return Col.Item(index)
+            Return Col.ElementAt(index - 1).Value
         End Get
     End Property
     ''' <summary>
@@ -633,7 +635,7 @@ Public Class LanguageCollection
             Dim t, y As ControllerLanguage
             ' Unlike the keyed getters there is no Try here, so an index past the end throws to
             ' the caller.
-            t = Col.ElementAt(index).Value
+            t = Col.ElementAt(index - 1).Value
             y = t
             ' KeyLanguagesStr(2) is preferred, and KeyLanguagesStr(1) is used when it is empty.
             If y.KeyLanguagesStr(2) = "" Then
