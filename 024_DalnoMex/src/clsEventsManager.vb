@@ -266,6 +266,8 @@ Public Class clsEventsManager
             ' method, where no Case matches them.
             Case Events.COMMUNICATION_EVENTS_START To Events.COMMUNICATION_EVENTS_END
                 Me.RaiseCommunicationEvents(RequestedEvent, EventParam)
+            Case Events.RequestToDisconnect
+                RaiseEvent RequestToDisconnect()
             Case Events.PROGRESSBAR_EVENTS_START To Events.PROGRESSBAR_EVENTS_END
                 Me.RaiseProgressBarEvents(RequestedEvent, EventParam)
             Case Events.SETTING_TABLES_EVENTS_START To Events.SETTING_TABLES_EVENTS_END
