@@ -118,6 +118,7 @@ Public Class clsMainScreenParametersManager
     Private m_enumListRelevantItemsKeys As New List(Of MainScreenParametersKeys)
 
     Private m_strItemToSearch As MainScreenParametersKeys
+    Private m_strNameToSearch As String
     Private m_strSearchItemBy As String
     Private m_intItemIndex As Integer
 
@@ -246,7 +247,7 @@ Public Class clsMainScreenParametersManager
                             MainScreenParametersKeys.END_PARAMS})
 
             For i As Integer = 0 To m_structListMainScreenParamsDef.Count - 1
-                If Not excluded.Contains(m_structListMainScreenParamsDef(i).Key) Then
+                If Not excluded.Contains(m_structListMainScreenParamsDef(i).Key) AndAlso (Not DisplayedItemsOnly OrElse m_structListMainScreenParamsDef(i).DisplayStatus) Then
                     currentParam.ParameterKey = m_structListMainScreenParamsDef(i).Key.ToString
                     currentParam.ParameterIsDisplay = m_structListMainScreenParamsDef(i).DisplayStatus
                     currentParam.ParameterName = m_structListMainScreenParamsDef(i).Name.ToString
@@ -411,6 +412,7 @@ Public Class clsMainScreenParametersManager
         tmpEnc = System.Text.Encoding.Default
         Dim languages As Lang() = CType([Enum].GetValues(DisplayLanguage.GetType()), Lang()).Distinct.ToArray
         m_structListMainScreenParamsDef.Clear()
+        If Not My.Computer.FileSystem.FileExists(_FileName) Then Return False
         Dim fs As New System.IO.FileStream(_FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
         If fs.CanSeek Then
             ' The first bytes are compared with common byte-order marks. Any match reads the file
@@ -525,7 +527,7 @@ Public Class clsMainScreenParametersManager
 
     ''' <summary>
     ''' Only these fields are carried over. IsRelevent is recomputed for the current controller
-    ''' instead of copied, while Type, AllLanguageNames and values keep their defaults.
+    ''' instead of copied, while Type and values keep their defaults.
     ''' </summary>
     Private Sub CopyData(ByVal ParameterData As List(Of MainScreenParameterExtendDefinition))
         m_structListMainScreenParamsDef.Clear()
@@ -541,6 +543,7 @@ Public Class clsMainScreenParametersManager
 
             tmpParam.Key = ParameterData(indx).Key
             tmpParam.Name = ParameterData(indx).Name
+            tmpParam.AllLanguageNames = ParameterData(indx).AllLanguageNames
 
             tmpParam.ReleventInfo = ParameterData(indx).ReleventInfo
             m_structListMainScreenParamsDef.Add(tmpParam)
@@ -556,7 +559,7 @@ Public Class clsMainScreenParametersManager
     Private Sub SetDisplayStatus(ByVal ParameterList As List(Of MainScreenParameterDefinition))
         If m_structListMainScreenParamsDef.Count > 0 Then
             For Each param As MainScreenParameterDefinition In ParameterList
-                UpdateItemsDisplayStatusByKey(param.ParameterKey, param.ParameterIsDisplay)
+                UpdateItemsDisplayStatusByKey(CType([Enum].Parse(GetType(MainScreenParametersKeys), param.ParameterKey), MainScreenParametersKeys), param.ParameterIsDisplay)
             Next
         End If
 
@@ -573,8 +576,8 @@ Public Class clsMainScreenParametersManager
     End Sub
 
     ''' <summary>
-    ''' The criteria come from m_strSearchItemBy and m_strItemToSearch because FindIndex passes the
-    ''' predicate only the item. Set both before each search.
+    ''' The criteria come from m_strSearchItemBy and m_strItemToSearch or m_strNameToSearch because
+    ''' FindIndex passes the predicate only the item. Set them before each search.
     ''' </summary>
     Private Function FindItem(ByVal item As MainScreenParameterExtendDefinition) As Boolean
         If IsNothing(item) Then
@@ -586,7 +589,7 @@ Public Class clsMainScreenParametersManager
                     Return True
                 End If
             Case "Name"
-                If item.Name = m_strItemToSearch Then
+                If item.Name = m_strNameToSearch Then
                     Return True
                 End If
 
@@ -622,10 +625,10 @@ Public Class clsMainScreenParametersManager
                 If Not ItemExist(ItemKey) Then
                     Exit Sub
                 End If
-                ' The item is taken out of the list, changed, and put back at the same index, so
+                ' The item is copied out of the list, changed, and written back at the same index, so
                 ' list order and every other item's position stay as they were; m_intItemIndex
                 ' must still hold the position ItemExist found.
-                GetItem(True)
+                GetItem(False)
                 Select Case DataToUpdate
                     Case MainScreenParameterDefinitionStructMembers.IndexInGrid
                         m_structItem.IndexInGrid = value
@@ -645,7 +648,7 @@ Public Class clsMainScreenParametersManager
                     Case MainScreenParameterDefinitionStructMembers.Name
                         m_structItem.Name = value
                 End Select
-                m_structListMainScreenParamsDef.Insert(m_intItemIndex, m_structItem)
+                m_structListMainScreenParamsDef(m_intItemIndex) = m_structItem
             Catch ex As Exception
                 ' Errors are logged, not rethrown, so the caller is not told the update failed.
                 Utilities.WriteErrorToFile("clsMainScreenParameterManager", "UpdateItemData", 0, 0, ex.ToString, 0, False, "", False)
@@ -815,7 +818,7 @@ Public Class clsMainScreenParametersManager
 #Region "Public Methods"
     Public Function GetItemListIndex(ByVal ItemName As String) As Integer
 
-        m_strItemToSearch = ItemName
+        m_strNameToSearch = ItemName
         m_strSearchItemBy = "Name"
         m_intItemIndex = m_structListMainScreenParamsDef.FindIndex(AddressOf FindItem)
         If m_intItemIndex < 0 Then
@@ -983,7 +986,7 @@ Public Class clsMainScreenParametersManager
             If m_structListMainScreenParamsDef(i).DisplayStatus And m_structListMainScreenParamsDef(i).IsRelevent Then
                 currentKey = m_structListMainScreenParamsDef(i).Key
                 m_enumListDisplayedItemsKeys.Add(currentKey)
-                ' UpdateItemData reinserts at the same index, so i still points at this item
+                ' UpdateItemData writes back at the same index, so i still points at this item
                 ' afterwards.
                 UpdateItemData(currentKey, MainScreenParameterDefinitionStructMembers.IndexInGrid, GridIndex, 0)
                 GridIndex += 1
