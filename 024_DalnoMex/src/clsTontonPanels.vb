@@ -30,7 +30,7 @@ Public Class DateTimePickerCell
         Me.datagrid = datagrid
         Me.datatable = datatable
         ' ReDim takes an upper bound, so these arrays hold Rows.Count+1 and Columns.Count+1
-        ' slots. combocount indexes both, so the smaller one limits how many pickers can be
+        ' slots. combocount indexes both, and CreatePicker grows them when more pickers are
         ' recorded.
         ReDim comboCellRow(datatable.Rows.Count)
         ReDim comboCellColumn(datatable.Columns.Count)
@@ -42,6 +42,8 @@ Public Class DateTimePickerCell
         ' Every call reuses the single picker instance, so the tag, size and position are
         ' overwritten. Only the row/column arrays remember earlier cells.
         combo.Tag = "c" & combocount.ToString
+        If combocount > UBound(comboCellRow) Then ReDim Preserve comboCellRow(combocount)
+        If combocount > UBound(comboCellColumn) Then ReDim Preserve comboCellColumn(combocount)
         comboCellRow(combocount) = row
         comboCellColumn(combocount) = column
         combocount += 1
@@ -59,14 +61,14 @@ Public Class DateTimePickerCell
             combo.Refresh()
             combo.Show()
             If CellX(row, column) > 0 Then
-                combo.Size = New Size(datagrid.Columns(column).Width, CellY(row, column))
+                combo.Size = New Size(datagrid.Columns(column).Width, datagrid.Rows(row).Height)
                 combo.Location = New Point(CellX(row, column) + datagrid.RowHeadersWidth, CellY(row, column))
             End If
             If CellX(row, column) <= 0 Then
                 ' This reduces to CellX of the next column, i.e. the still-visible part of a
                 ' cell scrolled off to the left. With width 100 and the next column starting
                 ' at x=30, the picker is 30 wide.
-                combo.Size = New Size(datagrid.Columns(column).Width - (datagrid.Columns(column).Width - CellX(row, column + 1)), CellY(row, column))
+                combo.Size = New Size(datagrid.Columns(column).Width - (datagrid.Columns(column).Width - CellX(row, column + 1)), datagrid.Rows(row).Height)
                 combo.Location = New Point(datagrid.RowHeadersWidth, CellY(row, column))
             End If
             combo.Refresh()
@@ -676,6 +678,7 @@ Public Function UnAssignChannel(ByVal Channel As Integer) As Boolean
         ' back as available.
         DeviceNumber = Me.m_listStructRow(Channel).DeviceID.DeviceNumber + 1
         'update avaialbe list and device count
+        Me.m_listIntNumbersSelected(GroupName).Remove(DeviceNumber)
         Me.m_listGroupsData(GroupName).GroupAvialableNumbersForConnect.Add(DeviceNumber)
         ' Re-sorting keeps index 0 as the lowest free number for
         ' GetGroupNextAvailableDeviceNumber.
@@ -735,6 +738,9 @@ Public Function AssignChannelAndGetNextDeviceNumber(ByVal RequestedChannel As Sh
         ' The row is removed here so that AssignChannel can add the channel again without a
         ' duplicate-key error.
         Me.m_listStructRow.Remove(RequestedChannel)
+        Me.m_listIntNumbersSelected(m_objRowData.KeyName).Remove(m_objRowData.SelectedDeviceNumber)
+        Me.m_listGroupsData(m_objRowData.KeyName).GroupAvialableNumbersForConnect.Add(m_objRowData.SelectedDeviceNumber)
+        Me.m_listGroupsData(m_objRowData.KeyName).GroupAvialableNumbersForConnect.Sort()
     End If
 
     NextDeviceNumber = Me.GetGroupNextAvailableDeviceNumber(GroupName)
