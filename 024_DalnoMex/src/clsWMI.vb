@@ -244,6 +244,10 @@ Public Class clsWMI
             End While
 
         Catch ex As Exception
+        Finally
+            If cloEn IsNot Nothing Then cloEn.Dispose()
+            If clo IsNot Nothing Then clo.Dispose()
+            If oSearcher IsNot Nothing Then oSearcher.Dispose()
         End Try
 
     End Sub
@@ -317,8 +321,9 @@ Public Class clsWMI
                 _mo = CType(cloEn.Current, ManagementObject)
 
                 Dim wns As New WMI_NameSpace()
+                Dim _ChildNamespace As String = _QueryNamespace & "\" & _mo("Name").ToString
 
-                wns.Init(_QueryNamespace)
+                wns.Init(_ChildNamespace)
 
                 'Query namespace classes
                 QueryNamespacesClasses(wns)
@@ -328,11 +333,15 @@ Public Class clsWMI
                     Me._WMI_NameSpace.Add(wns)
                 End If
 
-                ' Each child's name is appended to _QueryNamespace. For example, "root" followed
+                ' Each child's path is its name appended to _QueryNamespace. For example, "root" followed
                 ' by child "CIMV2" gives "root\CIMV2", which the recursive call then scans.
-                _QueryNamespace = _QueryNamespace & "\" & _mo("Name").ToString
-
-                If _RecursiveSearch Then QueryNamespaces()
+                If _RecursiveSearch Then
+                    Dim _ParentNamespace As String = _QueryNamespace
+                    _QueryNamespace = _ChildNamespace
+                    QueryNamespaces()
+                    _QueryNamespace = _ParentNamespace
+                    If Me.QueryStatus = QUERY_STATUS.DONE_OK Then Me.QueryStatus = QUERY_STATUS.RUNNING
+                End If
 
             End While
 
@@ -364,8 +373,8 @@ Public Class clsWMI
         _RecursiveSearch = RecursiveSearch
         ' Returns at once. Callers must poll QueryStatus to learn when the scan is over.
         _QueryThread = New Threading.Thread(AddressOf QueryNamespaces)
-        _QueryThread.Start()
         Me.QueryStatus = QUERY_STATUS.RUNNING
+        _QueryThread.Start()
 
     End Sub
 
@@ -379,11 +388,14 @@ Public Class clsWMI
         Dim stra2 As String = ""
         Dim mo2 As ManagementObject
 
+        If query Is Nothing Then query = BuildQuery(class_to_query)
         Dim wsearch2 As New ManagementObjectSearcher(namespace_to_query, query)
+        Dim moc2 As ManagementObjectCollection = Nothing
 
         Try
 
-            For Each mo2 In wsearch2.Get()
+            moc2 = wsearch2.Get()
+            For Each mo2 In moc2
 
                 ' Each device starts with two dashed lines and ends with two blank lines.
                 stra2 = stra2 & "-----------------------------------" & vbCrLf
@@ -404,6 +416,7 @@ Public Class clsWMI
 
 
                 stra2 = stra2 + vbCrLf + vbCrLf
+                mo2.Dispose()
 
 
             Next
@@ -415,6 +428,9 @@ Public Class clsWMI
             ' Failures come back as text starting with "Error: " instead of being thrown.
             Return "Error: " + ex2.ToString()
 
+        Finally
+            If moc2 IsNot Nothing Then moc2.Dispose()
+            wsearch2.Dispose()
         End Try
     End Function
 
