@@ -26,6 +26,9 @@ Public Class object_comparer
         If y Is Nothing Then Return 1
         If x Is Nothing Then Return -1
 
+        x_val = Nothing
+        y_val = Nothing
+
         ' check if compared value is sub member 
         If compered_member <> "" Then
             'look only for public fields
@@ -55,6 +58,10 @@ Public Class object_comparer
             y_val = y
         End If
 
+
+        If y_val Is Nothing And x_val Is Nothing Then Return 0
+        If y_val Is Nothing Then Return 1
+        If x_val Is Nothing Then Return -1
 
         If (x_val > y_val) Then
             Return 1
