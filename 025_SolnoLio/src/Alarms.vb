@@ -312,8 +312,8 @@ Public Class NetAlarm
     Public ReadOnly Property AlarmInReset(ByVal index As Integer) As Boolean
         Get
             'index between 1 - 5
-            If ((Me.AlarmInfo >> ((index - 1) And &HF)) And &H1) = 0 Then
-                'Alarm index is out of reset
+            If ((Me.AlarmInfo >> ((index - 1) And &HF)) And &H1) <> 0 Then
+                'Alarm index is in reset
                 Return True
             End If
             Return False
