@@ -115,9 +115,9 @@ Public Class PlatinumHistoryMessages : Inherits cPlatinumHistoryBaseClass
     Protected Overrides Sub CalculateControllerIndexAtFirstBufferEntry()
         Dim intCtrlieIndex As Integer
         ' Number of whole buffers the controller index has passed. Zero means the buffer has not
-        ' wrapped and nothing is changed. CInt rounds halves to even, so 250*10/1000 = 2.5 gives
+        ' wrapped and nothing is changed. Fix drops the fraction, so 250*10/1000 = 2.5 gives
         ' 2.
-        intCtrlieIndex = CInt(m_intCurrentControllerIndex * m_intRecordSize / m_intControllersHistoryBufferSizeInBytes)
+        intCtrlieIndex = CInt(Fix(m_intCurrentControllerIndex * m_intRecordSize / m_intControllersHistoryBufferSizeInBytes))
         If intCtrlieIndex <> 0 Then
             m_boolControllerBufferSpin = True
             ' With 100 messages and controller index 250, this gives 50 + 100*(2-1) = 150.
