@@ -331,25 +331,31 @@ Public Class PlatinumScaleHistory
                     SomeColumnsWhereAdded = True
                     m_dtObjTableDB.Columns.Add(.m_enumScaleIndexer.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(.m_enumScaleIndexer.ToString & "_CV") + 1)
                 Else
-                    If Not LastRow.Item(.m_enumScaleIndexer.ToString & "_DailyGain") Is System.DBNull.Value Then
-                        .m_ListSngLastDailyGainValue(.m_enumScaleIndexer) = LastRow.Item(.m_enumScaleIndexer.ToString & "_DailyGain")
+                    If Not LastRow.Item(.m_enumScaleIndexer.ToString & "_Weight") Is System.DBNull.Value Then
+                        .m_ListSngLastDailyGainValue(.m_enumScaleIndexer) = LastRow.Item(.m_enumScaleIndexer.ToString & "_Weight")
                     End If
                 End If
             Next
         End With
 
+        If Not m_dtObjTableDB.Columns.Contains(ScalesTypes.Common.ToString & "_DailyGain") Then
+            SomeColumnsWhereAdded = True
+            m_dtObjTableDB.Columns.Add(ScalesTypes.Common.ToString & "_DailyGain").SetOrdinal(m_dtObjTableDB.Columns.IndexOf(ScalesTypes.Common.ToString & "_CV") + 1)
+        End If
+
         ' Row 0 keeps an empty gain. Each later row is its weight minus the previous row's weight,
-        ' for example 0.500 then 0.560 gives 0.060. Every scale from Scale1Female1 to Common must
-        ' already have a _Weight column.
+        ' for example 0.500 then 0.560 gives 0.060. Scales without a _Weight column are
+        ' skipped.
         If SomeColumnsWhereAdded Then
             DailyGainArr(ScalesTypes.Scale1Female1) = m_dtObjTableDB.Rows.Item(0).Item(ScalesTypes.Scale1Female1.ToString & "_Weight")
             DailyGainArr(ScalesTypes.Scale2Male1) = m_dtObjTableDB.Rows.Item(0).Item(ScalesTypes.Scale2Male1.ToString & "_Weight")
-            DailyGainArr(ScalesTypes.Female2) = m_dtObjTableDB.Rows.Item(0).Item(ScalesTypes.Female2.ToString & "_Weight")
-            DailyGainArr(ScalesTypes.Male2) = m_dtObjTableDB.Rows.Item(0).Item(ScalesTypes.Male2.ToString & "_Weight")
+            If m_dtObjTableDB.Columns.Contains(ScalesTypes.Female2.ToString & "_Weight") Then DailyGainArr(ScalesTypes.Female2) = m_dtObjTableDB.Rows.Item(0).Item(ScalesTypes.Female2.ToString & "_Weight")
+            If m_dtObjTableDB.Columns.Contains(ScalesTypes.Male2.ToString & "_Weight") Then DailyGainArr(ScalesTypes.Male2) = m_dtObjTableDB.Rows.Item(0).Item(ScalesTypes.Male2.ToString & "_Weight")
             DailyGainArr(ScalesTypes.Common) = m_dtObjTableDB.Rows.Item(0).Item(ScalesTypes.Common.ToString & "_Weight")
 
             For r As Integer = 1 To m_dtObjTableDB.Rows.Count - 1
                 For c As ScalesTypes = ScalesTypes.Scale1Female1 To ScalesTypes.Common
+                    If Not m_dtObjTableDB.Columns.Contains(c.ToString & "_Weight") Then Continue For
                     res = m_dtObjTableDB.Rows.Item(r).Item(c.ToString & "_Weight") - DailyGainArr(c)
                     m_dtObjTableDB.Rows.Item(r).Item(c.ToString & "_DailyGain") = String.Format("{0:0.000}", res)
 
@@ -411,7 +417,6 @@ Public Class PlatinumScaleHistory
                 m_objHistoryRecord.UpdateData(ScalesTypes.Scale1Female1, ScaleStructMember.NumOfWeights, m_CurrScaleData.NumOfWeights)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Scale1Female1, ScaleStructMember.StandardDev, m_CurrScaleData.StandardDev)
                 m_objHistoryRecord.UpdateData(ScalesTypes.Scale1Female1, ScaleStructMember.Weight, m_CurrScaleData.Weight)
-                m_ListSngLastDailyGainValue(0) = m_CurrScaleData.Weight
 
                 AdvancedOffsetsAndGrowthDay()
 
