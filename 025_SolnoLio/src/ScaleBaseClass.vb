@@ -105,15 +105,18 @@ Public Class ScaleBaseClass
     End Sub
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
         ' When the pending records exceed the buffer, the count is the buffer size divided by the
-        ' record size, rounded by CInt. Otherwise it is the gap between controller and PC indexes.
-        If ((m_intCurrentControllerIndex - m_intCurrentPCIndex) * m_intRecordSize) > m_intScaleDataBuffer Then
-            m_intNOFRecordsToRead = CInt(m_intScaleDataBuffer / m_intRecordSize)
+        ' record size, rounded down. Otherwise it is the gap between controller and PC indexes, or
+        ' the controller index when the PC is ahead, so the read restarts from the buffer start.
+        Dim pending As Integer = m_intCurrentControllerIndex - m_intCurrentPCIndex
+        If pending < 0 Then pending = m_intCurrentControllerIndex
+        If (pending * m_intRecordSize) > m_intScaleDataBuffer Then
+            m_intNOFRecordsToRead = m_intScaleDataBuffer \ m_intRecordSize
         Else
-            m_intNOFRecordsToRead = m_intCurrentControllerIndex - m_intCurrentPCIndex
+            m_intNOFRecordsToRead = pending
         End If
         offset = CUShort(CalculateOffsetAndByteToRead(m_intCurrentControllerIndex, m_intCurrentPCIndex, m_intScaleDataBuffer))
-        ' m_intOffset accumulates, so each call moves further past this scale's region start.
-        m_intOffset += offset
+        ' m_intOffset is this scale's region start plus the computed offset.
+        m_intOffset = m_intScaleBufferOffset + offset
         If Not MyBase.ReadData(conv_buf, Primary, CByte(m_intTableCommandID), CUShort(m_intRecordSize * m_intNOFRecordsToRead), CUShort(m_intOffset), CType(MyBase.Table_Version, DalnoMex.TableVersion)) Then Return False
         Return True
     End Function
