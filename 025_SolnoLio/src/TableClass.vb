@@ -92,11 +92,13 @@ Public Class cSignature
     End Property
 
     ''' <summary>
-    ''' Reads three UInt32 signatures back to back; 12 bytes of table data is 3 × 4. Nothing
-    ''' here clears the lists, so each call adds three more entries after any already held.
+    ''' Reads three UInt32 signatures back to back; 12 bytes of table data is 3 × 4. The lists
+    ''' are cleared first, so each call holds only the three entries it has just read.
     ''' </summary>
     Public Overrides Sub CopyData(data_direction As DataDirection)
         m_intIndex = 1
+        m_listStrSignature.Clear()
+        m_listIntSignature.Clear()
 
         Utilities.ElementConverterA(conv_buf, m_intSignatureValue, data_direction, m_intIndex)
         ConvertSignatureValueToString()
