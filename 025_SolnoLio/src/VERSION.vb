@@ -45,11 +45,25 @@ Public Class Version
     End Sub
 
     ''' <summary>
-    ''' Stores the type only in its own field; m_enumControlType, the command ID, the table version
-    ''' and the data size keep their defaults.
+    ''' Stores the type and sets m_enumControlType, the command ID, the table version and the data
+    ''' size as the three-argument constructor does.
     ''' </summary>
     Public Sub New(m_enumControllerType As ControllerType)
         Me._m_enumControllerType = m_enumControllerType
+        m_enumControlType = m_enumControllerType
+        m_intTableCommandID = 1
+        m_enumTableVersion = TableVersion.Version_2
+        If Utilities.IsACFamily(m_enumControlType) Then m_enumTableVersion = TableVersion.Version_1
+        m_intTotalTableDataSize = 6
+        If m_enumControlType = DalnoMex.ControllerType.SYTANIX_ICOMFORT Then
+            m_enumTableVersion = TableVersion.Version_3
+            m_intTotalTableDataSize = 8
+        End If
+        Select Case m_enumControlType
+            Case DalnoMex.ControllerType.AC2000PG, DalnoMex.ControllerType.AC2000HP
+                m_enumTableVersion = TableVersion.Version_1
+            Case Else
+        End Select
     End Sub
 #Region "Property"
     Public ReadOnly Property MemoryVersion As Byte
