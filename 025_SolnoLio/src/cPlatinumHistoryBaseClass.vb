@@ -16,8 +16,9 @@ Partial Public MustInherit Class cPlatinumHistoryBaseClass : Inherits cHistoryTa
     Protected m_intControllersHistoryBufferSizeInBytes As Integer = MAX_DAY
 
     ''' <summary>
-    ''' The base index is set first, then the first buffer entry is derived from it. Totals are
-    ''' computed only when none are pending.
+    ''' The base index is set first, then the first buffer entry is derived from it, and then the
+    ''' index is converted to bytes, once for each value set. Totals are computed only when none
+    ''' are pending.
     ''' </summary>
     Public Overrides Property CurrentControllerTableIndex() As Long
         Get
@@ -28,6 +29,7 @@ Partial Public MustInherit Class cPlatinumHistoryBaseClass : Inherits cHistoryTa
             Utilities.WriteLoggerFile("cPlatinumHistoryBaseClass", "CurrentControllerTableIndex", m_intControllerID, m_intTableCommandID, "Controller Index: " & value, 0, True, False, "", False, False)
             MyBase.CurrentControllerTableIndex = value
             CalculateControllerIndexAtFirstBufferEntry()
+            m_intCurrentControllerIndex *= m_intRecordSize
 
             If m_intTotalNofRecordsToComplete <= 0 Then CalcTotalRecordsToRead()
         End Set
@@ -92,7 +94,8 @@ Partial Public MustInherit Class cPlatinumHistoryBaseClass : Inherits cHistoryTa
         Dim intControllerSpin As Int32 = (m_intCurrentControllerIndex * m_intRecordSize) \ m_intControllersHistoryBufferSizeInBytes
         If intControllerSpin Then
             m_boolControllerBufferSpin = True
-            m_intControllerIndexAtFirstBufferEntry = m_intCurrentControllerIndex Mod MAX_DAY + MAX_DAY * (intControllerSpin - 1)
+            Dim intBufferRecords As Int32 = m_intControllersHistoryBufferSizeInBytes \ m_intRecordSize
+            m_intControllerIndexAtFirstBufferEntry = m_intCurrentControllerIndex Mod intBufferRecords + intBufferRecords * (intControllerSpin - 1)
             m_intCalcGrowthDayAtControllerBufferFirstEntry = m_intControllerIndexAtFirstBufferEntry
 
             '
@@ -110,11 +113,9 @@ Partial Public MustInherit Class cPlatinumHistoryBaseClass : Inherits cHistoryTa
 
     Protected Overridable Sub CalcTotalRecordsToRead()
 
-        ' Converts the controller index to bytes in place, so calling this again multiplies it
-        ' again. The count is capped at one buffer: a 120-byte gap with an 80-byte buffer and
+        ' The controller index is already in bytes, so calling this again gives the same count.
+        ' The count is capped at one buffer: a 120-byte gap with an 80-byte buffer and
         ' record size 1 gives 80 records.
-        m_intCurrentControllerIndex *= m_intRecordSize
-
         If m_intCurrentControllerIndex - m_intCurrentPCIndex > m_intControllersHistoryBufferSizeInBytes Then
             m_intTotalNofRecordsToComplete = CInt(m_intControllersHistoryBufferSizeInBytes / m_intRecordSize)
         Else
@@ -159,7 +160,7 @@ Partial Public MustInherit Class cPlatinumHistoryBaseClass : Inherits cHistoryTa
 
     Protected Function RoundNumberForDisplay(ByVal value As Single, ByVal Fraction As Int32) As String
         Dim dblReturnValue As Double
-        Dim intValue As Int64 = CDbl(value)
+        Dim intValue As Int64 = CLng(Math.Truncate(CDbl(value)))
 
 
         If (value < 0) Then
