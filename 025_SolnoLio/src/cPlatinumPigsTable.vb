@@ -384,8 +384,8 @@ Public Class cPlatinumPigsTable : Inherits cTable
     ''' <summary>
     ''' ValueToPresent is a Single, so each formatted string is converted back to a number.
     ''' FractionFormat therefore only rounds the value to its digits. Transmit multiplies by
-    ''' 2.2026 for Kg and receive divides by it, so the two directions undo each other. Example:
-    ''' receive in Kg with CapacityToView giving 10 returns 10 / 2.2026, rounded to 4.54. A
+    ''' 2.2046 for Kg and receive divides by it, so the two directions undo each other. Example:
+    ''' receive in Kg with CapacityToView giving 10 returns 10 / 2.2046, rounded to 4.54. A
     ''' weight unit other than Lb or Kg returns 0.
     ''' </summary>
     Protected Function AirWeightConvertor(ByVal value As Single, ByVal dataDirection As DataDirection, Optional ByVal FractionFormat As String = "{0:0.00}") As Single
@@ -403,7 +403,7 @@ Public Class cPlatinumPigsTable : Inherits cTable
                         ValueToPresent = String.Format(FractionFormat, WeightInLbs)
 
                     Case WeightUnits.Kg
-                        ValueToPresent = String.Format(FractionFormat, WeightInLbs * 2.2026)
+                        ValueToPresent = String.Format(FractionFormat, WeightInLbs * 2.2046)
 
                 End Select
 
@@ -415,7 +415,7 @@ Public Class cPlatinumPigsTable : Inherits cTable
                         ValueToPresent = String.Format(FractionFormat, WeightInLbs)
 
                     Case WeightUnits.Kg
-                        ValueToPresent = String.Format(FractionFormat, WeightInLbs / 2.2026)
+                        ValueToPresent = String.Format(FractionFormat, WeightInLbs / 2.2046)
 
                 End Select
 
