@@ -528,7 +528,7 @@ Partial Public MustInherit Class cTable
 				_RelatedObjects.Add(objTable)
 			End If
 		Catch ex As Exception
-
+			WriteErrorToFile("cTable", "CreateObjectReference", m_intControllerID, 0, TableClassName & ":" & ex.ToString)
 		End Try
 
 		Return objTable
@@ -689,7 +689,7 @@ Partial Public MustInherit Class cTable
 	Private Sub GetCommandData()
 
 
-		If m_objTableInitSet.m_objControllerCommandsSet Is Nothing Then Return
+		If m_objTableInitSet Is Nothing OrElse m_objTableInitSet.m_objControllerCommandsSet Is Nothing Then Return
 
 		'---  get command data layout (size and version)
 		Dim selected_command As IEnumerable(Of XElement)
@@ -900,7 +900,7 @@ Partial Public MustInherit Class cTable
 			ConvertTableBufferToHexString = sHextData
 		Catch ex As Exception
 			WriteErrorToFile("cTable", "GetTableBufferAsHexString", 0, TableCmd, ex.ToString)
-			Return False
+			Return Nothing
 		End Try
 
 	End Function
