@@ -256,6 +256,7 @@ Public Class cUnits
                 ret_val = Math.Floor(Prs2)
             Else
                 If p.StartsWith(".") Then p = "0" & p
+                num_digit = Math.Max(num_digit, p.IndexOf(".") + num_format.Length - 1)
                 Try
                     ' Keeps the first num_digit characters: PSI count 500 gives 0.6825... and then
                     ' "0.68". If the text is shorter, Remove throws and the rounded Format is used
@@ -309,6 +310,7 @@ Public Class cUnits
         Else
             Dim p = Str(Prs2).Trim
             If p.StartsWith(".") Then p = "0" & p
+            num_digit = Math.Max(num_digit, p.IndexOf(".") + num_format.Length - 1)
             Try
                 ret_val = p.Remove(num_digit, p.Length - num_digit)
             Catch ex As Exception
