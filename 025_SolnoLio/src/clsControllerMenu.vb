@@ -1,6 +1,7 @@
 Option Infer On
 
 Imports System.IO
+Imports System.Linq
 Imports System.Windows.Forms
 Imports DalnoMex
 Imports Microsoft.VisualBasic.FileIO
@@ -237,7 +238,7 @@ Public Class clsControllerMenu
                     EndMinor = CInt(nextVersion(1))
                     HighestMinor = CInt(nextVersion(0))
 
-                    If VersionParts(0) < nextVersion(0) And m_listenumAndUp(a) = ControllerUpVersionSupport.Major Then
+                    If CInt(VersionParts(0)) < CInt(nextVersion(0)) And m_listenumAndUp(a) = ControllerUpVersionSupport.Major Then
 
                         nextVersion(0) = VersionParts(0)
                         FirstMajor = False
@@ -296,7 +297,7 @@ Public Class clsControllerMenu
 
                     ' Down on the last entry opens every earlier major in full. "3.5" with Down
                     ' gives 1.0-1.99, 2.0-2.99 and 3.0-3.5.
-                    If Me.m_listenumAndUp(AllModes.Length - 1) = ControllerUpVersionSupport.Down Then
+                    If Me.m_listenumAndUp(AllVersions.Length - 1) = ControllerUpVersionSupport.Down Then
 
                         StartMinor = 0
                         EndMinor = 99
@@ -356,13 +357,13 @@ Public Class clsControllerMenu
                     Me.MenuSupportedForVersion = False
 
                 ElseIf Me.m_intControlerVersion(0) > m_objListMenuVersions(Me.m_objListMenuVersions.Count - 1).MenuMajor And _
-                        Me.m_listenumAndUp(Me.m_objListMenuVersions.Count - 1) <> ControllerUpVersionSupport.EMPTY And _
-                        Me.m_listenumAndUp(Me.m_objListMenuVersions.Count - 1) <> ControllerUpVersionSupport.Down Then
+                        Me.m_listenumAndUp(Me.m_listenumAndUp.Length - 1) <> ControllerUpVersionSupport.EMPTY And _
+                        Me.m_listenumAndUp(Me.m_listenumAndUp.Length - 1) <> ControllerUpVersionSupport.Down Then
 
                     Me.MenuSupportedForVersion = True
                 ElseIf Me.m_intControlerVersion(1) > m_objListMenuVersions(Me.m_objListMenuVersions.Count - 1).MenuHighsetMinorSupported And _
-                        (Me.m_listenumAndUp(Me.m_objListMenuVersions.Count - 1) = ControllerUpVersionSupport.ALL _
-                        Or Me.m_listenumAndUp(Me.m_objListMenuVersions.Count - 1) = ControllerUpVersionSupport.Minor) Then
+                        (Me.m_listenumAndUp(Me.m_listenumAndUp.Length - 1) = ControllerUpVersionSupport.ALL _
+                        Or Me.m_listenumAndUp(Me.m_listenumAndUp.Length - 1) = ControllerUpVersionSupport.Minor) Then
 
                     Me.MenuSupportedForVersion = True
                 Else
@@ -725,7 +726,7 @@ Public Class clsControllerMenu
                                     ' File column 26 becomes menuid, 27 parentmenuid, and so on in
                                     ' MENUS_ATTRIB_COLUMNS_NAMES order, up to 36 for
                                     ' controllertype.
-                                    If b >= 26 And b <= 37 Then
+                                    If b >= 26 And b <= 36 Then
 
                                         ActionOnRequiredAtttibuteColumns(menuColumnCount) = b
                                         menuColumnCount += 1
@@ -981,7 +982,20 @@ Public Class clsControllerMenu
 
         MenuRows = m_dtMenuRowsFromCSV.Select(strReturn)
 
+        If m_enumControllerOperationMode <> ControllerOperationMode.ALL Then
+            MenuRows = MenuRows.Where(Function(r) ModeCellHasMode(r.Item("controllermode").ToString, m_enumControllerOperationMode.ToString)).ToArray
+        End If
+
     End Sub
+
+    Private Function ModeCellHasMode(ModeCell As String, Mode As String) As Boolean
+
+        If ModeCell.ToUpper = "ALL" Then Return True
+        For Each part As String In ModeCell.Split(New Char() {"+"c, ";"c})
+            If part.Trim.ToUpper = Mode.ToUpper Then Return True
+        Next
+        Return False
+    End Function
 
     Private Sub GetMenuRowsByVersion(MenuRows() As DataRow)
 
