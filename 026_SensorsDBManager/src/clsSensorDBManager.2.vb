@@ -272,7 +272,9 @@ Partial Public Class clsSensorDBManager
     ''' </summary>
     Private Sub HandleApplicationEndRequest()
         WriteLoggerFile("DataUploader", "HandleApplicationEndRequest", 0, 0, " RECEIVE ABORT ", 0, True, True, "DataUploader", True, True)
-        m_enumUploadState = UploadStates.ABORT
+        SyncLock m_objListSensorsData
+            m_enumUploadState = UploadStates.ABORT
+        End SyncLock
     End Sub
 
     Private Sub HandleHistoryDataUploadRequest(SensorTableData As DataTable, HouseNumber As Integer, ControllerType As Integer, Flock As Integer, TableSignature As UInteger)
@@ -288,21 +290,23 @@ Partial Public Class clsSensorDBManager
                 structTableSensorsToProcess.TableSensorsToProcess = SensorTableData.Copy
                 ' The table is queued even while an upload runs, because the running thread drains
                 ' the queue. A new thread starts only when both upload states are idle.
-                m_objListSensorsData.Enqueue(structTableSensorsToProcess)
-                If m_enumUploadState = UploadStates.IDLE Then
-                    m_boolRequestForUploadExist = True
-                End If
-                If IsUplaodRealTimeDataInProcess() Then
-                    WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest1", m_objTableSensorsInProcessData.ControllerID, 0, "REAL TIME UPLOAD IN PROCESS -> UPLAOD not started!!!", 0, False, "DataUploader", True)
-                Else
-                    If IsUplaodTagsDataInProcess() Then
-                        WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest1", m_objTableSensorsInProcessData.ControllerID, 0, "UPLOAD IN PROCESS ", 0, False, "DataUploader", True)
-                    Else
-                        StartHistoryUpload()
+                SyncLock m_objListSensorsData
+                    m_objListSensorsData.Enqueue(structTableSensorsToProcess)
+                    If m_enumUploadState = UploadStates.IDLE Then
+                        m_boolRequestForUploadExist = True
                     End If
-                End If
+                    If IsUplaodRealTimeDataInProcess() Then
+                        WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest1", m_objTableSensorsInProcessData.ControllerID, 0, "REAL TIME UPLOAD IN PROCESS -> UPLAOD not started!!!", 0, False, "DataUploader", True)
+                    Else
+                        If IsUplaodTagsDataInProcess() Then
+                            WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest1", m_objTableSensorsInProcessData.ControllerID, 0, "UPLOAD IN PROCESS ", 0, False, "DataUploader", True)
+                        Else
+                            StartHistoryUpload()
+                        End If
+                    End If
+                End SyncLock
             Else
-                WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest1", m_objTableSensorsInProcessData.ControllerID, 0, "Attempt to upload none selected table: " & SensorTableData.TableName, 0, False, "DataUploader", True)
+                WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest1", HouseNumber, 0, "Attempt to upload none selected table: " & SensorTableData.TableName, 0, False, "DataUploader", True)
             End If
 
         Catch ex As Exception
@@ -322,21 +326,23 @@ Partial Public Class clsSensorDBManager
                 structTableSensorsToProcess.Flock = Flock
                 structTableSensorsToProcess.TableSignature = TableSignature
                 structTableSensorsToProcess.TableSensorsToProcess = SensorTableData.Copy
-                m_objListSensorsData.Enqueue(structTableSensorsToProcess)
-                If m_enumUploadState = UploadStates.IDLE Then
-                    m_boolRequestForUploadExist = True
-                End If
-                If IsUplaodRealTimeDataInProcess() Then
-                    WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest2", m_objTableSensorsInProcessData.ControllerID, 0, "REAL TIME UPLOAD IN PROCESS -> UPLAOD not started!!!", 0, False, "DataUploader", True)
-                Else
-                    If IsUplaodTagsDataInProcess() Then
-                        WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest2", m_objTableSensorsInProcessData.ControllerID, 0, "UPLOAD IN PROCESS ", 0, False, "DataUploader", True)
-                    Else
-                        StartHistoryUpload()
+                SyncLock m_objListSensorsData
+                    m_objListSensorsData.Enqueue(structTableSensorsToProcess)
+                    If m_enumUploadState = UploadStates.IDLE Then
+                        m_boolRequestForUploadExist = True
                     End If
-                End If
+                    If IsUplaodRealTimeDataInProcess() Then
+                        WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest2", m_objTableSensorsInProcessData.ControllerID, 0, "REAL TIME UPLOAD IN PROCESS -> UPLAOD not started!!!", 0, False, "DataUploader", True)
+                    Else
+                        If IsUplaodTagsDataInProcess() Then
+                            WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest2", m_objTableSensorsInProcessData.ControllerID, 0, "UPLOAD IN PROCESS ", 0, False, "DataUploader", True)
+                        Else
+                            StartHistoryUpload()
+                        End If
+                    End If
+                End SyncLock
             Else
-                WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest2", m_objTableSensorsInProcessData.ControllerID, 0, "Attempt to upload none selected table: " & SensorTableData.TableName, 0, False, "DataUploader", True)
+                WriteErrorToFile("DataUploader", "HandleHistoryDataUploadRequest2", HouseNumber, 0, "Attempt to upload none selected table: " & SensorTableData.TableName, 0, False, "DataUploader", True)
             End If
 
         Catch ex As Exception
@@ -390,9 +396,13 @@ Partial Public Class clsSensorDBManager
                                 WriteErrorToFile("DataUploader", "UploadSensorDataToServerThread", m_objTableSensorsInProcessData.ControllerID, 0, "While try to dequeue object", 0, False, "DataUploader", True)
                             End If
                         Else
-                            WriteLoggerFile("DataUploader", "UploadSensorDataToServerThread", m_objTableSensorsInProcessData.ControllerID, 0, "Set Upload state to IDLE", 0, True, True, "DataUploader", True, False)
-                            m_enumUploadState = UploadStates.IDLE
-                            m_boolRequestForUploadExist = False
+                            SyncLock m_objListSensorsData
+                                If m_objListSensorsData.Count = 0 Then
+                                    WriteLoggerFile("DataUploader", "UploadSensorDataToServerThread", m_objTableSensorsInProcessData.ControllerID, 0, "Set Upload state to IDLE", 0, True, True, "DataUploader", True, False)
+                                    m_enumUploadState = UploadStates.IDLE
+                                    m_boolRequestForUploadExist = False
+                                End If
+                            End SyncLock
                         End If
                     Case UploadStates.IN_PROCESS
                     Case UploadStates.DONE
@@ -494,14 +504,18 @@ Partial Public Class clsSensorDBManager
             Next
             ' All samples gathered from the table are sent together after the rows are parsed.
             LoadSamplesReadsToServer()
-            If m_enumUploadState <> UploadStates.ABORT Then
-                m_enumUploadState = UploadStates.DONE
-            End If
+            SyncLock m_objListSensorsData
+                If m_enumUploadState <> UploadStates.ABORT Then
+                    m_enumUploadState = UploadStates.DONE
+                End If
+            End SyncLock
         Catch ex As Exception
             ' Even on failure the state moves to DONE, so the thread goes on to the next table.
-            If m_enumUploadState <> UploadStates.ABORT Then
-                m_enumUploadState = UploadStates.DONE
-            End If
+            SyncLock m_objListSensorsData
+                If m_enumUploadState <> UploadStates.ABORT Then
+                    m_enumUploadState = UploadStates.DONE
+                End If
+            End SyncLock
             WriteErrorToFile("DataUploader", "CollectTableSensorsRead", m_objTableSensorsInProcessData.ControllerID, 0, ex.ToString, 0, False, "DataUploader", True)
         End Try
     End Sub
