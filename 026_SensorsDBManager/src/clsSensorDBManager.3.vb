@@ -73,9 +73,11 @@ Partial Public Class clsSensorDBManager
             drNewRow("GrowthDay") = GrowthDay
             drNewRow("RValue") = ConvertSensorValue(SensorTableName, SensorName, SensorValue, ControllerType)
             Try
-                ' An unparsable date leaves RDateTime unset, but the row is still added.
+                ' An unparsable date is logged and the sample is not added.
                 drNewRow("RDateTime") = DateTime.Parse(SampleDate, m_objServerCulture)
             Catch ex As Exception
+                Utilities.WriteErrorToFile("DataUploader", "AddSensorSampleValue", m_objTableSensorsInProcessData.ControllerID, 0, ex.ToString, 0, False, "DataUploader", True)
+                Return
             End Try
             drNewRow("FarmID") = m_objStructConfig.AccountID
             drNewRow("ControllerID") = ControllerType
@@ -152,8 +154,8 @@ Partial Public Class clsSensorDBManager
             Catch ex As Exception
                 ' Any exception ends the whole cycle. Queued data waits until a later request
                 ' starts a new thread.
-                m_enumRealTimeUploadState = RealTimeUploadStates.IDLE
                 Utilities.WriteErrorToFile("SensorsDBManager", "UploadSensorDataToServerThread", 0, 0, "Upload State:" & m_enumRealTimeUploadState.ToString & vbCrLf & ex.ToString, 0, False, "DataUploader", True)
+                m_enumRealTimeUploadState = RealTimeUploadStates.IDLE
 
             End Try
 
@@ -360,8 +362,8 @@ Partial Public Class clsSensorDBManager
                 Try
                     m_objNewSensorDBRow = objDtMainScreenData.NewRow
                     m_objNewSensorDBRow("TagID") = m_strSensorID
-                    ' Any failed assignment silently drops that row. A source without Growth_Day
-                    ' therefore yields an empty table, which is still pushed.
+                    ' Any failed assignment drops that row and is logged. An empty table is not
+                    ' pushed.
                     m_objNewSensorDBRow("GrowthDay") = HouseRealTimeData(intRows)("Growth_Day")
 
                     m_objNewSensorDBRow("RValue") = ConvertSensorValue("Main Screen", HouseRealTimeData.Columns(intCols).ColumnName, HouseRealTimeData(intRows)(intCols), ControllerType)
@@ -394,14 +396,14 @@ Partial Public Class clsSensorDBManager
 
                     objDtMainScreenData.Rows.Add(m_objNewSensorDBRow)
                 Catch ex As Exception
-
+                    Utilities.WriteErrorToFile("DataUploader", "AddMainScreenRealTimeDataToQueue", HouseNumber, 0, ex.ToString, 0, False, "DataUploader", True)
                 End Try
 
             Next
 
         Next
 
-        If boolQueueHaveNewData Then
+        If boolQueueHaveNewData AndAlso objDtMainScreenData.Rows.Count > 0 Then
             ' A copy is pushed because the working table is disposed just after.
             m_objRealTimeDataQueue.Push(objDtMainScreenData.Copy)
         End If
