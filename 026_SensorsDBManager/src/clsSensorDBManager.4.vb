@@ -248,7 +248,7 @@ Partial Public Class clsSensorDBManager
                 eSensorUnit = [Enum].Parse(eSensorUnit.GetType, Trim(SensorIdData(2)))
 
                 strSensorName = Trim(SensorIdData(0))
-                strSensorSignature = CreateSignature("#", strSensorName, strUnitName)
+                strSensorSignature = CreateSignature("#", strUnitName, strSensorName)
 
 
                 Try
