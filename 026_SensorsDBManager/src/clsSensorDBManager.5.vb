@@ -487,11 +487,9 @@ Partial Public Class clsSensorDBManager
         Try
             If ServerIP = "" Then Return False
             m_enumWCFResponse = WCFResponseOption.WCFResponseOK
-            ' Or does not short-circuit, so the substring is evaluated even when not
-            ' connected. A ServerIP without ':' throws and ends in the Catch, which resets the
-            ' account ID. This test compares only the part before ':', while the test below
-            ' compares the whole string.
-            If (Not m_boolWCFConnected) Or ServerIP.Substring(0, ServerIP.IndexOf(":")) <> m_strServerIP Then
+            ' This test compares the whole address, the same as the test below, so a
+            ' repeated call with the stored address reaches the connected branch.
+            If (Not m_boolWCFConnected) Or ServerIP <> m_strServerIP Then
                 m_strAccountName = AccountName
                 m_strAcc1 = AccountPWD
                 ' A different server invalidates the cached endpoint and account ID, so the
