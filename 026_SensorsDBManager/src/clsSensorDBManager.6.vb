@@ -113,7 +113,7 @@ Partial Public Class clsSensorDBManager
             m_enumWCFResponse = WCFResponseOption.WCFResponseOK
 
             ' If the server ip address is not the same as the current ip address, Create new WCF Service 
-            If Not m_boolWCFConnected Or ServerIP.Substring(0, ServerIP.IndexOf(":")) <> m_strServerIP Then
+            If Not m_boolWCFConnected OrElse ServerIP <> m_strServerIP Then
                 ' We can only update the account name once we are connected to the server...
                 m_strAccountName = AccountName
                 m_strAcc1 = AccountPWD
