@@ -35,6 +35,7 @@ Partial Public Class clsSensorDBManager
             Utilities.DisposeObject(m_temp)
             m_temp = New MainScreenKeyMetaData(MainScreenSensorKeyName, MainScreenSensorDeviceGroupName, _
                                                MainScreenSensorDeviceType, MainScreenSensorDeviceUnitType)
+            m_listObjMainScreenKeyMetaData.Add(m_temp)
         End Sub
 
 
@@ -88,10 +89,10 @@ Partial Public Class clsSensorDBManager
                 End If
 
                 objTempList = New List(Of String)(dtWEBConfig.Rows(0).Item("CollectTablesList").ToString.Split(CType(",", Char())))
-                ' Only tables that are in the current list but missing from the new one cause
-                ' a reload. A change found earlier in this parse also forces it.
+                ' Tables added to or missing from the current list cause a reload. A change
+                ' found earlier in this parse also forces it.
                 If UploadTables.Count > 0 Then
-                    If UploadTables.Except(objTempList).ToList.Count > 0 Then r_boolCheckAgainstDB = True
+                    If UploadTables.Except(objTempList).ToList.Count > 0 OrElse objTempList.Except(UploadTables).ToList.Count > 0 Then r_boolCheckAgainstDB = True
                 Else
                     r_boolCheckAgainstDB = True
                 End If
@@ -119,7 +120,7 @@ Partial Public Class clsSensorDBManager
                             ' Entries that are not numeric are left out of the comparison.
                             If IsNumeric(strValue) Then objTempIntList.Add(CType(strValue, Integer))
                         Next
-                        If UploadHouses.Except(objTempIntList).ToList.Count > 0 Then r_boolCheckAgainstDB = True
+                        If UploadHouses.Except(objTempIntList).ToList.Count > 0 OrElse objTempIntList.Except(UploadHouses).ToList.Count > 0 Then r_boolCheckAgainstDB = True
                         Utilities.DisposeObject(objTempIntList)
 
                     Else
@@ -151,6 +152,7 @@ Partial Public Class clsSensorDBManager
                 UploadIntervals = CType(dtWEBConfig.Rows(0).Item("CollectUploadInterval"), COLLECT_RESULOTION)
                 DebugStr = DebugStr + "]" + vbNewLine + vbTab + "[UploadIntervals set to " + UploadIntervals.ToString + " "
 
+                ConfigurationIsChange = False
                 If dtWEBConfig.Columns.Contains("NumberOfRetrys") Then
                     If NumberOfTagsUploadRetrys <> dtWEBConfig.Rows(0).Item("NumberOfRetrys") Then NumberOfTagsUploadRetrys = CType(dtWEBConfig.Rows(0).Item("NumberOfRetrys"), Integer)
                     DebugStr = DebugStr + "]" + vbNewLine + vbTab + "[NumberOfRetrys set to " + NumberOfTagsUploadRetrys.ToString + " "
@@ -161,8 +163,8 @@ Partial Public Class clsSensorDBManager
                 Else
                     ConfigurationIsChange = True
                 End If
-                ' ConfigurationIsChange is shared with the upload time check, so falling back
-                ' to 23:00 also resets the retries to 3.
+                ' ConfigurationIsChange is cleared after the upload time check, so here it
+                ' only reflects the retry setting.
                 If ConfigurationIsChange Then NumberOfTagsUploadRetrys = 3
                 NumberOfRecordsToUpload = CType(dtWEBConfig.Rows(0).Item("NumberOfRecordsToUpload"), Integer)
                 DebugStr = DebugStr + "]" + vbNewLine + vbTab + "[NumberOfRecordsToUpload set to " + dtWEBConfig.Rows(0).Item("NumberOfRecordsToUpload").ToString + " "
@@ -334,8 +336,13 @@ Partial Public Class clsSensorDBManager
             TimeToCollectInSeconds = DateDiff(DateInterval.Second, Now, m_objNextTimeToUpload)
             ' An upload starts only when the scheduled time is between 1 and 59 seconds ahead.
             ' With a next time of 12:00:00, checking at 11:59:15 gives 45 and starts. A time
-            ' already reached or passed gives 0 or less and does not start.
+            ' already reached or passed gives 0 or less and does not start; the schedule is
+            ' then worked out again on the next call.
             If TimeToCollectInSeconds < 60 And TimeToCollectInSeconds > 0 Then m_boolNextTimeUploadIsSet = False : ContinueCollect = True
+            If TimeToCollectInSeconds <= 0 Then
+                m_boolNextTimeUploadIsSet = False
+                If UploadIntervals >= COLLECT_RESULOTION.E5Minutes And UploadIntervals <= COLLECT_RESULOTION.EHours Then m_objTimeToCollect = New Date(2010, 1, 1, 0, 0, 0)
+            End If
             If ContinueCollect Then
                 Select Case UploadIntervals
                     ' These ranges rely on the COLLECT_RESULOTION order: minute intervals up
