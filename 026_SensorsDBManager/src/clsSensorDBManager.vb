@@ -411,10 +411,10 @@ Partial Public Class clsSensorDBManager
             ' Only the exact base version selects the old service path. Any other version
             ' builds a versioned folder from the number.
             If m_intWCFServerVersion = WCF_BASE_VERSION Then
-                m_strCurrentWCFServerFolder = "/SUpload_V10201/"
+                m_strCurrentWCFServerFolder = OLD_WCF_ROOT_FOLDER & "/"
                 m_strWCFEndPointAddress = String.Format("{0}{1}{2}", "http://", m_strServerIP, OLD_DEFAULT_WCF_PATH)
                 If m_strServerIP.Contains("192.168.1.87") Then
-                    m_strWCFEndPointAddress = m_strWCFEndPointAddress.Replace(m_strCurrentWCFServerFolder, "VelvonoProxy")
+                    m_strWCFEndPointAddress = m_strWCFEndPointAddress.Replace(m_strCurrentWCFServerFolder, "/VelvonoProxy/")
                     m_strCurrentWCFServerFolder = "/VelvonoProxy/"
                 End If
             Else
