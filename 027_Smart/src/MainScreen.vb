@@ -258,7 +258,7 @@ Public Class MainScreen
 			If m_listEnumAnalogOutputsFunctions.Contains(Analog_Outputs.TRIAC) Then
 				Return m_structMainScreen.AnalogOutput(0)
 			Else
-				Return CShort("- - -")
+				Return 0
 			End If
 		End Get
 	End Property
