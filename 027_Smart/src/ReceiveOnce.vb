@@ -147,6 +147,7 @@ Public Class ReceiveOnce
 
         ' Cleared so a second read does not add to the old list.
         m_listEnumAnalogOutputsFunctions.Clear()
+        m_boolIsTriac = False
         For i As Integer = 0 To m_structReceiveOnce.AnalogOutputFunction.Length - 1
             Dim AOType = CType(m_structReceiveOnce.AnalogOutputFunction(i), Analog_Outputs)
             If AOType = Analog_Outputs.TRIAC Then m_boolIsTriac = True
