@@ -104,6 +104,12 @@ Public Class RelayOptionManager
         If Not m_listStrRelaysHeaders.ContainsKey(smartType) Then
             ' Underscores become spaces and "Relay" becomes the localized word.
             headerText = relay.ToString().Replace("_", " ").Replace("Relay", m_strRelayMultiLanguageString)
+            For Each str As String In DeviceNumber
+                ' A paired device names this relay and the next one in the header.
+                If str.Contains("&") Then
+                    headerText = m_strRelayMultiLanguageString & Val(relay).ToString() & " & " & Val(CByte(relay) + 1).ToString()
+                End If
+            Next
             sortedStp.Add(relay, headerText)
             m_listStrRelaysHeaders.Add(smartType, sortedStp)
         Else
@@ -204,8 +210,8 @@ Public Class RelayOptionManager
             End Try
 
 
-            ' Every registered relay must have an entry for the converted smart type, or this
-            ' lookup throws KeyNotFoundException.
+            ' Relays with no entry for the converted smart type are skipped.
+            If Not m_listObjRelayStringOptionPerSmartType.ContainsKey(SmartType) Then Continue For
             m_structRelayOption = m_listObjRelayStringOptionPerSmartType(SmartType)
             ' The first relay, in enum order, whose options contain ID wins, so the Relay argument
             ' only steers the smart type conversion.
@@ -396,9 +402,11 @@ Public Class RelayOptionManager
     Public Function GetRelayHeaderForDevice(Relay As RelaysNames, ID As DeviceID, SmartType As SmartType) As String
         Dim strRelayHeader As String
 
+        ConvertSmartType(Relay, SmartType)
         GetRelayOptionsByDeviceID(Relay, ID, SmartType)
-        ' The header comes from the relay found by the search, not from Relay. SmartType is the
-        ' caller's unconverted value here, because the search converts only its own copy.
+        ' The lists are Nothing when no relay holds ID for the smart type.
+        If IsNothing(m_structRelayOption.DevicesIDOptions) Then Return ""
+        ' The header comes from the relay found by the search, not from Relay.
         strRelayHeader = m_listStrRelaysHeaders(SmartType)(m_enumRelay)
 
         Return strRelayHeader
