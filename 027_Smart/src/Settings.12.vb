@@ -160,18 +160,18 @@ Partial Public Class Settings
         ' VAR_FAN. A list with fewer than three entries throws here, and the Catch in UpdateStruct
         ' then skips every later section.
         If m_listEnumAnalogOutputsFunctions(2) = Analog_Outputs.VAR_FAN Then
-            m_structSettings.VarFan2SettingBySpeed.Diff = Me.DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Diff", , , m_structSettings.VarFanSettingBySpeed.Diff))
-            m_structSettings.VarFan2SettingBySpeed.Band_Width = Me.DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Band_Width", , , m_structSettings.VarFanSettingBySpeed.Band_Width))
-            m_structSettings.VarFan2SettingBySpeed.MV_Off = Me.DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.MV_Off", , , m_structSettings.VarFanSettingBySpeed.MV_Off))
+            m_structSettings.VarFan2SettingBySpeed.Diff = Me.DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Diff", , , m_structSettings.VarFan2SettingBySpeed.Diff))
+            m_structSettings.VarFan2SettingBySpeed.Band_Width = Me.DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.Band_Width", , , m_structSettings.VarFan2SettingBySpeed.Band_Width))
+            m_structSettings.VarFan2SettingBySpeed.MV_Off = Me.DiffToTransmit(GetValueFromGridByName(dg_table, "VarFan2Setting.MV_Off", , , m_structSettings.VarFan2SettingBySpeed.MV_Off))
             For intC As Byte = 0 To NUM_OF_ROW_FOR_CYCLE_AND_CURVE - 1
-                m_structSettings.VarFan2SettingBySpeed.min(intC) = GetValueFromGridByName(dg_table, "VarFan2Setting.min" & intC, , , m_structSettings.VarFanSettingBySpeed.min(intC))
+                m_structSettings.VarFan2SettingBySpeed.min(intC) = GetValueFromGridByName(dg_table, "VarFan2Setting.min" & intC, , , m_structSettings.VarFan2SettingBySpeed.min(intC))
             Next
             For intC As Byte = 0 To NUM_OF_ROW_FOR_CYCLE_AND_CURVE - 1
-                m_structSettings.VarFan2SettingBySpeed.max(intC) = GetValueFromGridByName(dg_table, "VarFan2Setting.max" & intC, , , m_structSettings.VarFanSettingBySpeed.max(intC))
+                m_structSettings.VarFan2SettingBySpeed.max(intC) = GetValueFromGridByName(dg_table, "VarFan2Setting.max" & intC, , , m_structSettings.VarFan2SettingBySpeed.max(intC))
             Next
-            m_structSettings.VarFan2SettingBySpeed.MV_FromDay = GetValueFromGridByName(dg_table, "VarFan2Setting.MV_FromDay", , , m_structSettings.VarFanSettingBySpeed.MV_FromDay)
-            m_structSettings.VarFan2SettingBySpeed.Volt_Min = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Min", , , m_structSettings.VarFanSettingBySpeed.Volt_Min)
-            m_structSettings.VarFan2SettingBySpeed.Volt_Max = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Max", , , m_structSettings.VarFanSettingBySpeed.Volt_Max)
+            m_structSettings.VarFan2SettingBySpeed.MV_FromDay = GetValueFromGridByName(dg_table, "VarFan2Setting.MV_FromDay", , , m_structSettings.VarFan2SettingBySpeed.MV_FromDay)
+            m_structSettings.VarFan2SettingBySpeed.Volt_Min = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Min", , , m_structSettings.VarFan2SettingBySpeed.Volt_Min)
+            m_structSettings.VarFan2SettingBySpeed.Volt_Max = GetValueFromGridByName(dg_table, "VarFan2Setting.Volt_Max", , , m_structSettings.VarFan2SettingBySpeed.Volt_Max)
         End If
     End Sub
 
