@@ -241,7 +241,7 @@ Partial Public Class Settings
                 If Utilities.CheckMinMaxValue(m_intValue, m_intMinValue, m_intMaxValue) Then
                     ' This mirrors TemperatureOn. Here TemperatureOn is the row directly above and
                     ' is pushed up to keep the 0.2 gap.
-                    If (Val(m_intValue) > Utilities.GetValueFromGridByName(dg_table, structName & ".TemperatureOn#" & FanNumber, 0, 0, Nothing) + 0.2) Then
+                    If (Val(m_intValue) > Utilities.GetValueFromGridByName(dg_table, structName & ".TemperatureOn#" & FanNumber, 0, 0, Nothing) - 0.2) Then
                         ' If the new TemperatureOff is within 0.2 of the upper bound U,
                         ' TemperatureOn is pinned to U and TemperatureOff is lowered to U - 0.2.
                         If (dg_table(RowIndex, columnIndex, -1) >= m_intMaxValue - 0.2) Then
