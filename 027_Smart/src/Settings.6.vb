@@ -30,11 +30,14 @@ Partial Public Class Settings
                     dg_table(increase(m_intRowIndex)) = Language("SM_Var").ToString.ToUpper() & " " & Language("SM_Fan").ToString.ToUpper() & " " & 2
                 Case SmartType.VISTA_FRV, SmartType.VISTA_EWH_FS, SmartType.Eco_0_10_VOLT_HRV
                     dg_table(increase(m_intRowIndex)) = Language("SM_Var").ToString.ToUpper() & " " & Language("SM_Fan").ToString.ToUpper() & " " & 2
-                ' For VISTA_TRIO, VISTA_HRV and any unlisted type, no title is written and
-                ' increase is not called. The next row's text is then written at the same
-                ' m_intRowIndex.
+                ' VISTA_TRIO, VISTA_HRV and any unlisted type also get the title row, so the
+                ' next row's text is written at the following m_intRowIndex.
                 Case SmartType.VISTA_TRIO
+                    dg_table(increase(m_intRowIndex)) = Language("SM_Var").ToString.ToUpper() & " " & Language("SM_Fan").ToString.ToUpper() & " " & 2
                 Case SmartType.VISTA_HRV
+                    dg_table(increase(m_intRowIndex)) = Language("SM_Var").ToString.ToUpper() & " " & Language("SM_Fan").ToString.ToUpper() & " " & 2
+                Case Else
+                    dg_table(increase(m_intRowIndex)) = Language("SM_Var").ToString.ToUpper() & " " & Language("SM_Fan").ToString.ToUpper() & " " & 2
             End Select
 
             dg_table.AddRow()
