@@ -28,9 +28,10 @@ Public Class SmartCurve
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
 
-        Dim ccc As Byte
-        ' One byte at offset 1 is converted into a local, so its value is not kept by the table.
+        ' One byte at offset 1 holds the table's curve: a read sets it and a write sends it.
+        Dim ccc As Byte = m_enumSmartCurve
         DalnoMex.Utilities.ElementConverter(conv_buf, ccc, data_direction, 1)
+        m_enumSmartCurve = ccc
     End Sub
 
 End Class
