@@ -65,7 +65,7 @@ Partial Public Class SystemParameters
         Dim RelayNum As Integer = 0
         Dim DeviceID As DeviceID
 
-        Dim OutputNum As Byte
+        Dim OutputNum As Integer
         Dim OutputBoard As Integer
 
         Dim RelayText As String
@@ -172,7 +172,7 @@ Partial Public Class SystemParameters
         Dim RelayNum As Integer = 0
         Dim DeviceID As DeviceID
 
-        Dim OutputNum As Byte
+        Dim OutputNum As Integer
         Dim OutputBoard As Integer
 
         Dim RelayText As String
