@@ -101,8 +101,8 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
         ' The unit and baud rows get only a label and a value. They have no key in column 2, no
         ' row index in column 3 and no drop-down list.
-        dg_table(Utilities.increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
-        Cellformat.Add(m_intRowIndex, "0.00")
+        dg_table(m_intRowIndex, 1) = m_structSystemParameters.Unit
+        Cellformat.Add(Utilities.increase(m_intRowIndex), "0.00")
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table20")
@@ -210,8 +210,8 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
-        dg_table(Utilities.increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
-        Cellformat.Add(m_intRowIndex, "0.00")
+        dg_table(m_intRowIndex, 1) = m_structSystemParameters.Unit
+        Cellformat.Add(Utilities.increase(m_intRowIndex), "0.00")
 
 
         dg_table.AddRow()
