@@ -105,8 +105,8 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
         ' Unit and baud rate rows get no field key, index column or combo.
-        dg_table(increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
-        Cellformat.Add(m_intRowIndex, "0.00")
+        dg_table(m_intRowIndex, 1) = m_structSystemParameters.Unit
+        Cellformat.Add(increase(m_intRowIndex), "0.00")
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table20")
