@@ -133,10 +133,11 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
-        ' This row and the baud row get no key or index, and the index advances before the
+        ' This row and the baud row get no key or index, and the index advances after the
         ' format is added.
-        dg_table(increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
+        dg_table(m_intRowIndex, 1) = m_structSystemParameters.Unit
         Cellformat.Add(m_intRowIndex, "0.00")
+        increase(m_intRowIndex)
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table20")
