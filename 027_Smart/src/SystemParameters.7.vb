@@ -206,8 +206,8 @@ Partial Public Class SystemParameters
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
-        dg_table(Utilities.increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
         Cellformat.Add(m_intRowIndex, "0.00")
+        dg_table(Utilities.increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
 
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table20")
