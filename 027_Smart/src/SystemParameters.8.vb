@@ -111,8 +111,9 @@ Partial Public Class SystemParameters
             Case SmartType.Semi_Traditional_New, SmartType.Semi_Traditional_NewWithoutTriac, SmartType.Semi_Traditional_OldWithoutTriac
                 define_grid_cell_combo(increase(m_intRowIndex), m_listAnalog1.Count, "SM_Analog1_Out", combo_rows)
             Case SmartType.tunnel, SmartType.tunnel_1_5, SmartType.tunnel_with_Drill
-
+                increase(m_intRowIndex)
             Case SmartType.Basic
+                increase(m_intRowIndex)
 
 
         End Select
@@ -186,8 +187,8 @@ Partial Public Class SystemParameters
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table19")
         ' Only the label and value are set here; no key or row index is written to columns 2 and
         ' 3.
-        dg_table(increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
         Cellformat.Add(m_intRowIndex, "0.00")
+        dg_table(increase(m_intRowIndex), 1) = m_structSystemParameters.Unit
         '-------------------------------------------------------------
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table20")
