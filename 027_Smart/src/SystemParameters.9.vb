@@ -19,7 +19,7 @@ Partial Public Class SystemParameters
     ''' row plus one extra slot for each "&amp;" row.
     ''' </summary>
     Private Sub UpdateStructSmart_4(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        Dim shFunction As Byte
+        Dim shFunction As Short
         Dim strText As String
 
         m_structSystemParameters.Temp_Curve = dg_display(GetRowNumFromGridByName(dg_table, "System.Curve"))
@@ -37,7 +37,7 @@ Partial Public Class SystemParameters
             Dim intRow As Integer = m_listIntRelaysRowsIndexes.Values(i)
             Dim enumRelay As RelaysNames = m_listIntRelaysRowsIndexes.Keys(i)
             ' Column 1 holds the selected function index and column 0 the row's text. The index is
-            ' converted to Byte, so it must lie between 0 and 255.
+            ' read as Short, so a row with no selection gives -1 and is skipped.
             shFunction = dg_display(intRow, 1)
             strText = dg_display(intRow, 0)
             If shFunction > -1 Then
