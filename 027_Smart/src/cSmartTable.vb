@@ -187,10 +187,11 @@ Public Class cSmartTable : Inherits SolnoLio.cEmptyTable
             Return m_listEnumAnalogOutputsFunctions
         End Get
         Set(value As List(Of Analog_Outputs))
-            ' The list is cleared and refilled, so its reference never changes. Because Clear runs
-            ' before ToArray, assigning the getter's own list back leaves it empty.
+            ' The list is cleared and refilled, so its reference never changes. The items are
+            ' copied before Clear runs, so assigning the getter's own list back keeps them.
+            Dim items As Analog_Outputs() = value.ToArray
             m_listEnumAnalogOutputsFunctions.Clear()
-            m_listEnumAnalogOutputsFunctions.AddRange(value.ToArray)
+            m_listEnumAnalogOutputsFunctions.AddRange(items)
         End Set
     End Property
     Public Property MinimumVentilation() As DalnoMex.YES_NO
