@@ -412,9 +412,11 @@ Partial Public Class clsSensorDBManager
                         ' Real-time data waiting during a table upload is sent between tables.
                         ' ABORT raised meanwhile is kept.
                         UploadRealTimeDataDurringTableUpload()
-                        If m_enumUploadState <> UploadStates.ABORT Then
-                            m_enumUploadState = UploadStates.START
-                        End If
+                        SyncLock m_objListSensorsData
+                            If m_enumUploadState <> UploadStates.ABORT Then
+                                m_enumUploadState = UploadStates.START
+                            End If
+                        End SyncLock
                     Case UploadStates.ABORT
                         m_enumUploadState = UploadStates.IDLE
                         m_boolRequestForUploadExist = False
@@ -440,9 +442,11 @@ Partial Public Class clsSensorDBManager
         Dim tsIntervalForAddSec As DateInterval
 
         Try
-            If m_enumUploadState <> UploadStates.ABORT Then
-                m_enumUploadState = UploadStates.IN_PROCESS
-            End If
+            SyncLock m_objListSensorsData
+                If m_enumUploadState <> UploadStates.ABORT Then
+                    m_enumUploadState = UploadStates.IN_PROCESS
+                End If
+            End SyncLock
             ' This is unpadded, e.g. 9:05 gives "9:5".
             LocalTimeExtract = Now.Hour & ":" & Now.Minute
             Servedate = String.Format("{0:" & m_objServerCulruteInfo.m_strServerDatePattern & "}", New Date(Now.Year, Now.Month, Now.Day))
