@@ -72,6 +72,23 @@ Public Class clsSensorDBManagerTests
     End Sub
 
     <Fact>
+    Public Sub UploadData_TableAddedToTheCollectList_IsUploaded()
+        Using objServer As New SensorsStandIn()
+            Dim objManager As clsSensorDBManager = ConnectedManager(objServer)
+            objServer.Store.SetAccountSetting(objManager.AccountID, "CollectTablesList", "Daily History,Hourly History")
+            Assert.True(objManager.DownloadSettingFromServer())
+            Dim dtTable As DataTable = HistoryTable()
+            dtTable.TableName = "Hourly History"
+
+            Upload(objManager, dtTable)
+
+            Dim dtTags As DataTable = objServer.Store.Table("Tags")
+            Assert.True(SensorsStandIn.WaitFor(Function() dtTags.Rows.Count >= 4))
+            Assert.Equal(2, dtTags.Select("TagID = '31#HourlyHistory#Temp1'").Length)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UploadData_MainScreenAndAlarms_RealTimeValuesReachServer()
         Using objServer As New SensorsStandIn()
             Dim objManager As clsSensorDBManager = ConnectedManager(objServer)
