@@ -175,6 +175,23 @@ Public Class SmartTests
         Assert.False(helper.RelayExist(RelaysNames.Relay_5, SmartType.Smart4G5))
     End Sub
 
+    <Fact>
+    Public Sub RelayLookupsByDeviceSkipRelaysOfOtherTypesAndNameThePairOnTheFirstRelay()
+        Dim names As New Dictionary(Of Byte, String) From {{0, "None"}, {DevicesGroups.ON_OFF_FAN, "Fan"}}
+        Dim helper As New RelayOptionManager(Function(group) names(group), "Relay")
+        ' Relay 1 has options only for the 6C; relay 2, the 4C's first relay, drives fans 6 and 7.
+        helper.CreateRelayOptionForSmart(RelaysNames.Relay_1, SmartType.Controller_Smart_6C, New DevicesGroups() {DevicesGroups.ON_OFF_FAN}, New String() {"3"})
+        helper.CreateRelayOptionForSmart(RelaysNames.Relay_2, SmartType.Controller_Smart_4C, New DevicesGroups() {DevicesGroups.ON_OFF_FAN}, New String() {"6&7"})
+
+        Assert.Equal("Relay2 & 3", helper.GetRelayHeaderForRelay(RelaysNames.Relay_2, SmartType.Controller_Smart_4C))
+        Dim fan As New DeviceID With {.Addr = helper.GetDeviceIDByIndex(RelaysNames.Relay_2, SmartType.Controller_Smart_4C, 1)}
+        Assert.Equal("Fan 6&7", helper.GetDeviceIDString(RelaysNames.Relay_2, fan, SmartType.Controller_Smart_4C))
+        ' The 4CV takes the 4C's options.
+        Assert.Equal("Relay2 & 3", helper.GetRelayHeaderForDevice(RelaysNames.Relay_2, fan, SmartType.Controller_Smart_4CV))
+        ' A device that no relay offers has no header.
+        Assert.Equal("", helper.GetRelayHeaderForDevice(RelaysNames.Relay_2, New DeviceID With {.Addr = RelayDevice(DevicesGroups.LIGHT, 0)}, SmartType.Controller_Smart_4C))
+    End Sub
+
     ''' <summary>
     ''' A Settings block (table version 1, no triac): cooling at byte 170, timers at 354, 
     ''' times at 350 and 352.
