@@ -61,11 +61,12 @@ Partial Public Class clsSensorDBManager
 
                     CurrentFlockRealTimeData.Rows.Add(m_objNewSensorDBRow)
                 Catch ex As Exception
+                    WriteErrorToFile("DataUploader", "AddMainScreenRealTimeDataToQueue", HouseNumber, 0, ex.ToString, 0, False, "DataUploader", True)
                 End Try
             Next colCount
         Next I
-        ' Pushed once any column was visited, even if every row add failed.
-        If BlnFirstLoop Then
+        ' Pushed once any column was visited and a row was added.
+        If BlnFirstLoop AndAlso CurrentFlockRealTimeData.Rows.Count > 0 Then
             m_objRealTimeDataQueue.Push(CurrentFlockRealTimeData)
         End If
 
