@@ -101,7 +101,7 @@ Partial Public Class SystemParameters
     ''' variable-fan source.
     ''' </summary>
     Private Sub UpdateStructSmart_4_Ver2(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        Dim shFunction As Byte
+        Dim shFunction As Short
         Dim strText As String
 
         m_structSystemParameters.Temp_Curve = dg_display(GetRowNumFromGridByName(dg_table, "System.Curve"))
@@ -168,7 +168,7 @@ Partial Public Class SystemParameters
     ''' output depends on the model.
     ''' </summary>
     Private Sub UpdateStructSmart_4_Ver3(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        Dim shFunction As Byte
+        Dim shFunction As Short
         Dim strText As String
         m_structSystemParameters.Temp_Curve = dg_display(GetRowNumFromGridByName(dg_table, "System.Curve"))
         m_structSystemParameters.Temp3_In_Out = dg_display(GetRowNumFromGridByName(dg_table, "System.Temp3"))
@@ -245,7 +245,7 @@ Partial Public Class SystemParameters
     ''' variable-fan row.
     ''' </summary>
     Private Sub UpdateStructSmart(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        Dim shFunction As Byte
+        Dim shFunction As Short
         Dim strText As String
 
         m_structSystemParameters.Temp_Curve = dg_display(GetRowNumFromGridByName(dg_table, "System.Curve"))
