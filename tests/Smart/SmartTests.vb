@@ -35,6 +35,7 @@ Public Class SmartTests
     Private Const CONTROLLER_ID As Byte = 5
     Private Const MAIN_SCREEN As Integer = 11
     Private Const SETTINGS As Integer = 26
+    Private Const SYSTEM_TABLE As Integer = 27
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "smart_" & Guid.NewGuid().ToString("N"))
     Private m_objStandIn As ControllerStandIn.StandIn
@@ -47,6 +48,7 @@ Public Class SmartTests
                 <Controller ID="5" Type="2" ProtocolVersion="515" SubType="0" BigEndian="false">
                     <Table Command="11" Size="153"/>
                     <Table Command="26" Size="432"/>
+                    <Table Command="27" Size="70"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -224,6 +226,14 @@ Public Class SmartTests
         table.InitializeTable(prefs)
         Assert.True(table.ReadData(CONTROLLER_ID, 0US))
         table.CopyData(DataDirection.FromBufferToTable)
+        ShowInGrid(table, dg_table, dg_display)
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The table's rows in a grid, as the program shows a read table.
+    ''' </summary>
+    Private Shared Sub ShowInGrid(table As cSmartTable, ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay)
         table.SetRowsAndColsNum()
         dg_table = New datagridTable()
         dg_table.Initialize(New DataTable())
@@ -237,8 +247,7 @@ Public Class SmartTests
         dgFormat.Initialize(dg_table.GetDataTable)
         dg_display = New datagridDisplay(grid, New Label(), dgFormat)
         Assert.True(table.PrepareGridForDisplay(dg_display))
-        Return table
-    End Function
+    End Sub
 
     Private Shared Function RowOf(dg_table As datagridTable, key As String) As Integer
         Return CInt(Utilities.GetRowNumFromGridByName(dg_table, key))
@@ -288,6 +297,50 @@ Public Class SmartTests
         dg_table(onRow, 1) = "abc"
         table.ValueValidation(onRow, 1, dg_table)
         Assert.Equal("2.6", dg_table(onRow, 1))
+    End Sub
+
+    ''' <summary>
+    ''' A System block (layout 2) of a Smart Cool: relay 2 holds the cooler, which is none of its
+    ''' choices, relay 3 the cooler; curtain 1 opens 30 and closes 45; the clock 12:30.
+    ''' </summary>
+    Private Shared Function SystemBytes() As Byte()
+        Dim data(69) As Byte
+        data(4) = DevicesGroups.COOL
+        data(8) = DevicesGroups.COOL
+        data(40) = 30
+        data(42) = 45
+        data(48) = 12
+        data(49) = 30
+        Return data
+    End Function
+
+    <Fact>
+    Public Sub SystemSendKeepsARelayWhoseDeviceIsNoneOfItsChoices()
+        TableBytes(SYSTEM_TABLE) = SystemBytes()
+        Dim prefs As New SmartTestPreferences(m_objCommunication.MessageAssembly)
+        Dim manager As clsDeviceManager = Devices(0, 0, 0, 0, 0, 0, 0, 0, 0, 1, 0, 0)
+        manager.DevicesGroupIDsTranslator = Function(group) CType(group, DevicesGroups).ToString()
+        prefs.DeviceManager = manager
+        prefs.SmartType = SmartType.SmartCool
+        prefs.SmartTypeOriginal = SmartType.SmartCool
+        prefs.NOFRelayForType = New SortedList(Of SmartType, Short) From {{SmartType.SmartCool, 4}, {SmartType.SmartDX, 6}, {SmartType.SmartViewA, 8}, {SmartType.VSDV, 10}}
+        prefs.TableSize = 70
+        prefs.Table_Version = 2
+        Dim table As New SystemParameters()
+        table.InitializeTable(prefs)
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        Dim dg_table As datagridTable = Nothing, dg_display As datagridDisplay = Nothing
+        ShowInGrid(table, dg_table, dg_display)
+
+        ' The relay rows follow the tunnel fan row. Relay 2 shows no choice; the send leaves it as
+        ' read and changes nothing else.
+        Assert.Equal(-1, CInt(dg_display(RowOf(dg_table, "System.Tunnel.Fan") + 2, 1)))
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        TableBytes(SYSTEM_TABLE) = New Byte(69) {}
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(SystemBytes(), TableBytes(SYSTEM_TABLE))
     End Sub
 
 End Class
