@@ -227,8 +227,8 @@ Public Class HistoryViewItemsDefinition
         Try
 
             m_boolReadingInProcess = False
-            For index = HISTORY_VIEW_ITEMS.GROWTH_DAY To 62
-                ' Every item from GROWTH_DAY to 62 must already be in
+            For index = HISTORY_VIEW_ITEMS.GROWTH_DAY To m_strListDBTableColumnsNames.Count - 1
+                ' Every item from GROWTH_DAY to the last table column must already be in
                 ' m_objHistoryViewItemsDefinition, or Item throws. That map is filled by
                 ' CopyData_ForReceive or ConvertDBToDataStructure.
                 intTempValue = m_objHistoryViewItemsDefinition.Item(Val(index)).ItemSelected
@@ -308,9 +308,6 @@ Public Class HistoryViewItemsDefinition
             For index = HISTORY_VIEW_ITEMS.LEVEL To 62
                 Dim tempObj As HistoryViewItemsDefinition_Struct = m_objHistoryViewItemsDefinition.Item(index)
                 Dim tempCurrentSetting As YES_NO = tempObj.ItemSelected
-                ' SortedList.Add throws on a key that already exists, so the entry is removed
-                ' first and the edited copy is added back under the same key.
-                m_objHistoryViewItemsDefinition.Remove(index)
                 ' A checkbox cell holding Boolean True gives the text "True"; any other value is
                 ' stored as NO.
                 If dg_table(lngIndex, 1).ToString = "True" Then
@@ -321,6 +318,9 @@ Public Class HistoryViewItemsDefinition
                 ' The flag is cleared at the start of each update, so only an edit in this call
                 ' asks for confirmation.
                 If (Not tempCurrentSetting = tempObj.ItemSelected And Not m_boolSettingChanged) Then m_boolSettingChanged = True
+                ' SortedList.Add throws on a key that already exists, so the entry is removed
+                ' first and the edited copy is added back under the same key.
+                m_objHistoryViewItemsDefinition.Remove(index)
                 m_objHistoryViewItemsDefinition.Add(index, tempObj)
                 lngIndex += 1
             Next
@@ -374,6 +374,7 @@ Public Class HistoryViewItemsDefinition
         m_objHistoryViewItemsDefinition.Clear()
         m_objHistoryViewSelectedItems.Clear()
         m_strHistoryViewSelectedItemsNames.Clear()
+        m_strHistoryViewSelectedItemsLanguageNames.Clear()
         For index = 0 To m_dtObjTableDB.Columns.Count - 1
             ' Unlike the receive path, records built here get no group, language name or divider.
             m_objHistoryRecord = New HistoryViewItemsDefinition_Struct
@@ -386,6 +387,7 @@ Public Class HistoryViewItemsDefinition
 
                 'add here the item to the history view list
                 m_strHistoryViewSelectedItemsNames.Add(m_objHistoryRecord.ItemType.ToString)
+                m_strHistoryViewSelectedItemsLanguageNames.Add(Language("HistoryViewItem_" & m_objHistoryRecord.ItemType.ToString))
                 m_objHistoryViewSelectedItems.Add(m_objHistoryRecord)
             End If
 
