@@ -278,7 +278,7 @@ Public Class HistoryViewItemsDefinition
 
 #Region "Set Rows Cols"
     Public Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalRows = 61
+        m_intTableTotalRows = m_strListDBTableColumnsNames.Count - 2
         m_intTableTotalColumns = 2
     End Sub
 #End Region
@@ -286,9 +286,10 @@ Public Class HistoryViewItemsDefinition
 #Region "ConvertDataFromStructureToDataTable"
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
         Dim index As HISTORY_VIEW_ITEMS
-        For index = HISTORY_VIEW_ITEMS.LEVEL To 62
+        For index = HISTORY_VIEW_ITEMS.LEVEL To m_strListDBTableColumnsNames.Count - 1
             ' The grid row is index - 2, matching lngIndex counting from 0 in UpdateStruct. LEVEL
-            ' to 62 fills exactly the 61 rows set in SetRowsAndColsNum only when LEVEL is 2.
+            ' to the last table column fills exactly the rows set in SetRowsAndColsNum only when
+            ' LEVEL is 2.
             dg_table(index - 2, 0) = Language("HistoryViewItem_" & index.ToString)
             dg_table(index - 2, 1) = IIf([Enum].Parse(GetType(YES_NO), m_dtObjTableDB.Rows(0).Item(index)) = YES_NO.YES, True, False)
         Next
@@ -305,7 +306,7 @@ Public Class HistoryViewItemsDefinition
         Dim msgTitle As String = CStr(Language("Menu_Item_61"))
         Try
             m_boolSettingChanged = False
-            For index = HISTORY_VIEW_ITEMS.LEVEL To 62
+            For index = HISTORY_VIEW_ITEMS.LEVEL To m_strListDBTableColumnsNames.Count - 1
                 Dim tempObj As HistoryViewItemsDefinition_Struct = m_objHistoryViewItemsDefinition.Item(index)
                 Dim tempCurrentSetting As YES_NO = tempObj.ItemSelected
                 ' A checkbox cell holding Boolean True gives the text "True"; any other value is
