@@ -139,7 +139,7 @@ Public Class LevelsOfVentilation
 			Next lvl
 
 		Catch ex As Exception
-
+			Utilities.WriteErrorToFile("LevelsOfVentilation", "CopyData", m_intControllerID, m_intTableCommandID, ex.ToString)
 
 		End Try
 
@@ -223,7 +223,7 @@ Public Class LevelsOfVentilation
 
 		If m_objSysVentilationLevels.FirstTunnelLevel > 0 Then
 			' FirstTunnelLevel is 1-based. The dashes in its diff cell are not numeric, so
-			' UpdateStruct keeps that level's stored diff.
+			' UpdateStruct converts that level's loaded diff, kept in help_array, instead.
 			dg_display.TheDataGrid.Rows(m_objSysVentilationLevels.FirstTunnelLevel - 1).Cells(1).Value = "-----"
 
 			dg_display.TheDataGrid.Rows(m_objSysVentilationLevels.FirstTunnelLevel - 1).Cells(1).ReadOnly = True
@@ -330,7 +330,7 @@ Public Class LevelsOfVentilation
 				LevelData = m_objListAllLevelsData(i)
 				m_objListAllLevelsData.RemoveAt(i)
 				'We upadate only this values cause all readonly
-				If IsNumeric(dg_table(i, DIFF_COLUMN)) Then LevelData.LevelDiffTemperature = DiffToTransmit(CSng(dg_table(i, DIFF_COLUMN)))
+				If IsNumeric(dg_table(i, DIFF_COLUMN)) Then LevelData.LevelDiffTemperature = DiffToTransmit(CSng(dg_table(i, DIFF_COLUMN))) Else LevelData.LevelDiffTemperature = DiffToTransmit(CSng(help_array(i, DIFF_COLUMN)))
 				LevelData.LevelOnSeconds = CShort(dg_table(i, ON_COLUMN))
 				If m_objSysVentilationLevels.CycleTimeSec = 0 Then LevelData.LevelOffSeconds = CShort(dg_table(i, OFF_COLUMN))
 
@@ -470,7 +470,7 @@ Public Class LevelsOfVentilation
 
 			If c >= START_EXH_COL Then 'Exhaust Fans
 				Dim LevelData As LevelData_Struct = m_objListAllLevelsData.Item(r)
-				If LevelData.DeviceID(DeviceIndex) > 56 And LevelData.DeviceID(DeviceIndex) <= 56 Then
+				If LevelData.DeviceID(DeviceIndex) >= 56 And LevelData.DeviceID(DeviceIndex) <= 56 Then
 					Exit Sub
 				End If
 				m_objListAllLevelsData.RemoveAt(r)
