@@ -335,11 +335,15 @@ Public Class MinMaxLevelDay
                     high_limit1 = 30
                     If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
                         ' In this layout column 1 is cold_min and column 2 is min. Raising
-                        ' cold_min above min pulls min up to match; max is not moved.
+                        ' cold_min above min pulls min up to match, and max too if below it.
                         If Val(tmp1) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
+                            If Val(tmp1) > Val(dg_table(row_num, 3)) Then
+                                dg_table(row_num, 3) = dg_table(row_num, col_num)
+                                help_array(row_num, 3) = dg_table(row_num, col_num)
+                            End If
                         Else
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         End If
