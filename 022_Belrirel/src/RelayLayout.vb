@@ -45,7 +45,7 @@ Public Class RelayLayout
         Get
             ' Slot 0 is not searched, so a return of 0 from RelayPlace always means that no slot
             ' holds the function.
-            For i = 1 To 41
+            For i = 1 To 40
                 If P_Relay_Layout(i).Func = number Then
                     Return True
                 End If
