@@ -180,6 +180,27 @@ Public Class BelrirelTests
         Assert.Equal("12:30", CStr(dg_table(0, 0, -1)))
     End Sub
 
+    <Fact>
+    Public Sub SoftMinLevelsKeepColdMinMinAndMaxInOrder()
+        Dim table As New Belrirel.MinMaxLevelDay()
+        table.LevelControl = Belrirel.modConsts.LevelControl.CM_SoftMin
+        table.InitializeTable(New TablesPreferencesInitiator() With {.Table_Version = 1, .LangCollection = New LanguageCollection(Lang.ENGLISH)})
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+
+        ' Max 4, min 3, then a cold min of 6: min and max both come up to it.
+        dg_table(0, 3, -1) = "4"
+        table.ValueValidation(0, 3, dg_table)
+        dg_table(0, 2, -1) = "3"
+        table.ValueValidation(0, 2, dg_table)
+        dg_table(0, 1, -1) = "6"
+        table.ValueValidation(0, 1, dg_table)
+        Assert.Equal({6.0, 6.0, 6.0}, {Val(dg_table(0, 1, -1)), Val(dg_table(0, 2, -1)), Val(dg_table(0, 3, -1))})
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_objCommunication.Disconnect()
         m_objStandIn.Stop()
