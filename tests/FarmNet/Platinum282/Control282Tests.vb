@@ -516,6 +516,29 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>
+    ''' Temperature and Humidity (0) and Curve Status (1) read the hot keys block, the setup (59), zero
+    ''' pressure (16) and the main screen: they are read while the controller answers them all, and a
+    ''' table it doesn't answer (here zero pressure) fails the read.
+    ''' </summary>
+    <Fact>
+    Public Sub TempAndCurveHotKeysFailWhenATableIsNotAnswered()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        tables(59) = New ControllerStandIn.Table With {.Command = 59, .Bytes = New Byte(12) {}}
+        tables(16) = New ControllerStandIn.Table With {.Command = 16, .Bytes = New Byte(3) {}}
+        For Each hotKey As Byte In {0, 1}
+            HotKeyGrid(hotKey)
+        Next
+        tables.Remove(16)
+        For Each hotKey As Byte In {0, 1}
+            Dim control As FarmNet.cControl2_82 = Controller282()
+            control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+            Dim args As Object() = {hotKey, Nothing}
+            GetType(FarmNet.cControl2_82).GetMethod("CreateRequestedHotKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, args)
+            Assert.False(CType(args(1), SolnoLio.cTable).ReadData(CONTROLLER_ID, 0US))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Light Status (4) as the Hot Keys list opens it (clsSite.CreateHotKey): its window's grid, shown
     ''' once read, keeps the column headers the table gives it.
     ''' </summary>
