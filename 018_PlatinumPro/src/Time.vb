@@ -225,7 +225,7 @@ Public Class Time
                     End If
                 Else
                     Mcalendar1.Visible = False
-                    RemoveHandler grid.CellEnter, AddressOf ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf ShowCalendar2
                 End If
             End If
 
