@@ -215,7 +215,7 @@ Partial Public Class SystemBro
                     End If
                 Else
                     calendar.Visible = False
-                    RemoveHandler grid.CellEnter, AddressOf ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf ShowCalendar2
                 End If
 
             End If
