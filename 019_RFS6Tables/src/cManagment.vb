@@ -335,7 +335,7 @@ Partial Public Class ManagmentTime
                     End If
                 Else
                     mc.Visible = False
-                    RemoveHandler grid.CellEnter, AddressOf ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf ShowCalendar2
                 End If
             End If
 
