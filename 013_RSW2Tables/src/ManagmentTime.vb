@@ -256,7 +256,7 @@ Partial Public Class ManagmentTime
                     End If
                 Else
                     cal.Visible = False
-                    RemoveHandler grid.CellEnter, AddressOf ShowCalendar2
+                    RemoveHandler grid.CellClick, AddressOf ShowCalendar2
                     Exit Sub
                 End If
 
