@@ -55,14 +55,14 @@ Public Class HK_BirdScales
 
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
         ' The flag table is read, unpacked and transmitted at offset 0 before the display tables
-        ' are read. No call's result is checked, and the method always returns True.
+        ' are read. False is returned as soon as a read fails.
         m_objHotKeyFlag.flag = 1
-        m_objHotKeyFlag.ReadData(Primary, offset)
+        If Not m_objHotKeyFlag.ReadData(Primary, offset) Then Return False
         m_objHotKeyFlag.CopyData(DataDirection.BufferToStructure)
         m_objHotKeyFlag.TransmitData(Primary, 0)
-        m_objHotKeys.ReadData(Primary, offset)
-        m_objMainScreen.ReadData(Primary, offset)
-        m_objGeneralSet.ReadData(Primary, offset)
+        If Not m_objHotKeys.ReadData(Primary, offset) Then Return False
+        If Not m_objMainScreen.ReadData(Primary, offset) Then Return False
+        If Not m_objGeneralSet.ReadData(Primary, offset) Then Return False
         Return True
     End Function
 
@@ -244,11 +244,10 @@ Public Class HK_LightStatus
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
         ' Related tables are always read at offset 0, before this table's own data at the given
         ' offset.
-        m_objRelaysLayout.ReadData(Primary, 0)
-        m_objMainScreen.ReadData(Primary, 0)
-        m_objAnalogOutput.ReadData(Primary, 0)
-        Call MyBase.ReadData(Primary, offset)
-        Return True
+        If Not m_objRelaysLayout.ReadData(Primary, 0) Then Return False
+        If Not m_objMainScreen.ReadData(Primary, 0) Then Return False
+        If Not m_objAnalogOutput.ReadData(Primary, 0) Then Return False
+        Return MyBase.ReadData(Primary, offset)
     End Function
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
