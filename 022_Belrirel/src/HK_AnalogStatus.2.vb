@@ -49,9 +49,8 @@ Public Class HK_AnalogStatus
     End Sub
 
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean
-        m_objAnalogOutput.ReadData(Primary, 0)
-        Call MyBase.ReadData(Primary, offset)
-        Return True
+        If Not m_objAnalogOutput.ReadData(Primary, 0) Then Return False
+        Return MyBase.ReadData(Primary, offset)
     End Function
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
