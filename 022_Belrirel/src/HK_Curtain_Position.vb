@@ -74,16 +74,16 @@ Public Class HK_Curtain_Position
 
         ' Uses the Cycle layout, unlike the Curve_Setup layout of the curve status screen.
         m_objHotKeyFlag.flag = HotKeyLayout.Cycle
-        m_objHotKeyFlag.ReadData(Primary, offset)
+        If Not m_objHotKeyFlag.ReadData(Primary, offset) Then Return False
         m_objHotKeyFlag.CopyData(DalnoMex.DataDirection.StructTable)
         m_objHotKeyFlag.TransmitData(Primary)
 
-        m_objHotKeys.ReadData(Primary, offset)
-        m_objRelayLayout.ReadData(Primary, offset)
-        m_objSetCurtain.ReadData(Primary, offset)
-        m_objAnalogOutput.ReadData(Primary, offset)
-        m_objSetCurtainLevel.ReadData(Primary, offset)
-        m_objMainScreen.ReadData(Primary, offset)
+        If Not m_objHotKeys.ReadData(Primary, offset) Then Return False
+        If Not m_objRelayLayout.ReadData(Primary, offset) Then Return False
+        If Not m_objSetCurtain.ReadData(Primary, offset) Then Return False
+        If Not m_objAnalogOutput.ReadData(Primary, offset) Then Return False
+        If Not m_objSetCurtainLevel.ReadData(Primary, offset) Then Return False
+        If Not m_objMainScreen.ReadData(Primary, offset) Then Return False
         Return True
 
     End Function
