@@ -591,9 +591,7 @@ Public Class EmergencyStatus
             Else
 
                 If emerg.temp(1) = 100 Then
-                    ' In this branch a reading of 100 shows the PP_H_Event0 text instead of
-                    ' n/a.
-                    dg_table.AddData(Language.Item("PP_H_Event0"), 1, 1)
+                    dg_table.AddData(Language.Item("PP_na"), 1, 1)
                 Else
                     dg_table.AddData(TempToView(emerg.temp(1), False), 1, 1)
                 End If
