@@ -363,10 +363,10 @@ Public Class BirdCurve
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(0)(col_num) + (my_key))
                 Else
                     i = 30
-                    ' Walks back from row 30 to the last row whose day is not after the growth
-                    ' day. i is 1-based, so row i-1 is the step before today and row i is the step
-                    ' after it. This relies on the days rising down the grid.
-                    Do While i > 1 And m_intGrowthDay < TheGridDt.Rows(i - 1)(0)
+                    ' Walks back from row 30 to the last row with a nonzero day that is not after
+                    ' the growth day. i is 1-based, so row i-1 is the step before today and row i is
+                    ' the step after it. This relies on the days rising down the grid.
+                    Do While i > 1 And (m_intGrowthDay < TheGridDt.Rows(i - 1)(0) Or TheGridDt.Rows(i - 1)(0) = 0)
                         i -= 1
                     Loop
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(i - 1)(col_num) + (my_key))
@@ -395,7 +395,7 @@ Public Class BirdCurve
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(0)(col_num) + (my_key))
                 Else
                     i = 30
-                    Do While i > 1 And m_intGrowthDay < TheGridDt.Rows(i - 1)(0)
+                    Do While i > 1 And (m_intGrowthDay < TheGridDt.Rows(i - 1)(0) Or TheGridDt.Rows(i - 1)(0) = 0)
                         i -= 1
                     Loop
                     m_objDtForDownGrid.Rows(0)(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(i - 1)(col_num) + (my_key))
