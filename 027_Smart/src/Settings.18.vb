@@ -124,11 +124,18 @@ Partial Public Class Settings
                 m_intMaxValue = DiffToView(20.0)
 
                 If CheckMinMaxValue(m_intValue, m_intMinValue, m_intMaxValue) = True Then
-                    ' When off comes within 0.2 of on, on is raised to off + 0.2. It is not
-                    ' clamped to the maximum here.
+                    ' When off comes within 0.2 of on, on is raised to off + 0.2. Near the
+                    ' maximum, on is pinned to the maximum and off to the maximum minus 0.2.
                     If Val(m_intValue) > Utilities.GetValueFromGridByName(dg_table, structName & ".Temp_On#" & FanNumber) - 0.2 Then
-                        dg_table(RowIndex - 1, columnIndex) = (dg_table(RowIndex, columnIndex) + 0.2)
-                        help_array(RowIndex - 1, columnIndex) = dg_table(RowIndex - 1, columnIndex)
+                        If dg_table(RowIndex, columnIndex) >= (m_intMaxValue - 0.2) Then
+                            dg_table(RowIndex - 1, columnIndex) = m_intMaxValue
+                            help_array(RowIndex - 1, columnIndex) = dg_table(RowIndex - 1, columnIndex)
+                            dg_table(RowIndex, columnIndex) = (m_intMaxValue - 0.2)
+                            help_array(RowIndex, columnIndex) = dg_table(RowIndex, columnIndex)
+                        Else
+                            dg_table(RowIndex - 1, columnIndex) = (dg_table(RowIndex, columnIndex) + 0.2)
+                            help_array(RowIndex - 1, columnIndex) = dg_table(RowIndex - 1, columnIndex)
+                        End If
                     End If
                 Else
                     dg_table(RowIndex, columnIndex) = help_array(RowIndex, columnIndex)
