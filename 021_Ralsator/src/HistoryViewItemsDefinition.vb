@@ -227,9 +227,9 @@ Public Class HistoryViewItemsDefinition
         Try
             m_boolReadingInProcess = False
 
-            ' The upper bound is fixed at 47 whatever the table version. Every key from GROWTH_DAY
-            ' to 47 must exist in the definitions, or the lookup throws.
-            For curr_item = HISTORY_VIEW_ITEMS.GROWTH_DAY To 47
+            ' The items read, as many as the table version has (the column list is emptied by the
+            ' display's dispose before a send).
+            For curr_item = HISTORY_VIEW_ITEMS.GROWTH_DAY To m_objHistoryViewItemsDefinition.Count - 1
                 theItemSelection = m_objHistoryViewItemsDefinition(CInt(Val(curr_item))).ItemSelected
                 ElementConverterA(conv_buf, theItemSelection, DataDirection.FromGridToController, data_start_index)
             Next
@@ -264,7 +264,7 @@ Public Class HistoryViewItemsDefinition
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim curr_row As HISTORY_VIEW_ITEMS = HISTORY_VIEW_ITEMS.GROWTH_DAY
-        Do While curr_row <= 47
+        Do While curr_row <= m_dtObjTableDB.Columns.Count - 1
             dg_table(curr_row, 0) = Language("HistoryViewItem_" + curr_row.ToString)
             ' Reads row 0 of the stored table, so exactly one received record must exist there.
             dg_table(curr_row, 1) = IIf([Enum].Parse(GetType(YES_NO), m_dtObjTableDB.Rows(0).Item(curr_row)) = YES_NO.Yes, True, False)
@@ -292,9 +292,6 @@ Public Class HistoryViewItemsDefinition
             For history_item = HISTORY_VIEW_ITEMS.GROWTH_DAY To m_objHistoryViewItemsDefinition.Count - 1
                 Dim read_data As HistoryViewItemsDefinition_Struct = m_objHistoryViewItemsDefinition.Item(history_item)
                 Dim prev_value As YES_NO = read_data.ItemSelected
-                ' The entry is removed and added again under the same key with the updated
-                ' selection.
-                m_objHistoryViewItemsDefinition.Remove(history_item)
                 ' The checkbox cell value is compared through its string form, so only a Boolean
                 ' True counts as selected.
                 If dg_table(history_item, 1).ToString = "True" Then
@@ -303,6 +300,9 @@ Public Class HistoryViewItemsDefinition
                     read_data.ItemSelected = YES_NO.No
                 End If
                 If prev_value <> read_data.ItemSelected And Not m_boolSettingChanged Then m_boolSettingChanged = True
+                ' The entry is removed and added again under the same key with the updated
+                ' selection.
+                m_objHistoryViewItemsDefinition.Remove(history_item)
                 m_objHistoryViewItemsDefinition.Add(history_item, read_data)
             Next
             ' If nothing changed, AbortTransmit is set so nothing is sent. If the user declines,
@@ -339,15 +339,20 @@ Public Class HistoryViewItemsDefinition
 
     Private Sub ConvertDBToDataStructure()
         m_objHistoryViewItemsDefinition.Clear()
+        m_objHistoryViewSelectedItems.Clear()
+        m_strHistoryViewSelectedItemsNames.Clear()
+        m_strHistoryViewSelectedItemsLanguageNames.Clear()
         For I As Integer = 0 To m_dtObjTableDB.Columns.Count - 1
             m_objHistoryRecord = New HistoryViewItemsDefinition_Struct
             ' Column order drives item order here. Every column name must parse as a
             ' HISTORY_VIEW_ITEMS name and every cell as a YES_NO name.
             m_objHistoryRecord.ItemType = [Enum].Parse(GetType(HISTORY_VIEW_ITEMS), m_dtObjTableDB.Columns(I).ColumnName)
             m_objHistoryRecord.ItemSelected = Val([Enum].Parse(GetType(YES_NO), m_dtObjTableDB.Rows(0).Item(I)))
+            m_objHistoryRecord.ItemLanguageName = Language("HistoryViewItem_" + m_dtObjTableDB.Columns(I).ColumnName)
             m_objHistoryViewItemsDefinition.Add(m_objHistoryRecord.ItemType, m_objHistoryRecord)
             If CByte(m_objHistoryRecord.ItemSelected) = YES_NO.Yes Then
                 m_strHistoryViewSelectedItemsNames.Add(m_objHistoryRecord.ItemType.ToString)
+                m_strHistoryViewSelectedItemsLanguageNames.Add(m_objHistoryRecord.ItemLanguageName)
                 m_objHistoryViewSelectedItems.Add(m_objHistoryRecord)
             End If
 
