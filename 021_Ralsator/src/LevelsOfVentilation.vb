@@ -218,7 +218,7 @@ Public Class LevelsOfVentilation
                 m_structLevelCompleteInfo = New LevelData_Struct(m_intNOFExistExhs + m_intNOFExistTunnels)
             Else
                 m_structLevelCompleteInfo = Me.m_objListAllLevelsData(i - 1)
-                intDiff = m_structLevelCompleteInfo.LevelDiffTemperature
+                intDiff = DiffToTransmit(m_structLevelCompleteInfo.LevelDiffTemperature)
             End If
 
             ' The same sequence of calls serves both directions, so keep these five in this order.
@@ -232,7 +232,7 @@ Public Class LevelsOfVentilation
                 m_structLevelCompleteInfo.LevelDiffTemperature = DiffToView(intDiff)
                 ' Levels are numbered from 1 here, so FirstTunnelLevel is a level number, not a
                 ' list index.
-                m_structLevelCompleteInfo.IsTunnelLevel = IIf(i >= m_intFirstTunnelLevel, True, False)
+                m_structLevelCompleteInfo.IsTunnelLevel = IIf(m_intFirstTunnelLevel > 0 And i >= m_intFirstTunnelLevel, True, False)
                 ' IsTunnelLevel must be set before this call, because the chill range is worked
                 ' out only for tunnel levels.
                 Me.SetLevelDevicesData(m_structLevelCompleteInfo)
@@ -515,7 +515,7 @@ Public Class LevelsOfVentilation
                 Me.m_objListAllLevelsData.RemoveAt(i)
 
                 If IsNumeric(dg_table(i, DIFF_COLUMN, -1)) Then
-                    m_structLevelCompleteInfo.LevelDiffTemperature = DiffToTransmit(CType(dg_table(i, DIFF_COLUMN, -1), Single))
+                    m_structLevelCompleteInfo.LevelDiffTemperature = CType(dg_table(i, DIFF_COLUMN, -1), Single)
                 End If
 
                 If Not m_boolByWeightLevelControl Then
