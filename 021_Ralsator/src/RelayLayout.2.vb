@@ -285,7 +285,7 @@ Public Class RelayLayout_PCI
                 ' Mode packs the three check boxes as bits: column 2 is bit 0, column 3 bit 1,
                 ' column 4 bit 2. For example, True, False, True gives 5. Outside NEW_VENT the
                 ' mode is left as it was.
-                P_Relay_Layout(row + 1).Mode = CByte(tmp_mode(0) + (tmp_mode(1) * 2) + (tmp_mode(2) * 4))
+                P_Relay_Layout_Ver8(row + 1).Mode = CByte(tmp_mode(0) + (tmp_mode(1) * 2) + (tmp_mode(2) * 4))
             End If
         Next
 
@@ -488,11 +488,13 @@ Public Class AnalogSensors
         For row As Integer = 0 To m_intTableTotalRows - 1
             dg_table.AddData(row + 1, row, 0)
             If _NofAnalogInputCards = 2 And analog_sensors(row + 1) >= 10 And analog_sensors(row + 1) > 0 Then
-                count = 0
+                count = -9
+                If row > (m_intTableTotalRows / 2 - 1) Then count = CShort(count + CARD_1_SENORS.Length)
             End If
             ' Row r shows element r + 1. The +1 on the code turns code 0 into Collection
-            ' position 1, the first card's None.
-            dg_table.AddData(m_strListSensorsNames(CInt(analog_sensors(row + 1) + 1)).ToString, row, 1)
+            ' position 1, the first card's None. With two cards, codes 10 and up are moved
+            ' back to their list index within the row's card.
+            dg_table.AddData(m_strListSensorsNames(CInt(analog_sensors(row + 1) + 1 + count)).ToString, row, 1)
             count = 0
         Next
     End Sub
@@ -529,11 +531,11 @@ Public Class AnalogSensors
     ' Convert the sensors array into an array of strings. 
     '-------------------------------------------------------------------
     Public Function ToArray() As String()
-        ' ARRAY_SIZE strings, taken from the start of the array.
-        Dim str(ARRAY_SIZE - 1) As String
+        ' One string per element, taken from the start of the array.
+        Dim str(analog_sensors.Length - 1) As String
         Dim i As Integer = 0
 
-        For c As Integer = 0 To ARRAY_SIZE - 1
+        For c As Integer = 0 To analog_sensors.Length - 1
             str(c) = CStr(analog_sensors(c))
         Next
         Return str
@@ -603,14 +605,14 @@ Public Class DigitalSensors
         dg_display.TheDataGrid.Columns.Item(0).ReadOnly = True
         dg_display.set_ColumnPresentation(1, New DataGridViewComboBoxCell)
 
-        ' Every row gets the same list, from None up to code 13. The Do loop always adds at
-        ' least None.
+        ' Every row gets the same list, from None up to the version's maximum code. The Do
+        ' loop always adds at least None.
         For row = 0 To m_intTableTotalRows - 1
             sens = DigitalSensorsCodes.None
             Do
                 dg_display.set_ComboCellList(row, 1, Language("DigitalSensorsCodes_" & sens.ToString))
                 sens += 1
-            Loop While sens <= 13
+            Loop While sens <= tmp_max_code_value
         Next
         Return True
     End Function
