@@ -113,8 +113,8 @@ Partial Public Class SystemParameters
 
         TableData.Value(16, 1) = ""
 
-        ReDim Preserve header_rows(4)
-        header_rows(4) = 16
+        ReDim Preserve header_rows(3)
+        header_rows(3) = 16
         '' soft/ hard level
         TableData.Value(16, 0) = Language.Item("Sys_Param_Soft_Level_Header")
         TableData.Value(17, 0) = Language.Item("Sys_MinMaxLevel_Struct.Soft_Diff")
@@ -127,8 +127,8 @@ Partial Public Class SystemParameters
 
         TableData.Value(19, 1) = ""
 
-        ReDim Preserve header_rows(5)
-        header_rows(5) = 19
+        ReDim Preserve header_rows(4)
+        header_rows(4) = 19
         '' pressure and TRC
         TableData.Value(19, 0) = Language.Item("Sys_Param_Pressuer_Header")
         TableData.Value(20, 0) = Language.Item("Sys_StaticPressure_Struct.Wind_Gust")
@@ -166,10 +166,10 @@ Partial Public Class SystemParameters
         TableData.Value(30, 1) = m_objSystemParameters.Pressure.Press_Produce_Time
 
 
-        ReDim Preserve header_rows(6)
+        ReDim Preserve header_rows(5)
         ' From here on the header_rows entry is set before the header caption. The order does not
         ' matter, only that both name the same row.
-        header_rows(6) = 31
+        header_rows(5) = 31
         TableData.Value(31, 1) = ""
         '' Vent Levels
         TableData.Value(31, 0) = Language.Item("Sys_Param_Vent_Level_Header")
@@ -197,8 +197,8 @@ Partial Public Class SystemParameters
         TableData.Value(40, 0) = Language.Item("Sys_VentLevels_Struct.Tunnel_Exit_Delay")
         TableData.Value(40, 1) = m_objSystemParameters.Vent_Level.Tunnel_Exit_Delay
 
-        ReDim Preserve header_rows(7)
-        header_rows(7) = 41
+        ReDim Preserve header_rows(6)
+        header_rows(6) = 41
         TableData.Value(41, 1) = ""
         '' Curtains setups
         TableData.Value(41, 0) = Language.Item("Sys_Param_Curtains_Header")
@@ -228,8 +228,8 @@ Partial Public Class SystemParameters
 
 
         TableData.Value(50, 1) = ""
-        ReDim Preserve header_rows(8)
-        header_rows(8) = 50
+        ReDim Preserve header_rows(7)
+        header_rows(7) = 50
         '' Cool pad setup
         TableData.Value(50, 0) = Language.Item("Sys_Param_Cool_Pad_Header")
 
@@ -251,8 +251,8 @@ Partial Public Class SystemParameters
         TableData.Value(55, 0) = Language.Item("Sys_CoolPad_Struct.Cool_Min_Level")
         TableData.Value(55, 1) = m_objSystemParameters.Cool_Pad.Cool_Min_Level
 
-        ReDim Preserve header_rows(9)
-        header_rows(9) = 56
+        ReDim Preserve header_rows(8)
+        header_rows(8) = 56
         TableData.Value(56, 1) = ""
         '' Foggers setups
         TableData.Value(56, 0) = Language.Item("Sys_Param_Foggers_Header")
@@ -270,8 +270,8 @@ Partial Public Class SystemParameters
         TableData.Value(60, 1) = m_objSystemParameters.Foggers.FoggMaxLevel
 
         TableData.Value(61, 1) = ""
-        ReDim Preserve header_rows(10)
-        header_rows(10) = 61
+        ReDim Preserve header_rows(9)
+        header_rows(9) = 61
         ''Light Increase Struct
         TableData.Value(61, 0) = Language.Item("Sys_Param_Lights_Header")
 
@@ -296,8 +296,8 @@ Partial Public Class SystemParameters
         TableData.Value(67, 1) = m_objSystemParameters.Light.Increase_Addition
 
 
-        ReDim Preserve header_rows(11)
-        header_rows(11) = 68
+        ReDim Preserve header_rows(10)
+        header_rows(10) = 68
         TableData.Value(68, 1) = ""
         '' Feed
         TableData.Value(68, 0) = Language.Item("Sys_Param_Feed_Header")
@@ -315,8 +315,8 @@ Partial Public Class SystemParameters
         ' m_strListActiveFeeder throws ArgumentOutOfRangeException.
         TableData.Value(71, 1) = m_strListActiveFeeder(m_objSystemParameters.ActiveSilo)
 
-        ReDim Preserve header_rows(12)
-        header_rows(12) = 72
+        ReDim Preserve header_rows(11)
+        header_rows(11) = 72
         TableData.Value(72, 1) = ""
         '' Emergency Setup
         TableData.Value(72, 0) = Language.Item("Sys_Param_Emergency_Header")
@@ -335,8 +335,8 @@ Partial Public Class SystemParameters
         TableData.Value(79, 0) = Language.Item("Sys_EmergencySet_Struct.Fans_Delay")
         TableData.Value(79, 1) = m_objSystemParameters.Emergency.Fans_Delay
 
-        ReDim Preserve header_rows(13)
-        header_rows(13) = 80
+        ReDim Preserve header_rows(12)
+        header_rows(12) = 80
         TableData.Value(80, 1) = ""
         '' LCD Advanced Alarm Definition
         '' In im300 there is room to select in admin window amond two alarm setups !! (Advanced/Classic)
