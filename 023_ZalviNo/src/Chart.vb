@@ -70,13 +70,21 @@ Public Class Chart
     Sub New(ByVal data_table As DataTable, ByVal form_text As String, ByVal files_path As String, ByVal chart_title As String, ByVal tbl_index As Integer, _
             Optional ByVal controller_id As Integer = 0)
         max_rows = data_table.Rows.Count
-        Me.controller_id = form_text.Substring(form_text.IndexOf(":") + 1, form_text.Length - (form_text.IndexOf(":") + 1))
+        If controller_id <> 0 Then
+            Me.controller_id = controller_id
+        Else
+            Me.controller_id = form_text.Substring(form_text.IndexOf(":") + 1, form_text.Length - (form_text.IndexOf(":") + 1))
+        End If
         InitializeObject(data_table, form_text, max_rows, files_path, chart_title, tbl_index, True)
     End Sub
 
     Sub New(ByVal form_text As String, ByVal files_path As String, ByVal chart_title As String, ByVal tbl_index As Integer, _
             Optional ByVal controller_id As Integer = 0)
-        Me.controller_id = form_text.Substring(form_text.IndexOf(":") + 1, form_text.Length - (form_text.IndexOf(":") + 1))
+        If controller_id <> 0 Then
+            Me.controller_id = controller_id
+        Else
+            Me.controller_id = form_text.Substring(form_text.IndexOf(":") + 1, form_text.Length - (form_text.IndexOf(":") + 1))
+        End If
         ' This path leaves data_table Nothing and max_rows 0. Set DataTable and MaxRows before
         ' InitializeChart.
         InitializeObject(data_table, form_text, max_rows, files_path, chart_title, tbl_index, False)
