@@ -14,6 +14,7 @@ Public Class SolnoLioTests
 
     Private Const CONTROLLER_ID As Byte = 7
     Private Const HEATERS_HISTORY As Short = 89
+    Private Const SCALE_HISTORY As Short = 96
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "solnolio_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -28,6 +29,7 @@ Public Class SolnoLioTests
                     <Table Command="1" Size="6" Data="0583030A0200"/>
                     <Table Command="3" Size="1"/>
                     <Table Command="89" Size="2560"/>
+                    <Table Command="96" Size="800"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -129,6 +131,72 @@ Public Class SolnoLioTests
         Assert.Equal(Enumerable.Range(3, 10).ToArray(), table.TableDB.AsEnumerable().Select(Function(r) CInt(r("GrowthDay"))).ToArray())
         Assert.Equal(Enumerable.Range(3, 10).Select(Function(d) Utilities.FromNumToTime(CShort(d))).ToArray(),
                      table.TableDB.AsEnumerable().Select(Function(r) CStr(r("Low_1"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub HistoryCountsItsRecordsAgainWhenThePCIndexComesAfterTheControllerIndex()
+        Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(HEATERS_HISTORY).Bytes
+        For day As Integer = 1 To 12
+            history((day - 1) * 32) = CByte(day)
+        Next
+        ' The PC first holds all 12 days, then is given day 3 again: days 3 to 12 are read.
+        Dim table As New PlatinumHistoryHeaters()
+        table.TableCmd = HEATERS_HISTORY
+        table.PCTableIndex = 13
+        table.CurrentControllerTableIndex = 12
+        table.PCTableIndex = 3
+        table.StartReadProcess()
+        table.InitializeTable(Preferences())
+        Do
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.ProcessReceivedBlockOfData()
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        Assert.Equal(Enumerable.Range(3, 10).ToArray(), table.TableDB.AsEnumerable().Select(Function(r) CInt(r("GrowthDay"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ScaleHistoryGainIsEachDaysWeightLessThePreviousDays()
+        ' 10 bytes a day (CV, uniformity, count, deviation, then the weight as a Single).
+        Dim history As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(SCALE_HISTORY).Bytes
+        For Each day In {New Single() {1, 1.0F}, New Single() {2, 1.2F}, New Single() {3, 1.5F}}
+            BitConverter.GetBytes(day(1)).CopyTo(history, CInt(day(0) - 1) * 10 + 6)
+        Next
+        Dim table As New PlatinumScaleHistory(SCALE_HISTORY)
+        table.PCTableIndex = 1
+        table.CurrentControllerTableIndex = 3
+        table.StartReadProcess()
+        table.InitializeTable(Preferences())
+        Do
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.ProcessReceivedBlockOfData()
+        Loop Until table.DoneReadProcess()
+        table.DequeueData()
+
+        ' The first day's gain is its whole weight.
+        Assert.Equal({"1.000", "0.200", "0.300"}, table.TableDB.AsEnumerable().Select(Function(r) CStr(r("Scale1Female1_DailyGain"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub MenuFileWithAnExtraColumnGivesItsRowsByVersionAndMode()
+        ' The language columns, eight empty ones, the attributes from column 26 and a notes column.
+        Dim strFile As String = Path.Combine(m_strFolder, "MENU.CSV")
+        Dim row = Function(key As String, english As String, attributes As String) key & "," & english & New String(","c, 25) & attributes & ","
+        File.WriteAllLines(strFile, {
+            "Key,English,Spanish,Polish,Chinese,Hebrew,Russian,Portuguese,Japanese,Korean,Romanian,END_OF_LANGUAGE,ALL,Arabic,Czech,French,German,Italian" &
+                New String(","c, 9) & "MenuID,ParentMenuID,MenuLevel,MenuOrder,OrderForVersion,OrderForMode,ControllerVersion,ControllerMode,IconID,AndUp,ControllerType,Notes",
+            row("Menu_Item_1", "CONTROL", "1,0,1,1,0,0,ALL,ALL,0,,ALL"),
+            row("Menu_Item_2", "Control Mode", "2,1,2,1,0,0,2.3;4.1,ALL,0,Up;Up,ALL"),
+            row("Menu_Item_3", "Pig Weighing", "3,1,2,2,0,0,ALL,PIG,0,,ALL"),
+            "END_OF_MENU_ITEMS"})
+        Dim menu As New clsControllerMenu(strFile)
+
+        ' A precision controller of version 5.0: the second row's Up admits it past 4.1, and the
+        ' pig row is not for its mode.
+        Assert.True(menu.BuildMenu(ControllerType.PLATINUM_PLUS, {5, 0, 0}, "PRECISION"))
+        Assert.Equal(1, CInt(menu.NumberOfMenuItems("CONTROL")))
+        Assert.Equal("Control Mode", menu.MenuItemKey("CONTROL", 0))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
