@@ -32,7 +32,7 @@ Partial Public Class Utilities
 
             Case 1
 
-                Value = "00:00:" & String.Format(Value, "00")
+                Value = "00:00:" & String.Format("{0:00}", CInt(Value))
 
             Case 2
 
@@ -44,7 +44,7 @@ Partial Public Class Utilities
                     Value = OldValue
                     Flag = True
                 End If
-                Value = "00:00:" & String.Format(Value, "00")
+                Value = "00:00:" & String.Format("{0:00}", CInt(Value))
 
             Case 3
 
@@ -59,11 +59,11 @@ Partial Public Class Utilities
                     Hr = OldValue
                     Flag = True
                 End If
-                If Min > 5 Then
+                If Min > 9 Then
                     Min = OldValue
                     Flag = True
                 End If
-                Value = "00:" & String.Format(Hr, "00") & ":" & String.Format(Min, "00")
+                Value = "00:" & String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min))
 
             Case 4
 
@@ -80,7 +80,7 @@ Partial Public Class Utilities
                     Min = OldValue
                     Flag = True
                 End If
-                Value = "00:" & String.Format(Hr, "00") & ":" & String.Format(Min, "00")
+                Value = "00:" & String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min))
 
             Case 5  '24:25
 
@@ -98,7 +98,7 @@ Partial Public Class Utilities
                         Min = "00"
                         Flag = True
                     End If
-                    Value = "00:" & String.Format(Hr, "00") & ":" & String.Format(Min, "00")
+                    Value = "00:" & String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min))
 
                 Else
 
@@ -118,7 +118,7 @@ Partial Public Class Utilities
                         Sec = "00"
                         Flag = True
                     End If
-                    Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                    Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 End If
 
             Case 6
@@ -142,7 +142,7 @@ Partial Public Class Utilities
                     Sec = "00"
                     Flag = True
                 End If
-                Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
 
             Case 7
 
@@ -162,7 +162,7 @@ Partial Public Class Utilities
                         Sec = "00"
                         Flag = True
                     End If
-                    Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                    Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 Else
 
                     If InStr(Value, ":") Then : Flag = True : Exit Select : End If
@@ -183,13 +183,13 @@ Partial Public Class Utilities
                         Sec = "00"
                         Flag = True
                     End If
-                    Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                    Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 End If
 
 
             Case 8
 
-                ' This is the full HH:MM:SS form; a colon anywhere else rejects the entry.
+                ' This is the full HH:MM:SS form; any other eight-character entry is rejected.
                 If InStr(Value, ":") And Mid(Value, 3, 1) = ":" And Mid(Value, 6, 1) = ":" Then
 
                     Hr = Left(Value, 2)
@@ -208,10 +208,10 @@ Partial Public Class Utilities
                         Sec = "00"
                         Flag = True
                     End If
-                    Value = String.Format(Hr, "00") & ":" & String.Format(Min, "00") & ":" & String.Format(Sec, "00")
+                    Value = String.Format("{0:00}", CInt(Hr)) & ":" & String.Format("{0:00}", CInt(Min)) & ":" & String.Format("{0:00}", CInt(Sec))
                 Else
 
-                    If InStr(Value, ":") Then : Flag = True : Exit Select : End If
+                    Flag = True
 
                 End If
 
