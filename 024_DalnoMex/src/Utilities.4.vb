@@ -50,11 +50,10 @@ Partial Public Class Utilities
     ''' <returns>the size in bytes of the object you sent</returns>
     ''' <remarks></remarks>
     Public Shared Function sizeof(obj As Object) As Integer
+        If obj Is Nothing Then Return 0
         Dim eltype As Type = obj.GetType     'get the stucture / array type
         Dim ItemSize As Integer = 0
         Dim ItemTotalSize As Integer = 0
-
-        If obj Is Nothing Then Return 0
 
         If eltype.IsPrimitive = True Then
             Return Len(obj).ToString
