@@ -173,8 +173,8 @@ Partial Public Class Utilities
                     Next
                 Else 'case of string array
                     For i As Integer = 0 To CType(temp_object, Array).Length - 1
-                        If NestedTypeName <> "" Then NestedTypeName &= "_"
-                        ColName = NestedTypeName + member.Name + "_" & (i + 1).ToString  'based on the name and index
+                        ColName = member.Name + "_" & (i + 1).ToString  'based on the name and index
+                        If NestedTypeName <> "" Then ColName = NestedTypeName & "_" & ColName
                         Dim NewColumn As New DataColumn(ColName, System.Type.GetType("System.String"))
                         EmptyDataTable.Columns.Add(NewColumn)
                     Next
