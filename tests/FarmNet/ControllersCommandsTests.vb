@@ -53,4 +53,22 @@ Public Class ControllersCommandsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A Pro whose memory version the file doesn't list yet takes the newest set below it (Version_26).
+    ''' </summary>
+    <Fact>
+    Public Sub ShippedFileGivesANewerProMemoryVersionTheSetBelowIt()
+        Dim strOldFolder As String = modConsts.DBFolder
+        modConsts.DBFolder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB") & Path.DirectorySeparatorChar
+        Try
+            Dim root As New XElement("CommandsSet")
+            Utilities.GetControllerCommandsData(root, ControllerType.PLATINUM_PLUS_PRO_PRECISION, 5, 10, 2, 27)
+            Dim version As Byte, size As Short
+            Utilities.GetCommandData(29, version, size, root)
+            Assert.Equal({544S, 1S}, {size, CShort(version)})
+        Finally
+            modConsts.DBFolder = strOldFolder
+        End Try
+    End Sub
+
 End Class
