@@ -56,6 +56,24 @@ Public Class DalnoMexTests
         Assert.Equal("7", reopened.GetTable("Houses").Rows(0)("Number"))
     End Sub
 
+    ''' <summary>
+    ''' One column of the rows a query picks, as the history browser reads a table's column names.
+    ''' </summary>
+    <Fact>
+    Public Sub XmlStoreReadsOneColumnOfTheRowsAQueryPicks()
+        Dim db As New cVelvonoDB(NewFolder(), "House.RDB")
+        db.CreateTable("TabelsColumnsLanguages", New List(Of String) From {"TableName", "TableColumnLanguages"})
+        db.InsertData("TabelsColumnsLanguages", "Feed", "Day,Feed")
+        db.InsertData("TabelsColumnsLanguages", "History View", "Day,Temperature")
+
+        Dim values As List(Of Object) = db.GetOneColumnDataFromTable("TabelsColumnsLanguages", "TableColumnLanguages", 0, 0, False, "TableName = 'History View'")
+        Assert.Equal(1, values.Count)
+        Assert.Equal("Day,Temperature", values(0))
+        values = db.GetOneColumnDataFromTable("TabelsColumnsLanguages", "TableColumnLanguages", 0, 0, True, "TableName = 'Feed'")
+        Assert.Equal(1, values.Count)
+        Assert.Equal("Day,Feed", values(0))
+    End Sub
+
     <Fact>
     Public Sub ExcelWorkbookIsWrittenAndReadBack()
         ' The export takes its headers and sheet names from the house database beside the file.
