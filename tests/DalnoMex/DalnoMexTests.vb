@@ -74,6 +74,15 @@ Public Class DalnoMexTests
         Assert.Equal("Day,Feed", values(0))
     End Sub
 
+    ''' <summary>
+    ''' A DOS timestamp keeps the seconds halved: 10:20:30 on 15 June 2020 holds 15 in its seconds field.
+    ''' </summary>
+    <Fact>
+    Public Sub DosTimestampShowsItsSeconds()
+        Dim stamp As Long = (40L << 25) Or (6L << 21) Or (15L << 16) Or (10L << 11) Or (20L << 5) Or 15L
+        Assert.Equal("10:20:30", Utilities.FromDosTimeFormatToTime(stamp, Date_Part.Time_Only))
+    End Sub
+
     <Fact>
     Public Sub ExcelWorkbookIsWrittenAndReadBack()
         ' The export takes its headers and sheet names from the house database beside the file.
