@@ -88,7 +88,7 @@ Partial Public Class cControl2_23
 
         m_objRelaysLanguage = New DalnoMex.MyCol(config_set.global_set.languageIndex)
         m_objRelaysLanguage.RemoveAll()
-        For index = 1 To m_objLanguageControl.Count() - 1
+        For index = 1 To m_objLanguageControl.Count()
             ' Each entry is tried on its own, so an exception on one key is swallowed and the
             ' rest are still processed.
             Try
@@ -107,7 +107,7 @@ Partial Public Class cControl2_23
 
         m_objRelaysLanguage = New DalnoMex.MyCol(config_set.global_set.languageIndex)
         m_objRelaysLanguage.RemoveAll()
-        For index = 1 To m_objLanguageControl.Count() - 1
+        For index = 1 To m_objLanguageControl.Count()
             Try
                 If m_objLanguageControl.GetKey(index).Contains("RelayCode_") Then
                     m_objRelaysLanguage.Add(m_objLanguageControl.Item(index), m_objLanguageControl.GetKey(index))

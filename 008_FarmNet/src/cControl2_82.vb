@@ -1020,7 +1020,7 @@ Public Class cControl2_82
         m_objRelaysLanguage.RemoveAll()
 
         'add here code to get the relay string from the language DB
-        For i As Integer = 1 To m_objLanguageControl.Count() - 1
+        For i As Integer = 1 To m_objLanguageControl.Count()
             If m_objLanguageControl.GetKey(i).Contains("RelayCode_") Then m_objRelaysLanguage.Add(m_objLanguageControl(i), m_objLanguageControl.GetKey(i))
         Next
     End Sub
