@@ -244,8 +244,8 @@ Public Class EmergencyStatus
                 dg_table.AddData(Language("PP_na"), 4, 1)
             Else
                 If emerg.temp(1) = 100 Then
-                    ' In this branch a reading of 100 shows the PP_H_Event0 text.
-                    dg_table.AddData(Language("PP_H_Event0"), 1, 1)
+                    ' A reading of 100 is the sensor error and shows n/a.
+                    dg_table.AddData(Language("PP_na"), 1, 1)
                 Else
                     dg_table.AddData(TempToView(emerg.temp(1), False), 1, 1)
                 End If
