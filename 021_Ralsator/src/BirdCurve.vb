@@ -323,9 +323,11 @@ Public Class BirdCurve
         'check version
         If (Table_Version = 1) Then
             ValueValidationVer1(row_num, col_num, dg_table)
-            ' Column 0 has no summary cell, so a day edit refreshes the summary of column 1.
+            ' Column 0 has no summary cell, so a day edit refreshes the summaries of columns 1
+            ' and 2.
             If col_num = 0 Then
-                col_num = 1
+                UpdateDownGrid(1, dg_table.GetDataTable)
+                col_num = 2
             End If
             UpdateDownGrid(col_num, dg_table.GetDataTable)
         End If
@@ -440,10 +442,10 @@ Public Class BirdCurve
                     ' 30 is the number of curve rows, matching bird_curve and
                     ' m_intTableTotalRows.
                     curve_index = 30
-                    ' Finds the last row whose day is not after the growth day. curve_index
-                    ' counts rows from 1, so that row is curve_index - 1, and the scan stops
-                    ' at 1, which keeps the first row as the floor.
-                    While ((curve_index > 1) And (m_intGrowthDay < TheGridDt.Rows(curve_index - 1).Item(0)))
+                    ' Finds the last row with a nonzero day that is not after the growth day.
+                    ' curve_index counts rows from 1, so that row is curve_index - 1, and the
+                    ' scan stops at 1, which keeps the first row as the floor.
+                    While ((curve_index > 1) And ((m_intGrowthDay < TheGridDt.Rows(curve_index - 1).Item(0)) Or (TheGridDt.Rows(curve_index - 1).Item(0) = 0)))
                         curve_index -= 1
                     End While
                     m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.00}", TheGridDt.Rows(curve_index - 1).Item(col_num))
@@ -472,7 +474,7 @@ Public Class BirdCurve
                     m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(0).Item(col_num))
                 Else    'm_intGrowthDay >= TheGridDt.Rows(0).Item(0)
                     curve_index = 30
-                    While ((curve_index > 1) And (m_intGrowthDay < TheGridDt.Rows(curve_index - 1).Item(0)))
+                    While ((curve_index > 1) And ((m_intGrowthDay < TheGridDt.Rows(curve_index - 1).Item(0)) Or (TheGridDt.Rows(curve_index - 1).Item(0) = 0)))
                         curve_index -= 1
                     End While
                     m_objDtForDownGrid.Rows(0).Item(col_num) = String.Format("{0:0.000}", TheGridDt.Rows(curve_index - 1).Item(col_num))
