@@ -231,7 +231,7 @@ Public Class NewHistoryView
 
     Private Function CalcRecordIndex() As Long
         'The method is based on trial and error
-        If m_intCalcIndex < m_intControllersHistoryBufferSizeInBytes Then Return m_intCalcIndex
+        If m_intCalcIndex <= m_intControllersHistoryBufferSizeInBytes Then Return m_intCalcIndex
         Dim result As Long = 0
         result = (m_intCalcIndex - m_intControllersHistoryBufferSizeInBytes) Mod m_intControllersHistoryBufferSizeInBytes
 
