@@ -90,7 +90,7 @@ Public Class NewFlock
             Dim elem_index As Integer
 
             ' Two elements, indices 0 and 1.
-            ReDim conv_buf(1)
+            ReDim Preserve conv_buf(1)
             elem_index = 1
             Dim buf = new_flock
             ElementConverter(conv_buf, buf, data_direction, elem_index, IsBigEndian)
