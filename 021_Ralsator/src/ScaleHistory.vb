@@ -519,12 +519,13 @@ Public Class ScaleHistory
 
             RetVal = Me.ReadData(conv_buf, Me.m_intControllerID, Me.m_intTableCommandID, Me._bytesToRead, Me._Offset, Me.Table_Version)
 
-            ' In mixed mode a failed device is skipped and the loop goes on. The returned value
-            ' reflects only the last device read.
+            ' As in sexed mode, one failed device read ends the whole read.
             If RetVal Then
 
                 Me._scaleMixedHistoryData.SetItemBuffer(scale_device, conv_buf)
 
+            Else
+                Return False
             End If
             Me._Offset += DEVICE_SIZE_IN_BUFFER
         Next
