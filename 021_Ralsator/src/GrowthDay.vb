@@ -309,12 +309,12 @@ Public Class GrowthDay
 
             Dim boolTransmitResult As Boolean
 
-            ' All three sends are always attempted, and each result overwrites the last, so only
-            ' the NewFlock result is returned.
+            ' All three sends are always attempted, and the results are combined, so success is
+            ' returned only if every send succeeded.
             boolTransmitResult = MyBase.TransmitData(Primery, offset)
 
-            boolTransmitResult = Me.m_objFlockNum.TransmitData(Primery, offset)
-            boolTransmitResult = Me.m_objNewFlock.TransmitData(Primery, offset)
+            boolTransmitResult = Me.m_objFlockNum.TransmitData(Primery, offset) And boolTransmitResult
+            boolTransmitResult = Me.m_objNewFlock.TransmitData(Primery, offset) And boolTransmitResult
 
             Return boolTransmitResult
 
