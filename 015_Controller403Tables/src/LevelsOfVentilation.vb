@@ -49,7 +49,7 @@ Public Class LevelsOfVentilation
                 m_structLevelCompleteInfo = New LevelData_Struct(m_intNOFExistExhs + m_intNOFExistTunnels)
             Else
                 m_structLevelCompleteInfo = m_objListAllLevelsData.Item(level - 1)
-                LevelDiffTemp = m_structLevelCompleteInfo.LevelDiffTemperature
+                LevelDiffTemp = DiffToTransmit(m_structLevelCompleteInfo.LevelDiffTemperature)
             End If
 
 
@@ -71,7 +71,7 @@ Public Class LevelsOfVentilation
                 m_structLevelCompleteInfo.LevelDiffTemperature = DiffToView(LevelDiffTemp)                                'LevelDiffTemperature
                 ' Levels are numbered from 1. With FirstTunnelLevel 12, levels 12 to 30 are tunnel
                 ' levels.
-                m_structLevelCompleteInfo.IsTunnelLevel = IIf(level >= m_intFirstTunnelLevel, True, False)
+                m_structLevelCompleteInfo.IsTunnelLevel = IIf(m_intFirstTunnelLevel > 0 And level >= m_intFirstTunnelLevel, True, False)
                 SetLevelDevicesData(m_structLevelCompleteInfo, True)
                 m_objListAllLevelsData.Add(m_structLevelCompleteInfo)
             End If
