@@ -40,6 +40,10 @@ Public Class FeedInventory
                     Min = 0
             End Select
             If CheckMinMaxValue(temp, Min, Max) Then 'Check if the input is in the right range (Min<=temp<=Max).
+                If dg_table(row_num, 1) = "-   -" AndAlso curr_date = Nothing Then
+                    dg_table(row_num, col_num) = help_array(row_num, col_num)
+                    Exit Sub
+                End If
                 dg_table(row_num, col_num) = temp
                 help_array(row_num, col_num) = temp
                 ' The first accepted quantity in a row with no date stamps the placeholder "-
