@@ -434,7 +434,7 @@ Public Class TempTimerSettings
                 Case 1 To 8, 9 To 16, 17 To 39, 41 To 63
                     Select Case col_num
                         Case 1
-                            If Val(dg_table(row_num, col_num)) > TempToView(m_intSetTemperature) Then
+                            If Val(dg_table(row_num, col_num)) > m_intSetTemperature Then
                                 dg_table(row_num, col_num) = help_array(row_num, col_num)
                                 MessageBox.Show(Language("PB_Message1"))
                                 Exit Sub
