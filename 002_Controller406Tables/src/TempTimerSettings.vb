@@ -325,7 +325,7 @@ Public Class TempTimerSettings
 
                         Select Case col_num
                             Case 1
-                                If Val(dg_table(row_num, col_num, -1)) > TempToView(m_intSetTemperature, False) Then
+                                If Val(dg_table(row_num, col_num, -1)) > m_intSetTemperature Then
                                     dg_table(row_num, col_num, -1) = help_array(row_num, col_num)
                                     MessageBox.Show(Language("PB_Message1"))
                                     Exit Sub
