@@ -72,12 +72,12 @@ Public Class Time
 
         m_intControllerID = Primery
 
-        ' The base call's result is discarded. The return value is WeekOfFlock's send result, and
-        ' it stays False whenever UpdateTimeOnly is True.
-        MyBase.TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2) ' data_type "2" means -- controller to PC
+        ' The return value is the time's send result, and with UpdateTimeOnly False also
+        ' WeekOfFlock's.
+        TransmitData = MyBase.TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2) ' data_type "2" means -- controller to PC
         'return the Time table
         If m_boolUpdateTimeOnly = False Then
-            TransmitData = _WeekOfFlock.TransmitData(Primery, 0)
+            TransmitData = _WeekOfFlock.TransmitData(Primery, 0) AndAlso TransmitData
         End If
     End Function
     Public Overloads Overrides Sub CopyData(ByVal data_direction As DataDirection)
