@@ -190,9 +190,10 @@ Public Class FeedInventory
         Try
             Try 'To show today's date instead of '-  -'
                 ' The controller stores a two-digit year. If the date fields form no valid date,
-                ' curr_date keeps its previous value.
+                ' curr_date is cleared.
                 curr_date = New Date(_WeekOfFlock.yy + 2000, _WeekOfFlock.MM, _WeekOfFlock.dd)
             Catch ex As Exception
+                curr_date = Nothing
             End Try
 
             ' Cntr always equals index1 + 2, so Cntr - 1 is the same record as the row's date. Row
@@ -325,6 +326,10 @@ Public Class FeedInventory
             End Select
 
             If Utilities.CheckMinMaxValue(ttt, v_min, v_max) Then
+                If dg_table.Item(row_num, 1) = "-   -" AndAlso curr_date = Nothing Then
+                    dg_table(row_num, col_num, -1) = help_array(row_num, col_num) 'presentation
+                    Exit Sub
+                End If
                 dg_table(row_num, col_num, -1) = ttt  'presentation
                 help_array(row_num, col_num) = ttt
                 ' Entering a valid weight in an undated row stamps it with the controller's
