@@ -240,10 +240,10 @@ Public Class FeedInventoryNew
 
 		Try
 			Try
-				' yy is a two-digit year. On a bad date, curr_date keeps its previous value.
+				' yy is a two-digit year. On a bad date, curr_date is cleared.
 				curr_date = New DateTime(2000 + _WeekOfFlock.yy, _WeekOfFlock.MM, _WeekOfFlock.dd)
 			Catch ex As Exception
-
+				curr_date = Nothing
 			End Try
 			index = 2
 			' Grid row i - 1 shows record i, and index - 1 also equals i, so record 0 is never
@@ -442,6 +442,10 @@ Public Class FeedInventoryNew
 			End Select
 
 			If Utilities.CheckMinMaxValue(NewValue, min_val, max_val) = True Then
+				If dg_table(row_num, 1) = "-   -" AndAlso curr_date = Nothing Then
+					dg_table(row_num, col_num) = help_array(row_num, col_num)
+					Exit Sub
+				End If
 				dg_table(row_num, col_num) = NewValue
 				help_array(row_num, col_num) = NewValue
 
