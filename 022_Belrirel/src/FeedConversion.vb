@@ -86,8 +86,8 @@ Public Class FeedConversion
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim index As Integer
         ' Index 0 is left unused so temp_feed(k) holds cumulative feed through day k. Daily feed
-        ' 10, 12, 15 gives 10, 22, 37. The values go into Long, so fractions are rounded.
-        Dim temp_feed(m_intTableTotalRows) As Long
+        ' 10, 12, 15 gives 10, 22, 37. The values go into Double, so fractions are kept.
+        Dim temp_feed(m_intTableTotalRows) As Double
 
         For index = 0 To m_intTableTotalRows - 1
             dg_table.Item(index, 0) = index + 1
