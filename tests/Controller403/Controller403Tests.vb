@@ -42,6 +42,7 @@ Public Class Controller403Tests
                     <Table Command="121" Size="300"/>
                     <Table Command="50" Size=<%= RELAY_LAYOUT_SIZE %>/>
                     <Table Command="55" Size="256"/>
+                    <Table Command="153" Size="496"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -336,6 +337,35 @@ Public Class Controller403Tests
 
         Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(55).Bytes
         Assert.Equal(New Byte() {bytes(0), 3, 40}, sent.Take(3).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Levels Of Ventilation in Fahrenheit: level 1's diff of 5 degrees (byte 28) shows as 9.0 and
+    ''' goes back as 5 on a send.
+    ''' </summary>
+    <Fact>
+    Public Sub LevelsOfVentilationSendsTheDiffShownInFahrenheitInCelsius()
+        Dim bytes(495) As Byte
+        BitConverter.GetBytes(5.0F).CopyTo(bytes, 28)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(153).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(153, 496, 1)
+        prefs.TemperatureUnit = TempUnits.Fahrenhait
+        prefs.RelaysLayout = Enumerable.Repeat(Of Object)(0, 81).ToArray()
+        DalnoMex.modConsts.SkinFolder = Path.GetDirectoryName(New Uri(GetType(Ralsator.LevelsOfVentilation).Assembly.CodeBase).LocalPath) & "\Skins\"
+        Dim table As New Controller_403_Tables.LevelsOfVentilation()
+        table.InitializeTable(prefs, New List(Of Object) From {New Controller_403_Tables.Sys_VentilationLevels, New Ralsator.FanAirCapacity, New Ralsator.HouseDimensions})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(5.0F, BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(153).Bytes, 28), 3)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
