@@ -25,6 +25,24 @@ Public Class Version
             m_objTableInitSet = New TablesPreferencesInitiator
         End If
         m_objTableInitSet.CommunicationMessageAssembly = objCommunication
+        SetCommandLayout()
+        Me.IsBigEndian = IsBigEndian
+    End Sub
+
+    ''' <summary>
+    ''' Stores the type and sets m_enumControlType, the command ID, the table version and the data
+    ''' size as the three-argument constructor does.
+    ''' </summary>
+    Public Sub New(m_enumControllerType As ControllerType)
+        Me._m_enumControllerType = m_enumControllerType
+        m_enumControlType = m_enumControllerType
+        SetCommandLayout()
+    End Sub
+
+    ''' <summary>
+    ''' The command ID, the table version and the data size of m_enumControlType's version table.
+    ''' </summary>
+    Private Sub SetCommandLayout()
         m_intTableCommandID = 1
         m_enumTableVersion = TableVersion.Version_2
         If Utilities.IsACFamily(m_enumControlType) Then m_enumTableVersion = TableVersion.Version_1
@@ -36,29 +54,6 @@ Public Class Version
         End If
         ' This Select runs last, so AC2000PG and AC2000HP end on Version_1 whatever the checks
         ' above set.
-        Select Case m_enumControlType
-            Case DalnoMex.ControllerType.AC2000PG, DalnoMex.ControllerType.AC2000HP
-                m_enumTableVersion = TableVersion.Version_1
-            Case Else
-        End Select
-        Me.IsBigEndian = IsBigEndian
-    End Sub
-
-    ''' <summary>
-    ''' Stores the type and sets m_enumControlType, the command ID, the table version and the data
-    ''' size as the three-argument constructor does.
-    ''' </summary>
-    Public Sub New(m_enumControllerType As ControllerType)
-        Me._m_enumControllerType = m_enumControllerType
-        m_enumControlType = m_enumControllerType
-        m_intTableCommandID = 1
-        m_enumTableVersion = TableVersion.Version_2
-        If Utilities.IsACFamily(m_enumControlType) Then m_enumTableVersion = TableVersion.Version_1
-        m_intTotalTableDataSize = 6
-        If m_enumControlType = DalnoMex.ControllerType.SYTANIX_ICOMFORT Then
-            m_enumTableVersion = TableVersion.Version_3
-            m_intTotalTableDataSize = 8
-        End If
         Select Case m_enumControlType
             Case DalnoMex.ControllerType.AC2000PG, DalnoMex.ControllerType.AC2000HP
                 m_enumTableVersion = TableVersion.Version_1
