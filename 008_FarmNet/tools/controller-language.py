@@ -319,9 +319,9 @@ if __name__ == '__main__':
     # Language282.CSV, as cController.LoadControlLanguageFromCSV gives it to the RFS6 and the Platinum
     # 2.82: the RFS6 menus (controller type 5, RFS6Controller), beside them the menus and table keys
     # cControl2_82 selects by (type 28, Platinum3_082_AC2000CO2), and the texts of 019, cControl_RFS6,
-    # 022 and cControl2_82 (and its base BasePlatinumController in cController.12: the hot key
-    # headers) and of the SolnoLio bases the 022 tables inherit (history headers...), and the relay
-    # names.
+    # 022 and cControl2_82 (and its base BasePlatinumController in
+    # cController.NestedTypesAndBaseControllers: the hot key headers) and of the SolnoLio bases the
+    # 022 tables inherit (history headers...), and the relay names.
     rfs6 = os.path.join(fn, 'cControl_RFS6.vb')
     p282 = os.path.join(fn, 'cControl2_82.vb')
     # the relay test names a relay by its code (RelaysTest.RelayName: PPE_Relay_Test and the code):
@@ -339,7 +339,7 @@ if __name__ == '__main__':
         ('Scale', 'ScaleMenuTables'), ('History', 'SetReferenceToHistoryCommand'), ('Test', 'TestMenuTables'),
         ('Service', 'ServiceMenuTables'), ('Installation', 'InstallMenuTables'))],
        sorted(glob.glob(os.path.join(root, '019_RFS6Tables', 'src', '*.vb'))) + [rfs6] +
-       sorted(glob.glob(os.path.join(root, '022_Belrirel', 'src', '**', '*.vb'), recursive=True)) + [p282, os.path.join(fn, 'cController.12.vb')] +
+       sorted(glob.glob(os.path.join(root, '022_Belrirel', 'src', '**', '*.vb'), recursive=True)) + [p282, os.path.join(fn, 'cController.NestedTypesAndBaseControllers.vb')] +
        sorted(f for n in ('cPlatinumTable*', 'cPlatinumHistoryBaseClass*', 'PlatinumHistoryMessages', 'SensorHistory', 'HistoryPropertyBaseTable')
               for f in glob.glob(os.path.join(root, '025_SolnoLio', 'src', n + '.vb'))),
        # the relay names cControl2_82.GetRelayLanguageString asks for: a Belrirel.modConsts.Relays
@@ -381,7 +381,7 @@ if __name__ == '__main__':
               for f in glob.glob(os.path.join(root, p, 'src', '**', '*.vb'), recursive=True)) +
        sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
        sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb')) + glob.glob(os.path.join(src, 'cControl_40*.vb'))) +
-       [os.path.join(src, f) for f in ('2.23_Control.vb', 'Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.12.vb')], extra)
+       [os.path.join(src, f) for f in ('2.23_Control.vb', 'Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.NestedTypesAndBaseControllers.vb')], extra)
 
     # LANGUAGE_AC.CSV: the AC2000 broiler and breeder (cControl_AC2000Broiler/Breeder): the menus and
     # table keys they select by (breeder-only items for type 3), the texts of 005 and 010, the On/Off
@@ -429,12 +429,13 @@ if __name__ == '__main__':
             models = offered(k, creator)
             if k not in [x[0] for x in keys] and models: keys.append((k, models))
         return keys
-    # Its base class (BasePlatinumController, cController.12) and table base (cPlatinumTable) ask
-    # for texts too; the hot key captions are keys handed to m_listStrHotHeysCaptionKeys.
+    # Its base class (BasePlatinumController, cController.NestedTypesAndBaseControllers) and table
+    # base (cPlatinumTable) ask for texts too; the hot key captions are keys handed to
+    # m_listStrHotHeysCaptionKeys.
     sources = (sorted(f for f in glob.glob(os.path.join(pp, '**', '*'), recursive=True) if f.lower().endswith('.vb')) +
                sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
                sorted(glob.glob(os.path.join(src, 'cControl_PlatinumPro*.vb')) + glob.glob(os.path.join(src, 'frmRelaysLayout*.vb'))) +
-               [os.path.join(src, f) for f in ('RelayTestFormLayout.vb', '_Cntrls_RelayTestContainer.vb', 'cController.12.vb')])
+               [os.path.join(src, f) for f in ('RelayTestFormLayout.vb', '_Cntrls_RelayTestContainer.vb', 'cController.NestedTypesAndBaseControllers.vb')])
     captions = [k for f in sources for k in re.findall(r'HotHeysCaptionKeys\.Add\([^,]+,\s*"(\w+)"\)', open(f, encoding='utf-8-sig', errors='replace').read())]
     # the names of the device groups the code asks the devices groups manager about: the
     # DeviceGroup_ rows (in key order, a group's ID is its row's place among them) name the groups
