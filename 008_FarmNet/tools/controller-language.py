@@ -355,7 +355,7 @@ if __name__ == '__main__':
     # hot key captions and a RelayCode_ name for each Ralsator.modConsts.Relays member.
     src = os.path.join(root, '008_FarmNet', 'src')
     ral = os.path.join(root, '021_Ralsator', 'src')
-    c3, c4 = os.path.join(src, 'cControl2_23.3.vb'), os.path.join(src, 'cControl2_23.4.vb')
+    c3, c4 = os.path.join(src, 'cControl2_23.MenuTables.vb'), os.path.join(src, 'cControl2_23.HistoryAndRelayGroups.vb')
     relays = enum_names(os.path.join(ral, 'modConsts.vb'), 'Relays')
     extra = ['RelayCode_' + r for r in relays] + ['RelayCode_AS_RELAY_%d' % i for i in range(1, 49)]
     extra += ['RelayCode_NATURAL', 'RelayCode_TUNNEL', 'RelayCode_SET_TEMPERATURE']
@@ -381,7 +381,7 @@ if __name__ == '__main__':
               for f in glob.glob(os.path.join(root, p, 'src', '**', '*.vb'), recursive=True)) +
        sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
        sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb')) + glob.glob(os.path.join(src, 'cControl_40*.vb'))) +
-       [os.path.join(src, f) for f in ('2.23_Control.vb', 'Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.NestedTypesAndBaseControllers.vb')], extra)
+       [os.path.join(src, f) for f in ('Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.NestedTypesAndBaseControllers.vb')], extra)
 
     # LANGUAGE_AC.CSV: the AC2000 broiler and breeder (cControl_AC2000Broiler/Breeder): the menus and
     # table keys they select by (breeder-only items for type 3), the texts of 005 and 010, the On/Off
