@@ -381,7 +381,7 @@ if __name__ == '__main__':
               for f in glob.glob(os.path.join(root, p, 'src', '**', '*.vb'), recursive=True)) +
        sorted(glob.glob(os.path.join(root, '025_SolnoLio', 'src', 'cPlatinumTable*.vb'))) +
        sorted(glob.glob(os.path.join(src, 'cControl2_23*.vb')) + glob.glob(os.path.join(src, 'cControl_40*.vb'))) +
-       [os.path.join(src, f) for f in ('Controll.Specification.409.vb', 'cControl_PlatinumPigs.vb', 'cController.NestedTypesAndBaseControllers.vb')], extra)
+       [os.path.join(src, f) for f in ('cControl_PlatinumPigs.vb', 'cController.NestedTypesAndBaseControllers.vb')], extra)
 
     # LANGUAGE_AC.CSV: the AC2000 broiler and breeder (cControl_AC2000Broiler/Breeder): the menus and
     # table keys they select by (breeder-only items for type 3), the texts of 005 and 010, the On/Off

@@ -19,8 +19,7 @@ Public Class LanguageKeysTests
         Dim files As New Dictionary(Of String, String()) From {
             {"Language.csv", {"*.vb"}},
             {"Language223.CSV", {"021_Ralsator", "015_Controller403Tables", "001_Controller405Tables", "002_Controller406Tables", "003_Controller408Tables",
-                                 "004_Controller409Tables", "017_PlatinumPigs", "cControl2_23*.vb", "cControl_40*.vb", "cControl_PlatinumPigs.vb",
-                                 "Controll.Specification.409.vb"}},
+                                 "004_Controller409Tables", "017_PlatinumPigs", "cControl2_23*.vb", "cControl_40*.vb", "cControl_PlatinumPigs.vb"}},
             {"Language282.CSV", {"019_RFS6Tables", "022_Belrirel", "cControl_RFS6.vb", "cControl2_82.vb"}},
             {"LANGUAGE_PLATINUM_PRO.CSV", {"018_PlatinumPro", "cControl_PlatinumPro*.vb"}},
             {"LANGUAGE_AC.CSV", {"005_AC2000Broiler", "010_AC2000Breeder", "cControl_AC2000*.vb"}},
