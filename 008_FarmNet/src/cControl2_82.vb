@@ -1663,25 +1663,25 @@ Public Class cControl2_82
                 ' Controls are looked up by name, so the form must keep the names MainPanel,
                 ' GroupBoxN, lblOnN, lblOffN, lblAutoN, lblNameN, lblRelayDownN, lblRelayUpN, PBN
                 ' and LightN.
-                If m_frmRelaysTestLayout IsNot Nothing Then CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblOn" & ImageIndex).Text = CardLabel
+                If m_frmRelaysTestLayout IsNot Nothing Then m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblOn" & ImageIndex).Text = CardLabel
 
-                If m_frmRelaysTestLayout IsNot Nothing Then CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblOff" & ImageIndex).Text = RelayStatusByCard_Off
+                If m_frmRelaysTestLayout IsNot Nothing Then m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblOff" & ImageIndex).Text = RelayStatusByCard_Off
 
-                If m_frmRelaysTestLayout IsNot Nothing Then CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblAuto" & ImageIndex).Text = RelayStatusByCard_Auto
+                If m_frmRelaysTestLayout IsNot Nothing Then m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblAuto" & ImageIndex).Text = RelayStatusByCard_Auto
 
                 For RelayInCardID = 1 To 5
 
-                    If m_frmRelaysTestLayout IsNot Nothing Then CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblName" & LineIndex).Text = CType(g_objRelaysTest, Belrirel.RelaysTest).RelayName(RelayLine)
+                    If m_frmRelaysTestLayout IsNot Nothing Then m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblName" & LineIndex).Text = CType(g_objRelaysTest, Belrirel.RelaysTest).RelayName(RelayLine)
 
                     If m_frmRelaysTestLayout IsNot Nothing Then
-                        CType(g_objRelaysTest, Belrirel.RelaysTest).SetRelayLabels(RelayLine, SwitchID, CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblRelayDown" & LineIndex), CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblRelayUp" & LineIndex))
+                        CType(g_objRelaysTest, Belrirel.RelaysTest).SetRelayLabels(RelayLine, SwitchID, m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblRelayDown" & LineIndex), m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("lblRelayUp" & LineIndex))
                     End If
 
 
                     ' Every use of PB is guarded by the form check. No throwaway PictureBox is made
                     ' a tick: each made a new Bitmap that was left to the finalizer.
                     PB = Nothing
-                    If m_frmRelaysTestLayout IsNot Nothing Then PB = CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("PB" & LineIndex)
+                    If m_frmRelaysTestLayout IsNot Nothing Then PB = m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("PB" & LineIndex)
                     ' An image code of 0 hides the picture. Other codes index the image list from
                     ' 1, so code 1 is image 0.
                     If CType(g_objRelaysTest, Belrirel.RelaysTest).RelayImage(RelayLine, SwitchID) = 0 Then
@@ -1693,7 +1693,7 @@ Public Class cControl2_82
 
 
                     PB = Nothing
-                    If m_frmRelaysTestLayout IsNot Nothing Then PB = CType(m_frmRelaysTestLayout, Object).controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("Light" & LineIndex)
+                    If m_frmRelaysTestLayout IsNot Nothing Then PB = m_frmRelaysTestLayout.controls("MainPanel").Controls("GroupBox" & GroupBoxIndex).Controls("Light" & LineIndex)
                     If m_frmRelaysTestLayout IsNot Nothing Then frmRelays.SetImage(PB, CType(m_frmRelaysTestLayout, frmRelays).ImgListLight.Images(CType(g_objRelaysTest, Belrirel.RelaysTest).RelayLight(RelayLine)))
 
 

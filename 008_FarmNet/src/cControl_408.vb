@@ -394,7 +394,7 @@ Public Class cControl_408
                 AddCollectTableToCollectList(ListCollectTables, "Egg Room", New Controller_408_Tables.HistoryEggRoom())
             End If
             For i = 0 To ListCollectTables.Count - 1
-                Dim tmpTableName As String = CType(ListCollectTables(i), Object).TableName
+                Dim tmpTableName As String = ListCollectTables(i).TableName
                 ' TableName is set on the shared configurator before each table initializes,
                 ' so every table sees its own name.
                 m_objTablesConfigurator.TableName = tmpTableName

@@ -305,7 +305,7 @@ Public Class cControl_409
             t.SetRelayLanguageGetStringFunction = AddressOf GetRelayLanguageString
             ' m_enumFeedScale comes from ReceiveOnce_Lite or from a later Scale Layout update in
             ' UpdateVariables.
-            m_objTablesConfigurator.FeedScale = CType(m_enumFeedScale, DalnoMex.FeedScale)
+            m_objTablesConfigurator.FeedScale = m_enumFeedScale
             ' _PCI stays Nothing until ReceiveOnce_Lite reads the PCI info, so relay card info is
             ' skipped before a successful load.
             If _PCI IsNot Nothing Then

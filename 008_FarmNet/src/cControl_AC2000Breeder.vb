@@ -170,7 +170,7 @@ Public Class cControl_AC2000Breeder
             ' Count table index, so collection takes it from the last main screen read.
             m_objTablesConfigurator.GrowthDay = m_objMainScreen.MainScreen.growth_day
 
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MainScreen_SystemTime, CStr(m_strControllerTime), m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MainScreen_SystemTime, m_strControllerTime, m_intControllerNumber)
             ' The integer division truncates before conversion: a target of 2575 becomes 25.
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MainScreen_TunnelTemperatureSetPoint, m_objMainScreen.TempToView(m_objMainScreen.MainScreen.target \ 100), m_intControllerNumber)
             m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MainScreen_HeatTempSetPoint, m_objMainScreen.TempToView(m_objMainScreen.MainScreen.heat_temp \ 100), m_intControllerNumber)

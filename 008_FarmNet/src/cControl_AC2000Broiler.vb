@@ -728,7 +728,7 @@ Public Class cControl_AC2000Broiler
         ' Drops the column when present before the base processing; tables without it pass through
         ' unchanged.
         If (SensorReadDatatable.Columns.Contains("RecordIndex")) Then SensorReadDatatable.Columns.Remove("RecordIndex")
-        MyBase.UpdateSensorsReadAfterCollect(SensorReadDatatable, CType(TableCollected, Object), TableSignature)
+        MyBase.UpdateSensorsReadAfterCollect(SensorReadDatatable, TableCollected, TableSignature)
     End Sub
     Public Overrides Sub SetReferenceToHistoryDBPropertyCommand(ByRef _TableObj As SolnoLio.cTable, ByRef RequestedTableKey As String)
         ' "Last 24" uses its own index table; all other history tables share the day index.
