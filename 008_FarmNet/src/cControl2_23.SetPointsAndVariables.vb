@@ -423,8 +423,7 @@ Partial Public Class cControl2_23
     End Function
 
     Protected Overrides Function GetAnalogSensorsCodes() As List(Of String)
-        Dim result As List(Of String) = New List(Of String)(System.Enum.GetNames(GetType(AnalogSensorsCodes)))
-        Return result
+        Return New List(Of String)(System.Enum.GetNames(GetType(AnalogSensorsCodes)))
     End Function
 
     Protected Overrides Sub UpdateControllerTimeToMidnightForBITest()

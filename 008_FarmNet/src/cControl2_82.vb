@@ -2060,8 +2060,7 @@ Public Class cControl2_82
     ''' No non-history tables are collected for this controller.
     ''' </summary>
     Public Overrides Function GetCollectNoneHistoryTablesList() As List(Of Object)
-        Dim ReturnList As New List(Of Object)
-        Return ReturnList
+        Return New List(Of Object)
     End Function
 #End Region
 

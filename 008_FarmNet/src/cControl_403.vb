@@ -809,8 +809,7 @@ Public Class cControl_403
     ''' Nothing.
     ''' </summary>
     Public Overrides Function GetCollectNoneHistoryTablesList() As List(Of Object)
-        Dim list As New List(Of Object)
-        Return list
+        Return New List(Of Object)
     End Function
 
 #End Region

@@ -682,13 +682,11 @@ Public Class cControl_409
     Protected Overrides Function GetRelaysNames() As List(Of String)
         ' Relay names come from the 4.09 Relays enum, while analog sensor codes below still use
         ' the 4.08 enum.
-        Dim list_temp As New List(Of String)(System.Enum.GetNames(GetType(Controller_409_Tables.modConsts.Relays)))
-        Return list_temp
+        Return New List(Of String)(System.Enum.GetNames(GetType(Controller_409_Tables.modConsts.Relays)))
     End Function
 
     Protected Overrides Function GetAnalogSensorsCodes() As List(Of String)
-        Dim list_temp As List(Of String) = New List(Of String)(System.Enum.GetNames(GetType(Controller_408_Tables.modConsts.AnalogSensorsCodes)))
-        Return list_temp
+        Return New List(Of String)(System.Enum.GetNames(GetType(Controller_408_Tables.modConsts.AnalogSensorsCodes)))
     End Function
 
 End Class

@@ -271,8 +271,7 @@ Public Class cControl_AC2000Breeder
     End Function
     Public Overrides Function SaveAndLoadWhereClauseQuery() As List(Of String)
         ' These are the type keys for saved and loaded records of this controller.
-        Dim lstString As New List(Of String)(New String() {"AC", "AC_BREEDER"})
-        Return lstString
+        Return New List(Of String)(New String() {"AC", "AC_BREEDER"})
     End Function
 
     Public Overrides Function TablesAssemblyName() As String

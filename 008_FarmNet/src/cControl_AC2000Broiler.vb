@@ -1063,8 +1063,7 @@ Public Class cControl_AC2000Broiler
 
         ' Throws KeyNotFoundException for a relay code that SetLanguageForDevices did not load.
         Dim RelayList As List(Of String) = m_listACRelaysNames("AC_RelayCode" & CStr(RelayCode))
-        Dim ret_val As String = RelayList(modGlobals.config_set.global_set.languageIndex)
-        Return ret_val
+        Return RelayList(modGlobals.config_set.global_set.languageIndex)
     End Function
     Public Overrides Sub LoadRelayTest(ByVal load_tab As Boolean, ByVal show_relay_extension As Boolean)
         ' Order matters: the related list is cleared and refilled before InitiateRelatedTable and

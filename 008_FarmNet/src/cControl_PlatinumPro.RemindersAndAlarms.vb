@@ -170,8 +170,7 @@ Partial Public Class cControl_PlatinumPro
     ''' gives (77 - 32) / 1.8 = 25; with 0 the value passes through unchanged.
     ''' </summary>
     Public Function TempToTransmitLocalReminder(ByVal temp As Single) As Single
-        Dim Ret_Temp As Single = CSng(((temp - (32 * CInt(m_objProgramConfigData.TemperatureUnit))) / (1 + (0.8 * CInt(m_objProgramConfigData.TemperatureUnit)))))
-        Return Ret_Temp
+        Return CSng(((temp - (32 * CInt(m_objProgramConfigData.TemperatureUnit))) / (1 + (0.8 * CInt(m_objProgramConfigData.TemperatureUnit)))))
     End Function
 
     ''' <summary>

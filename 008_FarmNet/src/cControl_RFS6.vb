@@ -342,8 +342,7 @@ Public Class cControl_RFS6
     ''' This controller has no non-history tables to collect, so the list is always empty.
     ''' </summary>
     Public Overrides Function GetCollectNoneHistoryTablesList() As List(Of Object)
-        Dim ListCollectTables As New List(Of Object)
-        Return ListCollectTables
+        Return New List(Of Object)
     End Function
 
     Public Overrides Function SaveAndLoadWhereClauseQuery() As List(Of String)

@@ -37,8 +37,7 @@ Partial Public MustInherit Class cController
                 ' Year and month are always 1/1, so only the day of month and the time of day
                 ' survive a set and get. A stored day of 31 still forms a valid date because
                 ' January has 31 days.
-                Dim D As New Date(1, 1, LastTimeCollectDay, LastTimeCollectHour, LastTimeCollectMinute, LastTimeCollectSeconds)
-                Return D
+                Return New Date(1, 1, LastTimeCollectDay, LastTimeCollectHour, LastTimeCollectMinute, LastTimeCollectSeconds)
             End Get
             Set(value As Date)
                 LastTimeCollectHour = value.Hour

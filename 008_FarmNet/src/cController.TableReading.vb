@@ -44,8 +44,7 @@ Partial Public MustInherit Class cController
     End Function
 
     Public Function GetMainScreenItemValueByKey(MainScreenKey As DalnoMex.MainScreenParametersKeys) As String
-        Dim strValue As String = CStr(m_objMainScreenParametersManager.GetItemValueByKey(MainScreenKey, m_intControllerNumber))
-        Return strValue
+        Return CStr(m_objMainScreenParametersManager.GetItemValueByKey(MainScreenKey, m_intControllerNumber))
     End Function
 
     ''' <summary>
