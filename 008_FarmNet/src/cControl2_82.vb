@@ -29,7 +29,7 @@ Public Class cControl2_82
     ''' <summary>
     ''' Holds one status byte with its eight-character binary form and its bit 5 value.
     ''' </summary>
-    Private Structure tempStruct
+    Private Structure StatusByteBits
         Dim _byte As Byte
         Dim _binary As String
         Dim _CO2_val As String
@@ -230,7 +230,7 @@ Public Class cControl2_82
         m_objTablesConfigurator.GrowthDay = m_intGrowthDay
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Time, Utilities.FromNumToTime(m_objMainScreen.MainScreen.Timer), m_intControllerNumber)
         ' Status is a bit field: bit 0 is the light, bit 1 pressure, bit 2 the pump, bit 3 the
-        ' main fan, and bit 5 the remote-station CO2 flag read through tempStruct. Each bit, 0 or
+        ' main fan, and bit 5 the remote-station CO2 flag read through StatusByteBits. Each bit, 0 or
         ' 1, is appended to "COMMON_off_on" to pick the displayed text.
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Light, modGlobals.Language("COMMON_off_on" & ((m_objMainScreen.MainScreen.Status >> 0) And 1)), m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HouseMode, m_objLanguageControl("PPE_House_Mode" & m_objMainScreen.MainScreen.Broodin_zone), m_intControllerNumber)
@@ -262,8 +262,8 @@ Public Class cControl2_82
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.PressureReference, m_objMainScreen.Pressure_Convert(m_objMainScreen.MainScreen.target_Pressure, m_objTablesConfigurator.ZeroPressure, 2), m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.PressureStatus, modGlobals.Language("COMMON_off_on" & ((m_objMainScreen.MainScreen.Status >> 1) And 1)), m_intControllerNumber)
         statusByte = m_objMainScreen.MainScreen.Status
-        Dim tempstatus As New tempStruct(statusByte)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.RemoteStationCO2, modGlobals.Language("COMMON_off_on" & tempstatus._CO2_val), m_intControllerNumber)
+        Dim statusBits As New StatusByteBits(statusByte)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.RemoteStationCO2, modGlobals.Language("COMMON_off_on" & statusBits._CO2_val), m_intControllerNumber)
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.PumpStatus, modGlobals.Language("COMMON_off_on" & ((m_objMainScreen.MainScreen.Status >> 2) And 1)), m_intControllerNumber)
         Debug.WriteLine(Convert.ToString(statusByte, 2))
         m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MainFanStatus, modGlobals.Language("COMMON_off_on" & ((m_objMainScreen.MainScreen.Status >> 3) And 1)), m_intControllerNumber)
@@ -476,7 +476,7 @@ Public Class cControl2_82
         ' Stays True while no code in the range is found in _RelaysLayout. In that case the result
         ' is "---" rather than the off text, so a device that is not in the layout reads
         ' differently from one that is off.
-        Dim m_isRelayExist As Boolean = True
+        Dim noCodeInLayout As Boolean = True
 
         ' The loop walks relay codes from from_relay to to_relay in steps of index_step. With step
         ' 2 the two ventilation-status calls take alternate codes, and with step 3 each
@@ -485,14 +485,14 @@ Public Class cControl2_82
         For relay = CType(from_relay, Belrirel.modConsts.Relays) To CType(to_relay, Belrirel.modConsts.Relays) Step CType(index_step, Belrirel.modConsts.Relays)
             index = relay_exist(relay)
             If index > -1 Then
-                m_isRelayExist = False
+                noCodeInLayout = False
                 If m_objMainScreen.RelayStatusOn(index) Then
                     status_on += 1
                 End If
             End If
         Next
 
-        If m_isRelayExist Then
+        If noCodeInLayout Then
             Return "---"
         End If
 

@@ -146,8 +146,8 @@ Public Class cControl_AC2000Breeder
                 If g_objVision.ReadControllerNumber <> 0 Then
                     oVision = New AC2000_Broiler.Vision
                     oVision.InitializeTable(m_objTablesConfigurator)
-                    Dim bo As Boolean = oVision.ReadData(m_intControllerNumber)
-                    If bo Then
+                    Dim visionRead As Boolean = oVision.ReadData(m_intControllerNumber)
+                    If visionRead Then
                         oVision.CopyData()
                     End If
                 End If

@@ -1098,42 +1098,42 @@ Public Class cControl_AC2000Broiler
         ' After a table is written, the values it changes are copied into the shared state so
         ' other tables and the main screen use them.
         If (TypeOf TableObj Is AC2000_Broiler.InstRelayLayout) Then
-            Dim ta As New List(Of Object)
+            Dim tableValues As New List(Of Object)
             Array.Clear(_RelaysLayout, 0, _RelaysLayout.Length)
-            CType(TableObj, AC2000_Broiler.InstRelayLayout).UpdateVariables(ta)
-            Array.Copy(ta.ToArray, 0, _RelaysLayout, 0, ta.Count)
+            CType(TableObj, AC2000_Broiler.InstRelayLayout).UpdateVariables(tableValues)
+            Array.Copy(tableValues.ToArray, 0, _RelaysLayout, 0, tableValues.Count)
         End If
         If (TypeOf TableObj Is AC2000_Broiler.InstSystemVariables) Then
-            Dim ta(0) As Byte
-            CType(TableObj, AC2000_Broiler.InstSystemVariables).UpdateVariables(ta)
-            m_objTablesConfigurator.PressureUnit = ta(0)
+            Dim tableValues(0) As Byte
+            CType(TableObj, AC2000_Broiler.InstSystemVariables).UpdateVariables(tableValues)
+            m_objTablesConfigurator.PressureUnit = tableValues(0)
         End If
         If (TypeOf TableObj Is AC2000_Broiler.Configuration) Then
 
-            Dim ta As New List(Of Object)
-            CType(TableObj, AC2000_Broiler.Configuration).UpdateVariables(ta)
+            Dim tableValues As New List(Of Object)
+            CType(TableObj, AC2000_Broiler.Configuration).UpdateVariables(tableValues)
             ' The configuration table returns values in this order: temperature unit, empty house,
             ' length unit, capacity unit, vent level, tunnel level.
-            m_objTablesConfigurator.TemperatureUnit = ta(0)
-            m_enumEmptyHouse = ta(1)
-            m_objTablesConfigurator.LengthUnit = ta(2)
-            m_objTablesConfigurator.CapacityUnit = ta(3)
-            m_objTablesConfigurator.VentLevel = ta(4)
-            m_objTablesConfigurator.TunnelLevel = ta(5)
+            m_objTablesConfigurator.TemperatureUnit = tableValues(0)
+            m_enumEmptyHouse = tableValues(1)
+            m_objTablesConfigurator.LengthUnit = tableValues(2)
+            m_objTablesConfigurator.CapacityUnit = tableValues(3)
+            m_objTablesConfigurator.VentLevel = tableValues(4)
+            m_objTablesConfigurator.TunnelLevel = tableValues(5)
             ' Rebuilds the main screen data after units or levels may have changed.
             InitMainScreenTableData()
         End If
         If (TypeOf TableObj Is AC2000_Broiler.ManagementTimeAndGrowthDay) Then
-            Dim ta As New List(Of Object)
-            CType(TableObj, AC2000_Broiler.ManagementTimeAndGrowthDay).UpdateVariables(ta)
-            m_objTablesConfigurator.GrowthDay = ta(0)
+            Dim tableValues As New List(Of Object)
+            CType(TableObj, AC2000_Broiler.ManagementTimeAndGrowthDay).UpdateVariables(tableValues)
+            m_objTablesConfigurator.GrowthDay = tableValues(0)
         End If
 
         If (TypeOf TableObj Is AC2000_Broiler.ManagementNewFlock) Then
-            Dim ta As New List(Of Object)
-            CType(TableObj, AC2000_Broiler.ManagementNewFlock).UpdateVariables(ta)
+            Dim tableValues As New List(Of Object)
+            CType(TableObj, AC2000_Broiler.ManagementNewFlock).UpdateVariables(tableValues)
             ' A new flock (flag 1) restarts the growth day at 1 in the configurator.
-            If (ta(0) = 1) Then
+            If (tableValues(0) = 1) Then
                 Dim v As Short = 1
                 m_objTablesConfigurator.GrowthDay = v
 

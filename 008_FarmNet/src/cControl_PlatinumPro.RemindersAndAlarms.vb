@@ -406,32 +406,32 @@ Partial Public Class cControl_PlatinumPro
         'End.Moisture sens ReadError - 8f0b
         'End.Moisture sens ReadError - 8f0c
         Dim tempStr As String
-        Dim aa As String
+        Dim alarmText As String
 
         ' Code 0 marks an alarm reset and skips the catalogue lookup.
         If AlarmCode = 0 Then ' for alarm reset
-            aa = "....."
+            alarmText = "....."
         Else
 
             ' Str puts a leading space before positive numbers, so Trim is needed to build the
             ' exact key.
-            aa = CStr(Alarm_msg.item("Alarm_List_" & Trim(Str(AlarmCode And 255))))
+            alarmText = CStr(Alarm_msg.item("Alarm_List_" & Trim(Str(AlarmCode And 255))))
         End If
 
         Dim i As Int32 = 0
 
-        i = InStr(aa, "#")
+        i = InStr(alarmText, "#")
 
         If i > 0 Then
-            tempStr = Left(aa, i - 1)
+            tempStr = Left(alarmText, i - 1)
             If Fix(AlarmCode / 256) <> 0 Then
                 tempStr = tempStr & Fix(AlarmCode / 256)
             End If
-            tempStr = tempStr & Right(aa, Len(aa) - i)
-            aa = tempStr
+            tempStr = tempStr & Right(alarmText, Len(alarmText) - i)
+            alarmText = tempStr
         End If
 
-        Return aa
+        Return alarmText
 
     End Function
 

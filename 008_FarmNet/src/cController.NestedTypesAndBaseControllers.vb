@@ -541,11 +541,11 @@ Public Class BasePlatinumController
     End Function
 
     Public Overrides Function GetTempReminderTable() As cPlatinumTable
-        Dim tp As New TempReminder
+        Dim reminderTable As New TempReminder
         ' The S suffix makes the literal a Short to match TableCmd. Each call returns a new
         ' table instance.
-        tp.TableCmd = &H41S
-        Return tp
+        reminderTable.TableCmd = &H41S
+        Return reminderTable
     End Function
 
 
