@@ -456,17 +456,17 @@ Public Class cControl2_82
             curtainKey += 1
         Next
         ' Single-code calls with return_on_off_string True show on or off instead of a count.
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.AirInletsFromLPC, count_active_relays(97, 97, 1, True), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatersFromLPCCo2, count_active_relays(98, 98, 1, True), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StirFans, count_active_relays(99, 99, 1, True), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.EmergencyExhaust, count_active_relays(100, 100, 1, True), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.AirInletsFromLPC, count_active_relays(Belrirel.modConsts.Relays.EXT_SYS1, Belrirel.modConsts.Relays.EXT_SYS1, 1, True), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HeatersFromLPCCo2, count_active_relays(Belrirel.modConsts.Relays.EXT_SYS2, Belrirel.modConsts.Relays.EXT_SYS2, 1, True), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.StirFans, count_active_relays(Belrirel.modConsts.Relays.EXT_SYS3, Belrirel.modConsts.Relays.EXT_SYS3, 1, True), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.EmergencyExhaust, count_active_relays(Belrirel.modConsts.Relays.EXT_SYS4, Belrirel.modConsts.Relays.EXT_SYS4, 1, True), m_intControllerNumber)
         SetLightsDisplayStatusesOnMainScreen()
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MistFogCoolingLPC, count_active_relays(125, 126), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.PadCoolingLPC, count_active_relays(127, 128), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HotWaterCoolingLPC, count_active_relays(131, 132), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.DualFuncViaEntryVOC_SWonOff, count_active_relays(134, 134, 1, True), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.DualFuncViaEntryVOC_MinVent, count_active_relays(135, 135, 1, True), m_intControllerNumber)
-        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MistFogCoolingFromVOC, count_active_relays(136, 145, 1), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MistFogCoolingLPC, count_active_relays(Belrirel.modConsts.Relays.WATER1, Belrirel.modConsts.Relays.WATER2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.PadCoolingLPC, count_active_relays(Belrirel.modConsts.Relays.FEED1, Belrirel.modConsts.Relays.FEED2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.HotWaterCoolingLPC, count_active_relays(Belrirel.modConsts.Relays.AUGER1, Belrirel.modConsts.Relays.AUGER2), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.DualFuncViaEntryVOC_SWonOff, count_active_relays(Belrirel.modConsts.Relays.WATER_MAIN, Belrirel.modConsts.Relays.WATER_MAIN, 1, True), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.DualFuncViaEntryVOC_MinVent, count_active_relays(Belrirel.modConsts.Relays.WATER_BYPASS, Belrirel.modConsts.Relays.WATER_BYPASS, 1, True), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.MistFogCoolingFromVOC, count_active_relays(Belrirel.modConsts.Relays.WATER_LINE1, Belrirel.modConsts.Relays.WATER_LINE10, 1), m_intControllerNumber)
     End Sub
 
     Protected Overrides Function count_active_relays(ByVal from_relay As Short, ByVal to_relay As Short, Optional ByVal index_step As Short = 1, Optional ByVal return_on_off_string As Boolean = False) As String

@@ -81,7 +81,7 @@ Public Class cControl_PlatinumPigs
                 Me._TableRelatedObjectList.Add(New SolnoLio.cEmptyTable)
                 ' Index 0 is the empty table added above only if the list held nothing before this
                 ' call.
-                Me._TableRelatedObjectList(0).TableCmd = 117
+                Me._TableRelatedObjectList(0).TableCmd = Controller_403_Tables.modConsts.Commands.BirdInventoryData
             Case "Alarm Setting"
                 TableObj = New PlatinumPigs.AlarmSetting
                 Me._TableRelatedObjectList.Add(New Ralsator.Sys_Alarm_Setting)
