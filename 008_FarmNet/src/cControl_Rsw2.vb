@@ -88,12 +88,12 @@ Public Class cControl_Rsw2
             ' time read leaves key 4 as an empty string.
             GetControllerTime()
 
-            m_objMainScreen.Time = m_objMainScreenParametersManager.GetItemValueByKey(4, m_intControllerNumber)
+            m_objMainScreen.Time = m_objMainScreenParametersManager.GetItemValueByKey(MainScreenParametersKeys.Time, m_intControllerNumber)
 
             ' IIf evaluates both branches. When the controller sends an empty growth day, the last
             ' known m_intGrowthDay is shown instead.
             Dim shortMasach As Short = IIf(m_objMainScreen.Growth_Day <> "", m_objMainScreen.Growth_Day, m_intGrowthDay)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(2, shortMasach, m_intControllerNumber)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Growth_Day, shortMasach, m_intControllerNumber)
             ' The cached growth day is only replaced by a non-empty value, so an empty read keeps
             ' the earlier day.
             If m_objMainScreen.Growth_Day <> "" Then
@@ -101,14 +101,14 @@ Public Class cControl_Rsw2
             End If
             Select Case m_objTablesConfigurator.RSW2Type
                 Case RSW2_TYPES.Breeder
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(26, m_objMainScreen.TargetFeed1, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(25, m_objMainScreen.FeedSupply1, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Target_Feed, m_objMainScreen.TargetFeed1, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Feed_Supplied, m_objMainScreen.FeedSupply1, m_intControllerNumber)
                     m_objMainScreenParametersManager.UpdateItemValueByKey(29, m_objMainScreen.TargetFeed2, m_intControllerNumber)
                     m_objMainScreenParametersManager.UpdateItemValueByKey(28, m_objMainScreen.FeedSupply2, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(89, m_objMainScreen.DailyFeed1, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(90, m_objMainScreen.DailyFeed2, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(101, m_objMainScreen.Silo1, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(102, m_objMainScreen.Silo2, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Daily_Feed, m_objMainScreen.DailyFeed1, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Daily_Feed2, m_objMainScreen.DailyFeed2, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Silo_1, m_objMainScreen.Silo1, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Silo_2, m_objMainScreen.Silo2, m_intControllerNumber)
                     m_objMainScreenParametersManager.UpdateItemValueByKey(167, m_objMainScreen.Light, m_intControllerNumber)
                     m_objMainScreenParametersManager.UpdateItemValueByKey(179, m_objMainScreen.Auger1, m_intControllerNumber)
                     m_objMainScreenParametersManager.UpdateItemValueByKey(180, m_objMainScreen.Auger2, m_intControllerNumber)
@@ -118,10 +118,10 @@ Public Class cControl_Rsw2
                 ' Non-breeder controllers show only silo, daily feed and auger values. Feed by
                 ' quantity is only refreshed here for non-breeder types.
                 Case Else
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(101, m_objMainScreen.Silo1, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(102, m_objMainScreen.Silo2, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(89, m_objMainScreen.DailyFeed1, m_intControllerNumber)
-                    m_objMainScreenParametersManager.UpdateItemValueByKey(90, m_objMainScreen.DailyFeed2, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Silo_1, m_objMainScreen.Silo1, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Silo_2, m_objMainScreen.Silo2, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Daily_Feed, m_objMainScreen.DailyFeed1, m_intControllerNumber)
+                    m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Daily_Feed2, m_objMainScreen.DailyFeed2, m_intControllerNumber)
                     m_objMainScreenParametersManager.UpdateItemValueByKey(179, m_objMainScreen.Auger1, m_intControllerNumber)
                     m_objMainScreenParametersManager.UpdateItemValueByKey(180, m_objMainScreen.Auger2, m_intControllerNumber)
                     m_boolRSW2Feed_By_Qty = m_objMainScreen.Feed_By_Qty
@@ -202,7 +202,7 @@ Public Class cControl_Rsw2
             TableTime = Nothing
         End Try
 
-        m_objMainScreenParametersManager.UpdateItemValueByKey(4, stCurrentTime, m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Time, stCurrentTime, m_intControllerNumber)
 
     End Sub
 
@@ -742,7 +742,7 @@ Public Class cControl_Rsw2
 
         ' The status value is appended to the language key, so a status of 2 looks up
         ' "COMMON_Alarm_Status2".
-        m_objMainScreenParametersManager.UpdateItemValueByKey(1, Language.Item("COMMON_Alarm_Status" & m_objMainScreen.Net_Alarm.Global_Alarm_Status), m_intControllerNumber)
+        m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Alarm, Language.Item("COMMON_Alarm_Status" & m_objMainScreen.Net_Alarm.Global_Alarm_Status), m_intControllerNumber)
 
         CheckAlarm(CType(m_objMainScreen.Net_Alarm, cNetAlarm))
 
