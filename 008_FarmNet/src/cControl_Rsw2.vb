@@ -92,8 +92,8 @@ Public Class cControl_Rsw2
 
             ' IIf evaluates both branches. When the controller sends an empty growth day, the last
             ' known m_intGrowthDay is shown instead.
-            Dim shortMasach As Short = IIf(m_objMainScreen.Growth_Day <> "", m_objMainScreen.Growth_Day, m_intGrowthDay)
-            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Growth_Day, shortMasach, m_intControllerNumber)
+            Dim shownGrowthDay As Short = IIf(m_objMainScreen.Growth_Day <> "", m_objMainScreen.Growth_Day, m_intGrowthDay)
+            m_objMainScreenParametersManager.UpdateItemValueByKey(MainScreenParametersKeys.Growth_Day, shownGrowthDay, m_intControllerNumber)
             ' The cached growth day is only replaced by a non-empty value, so an empty read keeps
             ' the earlier day.
             If m_objMainScreen.Growth_Day <> "" Then
