@@ -1031,13 +1031,13 @@ Public Class cControl2_82
     ''' treatment control and history menus. Any exception returns False.
     ''' </summary>
     Public Overrides Function BuildMenu() As Boolean
-        Dim solution As Boolean = False
+        Dim menuBuilt As Boolean = False
 
         Try
             If m_intControllerVerMajor > 0 Then
                 m_objControllerMenus = New clsControllerMenu(m_strControlTypeLanguageFile)
-                solution = m_objControllerMenus.BuildMenu(Me.m_enumControllerType, {m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision}, Me.m_enumVentMode.ToString())
-                If solution Then
+                menuBuilt = m_objControllerMenus.BuildMenu(Me.m_enumControllerType, {m_intControllerVerMajor, m_intControllerVerMinor, m_intControllerVerRevision}, Me.m_enumVentMode.ToString())
+                If menuBuilt Then
                     If (Me.ControllerInfo.ControllerVersionRevision < 5) Then
                         m_objControllerMenus.RemoveMenus(New Object() {New String() {"CONTROL", "CO2 Treatment"}, New String() {"HISTORY", "CO2"}})
                     End If
@@ -1048,10 +1048,10 @@ Public Class cControl2_82
             End If
 
         Catch
-            solution = False
+            menuBuilt = False
         End Try
 
-        Return solution
+        Return menuBuilt
 
     End Function
     ''' <summary>
