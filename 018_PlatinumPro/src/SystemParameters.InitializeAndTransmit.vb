@@ -24,63 +24,63 @@ Partial Public Class SystemParameters
             ' Tables are matched by runtime type name, so a subclass or renamed type falls through
             ' every case and its field stays unset.
             Select Case _RelatedObjects(i).GetType.Name
-                Case "Sys_TemperatureCurve"                   '19845
+                Case "Sys_TemperatureCurve"
                     m_objSys_Temp_Curve = DirectCast(_RelatedObjects(i), Sys_TemperatureCurve)
-                Case "Sys_RadiantHeaters"    '17029
+                Case "Sys_RadiantHeaters"
                     m_objSys_RadiantHeaters = DirectCast(_RelatedObjects(i), Sys_RadiantHeaters)
                     ' This case reads m_objSys_Temp_Curve, so Sys_TemperatureCurve must come
                     ' before Sys_RadiantHeaters in the related list; otherwise the field may still
                     ' be Nothing when the heaters table is attached.
                     m_objSys_Temp_Curve.RadiantHeatersSetPointTable = m_objSys_RadiantHeaters
-                Case "Sys_VariabletHeaters"                       '30692
+                Case "Sys_VariabletHeaters"
                     m_objSys_VariabletHeaters = DirectCast(_RelatedObjects(i), Sys_VariabletHeaters)
-                Case "Sys_VentilationLevels"     '30725
+                Case "Sys_VentilationLevels"
                     m_objSys_VentilationLevels = DirectCast(_RelatedObjects(i), Sys_VentilationLevels)
-                Case "Sys_ByWeightMinMaxLevel"         '83172
+                Case "Sys_ByWeightMinMaxLevel"
                     m_objSys_VentilationLevelsByWeight = DirectCast(_RelatedObjects(i), Sys_ByWeightMinMaxLevel)
-                Case "Sys_StirFan"                          '23528
+                Case "Sys_StirFan"
                     m_objSys_StirFan = DirectCast(_RelatedObjects(i), Sys_StirFan)
-                Case "Sys_StaticPressure"                    '30721
+                Case "Sys_StaticPressure"
                     m_objSys_StaticPressure = DirectCast(_RelatedObjects(i), Sys_StaticPressure)
-                Case "Sys_CoolPad"                         '22876
+                Case "Sys_CoolPad"
                     m_objSys_CoolPad = DirectCast(_RelatedObjects(i), Sys_CoolPad)
-                Case "Sys_Foggers"                         '22877
+                Case "Sys_Foggers"
                     m_objSys_Foggers = DirectCast(_RelatedObjects(i), Sys_Foggers)
                 Case "Sys_Humidity"
                     m_objSys_Humidity = _RelatedObjects(i)
                 Case "Sys_Humidity_STD"
                     m_objSysHumidity_STD = DirectCast(_RelatedObjects(i), Sys_Humidity_STD)
-                Case "Sys_SoftMinMaxLevel"                   '49375
+                Case "Sys_SoftMinMaxLevel"
                     m_objSys_SoftMinMaxLevel = DirectCast(_RelatedObjects(i), Sys_SoftMinMaxLevel)
-                Case "Sys_VentAndCurtainLevels"        '19305
+                Case "Sys_VentAndCurtainLevels"
                     m_objSys_VentAndCurtainLevels = DirectCast(_RelatedObjects(i), Sys_VentAndCurtainLevels)
-                Case "Sys_VentAndCurtainLevelsNew"        '39545
+                Case "Sys_VentAndCurtainLevelsNew"
                     m_objSys_VentAndCurtainLevelsNew = DirectCast(_RelatedObjects(i), Sys_VentAndCurtainLevelsNew)
-                Case "Sys_VentAndCurtainLevelsTableVer5"  '151848
+                Case "Sys_VentAndCurtainLevelsTableVer5"
                     m_objSys_VentAndCurtainLevelsTableVer5 = DirectCast(_RelatedObjects(i), Sys_VentAndCurtainLevelsTableVer5)
-                Case "Sys_VentAndCurtainLevelsTableVer7"  '215194
+                Case "Sys_VentAndCurtainLevelsTableVer7"
                     m_objSys_VentAndCurtainLevelsTableVer7 = DirectCast(_RelatedObjects(i), Sys_VentAndCurtainLevelsTableVer7)
-                Case "Sys_Light"                            '23620
+                Case "Sys_Light"
                     m_objSys_Light = DirectCast(_RelatedObjects(i), Sys_Light)
                 Case "FeedQuantityUpdate"
                     m_objFeedQuantityUpdate = DirectCast(_RelatedObjects(i), FeedQuantityUpdate)
-                Case "ActiveSilo"                       '84050
+                Case "ActiveSilo"
                     m_objActiveSilo = DirectCast(_RelatedObjects(i), ActiveSilo)
-                Case "Sys_EmergencySet"                    '19326
+                Case "Sys_EmergencySet"
                     m_objSys_EmergencySet = DirectCast(_RelatedObjects(i), Sys_EmergencySet)
-                Case "Sys_Alarm_Setting"                    '19273
+                Case "Sys_Alarm_Setting"
                     m_objSys_Alarm_Setting = DirectCast(_RelatedObjects(i), Sys_Alarm_Setting)
                 Case "Sys_CO2"
                     m_objSys_CO2 = _RelatedObjects(i)
                 Case "Sys_CO2_STD"
                     m_objSys_CO2_STD = DirectCast(_RelatedObjects(i), Sys_CO2_STD)
-                Case "Sys_WaterAndFeed"               '30722
+                Case "Sys_WaterAndFeed"
                     m_objSys_WaterAndFeed = DirectCast(_RelatedObjects(i), Sys_WaterAndFeed)
-                Case "Sys_WaterAndFeed_Breeder"     '11719
+                Case "Sys_WaterAndFeed_Breeder"
                     m_objSys_WaterAndFeed_Bre = DirectCast(_RelatedObjects(i), Sys_WaterAndFeed_Breeder)
-                Case "Sys_WaterAndFeed_BreederNew"     '126272
+                Case "Sys_WaterAndFeed_BreederNew"
                     m_objSys_WaterAndFeed_Bre_New = DirectCast(_RelatedObjects(i), Sys_WaterAndFeed_BreederNew)
-                Case "Sys_NaturalProgram"                '51979
+                Case "Sys_NaturalProgram"
                     m_objSys_NaturalProgram = DirectCast(_RelatedObjects(i), Sys_NaturalProgram)
                 Case "Sys_NewFeedInventory"
                     m_objFeedQuantity = DirectCast(_RelatedObjects(i), Sys_NewFeedInventory)
@@ -109,15 +109,15 @@ Partial Public Class SystemParameters
                                                            Language.Item("PP_ActiveFeedBin") & "2"})
         ' Index 0 is NONE, so index i is tunnel fan i; with 3 tunnel fans each list holds NONE
         ' plus 3 names.
-        m_strListTunnel.Add("NONE") '151848
-        m_strListAttic_Stop_Fan.Add("NONE") '151848
+        m_strListTunnel.Add("NONE")
+        m_strListAttic_Stop_Fan.Add("NONE")
         ' A count of 0 leaves both lists holding only NONE.
-        Dim intNumberOfTunnelFans As Integer = m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelFan", TypeOfIO.Output)     '151848
+        Dim intNumberOfTunnelFans As Integer = m_objDevicesGroupsManager.MaxDevicesInGroup("TunnelFan", TypeOfIO.Output)
         For i As Integer = 1 To intNumberOfTunnelFans
-            m_strListTunnel.Add(m_objDevicesGroupsManager.GroupNameForDisplay("TunnelFan", TypeOfIO.Output) & " " & i) '151848
-            m_strListAttic_Stop_Fan.Add(m_objDevicesGroupsManager.GroupNameForDisplay("TunnelFan", TypeOfIO.Output) & " " & i) '151848
+            m_strListTunnel.Add(m_objDevicesGroupsManager.GroupNameForDisplay("TunnelFan", TypeOfIO.Output) & " " & i)
+            m_strListAttic_Stop_Fan.Add(m_objDevicesGroupsManager.GroupNameForDisplay("TunnelFan", TypeOfIO.Output) & " " & i)
         Next
-        'Task #132141   Add light devices names (up to 8) to vent and Curtain Levels by temperature. 
+        'Light device names (up to 8) for vent and Curtain Levels by temperature.
         'Options: level0 = "NONE', Level8 = "100%"
         m_strListLight.Add("NONE")
         ' With no light devices the list holds only NONE; otherwise entry i is light i.
@@ -165,13 +165,13 @@ Partial Public Class SystemParameters
         m_listStrInOutAtticText.Add("ATTIC")
 
 
-        ' Task #79975 using newer Language Translation "PP_VarHeatMode0" & "PP_VarHeatMode1"
-        ' TASK #463812 "OFF" = 0 and "ON" = 1
+        ' Uses the newer language keys "PP_VarHeatMode0" & "PP_VarHeatMode1":
+        ' "OFF" = 0 and "ON" = 1
         m_strListVarHeatMode.Add(Language.Item("PP_VarHeatMode0"))
         m_strListVarHeatMode.Add(Language.Item("PP_VarHeatMode1"))
         m_strListFloorHeat.Add(Language.Item("PP_VarHeatMode0"))
         m_strListFloorHeat.Add(Language.Item("PP_VarHeatMode1"))
-        ' #Task 123663 - Minimum vent percentage based on anomaly
+        ' Minimum vent percentage based on anomaly
         m_strListVentPress.Add(Language.Item("PP_Min_Vent_Press_Combo0"))
         m_strListVentPress.Add(Language.Item("PP_Min_Vent_Press_Combo1"))
 
@@ -183,7 +183,7 @@ Partial Public Class SystemParameters
 
         m_strList_SysTunnelAsNatural.AddRange(New String() {Language.Item("PP_Yes_No0"), Language.Item("PP_Yes_No1")})
         m_strList_SysStop_Run.AddRange(New String() {Language.Item("PP_Stop_Run0"), Language.Item("PP_Stop_Run1")})
-        ' M6 #127904 Show Device Names available for Fans (exhaust and tunnel)
+        ' Show Device Names available for Fans (exhaust and tunnel)
         ' Do not add fans to list if more than one fan has same number. In update v - 2.7 move this part to initialize
         m_listFans.Clear()
         m_listTunnelFan.Clear()
@@ -231,7 +231,7 @@ Partial Public Class SystemParameters
         ' Reset on every transmit, before any table is sent.
         m_boolUpdateSilo = False
         Dim boolResult As Boolean = True
-        '12/02/2018, TASK# 313807-Table 18-Exception Value out of range
+        'Table 18: exception "Value out of range".
         'We need evaluate FeedQuantityUpdate has last since table18(FeedQuantityUpdate)= 60 value.  
         'Exception throws when SDSPaletteUC transmiting TA _11719 and the reason: The set point changed in the silo code (which is in the silo interface). Only when we change a set point of a silo, we update FeedQuantityUpdate.
         'and then updating FeedQuantity with SetNumberOfSilos = 4 in the sys_Param.cvs = 62 value to Silo class and again to FeedQuantityUpdate.

@@ -245,7 +245,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
             .Item(row_num, 0) = Language("SetNatural.LowWindSpeed")
             .Item(row_num, 1) = WindSpeedView(m_objSys_NaturalProgram.m_structNaturalSet.WindLowSpd)
             .Item(row_num, 2) = "SetNatural.LowWindSpeed"
-            'change for feet bug#S00582
+            'decimal places for speeds other than m/s (feet)
             If Not SpeedUnit = Global.DalnoMex.SpeedUnits.MetersSec Then Decimal_rows.Insert(increase(Decimal_row_index), row_num)
             .Item(row_num, 3) = increase(row_num)
 
@@ -253,7 +253,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
             .Item(row_num, 0) = Language("SetNatural.HighWindSpeed")
             .Item(row_num, 1) = WindSpeedView(m_objSys_NaturalProgram.m_structNaturalSet.WindHighSpd)
             .Item(row_num, 2) = "SetNatural.HighWindSpeed"
-            'change for feet bug#S00582
+            'decimal places for speeds other than m/s (feet)
             If Not SpeedUnit = Global.DalnoMex.SpeedUnits.MetersSec Then Decimal_rows.Insert(increase(Decimal_row_index), row_num)
             .Item(row_num, 3) = increase(row_num)
 
@@ -261,7 +261,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
             .Item(row_num, 0) = Language("SetNatural.LowWindSpeedwithRain")
             .Item(row_num, 1) = WindSpeedView(m_objSys_NaturalProgram.m_structNaturalSet.WindRainLowSpd)
             .Item(row_num, 2) = "SetNatural.LowWindSpeedwithRain"
-            'change for feet bug#S00582
+            'decimal places for speeds other than m/s (feet)
             If Not SpeedUnit = Global.DalnoMex.SpeedUnits.MetersSec Then Decimal_rows.Insert(increase(Decimal_row_index), row_num)
             .Item(row_num, 3) = increase(row_num)
 
@@ -269,7 +269,7 @@ Partial Public Class SystemParameters : Inherits cPlatinumProTable
             .Item(row_num, 0) = Language("SetNatural.HighWindSpeedwithRain")
             .Item(row_num, 1) = WindSpeedView(m_objSys_NaturalProgram.m_structNaturalSet.WindRainHighSpd)
             .Item(row_num, 2) = "SetNatural.HighWindSpeedwithRain"
-            'change for feet bug#S00582
+            'decimal places for speeds other than m/s (feet)
             If Not SpeedUnit = Global.DalnoMex.SpeedUnits.MetersSec Then Decimal_rows.Insert(increase(Decimal_row_index), row_num)
             .Item(row_num, 3) = increase(row_num)
         End With
