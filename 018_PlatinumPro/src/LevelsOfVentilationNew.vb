@@ -58,8 +58,7 @@ Inherits cPlatinumProTable
         ''' </summary>
         Public ReadOnly Property FansCycleStateInfo As List(Of structFanCycleStateData)
             Get
-                Dim ListObject As List(Of structFanCycleStateData) = New List(Of structFanCycleStateData)(mFansCycleStateInfo)
-                Return ListObject
+                Return New List(Of structFanCycleStateData)(mFansCycleStateInfo)
             End Get
         End Property
     End Structure

@@ -466,8 +466,7 @@ Public Class MainScreen
 
     Public ReadOnly Property CycleTime() As String
         Get
-            Dim RetVal As String = m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intCycleTime
-            Return RetVal
+            Return m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intCycleTime
         End Get
     End Property
 
@@ -709,8 +708,7 @@ Public Class MainScreen
         Get
 
             ' Target pressure is also in hundredths, so 250 becomes 2.5.
-            Dim RetVal As Object = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
-            Return RetVal
+            Return PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
 
         End Get
 
@@ -739,8 +737,7 @@ Public Class MainScreen
             If m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intHumidityAverage = 255 Then
                 Return "- - -"
             End If
-            Dim RetVal As String = String.Format("{0:0}", m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intHumidityAverage)
-            Return RetVal
+            Return String.Format("{0:0}", m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intHumidityAverage)
         End Get
     End Property
 
