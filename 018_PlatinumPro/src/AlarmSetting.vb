@@ -284,15 +284,15 @@ Public Class AlarmSetting
                 .Item(increase(l), LogicColumn.Device_AlarmSetting_Col1Value) = ""
 
                 .Item(l, LogicColumn.Device_AlarmSetting_Col0Device) = Language("AlarmSettingParameters.Sens_Low_Temp_Limit")
-                Dim a1 As String = MyBase.TempToView(m_objAlarmSettingParameters.Sens_Low_Temp_Limit, False)
+                Dim strLowTempLimit As String = MyBase.TempToView(m_objAlarmSettingParameters.Sens_Low_Temp_Limit, False)
                 ' A stored zero with temp_unit 1 is shown as the fixed text 32.0 instead of
                 ' TempToView's result. This applies only to this row; the other temperatures have
                 ' no such override.
                 If m_objAlarmSettingParameters.Sens_Low_Temp_Limit = 0 And Me.temp_unit = CType(1, TempUnits) Then
-                    a1 = "32.0"
+                    strLowTempLimit = "32.0"
                 End If
 
-                .Item(l, LogicColumn.Device_AlarmSetting_Col1Value) = a1
+                .Item(l, LogicColumn.Device_AlarmSetting_Col1Value) = strLowTempLimit
                 .Item(l, LogicColumn.Device_AlarmSetting_Col2Variable) = "AlarmSettingParameters.Sens_Low_Temp_Limit"
                 ' The row is recorded before l moves on, so the entry is this value row's own
                 ' index.

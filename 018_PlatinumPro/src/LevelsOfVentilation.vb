@@ -260,8 +260,8 @@ Public Class LevelsOfVentilation
                 For j As Integer = 0 To m_listIntDevicesID.Count - 1
                     ElementConverterA(conv_buf, deviceId, DataDirection.Out, IntegerCount)
                     ElementConverterA(conv_buf, State, DataDirection.Out, IntegerCount)
-                    Dim kk As String = m_objDevicesGroupsManager.GroupKeyName(deviceId)
-                    Debug.WriteLine("{0}=>{1}", deviceId, kk)
+                    Dim strGroupKeyName As String = m_objDevicesGroupsManager.GroupKeyName(deviceId)
+                    Debug.WriteLine("{0}=>{1}", deviceId, strGroupKeyName)
                     ' States are matched to fans by the device ID read from the buffer, not by the
                     ' pair's position.
                     m_structLevelCompleteInfo.ControllerData.SetFanCycleState(deviceId, State)
