@@ -80,74 +80,74 @@ Public Class BirdCurve
     End Sub
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
         'this function is called for copy from cStruct to grid if data_direction ='true'
-        Dim temp_byte As Integer = 1
-        Dim my_if As Integer = 0
-        Dim save_if As Integer = 0
-        Dim x As Object
+        Dim bytIndex As Integer = 1
+        Dim intRow As Integer = 0
+        Dim intRowsRead As Integer = 0
+        Dim objWeight As Object
         ' The memory layout is by field, not by record. All 30 days come first, then each of the
         ' six weight cells for all 30 rows, in this order. Reordering these loops breaks the data
         ' exchange.
-        Do While save_if <= 29
-            Utilities.ElementConverterA(conv_buf, bird_curve(my_if).Day, data_direction, temp_byte)
-            my_if += 1
-            save_if += 1
+        Do While intRowsRead <= 29
+            Utilities.ElementConverterA(conv_buf, bird_curve(intRow).Day, data_direction, bytIndex)
+            intRow += 1
+            intRowsRead += 1
         Loop
-        my_if = 0
-        save_if = 0
-        Do While save_if <= 29
+        intRow = 0
+        intRowsRead = 0
+        Do While intRowsRead <= 29
             ' The weight goes through an Object so the converter can write into it by reference,
             ' then it is stored back as Single.
-            x = bird_curve(my_if).Weight(0, 0)
-            Utilities.ElementConverterA(conv_buf, x, data_direction, temp_byte)
-            bird_curve(my_if).Weight(0, 0) = CSng(x)
-            my_if += 1
-            save_if += 1
+            objWeight = bird_curve(intRow).Weight(0, 0)
+            Utilities.ElementConverterA(conv_buf, objWeight, data_direction, bytIndex)
+            bird_curve(intRow).Weight(0, 0) = CSng(objWeight)
+            intRow += 1
+            intRowsRead += 1
         Loop
-        my_if = 0
-        save_if = 0
-        Do While save_if <= 29
-            x = bird_curve(my_if).Weight(0, 1)
-            Utilities.ElementConverterA(conv_buf, x, data_direction, temp_byte)
-            bird_curve(my_if).Weight(0, 1) = CSng(x)
-            my_if += 1
-            save_if += 1
+        intRow = 0
+        intRowsRead = 0
+        Do While intRowsRead <= 29
+            objWeight = bird_curve(intRow).Weight(0, 1)
+            Utilities.ElementConverterA(conv_buf, objWeight, data_direction, bytIndex)
+            bird_curve(intRow).Weight(0, 1) = CSng(objWeight)
+            intRow += 1
+            intRowsRead += 1
         Loop
 
-        my_if = 0
-        save_if = 0
-        Do While save_if <= 29
-            x = bird_curve(my_if).Weight(1, 0)
-            Utilities.ElementConverterA(conv_buf, x, data_direction, temp_byte)
-            bird_curve(my_if).Weight(1, 0) = CSng(x)
-            my_if += 1
-            save_if += 1
+        intRow = 0
+        intRowsRead = 0
+        Do While intRowsRead <= 29
+            objWeight = bird_curve(intRow).Weight(1, 0)
+            Utilities.ElementConverterA(conv_buf, objWeight, data_direction, bytIndex)
+            bird_curve(intRow).Weight(1, 0) = CSng(objWeight)
+            intRow += 1
+            intRowsRead += 1
         Loop
-        my_if = 0
-        save_if = 0
-        Do While save_if <= 29
-            x = bird_curve(my_if).Weight(1, 1)
-            Utilities.ElementConverterA(conv_buf, x, data_direction, temp_byte)
-            bird_curve(my_if).Weight(1, 1) = CSng(x)
-            my_if += 1
-            save_if += 1
+        intRow = 0
+        intRowsRead = 0
+        Do While intRowsRead <= 29
+            objWeight = bird_curve(intRow).Weight(1, 1)
+            Utilities.ElementConverterA(conv_buf, objWeight, data_direction, bytIndex)
+            bird_curve(intRow).Weight(1, 1) = CSng(objWeight)
+            intRow += 1
+            intRowsRead += 1
         Loop
-        my_if = 0
-        save_if = 0
-        Do While save_if <= 29
-            x = bird_curve(my_if).Weight(2, 0)
-            Utilities.ElementConverterA(conv_buf, x, data_direction, temp_byte)
-            bird_curve(my_if).Weight(2, 0) = CSng(x)
-            my_if += 1
-            save_if += 1
+        intRow = 0
+        intRowsRead = 0
+        Do While intRowsRead <= 29
+            objWeight = bird_curve(intRow).Weight(2, 0)
+            Utilities.ElementConverterA(conv_buf, objWeight, data_direction, bytIndex)
+            bird_curve(intRow).Weight(2, 0) = CSng(objWeight)
+            intRow += 1
+            intRowsRead += 1
         Loop
-        my_if = 0
-        save_if = 0
-        Do While save_if <= 29
-            x = bird_curve(my_if).Weight(2, 1)
-            Utilities.ElementConverterA(conv_buf, x, data_direction, temp_byte)
-            bird_curve(my_if).Weight(2, 1) = CSng(x)
-            my_if += 1
-            save_if += 1
+        intRow = 0
+        intRowsRead = 0
+        Do While intRowsRead <= 29
+            objWeight = bird_curve(intRow).Weight(2, 1)
+            Utilities.ElementConverterA(conv_buf, objWeight, data_direction, bytIndex)
+            bird_curve(intRow).Weight(2, 1) = CSng(objWeight)
+            intRow += 1
+            intRowsRead += 1
         Loop
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As DalnoMex.datagridDisplay) As Boolean
