@@ -38,9 +38,9 @@ Public Class LightForFeedDays
         ' The command ID must already be set when this runs, as the LightForNoFeedDays constructor
         ' does. For 207 the caption changes only when m_boolFeedCycleInCycle is set, and any other
         ' ID leaves it as it was.
-        If m_intTableCommandID = 206 Then
+        If m_intTableCommandID = CommandIDRelatedToTables.LightNoFeedDays Then
             m_strTableCaption = Language("PP_Light_NoFeedDays")
-        ElseIf m_intTableCommandID = 207 Then
+        ElseIf m_intTableCommandID = CommandIDRelatedToTables.LightFeedDays Then
             If m_boolFeedCycleInCycle Then
                 m_strTableCaption = Language("PP_Light_FeedDays")
             End If
@@ -124,6 +124,6 @@ Public Class LightForNoFeedDays
 
     Public Sub New()
 
-        m_intTableCommandID = 206
+        m_intTableCommandID = CommandIDRelatedToTables.LightNoFeedDays
     End Sub
 End Class

@@ -37,9 +37,9 @@ Public Class LightForFeedDaysNew
         m_intTotalConectedDevices = m_intTotalDimmers + m_intTotalLight
 
         'Put corresponding table caption
-        If m_intTableCommandID = 206 Then
+        If m_intTableCommandID = CommandIDRelatedToTables.LightNoFeedDays Then
             m_strTableCaption = Language.Item("PP_Light_NoFeedDays")
-        ElseIf m_intTableCommandID = 207 Then
+        ElseIf m_intTableCommandID = CommandIDRelatedToTables.LightFeedDays Then
             ' Command 207 gets the feed days caption only when feed cycle in cycle is on;
             ' otherwise the caption is left as it was.
             If m_boolFeedCycleInCycle Then m_strTableCaption = Language.Item("PP_Light_FeedDays")
@@ -60,6 +60,6 @@ Public Class LightForNoFeedDaysNew
     ''' Command 206 makes InitializeTable pick the no feed days caption.
     ''' </summary>
     Public Sub New()
-        m_intTableCommandID = 206
+        m_intTableCommandID = CommandIDRelatedToTables.LightNoFeedDays
     End Sub
 End Class

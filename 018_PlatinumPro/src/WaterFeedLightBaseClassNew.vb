@@ -258,7 +258,7 @@ Public Class WaterFeedLightBaseClassNew
         ' _indexColumn is the last day/time column, 1 for FROM_TIME or 2 when a TO_TIME column
         ' exists. Device columns follow it, so with TO_TIME the first device is column 3.
         If (Me.GetType.Name <> "LightForFeedDaysNew" And Me.GetType.Name <> "LightForNoFeedDaysNew" And Me.GetType.Name <> "WaterAndFeedNew") Then
-            If m_objProgramSetup.FeedByQuantity = 1 AndAlso m_intTableCommandID <> 206 AndAlso m_intTableCommandID <> 207 AndAlso m_listRowsData.ContainsKey(CShort(0)) Then
+            If m_objProgramSetup.FeedByQuantity = 1 AndAlso m_intTableCommandID <> CommandIDRelatedToTables.LightNoFeedDays AndAlso m_intTableCommandID <> CommandIDRelatedToTables.LightFeedDays AndAlso m_listRowsData.ContainsKey(CShort(0)) Then
                 m_structDeviceData.EndTime = Utilities.FromTimeToNum(CStr(m_listRowsData.Item(CShort(0)).GetColumsData("TO_TIME", m_intEndTimeColumn)))
             End If
 
@@ -276,7 +276,7 @@ Public Class WaterFeedLightBaseClassNew
             ' EndTime always takes its slot in the telegram. It is sent as 0 when feed by quantity
             ' is off and for command IDs 206 and 207.
             If m_objProgramSetup.FeedByQuantity = 1 Then
-                If (m_intTableCommandID <> 206 And m_intTableCommandID <> 207) Then
+                If (m_intTableCommandID <> CommandIDRelatedToTables.LightNoFeedDays And m_intTableCommandID <> CommandIDRelatedToTables.LightFeedDays) Then
                     m_structDeviceData.EndTime = Utilities.FromTimeToNum(CStr(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn)))
                 Else
                     m_structDeviceData.EndTime = 0

@@ -382,7 +382,7 @@ Public Class WaterFeedLightBaseClassVer24
             If m_objProgramSetup.FeedByQuantity <> 0 Then
                 ' Tables 206 and 207 always send an end time of 0, as does any table when
                 ' FeedByQuantity is 0.
-                If m_intTableCommandID <> 206 And m_intTableCommandID <> 207 Then
+                If m_intTableCommandID <> CommandIDRelatedToTables.LightNoFeedDays And m_intTableCommandID <> CommandIDRelatedToTables.LightFeedDays Then
                     m_structDeviceData.EndTime = FromTimeToNum(CStr(m_structRowLayout.GetColumsData("TO_TIME", m_intEndTimeColumn)))
                 Else
                     m_structDeviceData.EndTime = 0
