@@ -245,16 +245,12 @@ Partial Public Class Dashboard
     Public ReadOnly Property TargetPressureConverted(ByVal ZeroPressure As Single) As String
         Get
 
-            Dim tmpValue As Object
-
             ' Pressure unit 5 shows dashes whatever the reading is.
             If (m_objProgramSetup.PressureUnit = 5) Then   ' Not used
                 Return "- - -"
             End If
 
-            tmpValue = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
-
-            Return CStr(tmpValue)
+            Return CStr(PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100))
 
         End Get
     End Property
@@ -553,11 +549,7 @@ Partial Public Class Dashboard
                     Return "- - -"
                 End If
 
-                Dim tmpValue As Object
-
-                tmpValue = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intPressure / 100)
-
-                Return CStr(tmpValue)
+                Return CStr(PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intPressure / 100))
 
             End If
 
@@ -589,13 +581,8 @@ Partial Public Class Dashboard
 
         Get
 
-            Dim tmpValue As Object
-
             ' The target is stored in hundredths, so 125 is converted as 1.25.
-            tmpValue = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
-
-
-            Return tmpValue
+            Return PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
 
         End Get
 
