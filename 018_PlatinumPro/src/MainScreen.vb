@@ -424,10 +424,8 @@ Public Class MainScreen
             If m_objProgramSetup.PressureUnit = PressureUnits.Pa Then
                 Return "- - -"
             End If
-            Dim RetVal As Object
             ' As in Target_Pressure, the raw value is divided by 100 here.
-            RetVal = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
-            Return RetVal
+            Return PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intTargetPressure / 100)
         End Get
     End Property
 
@@ -684,10 +682,8 @@ Public Class MainScreen
                 If m_objProgramSetup.PressureUnit = PressureUnits.Pa Then
                     Return "- - -"
                 End If
-                Dim RetVal As Object
                 ' Pressure arrives in hundredths: 125 becomes 1.25 before PressureToView.
-                RetVal = PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intPressure / 100)
-                Return CStr(RetVal)
+                Return CStr(PressureToView(m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intPressure / 100))
             End If
 
         End Get
