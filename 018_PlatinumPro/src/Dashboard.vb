@@ -305,10 +305,8 @@ Partial Public Class Dashboard
     Public ReadOnly Property CycleTime() As String
         Get
 
-            Dim Result As String
             ' The numeric field is converted to a string implicitly.
-            Result = m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intCycleTime
-            Return Result
+            Return m_structMainScreen.m_objMainScreenStatusAndInfoData.m_intCycleTime
         End Get
     End Property
 
