@@ -35,7 +35,7 @@ Partial Public Class Settings
     End Sub
 
     Private Sub UpdateFloorHeatStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If m_objDeviceManager.DeviceGroupExist(CByte(1), -1) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.FLOOR_HEAT, -1) Then
             m_structSettings.FloorHeatSetting.Temp_On = DiffToTransmit(GetValueFromGridByName(dg_table, "FloorHeatSetting.Temp_On", , , m_structSettings.FloorHeatSetting.Temp_On))
             m_structSettings.FloorHeatSetting.Temp_Off = DiffToTransmit(GetValueFromGridByName(dg_table, "FloorHeatSetting.Temp_Off", , , m_structSettings.FloorHeatSetting.Temp_Off))
             ' This row uses the Floor_Heat prefix, not the FloorHeatSetting prefix used above,
@@ -45,7 +45,7 @@ Partial Public Class Settings
     End Sub
 
     Private Sub UpdateRoomHeatStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If m_objDeviceManager.DeviceGroupExist(CByte(2), -1) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.ROOM_HEAT, -1) Then
             m_structSettings.RoomHeatSetting.Temp_On = DiffToTransmit(GetValueFromGridByName(dg_table, "Room_Heat.Temp_On", , , m_structSettings.RoomHeatSetting.Temp_On))
             m_structSettings.RoomHeatSetting.Temp_Off = DiffToTransmit(GetValueFromGridByName(dg_table, "Room_Heat.Temp_Off", , , m_structSettings.RoomHeatSetting.Temp_Off))
         End If
@@ -78,9 +78,9 @@ Partial Public Class Settings
     End Sub
 
     Private Sub UpdateCoolingStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        ' Skipped entirely unless device group 9 exists, which leaves the earlier cooling
+        ' Skipped entirely unless the COOL device group exists, which leaves the earlier cooling
         ' values in the record.
-        If m_objDeviceManager.DeviceGroupExist(CByte(9), -1) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.COOL, -1) Then
             m_structSettings.CoolingSetting.Temp_On = DiffToTransmit(GetValueFromGridByName(dg_table, "CoolingSetting.Temp_On", , , m_structSettings.CoolingSetting.Temp_On))
             m_structSettings.CoolingSetting.Temp_Off = DiffToTransmit(GetValueFromGridByName(dg_table, "CoolingSetting.Temp_Off", , , m_structSettings.CoolingSetting.Temp_Off))
             m_structSettings.CoolingSetting.To_Hum = GetValueFromGridByName(dg_table, "CoolingSetting.To_Hum", , , m_structSettings.CoolingSetting.To_Hum)

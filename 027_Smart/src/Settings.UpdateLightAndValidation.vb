@@ -5,12 +5,12 @@ Partial Public Class Settings
     Inherits cSmartTable
 
     ''' <summary>
-    ''' Reads the five light periods from the grid into m_structSettings, but only when device group
-    ''' 7 exists. Each time is looked up by its grid name, and the value currently stored is passed
+    ''' Reads the five light periods from the grid into m_structSettings, but only when the LIGHT device
+    ''' group exists. Each time is looked up by its grid name, and the value currently stored is passed
     ''' along with the lookup.
     ''' </summary>
     Private Sub UpdateLightStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If m_objDeviceManager.DeviceGroupExist(7, -1) Then
+        If m_objDeviceManager.DeviceGroupExist(DevicesGroups.LIGHT, -1) Then
             With m_structSettings
                 .LightSetting(0).FromTime = FromTimeToNum(Utilities.GetValueFromGridByName(dg_table, "LightSetting.FromTime#1", 0, 0, .LightSetting(0).FromTime))
                 .LightSetting(0).ToTime = FromTimeToNum(Utilities.GetValueFromGridByName(dg_table, "LightSetting.ToTime#1", 0, 0, .LightSetting(0).ToTime))
