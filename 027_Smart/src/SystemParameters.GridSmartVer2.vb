@@ -70,7 +70,7 @@ Partial Public Class SystemParameters
             ' therefore shifts with the model, which is why each relay's row is recorded below.
             If m_objRelayHelper.RelayExist(i_relay_idx, m_enumSmartType) Then
                 dg_table.AddRow()
-                i_device_id = CType(m_structSystemParameters.Relays(i_ind).DeviceID, DalnoMex.DeviceID)
+                i_device_id = m_structSystemParameters.Relays(i_ind).DeviceID
                 i_header = m_objRelayHelper.GetRelayHeaderForRelay(i_relay_idx, m_enumSmartType)
 
                 dg_table(m_intRowIndex, 0) = i_header
@@ -199,7 +199,7 @@ Partial Public Class SystemParameters
         dg_table.AddRow()
         dg_table(m_intRowIndex, 0) = Language("SM_System_Table18")
         ' Hour and minute are padded to two digits, so 7 and 5 show as "07:05".
-        dg_table(m_intRowIndex, 1) = CStr(CStr(String.Format("{0:00}", m_structSystemParameters.Sys_Clock.Hour)) & ":" & CStr(String.Format("{0:00}", m_structSystemParameters.Sys_Clock.Minute)))
+        dg_table(m_intRowIndex, 1) = String.Format("{0:00}", m_structSystemParameters.Sys_Clock.Hour) & ":" & String.Format("{0:00}", m_structSystemParameters.Sys_Clock.Minute)
         dg_table(m_intRowIndex, 2) = "System.Time"
         Cellformat.Add(m_intRowIndex, "0.00:00")
         dg_table(m_intRowIndex, 3) = Utilities.increase(m_intRowIndex)
