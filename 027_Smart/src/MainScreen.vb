@@ -206,16 +206,14 @@ Public Class MainScreen
 	Public ReadOnly Property CycleOn As String
 		Get
 			If m_structMainScreen.Cycle_Status = 0 Then Return ""
-			Dim s As String = CStr(m_structMainScreen.Cycle_Total_On)
-			Return s
+			Return CStr(m_structMainScreen.Cycle_Total_On)
 		End Get
 	End Property
 
 	Public ReadOnly Property CycleOff As String
 		Get
 			If m_structMainScreen.Cycle_Status = 0 Then Return ""
-			Dim s As String = CStr(m_structMainScreen.Cycle_Total_Off)
-			Return s
+			Return CStr(m_structMainScreen.Cycle_Total_Off)
 		End Get
 	End Property
 

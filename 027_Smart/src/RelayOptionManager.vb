@@ -343,12 +343,10 @@ Public Class RelayOptionManager
     End Function
 
     Public Function GetRelayOptionStringsBYDeviceID(Relay As RelaysNames, ID As DeviceID, SmartType As SmartType) As List(Of Object)
-        Dim lstStrRelayOption As List(Of Object)
         ConvertSmartType(Relay, SmartType)
         GetRelayOptionsByDeviceID(Relay, ID, SmartType)
         If IsNothing(m_structRelayOption) Then Return Nothing
-        lstStrRelayOption = m_structRelayOption.GetList(OptionType._STRING)
-        Return lstStrRelayOption
+        Return m_structRelayOption.GetList(OptionType._STRING)
     End Function
 
     Public Function GetRelaysListForSmartType(SmartType As SmartType) As List(Of String)
@@ -383,7 +381,6 @@ Public Class RelayOptionManager
     End Function
 
     Public Function GetDeviceIDString(Relay As RelaysNames, ID As DeviceID, SmartType As SmartType) As String
-        Dim strDeviceString As String = ""
         Dim FoundIndex As Short
 
         GetRelayOptionsByDeviceID(Relay, ID, SmartType)
@@ -392,24 +389,19 @@ Public Class RelayOptionManager
         FoundIndex = m_structRelayOption.DevicesIDOptions.IndexOf(ID)
 
         If FoundIndex > -1 Then
-            strDeviceString = m_structRelayOption.StringOptions(FoundIndex)
-            Return strDeviceString
+            Return m_structRelayOption.StringOptions(FoundIndex)
         End If
 
         Return ""
     End Function
 
     Public Function GetRelayHeaderForDevice(Relay As RelaysNames, ID As DeviceID, SmartType As SmartType) As String
-        Dim strRelayHeader As String
-
         ConvertSmartType(Relay, SmartType)
         GetRelayOptionsByDeviceID(Relay, ID, SmartType)
         ' The lists are Nothing when no relay holds ID for the smart type.
         If IsNothing(m_structRelayOption.DevicesIDOptions) Then Return ""
         ' The header comes from the relay found by the search, not from Relay.
-        strRelayHeader = m_listStrRelaysHeaders(SmartType)(m_enumRelay)
-
-        Return strRelayHeader
+        Return m_listStrRelaysHeaders(SmartType)(m_enumRelay)
     End Function
 
     ''' <summary>
@@ -419,12 +411,8 @@ Public Class RelayOptionManager
     ''' <param name="SmartType"></param>
     ''' <returns></returns>
     Public Function GetRelayHeaderForRelay(Relay As RelaysNames, SmartType As SmartType) As String
-        Dim strRelayHeader As String
-
         ConvertSmartType(Relay, SmartType)
-        strRelayHeader = m_listStrRelaysHeaders(SmartType)(Relay)
-
-        Return strRelayHeader
+        Return m_listStrRelaysHeaders(SmartType)(Relay)
     End Function
 
     ''' <summary>
