@@ -189,8 +189,8 @@ Public Class MainScreen
 		Get
 			Dim strStartState As String = ""
 
-			If m_structMainScreen.Cycle_Status = 0 Then Return ""
-			If m_structMainScreen.Cycle_Status = 1 Then
+			If m_structMainScreen.Cycle_Status = CycleStatus.NoCycle Then Return ""
+			If m_structMainScreen.Cycle_Status = CycleStatus.CycleOff Then
 				strStartState = "Left Off"
 			Else
 				strStartState = "Left On"
@@ -205,14 +205,14 @@ Public Class MainScreen
 
 	Public ReadOnly Property CycleOn As String
 		Get
-			If m_structMainScreen.Cycle_Status = 0 Then Return ""
+			If m_structMainScreen.Cycle_Status = CycleStatus.NoCycle Then Return ""
 			Return CStr(m_structMainScreen.Cycle_Total_On)
 		End Get
 	End Property
 
 	Public ReadOnly Property CycleOff As String
 		Get
-			If m_structMainScreen.Cycle_Status = 0 Then Return ""
+			If m_structMainScreen.Cycle_Status = CycleStatus.NoCycle Then Return ""
 			Return CStr(m_structMainScreen.Cycle_Total_Off)
 		End Get
 	End Property
