@@ -71,7 +71,7 @@ Partial Public Class clsDeviceManager
     ''' </summary>
     ReadOnly Property TotalRelays As Integer
         Get
-            Return m_intTotalRelaysIO.Count
+            Return m_listIntRelaysIO.Count
         End Get
     End Property
 
@@ -93,7 +93,7 @@ Partial Public Class clsDeviceManager
     Private m_listIntDevicesID As New List(Of Integer)
     Private m_objDeviceInfo As structDeviceAttibute
     Private m_objDevice As IDevice
-    Private m_intTotalRelaysIO As New List(Of Integer)
+    Private m_listIntRelaysIO As New List(Of Integer)
     Private m_intTotalAnalogsOutIO As Integer
     Private m_listStrOnOff As New List(Of String)
     Private m_objGroupIDsTranslator As Func(Of Byte, String)
@@ -169,8 +169,8 @@ Partial Public Class clsDeviceManager
         If (DeviceID = NOT_EXIST_IO) Then Exit Sub
 
 
-        If Not m_intTotalRelaysIO.Contains(IONumber) Then
-            m_intTotalRelaysIO.Add(IONumber)
+        If Not m_listIntRelaysIO.Contains(IONumber) Then
+            m_listIntRelaysIO.Add(IONumber)
         End If
 
 

@@ -19,15 +19,15 @@ Public Class Calibration
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
         ' Row 2 is labelled as outside temperature when sensor 3 is set to that function.
-        Dim strTipm3Name As String = Language("SM_TempSensor3")
+        Dim strSensor3Name As String = Language("SM_TempSensor3")
         If m_enumTemperatureSensor3Function = TemperatureSensor3Function.AsOutTemperatureSensor Then
-            strTipm3Name = Language("SM_OutTemp")
+            strSensor3Name = Language("SM_OutTemp")
         End If
 
 
         ' This row order must match the row indices used in ConvertDataFromStructureToDataTable.
         ' AddRange appends, and the display reads only the first seven entries.
-        m_listStrCalibrationSensors.AddRange(New String() {Language("SM_TempSensor1"), Language("SM_TempSensor2"), strTipm3Name, Language("SM_Humidity"), Language("SM_WaterPulse"), Language("SM_FeedPulse"), Language("SM_WindDirection")})
+        m_listStrCalibrationSensors.AddRange(New String() {Language("SM_TempSensor1"), Language("SM_TempSensor2"), strSensor3Name, Language("SM_Humidity"), Language("SM_WaterPulse"), Language("SM_FeedPulse"), Language("SM_WindDirection")})
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)

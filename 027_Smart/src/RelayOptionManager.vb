@@ -99,7 +99,7 @@ Public Class RelayOptionManager
     ''' <param name="relay"></param>
     ''' <param name="DeviceNumber"></param>
     Private Sub SetRelayHeader(smartType As SmartType, relay As RelaysNames, DeviceNumber As String())
-        Dim sortedStp As New SortedList(Of RelaysNames, String)
+        Dim sortedRelayHeaders As New SortedList(Of RelaysNames, String)
         Dim headerText As String
         If Not m_listStrRelaysHeaders.ContainsKey(smartType) Then
             ' Underscores become spaces and "Relay" becomes the localized word.
@@ -110,10 +110,10 @@ Public Class RelayOptionManager
                     headerText = m_strRelayMultiLanguageString & Val(relay).ToString() & " & " & Val(CByte(relay) + 1).ToString()
                 End If
             Next
-            sortedStp.Add(relay, headerText)
-            m_listStrRelaysHeaders.Add(smartType, sortedStp)
+            sortedRelayHeaders.Add(relay, headerText)
+            m_listStrRelaysHeaders.Add(smartType, sortedRelayHeaders)
         Else
-            sortedStp = m_listStrRelaysHeaders(smartType)
+            sortedRelayHeaders = m_listStrRelaysHeaders(smartType)
             m_listStrRelaysHeaders.Remove(smartType)
             headerText = relay.ToString().Replace("_", " ").Replace("Relay", m_strRelayMultiLanguageString)
 
@@ -125,8 +125,8 @@ Public Class RelayOptionManager
                 End If
             Next
 
-            sortedStp.Add(relay, headerText)
-            m_listStrRelaysHeaders.Add(smartType, sortedStp)
+            sortedRelayHeaders.Add(relay, headerText)
+            m_listStrRelaysHeaders.Add(smartType, sortedRelayHeaders)
 
         End If
 
@@ -369,13 +369,13 @@ Public Class RelayOptionManager
     End Function
 
     Public Function GetDeviceIDByIndex(Relay As RelaysNames, SmartType As SmartType, Index As Integer) As Integer
-        Dim lstpbjRelaysOptions As List(Of Object)
+        Dim lstObjRelaysOptions As List(Of Object)
         Dim structDevID As DeviceID
 
 
-        lstpbjRelaysOptions = GetRelayOptionBYRelayNumber(Relay, SmartType, True)
+        lstObjRelaysOptions = GetRelayOptionBYRelayNumber(Relay, SmartType, True)
         ' Index 0 is always the "none" option.
-        structDevID = lstpbjRelaysOptions(Index)
+        structDevID = lstObjRelaysOptions(Index)
 
         Return structDevID.Addr
     End Function

@@ -29,9 +29,9 @@ Public Class SmartCurve
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
 
         ' One byte at offset 1 holds the table's curve: a read sets it and a write sends it.
-        Dim ccc As Byte = m_enumSmartCurve
-        DalnoMex.Utilities.ElementConverter(conv_buf, ccc, data_direction, 1)
-        m_enumSmartCurve = ccc
+        Dim bytCurve As Byte = m_enumSmartCurve
+        DalnoMex.Utilities.ElementConverter(conv_buf, bytCurve, data_direction, 1)
+        m_enumSmartCurve = bytCurve
     End Sub
 
 End Class

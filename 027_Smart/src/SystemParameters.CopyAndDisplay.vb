@@ -179,13 +179,13 @@ Partial Public Class SystemParameters
             dg_display.CellPresentation(combo_ref.grid_row, 1) = New DataGridViewComboBoxCell
             For i As Integer = 0 To combo_ref.nof_combo_rows - 1
                 If combo_ref.kuku IsNot Nothing Then
-                    Dim ss As String = combo_ref.kuku.GetType.Name
+                    Dim strTypeName As String = combo_ref.kuku.GetType.Name
                     ' Test for "SortedList" before "List", because the name "SortedList" also
                     ' contains "List" and would otherwise be indexed as a plain list rather than
                     ' through its values. A kuku whose type name has neither word adds no choices.
-                    If ss.Contains("SortedList") Then
+                    If strTypeName.Contains("SortedList") Then
                         dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku.values(i)
-                    ElseIf ss.Contains("List") Then
+                    ElseIf strTypeName.Contains("List") Then
                         dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku(i)
                     End If
                 Else
@@ -225,10 +225,10 @@ Partial Public Class SystemParameters
             dg_display.CellPresentation(combo_ref.grid_row, 1) = New DataGridViewComboBoxCell
             For i As Integer = 0 To combo_ref.nof_combo_rows - 1
                 If combo_ref.kuku IsNot Nothing Then
-                    Dim ss As String = combo_ref.kuku.GetType.Name
-                    If ss.Contains("SortedList") Then
+                    Dim strTypeName As String = combo_ref.kuku.GetType.Name
+                    If strTypeName.Contains("SortedList") Then
                         dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku.values(i)
-                    ElseIf ss.Contains("List") Then
+                    ElseIf strTypeName.Contains("List") Then
                         dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku(i)
                     End If
                 Else

@@ -66,8 +66,8 @@ Partial Public Class SystemParameters
         Dim NOF_index As Int16
         Dim rel As RelaysNames
         Dim dev As DeviceID
-        Dim des As String
-        Dim optss As List(Of Object)
+        Dim relayHeader As String
+        Dim relayOptionList As List(Of Object)
         Dim is_exist As Boolean
         ' Relays is zero-based but RelaysNames starts at 1, so Relays(0) is relay 1. Relays the
         ' controller type lacks get no row, which means row numbers cannot be derived from array
@@ -79,15 +79,15 @@ Partial Public Class SystemParameters
             If is_exist Then
                 dg_table.AddRow()
                 dev = m_structSystemParameters.Relays(one_index).DeviceID
-                des = m_objRelayHelper.GetRelayHeaderForRelay(rel, m_enumSmartType)
-                dg_table(m_intRowIndex, 0) = des
+                relayHeader = m_objRelayHelper.GetRelayHeaderForRelay(rel, m_enumSmartType)
+                dg_table(m_intRowIndex, 0) = relayHeader
 
-                optss = m_objRelayHelper.GetRelayOptionBYRelayNumber(rel, m_enumSmartType, False)
+                relayOptionList = m_objRelayHelper.GetRelayOptionBYRelayNumber(rel, m_enumSmartType, False)
 
                 dg_table(m_intRowIndex, 1) = m_objRelayHelper.GetDeviceIDString(rel, dev, m_enumSmartType)
 
 
-                define_grid_cell_combo(increase(m_intRowIndex), optss.Count, "RelayOption", combo_rows, , optss)
+                define_grid_cell_combo(increase(m_intRowIndex), relayOptionList.Count, "RelayOption", combo_rows, , relayOptionList)
                 ' The -1 points back at the row just filled, because the combo call has already
                 ' advanced the index. SortedList.Add throws on a duplicate relay, so this map must
                 ' be empty before each build.

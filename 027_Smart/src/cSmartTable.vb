@@ -17,7 +17,7 @@ Public Class cSmartTable : Inherits SolnoLio.cEmptyTable
     Protected m_strCalib_Sensor2 As String
     Protected m_strCalib_Sensor3 As String
     Protected m_strCalib_Sensor4 As String
-    Protected m_strCalib_Sensor5 As Integer
+    Protected m_intCalib_Sensor5 As Integer
     Protected m_enumAllowNatural As DalnoMex.YES_NO
     Protected m_listEnumAnalogOutputsFunctions As New List(Of Analog_Outputs)
     Protected m_enumEmptyHouse As DalnoMex.YES_NO
@@ -155,10 +155,10 @@ Public Class cSmartTable : Inherits SolnoLio.cEmptyTable
     End Property
     Public Property CalibSensor5() As Integer
         Get
-            Return m_strCalib_Sensor5
+            Return m_intCalib_Sensor5
         End Get
         Set(ByVal Value As Integer)
-            m_strCalib_Sensor5 = Value
+            m_intCalib_Sensor5 = Value
         End Set
     End Property
     Public Property AnalogOutputs() As Object()
