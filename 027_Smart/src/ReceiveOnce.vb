@@ -72,8 +72,7 @@ Public Class ReceiveOnce
 
     Public ReadOnly Property TempUnitSetup() As TempUnits
         Get
-            Dim res As Short = m_structReceiveOnce.Temp_Unit
-            TempUnitSetup = res
+            TempUnitSetup = m_structReceiveOnce.Temp_Unit
         End Get
     End Property
 
