@@ -454,11 +454,11 @@ Public Class MainScreen
 			m_strVentMode = Language("VentMode_" & m_structMainScreen.VentMode.ToString)
 
 			Select Case m_structMainScreen.VentMode
-				Case 0
+				Case enumSmartVentMode.MinimumVent
 					m_enumMinimumVentilation = YES_NO.YES
-				Case 1
+				Case enumSmartVentMode.Natural
 					m_enumNaturalVentilation = YES_NO.YES
-				Case 2
+				Case enumSmartVentMode.Tunnel
 					m_enumTunnelVentilation = YES_NO.YES
 			End Select
 
