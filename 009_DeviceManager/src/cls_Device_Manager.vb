@@ -134,15 +134,15 @@ Partial Public Class clsDeviceManager
     ''' add propagates its exception.
     ''' </summary>
     Public Sub CreateDevicesDB(ByVal DevicesGroupsID As List(Of Byte), ByVal TotalDevicesInGroups As List(Of Integer), ByVal DevicesGroupsIOTypes As List(Of enumIOType))
-        Dim TmpDeviceGroupAttribute As structDeviceGroupAttribute
+        Dim structGroupAttribute As structDeviceGroupAttribute
         Dim intIndex As Integer
         For intIndex = 0 To DevicesGroupsID.Count - 1
-            TmpDeviceGroupAttribute = New structDeviceGroupAttribute(DevicesGroupsID(intIndex), TotalDevicesInGroups(intIndex), DevicesGroupsIOTypes(intIndex))
-            If TmpDeviceGroupAttribute.GroupIOType = enumIOType.AnalogOutput Then
-                m_objAnalogOutManager.AddGroup(TmpDeviceGroupAttribute)
+            structGroupAttribute = New structDeviceGroupAttribute(DevicesGroupsID(intIndex), TotalDevicesInGroups(intIndex), DevicesGroupsIOTypes(intIndex))
+            If structGroupAttribute.GroupIOType = enumIOType.AnalogOutput Then
+                m_objAnalogOutManager.AddGroup(structGroupAttribute)
             Else
                 Try
-                    m_objRelaysManager.AddGroup(TmpDeviceGroupAttribute)
+                    m_objRelaysManager.AddGroup(structGroupAttribute)
                 Catch ex As Exception
                     Throw
                 End Try

@@ -14,17 +14,17 @@ Public Module mdlDefinition
     ''' Only the raw ID is set; group, number and IO type are then read from it.
     ''' </summary>
     Function DeviceIDParser(ByVal DeviceID As Integer) As DeviceID
-        Dim TmpID As New DeviceID
-        TmpID.Addr = DeviceID
-        Return TmpID
+        Dim structID As New DeviceID
+        structID.Addr = DeviceID
+        Return structID
     End Function
     Function DeviceIDBuilder(ByVal DeviceGroupID As Byte, ByVal DeviceNumber As Short, ByVal DeviceIOType As enumIOType) As DeviceID
-        Dim TmpID As New DeviceID
+        Dim structID As New DeviceID
 
-        TmpID.GroupID = DeviceGroupID
-        TmpID.DeviceNumber = DeviceNumber
-        TmpID.IOType = DeviceIOType
-        Return (TmpID)
+        structID.GroupID = DeviceGroupID
+        structID.DeviceNumber = DeviceNumber
+        structID.IOType = DeviceIOType
+        Return (structID)
     End Function
 
 End Module

@@ -34,8 +34,8 @@ Public Class HistorySensors
 #Region "Public Methods"
     Public Sub New()
         _ShowColumnsHeader = True
-        Dim m_structRecord As New History_Struct
-        m_objHistoryRecord = m_structRecord
+        Dim structRecord As New History_Struct
+        m_objHistoryRecord = structRecord
         ' The record size comes from the struct, so it follows any change to History_Struct.
         struct_size = DalnoMex.Utilities.sizeof(m_objHistoryRecord)
         DalnoMex.Utilities.DisposeObject(m_objHistoryRecord)
@@ -60,8 +60,8 @@ Public Class HistorySensors
             ' conv_index is declared outside the loop and never reset, so the records of one block
             ' are read back to back from conv_buf.
             For ctr As Short = 0 To m_intNofRecordsInBlock - 1
-                Dim m_structRecord As New History_Struct
-                m_objHistoryRecord = m_structRecord
+                Dim structRecord As New History_Struct
+                m_objHistoryRecord = structRecord
                 ' These calls must stay in the same order as the History_Struct fields, because
                 ' that order is the record layout in conv_buf.
                 Utilities.ElementConverterA(conv_buf, m_objHistoryRecord.TTime, data_direction, conv_index)

@@ -293,7 +293,7 @@ Public Class RelayOptionManager
 
             If IsGroupNeedExtraHiddenDevice(DevicesNumber(i), m_structDeviceID.GroupID) Then
 
-                Dim tmpStructDeviceID As New DeviceID With {
+                Dim structHiddenDeviceID As New DeviceID With {
                         .IOType = enumIOType.DIGITAL_OUTPUT,
                         .GroupID = RelayGroupsOptions(i),
                         .DeviceNumber = ParseDeviceNumber(DevicesNumber(i), RelayGroupsOptions(i)) + 1
@@ -302,13 +302,13 @@ Public Class RelayOptionManager
                 ' A fan speed output pairs with the lamp of the same number instead of the next
                 ' number.
                 If m_structDeviceID.GroupID = DevicesGroups.VAR_SPEED_FAN Then
-                    tmpStructDeviceID.DeviceNumber = ParseDeviceNumber(DevicesNumber(i), RelayGroupsOptions(i))
-                    tmpStructDeviceID.GroupID = DevicesGroups.LIGHT
+                    structHiddenDeviceID.DeviceNumber = ParseDeviceNumber(DevicesNumber(i), RelayGroupsOptions(i))
+                    structHiddenDeviceID.GroupID = DevicesGroups.LIGHT
                 End If
 
                 ' The first pairing registered for a displayed device is kept; later ones are
                 ' ignored.
-                If Not m_listIntNoneDisplayedDevices.ContainsKey(m_structDeviceID.Addr) Then m_listIntNoneDisplayedDevices.Add(m_structDeviceID.Addr, tmpStructDeviceID.Addr)
+                If Not m_listIntNoneDisplayedDevices.ContainsKey(m_structDeviceID.Addr) Then m_listIntNoneDisplayedDevices.Add(m_structDeviceID.Addr, structHiddenDeviceID.Addr)
             End If
         Next
 
