@@ -99,7 +99,7 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_Fan") & 4)})
     ' Keyed by the model's relay count from m_listIntNOFRelayForType rather than by the model
     ' itself, so lookups have to use that count too.
-    m_listTunnelobj1.Add(m_listIntNOFRelayForType(SmartType.Smart4), m_listStrTunnelWithTriacSmart4)
+    m_listTunnelWithTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4), m_listStrTunnelWithTriacSmart4)
     m_listStrTunnelWithTriacSmart8.AddRange(New String() {CStr(Language("SM_None")), _
                                                           CStr(Language("SM_VarFan") & 1), _
                                                           CStr(Language("SM_VarFan") & 2), _
@@ -110,7 +110,7 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_Fan") & 5), _
                                                           CStr(Language("SM_Fan") & 6), _
                                                           CStr(Language("SM_Fan") & 7)})
-    m_listTunnelobj1.Add(m_listIntNOFRelayForType(SmartType.Smart4G5), m_listStrTunnelWithTriacSmart8)
+    m_listTunnelWithTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4G5), m_listStrTunnelWithTriacSmart8)
     m_listStrTunnelWithTriacSmart10.AddRange(New String() {CStr(Language("SM_None")), _
                                                           CStr(Language("SM_VarFan") & 1), _
                                                           CStr(Language("SM_VarFan") & 2), _
@@ -123,11 +123,11 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_Fan") & 7), _
                                                           CStr(Language("SM_Fan") & 8), _
                                                           CStr(Language("SM_Fan") & 9)})
-    m_listTunnelobj1.Add(m_listIntNOFRelayForType(SmartType.Smart4S4), m_listStrTunnelWithTriacSmart10)
+    m_listTunnelWithTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4S4), m_listStrTunnelWithTriacSmart10)
 
     ' The outer key True holds the with-triac lists. False, added in either branch below, holds
     ' the no-triac lists.
-    m_listTunnelobj.Add(True, m_listTunnelobj1)
+    m_listTunnelobj.Add(True, m_listTunnelWithTriac)
 
 
     ' From firmware minor version 6 the no-triac lists match the with-triac lists entry for entry.
@@ -142,7 +142,7 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_MVFan") & 2), _
                                                           CStr(Language("SM_Fan") & 3), _
                                                           CStr(Language("SM_Fan") & 4)})
-      m_listTunnelobj2.Add(m_listIntNOFRelayForType(SmartType.Smart4), m_listStrTunnelNoTriacSmart4)
+      m_listTunnelNoTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4), m_listStrTunnelNoTriacSmart4)
       m_listStrTunnelNoTriacSmart8.AddRange(New String() {CStr(Language("SM_None")), _
                                                           CStr(Language("SM_VarFan") & 1), _
                                                           CStr(Language("SM_VarFan") & 2), _
@@ -153,7 +153,7 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_Fan") & 5), _
                                                           CStr(Language("SM_Fan") & 6), _
                                                           CStr(Language("SM_Fan") & 7)})
-      m_listTunnelobj2.Add(m_listIntNOFRelayForType(SmartType.Smart4G5), m_listStrTunnelNoTriacSmart8)
+      m_listTunnelNoTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4G5), m_listStrTunnelNoTriacSmart8)
       m_listStrTunnelNoTriacSmart10.AddRange(New String() {CStr(Language("SM_None")), _
                                                           CStr(Language("SM_VarFan") & 1), _
                                                           CStr(Language("SM_VarFan") & 2), _
@@ -166,9 +166,9 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_Fan") & 7), _
                                                           CStr(Language("SM_Fan") & 8), _
                                                           CStr(Language("SM_Fan") & 9)})
-      m_listTunnelobj2.Add(m_listIntNOFRelayForType(SmartType.Smart4S4), m_listStrTunnelNoTriacSmart10)
+      m_listTunnelNoTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4S4), m_listStrTunnelNoTriacSmart10)
 
-      m_listTunnelobj.Add(False, m_listTunnelobj2)
+      m_listTunnelobj.Add(False, m_listTunnelNoTriac)
     Else
       ' Before version 6 there is only one variable fan, so "SM_VarFan" 2 is left out while the
       ' other entries keep their numbers.
@@ -178,7 +178,7 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_MVFan") & 2), _
                                                           CStr(Language("SM_Fan") & 3), _
                                                           CStr(Language("SM_Fan") & 4)})
-      m_listTunnelobj2.Add(m_listIntNOFRelayForType(SmartType.Smart4), m_listStrTunnelNoTriacSmart4)
+      m_listTunnelNoTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4), m_listStrTunnelNoTriacSmart4)
       m_listStrTunnelNoTriacSmart8.AddRange(New String() {CStr(Language("SM_None")), _
                                                           CStr(Language("SM_VarFan") & 1), _
                                                           CStr(Language("SM_MVFan") & 1), _
@@ -188,7 +188,7 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_Fan") & 5), _
                                                           CStr(Language("SM_Fan") & 6), _
                                                           CStr(Language("SM_Fan") & 7)})
-      m_listTunnelobj2.Add(m_listIntNOFRelayForType(SmartType.Smart4G5), m_listStrTunnelNoTriacSmart8)
+      m_listTunnelNoTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4G5), m_listStrTunnelNoTriacSmart8)
       m_listStrTunnelNoTriacSmart10.AddRange(New String() {CStr(Language("SM_None")), _
                                                           CStr(Language("SM_VarFan") & 1), _
                                                           CStr(Language("SM_MVFan") & 1), _
@@ -200,9 +200,9 @@ Partial Public Class SystemParameters
                                                           CStr(Language("SM_Fan") & 7), _
                                                           CStr(Language("SM_Fan") & 8), _
                                                           CStr(Language("SM_Fan") & 9)})
-      m_listTunnelobj2.Add(m_listIntNOFRelayForType(SmartType.Smart4S4), m_listStrTunnelNoTriacSmart10)
+      m_listTunnelNoTriac.Add(m_listIntNOFRelayForType(SmartType.Smart4S4), m_listStrTunnelNoTriacSmart10)
 
-      m_listTunnelobj.Add(False, m_listTunnelobj2)
+      m_listTunnelobj.Add(False, m_listTunnelNoTriac)
     End If
 
     ' In these option lists, position n holds the language key ending in n. An index taken from a

@@ -33,8 +33,8 @@ Partial Public Class SystemParameters
     Private m_listStrTunnelNoTriacSmart8 As New List(Of String)
     Private m_listStrTunnelNoTriacSmart10 As New List(Of String)
 
-    Private m_listTunnelobj1 As New SortedList(Of Int16, List(Of String))
-    Private m_listTunnelobj2 As New SortedList(Of Int16, List(Of String))
+    Private m_listTunnelWithTriac As New SortedList(Of Int16, List(Of String))
+    Private m_listTunnelNoTriac As New SortedList(Of Int16, List(Of String))
 
     Private m_listTunnelobj As New SortedList(Of Boolean, SortedList(Of Int16, List(Of String)))
 
