@@ -413,10 +413,10 @@ Public Class EmergencySetting
     Private Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
         Dim min As Object = 0
         Dim max As Object = 0
-        Dim temp As Object = dg_table(row_num, col_num)
+        Dim cell_value As Object = dg_table(row_num, col_num)
 
         ' An empty cell gets back the last accepted value.
-        If temp.ToString = "" Then 'check if empty
+        If cell_value.ToString = "" Then 'check if empty
             dg_table(row_num, col_num) = help_array(row_num, col_num)
         Else
             ' The row maps to layout row+31 when slot 6 has a card, otherwise row+36. With both
@@ -427,7 +427,7 @@ Public Class EmergencySetting
                     ' 0 in view units. Empty relays are locked, so in practice only heaters reach
                     ' it.
                     Case 0 To Relays.RADIANT8IGNITION  'in DIFF all venets are same
-                        If ((DalnoMex.Utilities.CheckMinus(temp) = False Or Not IsNumeric(temp))) Then
+                        If ((DalnoMex.Utilities.CheckMinus(cell_value) = False Or Not IsNumeric(cell_value))) Then
                             dg_table(row_num, col_num) = help_array(row_num, col_num) : Return
                         Else
                             max = 0 : min = DiffToView(-25.0)
@@ -435,13 +435,13 @@ Public Class EmergencySetting
                     Case Else
                         Select Case col_num
                             Case 2
-                                If (DalnoMex.Utilities.CheckMinus(temp) = False Or Not IsNumeric(temp)) Then
+                                If (DalnoMex.Utilities.CheckMinus(cell_value) = False Or Not IsNumeric(cell_value)) Then
                                     dg_table(row_num, col_num) = help_array(row_num, col_num) : Return
                                 Else
                                     max = DiffToView(25.0) : min = DiffToView(0.0)
                                 End If
                             Case 3
-                                If (DalnoMex.Utilities.CheckMinus(temp) = False Or Not IsNumeric(temp)) Then
+                                If (DalnoMex.Utilities.CheckMinus(cell_value) = False Or Not IsNumeric(cell_value)) Then
                                     dg_table(row_num, col_num) = help_array(row_num, col_num) : Return
                                 Else
                                     ' Day accepts 0 to 999.
@@ -455,7 +455,7 @@ Public Class EmergencySetting
             Else
                 Select Case _RelaysLayout(row_num + 36)
                     Case 0 To Relays.RADIANT8IGNITION  'in DIFF all venets are same
-                        If ((DalnoMex.Utilities.CheckMinus(temp) = False Or Not IsNumeric(temp))) Then
+                        If ((DalnoMex.Utilities.CheckMinus(cell_value) = False Or Not IsNumeric(cell_value))) Then
                             dg_table(row_num, col_num) = help_array(row_num, col_num) : Return
                         Else
                             max = 0 : min = DiffToView(-25.0)
@@ -463,13 +463,13 @@ Public Class EmergencySetting
                     Case Else
                         Select Case col_num
                             Case 2
-                                If (DalnoMex.Utilities.CheckMinus(temp) = False Or Not IsNumeric(temp)) Then
+                                If (DalnoMex.Utilities.CheckMinus(cell_value) = False Or Not IsNumeric(cell_value)) Then
                                     dg_table(row_num, col_num) = help_array(row_num, col_num) : Return
                                 Else
                                     max = DiffToView(25.0) : min = DiffToView(0.0)
                                 End If
                             Case 3
-                                If (DalnoMex.Utilities.CheckMinus(temp) = False Or Not IsNumeric(temp)) Then
+                                If (DalnoMex.Utilities.CheckMinus(cell_value) = False Or Not IsNumeric(cell_value)) Then
                                     dg_table(row_num, col_num) = help_array(row_num, col_num) : Return
                                 Else
                                     min = 0 : max = 999
@@ -483,13 +483,13 @@ Public Class EmergencySetting
 
             ' An out-of-range entry shows the limits and reverts. An accepted one becomes the new
             ' fallback in help_array.
-            If Not (DalnoMex.Utilities.CheckMinMaxValue(temp, min, max)) Then
+            If Not (DalnoMex.Utilities.CheckMinMaxValue(cell_value, min, max)) Then
                 DalnoMex.Utilities.ShowMinMaxMsg(CStr(Me.Language.Item("PB_Message5")), min, max)
                 dg_table(row_num, col_num) = help_array(row_num, col_num)
             Else
                 ' This keeps the last valid value so later empty or invalid input can revert to
                 ' it.
-                help_array(row_num, col_num) = temp
+                help_array(row_num, col_num) = cell_value
             End If
         End If
 

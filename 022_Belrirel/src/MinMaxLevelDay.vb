@@ -154,21 +154,21 @@ Public Class MinMaxLevelDay
     Public Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim low_limit1 As Object
         Dim high_limit1 As Object
-        Dim tmp1 As Object
+        Dim cell_value As Object
         Dim i As Int32
 
         low_limit1 = 0      'initial value
         high_limit1 = 0     'initial value
-        tmp1 = dg_table(row_num, col_num)
+        cell_value = dg_table(row_num, col_num)
 
         ' help_array holds the last accepted value of each cell. Blank or rejected input is put
         ' back from it.
-        If tmp1.ToString = "" Then  'if is blank
+        If cell_value.ToString = "" Then  'if is blank
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
 
-        If Not CheckMinus(tmp1) Or Not IsNumeric(tmp1) Then
+        If Not CheckMinus(cell_value) Or Not IsNumeric(cell_value) Then
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
@@ -179,7 +179,7 @@ Public Class MinMaxLevelDay
                     low_limit1 = 0
                     high_limit1 = 999
 
-                    If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
+                    If CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
                         Dim old_day As Object = help_array(row_num, 0)
                         help_array(row_num, col_num) = dg_table(row_num, col_num)
                         ' A day of 0 marks the row as unused and zeroes its levels. LoadChart
@@ -244,10 +244,10 @@ Public Class MinMaxLevelDay
                     ' day to 0.
                     low_limit1 = 1
                     high_limit1 = 30
-                    If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
+                    If CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
                         ' Raising min above max pulls max up to the same value, keeping min no
                         ' greater than max in the row.
-                        If Val(tmp1) > Val(dg_table(row_num, 2)) Then
+                        If Val(cell_value) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
@@ -267,8 +267,8 @@ Public Class MinMaxLevelDay
                     low_limit1 = dg_table(row_num, col_num - 1)
                     high_limit1 = 30
 
-                    If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
-                        If tmp1 < Val(dg_table(row_num, 1)) Then
+                    If CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
+                        If cell_value < Val(dg_table(row_num, 1)) Then
                             dg_table(row_num, col_num) = dg_table(row_num, 1)
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                             Exit Sub
@@ -286,7 +286,7 @@ Public Class MinMaxLevelDay
                 Case 0
                     low_limit1 = 0
                     high_limit1 = 999
-                    If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
+                    If CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
                         help_array(row_num, col_num) = dg_table(row_num, col_num)
                         If Val(dg_table(row_num, col_num)) = 0 Then
                             For i = 1 To 3
@@ -333,14 +333,14 @@ Public Class MinMaxLevelDay
                 Case 1
                     low_limit1 = 1
                     high_limit1 = 30
-                    If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
+                    If CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
                         ' In this layout column 1 is cold_min and column 2 is min. Raising
                         ' cold_min above min pulls min up to match, and max too if below it.
-                        If Val(tmp1) > Val(dg_table(row_num, 2)) Then
+                        If Val(cell_value) > Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, 2) = dg_table(row_num, col_num)
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
-                            If Val(tmp1) > Val(dg_table(row_num, 3)) Then
+                            If Val(cell_value) > Val(dg_table(row_num, 3)) Then
                                 dg_table(row_num, 3) = dg_table(row_num, col_num)
                                 help_array(row_num, 3) = dg_table(row_num, col_num)
                             End If
@@ -356,8 +356,8 @@ Public Class MinMaxLevelDay
                     ' min may not be below cold_min.
                     low_limit1 = dg_table(row_num, col_num - 1)
                     high_limit1 = 30
-                    If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
-                        If tmp1 < Val(dg_table(row_num, 1)) Then
+                    If CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
+                        If cell_value < Val(dg_table(row_num, 1)) Then
                             dg_table(row_num, col_num) = dg_table(row_num, 1)
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
@@ -373,8 +373,8 @@ Public Class MinMaxLevelDay
                     ' ceiling.
                     low_limit1 = dg_table(row_num, col_num - 1)
                     high_limit1 = 30
-                    If CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
-                        If tmp1 < Val(dg_table(row_num, 2)) Then
+                    If CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
+                        If cell_value < Val(dg_table(row_num, 2)) Then
                             dg_table(row_num, col_num) = dg_table(row_num, 2)
                             help_array(row_num, col_num) = dg_table(row_num, col_num)
                         Else
@@ -389,11 +389,11 @@ Public Class MinMaxLevelDay
         End If
         ' Every Case above ends with Exit Sub, so this is reached only for a column number no Case
         ' handles, where both limits are still 0.
-        If Not CheckMinMaxValue(tmp1, low_limit1, high_limit1) Then
+        If Not CheckMinMaxValue(cell_value, low_limit1, high_limit1) Then
             ShowMinMaxMsg(Language.Item("PPE_Message3"), low_limit1, high_limit1)
             dg_table(row_num, col_num) = help_array(row_num, col_num)
         Else
-            help_array(row_num, col_num) = tmp1
+            help_array(row_num, col_num) = cell_value
         End If
     End Sub
     Public Overrides Function LoadChart(ByRef dg_table As datagridTable, ByVal file_path As String, ByVal form_title As String) As Boolean

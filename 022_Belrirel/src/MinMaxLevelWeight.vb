@@ -220,13 +220,13 @@ Public Class MinMaxLevelWeight
     Sub ValueValidationVer1(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim mymin As Object = 0
         Dim mymax As Object = 0
-        Dim tmp As Object = dg_table(row_num, col_num)
+        Dim cell_value As Object = dg_table(row_num, col_num)
         Dim ii As Integer
         ' An empty cell reverts to the last accepted value kept in help_array.
-        If tmp.ToString = "" Then
+        If cell_value.ToString = "" Then
             dg_table(row_num, col_num) = help_array(row_num, col_num)
         Else
-            If CheckMinus(tmp) = False Or Not IsNumeric(tmp) Then
+            If CheckMinus(cell_value) = False Or Not IsNumeric(cell_value) Then
                 dg_table(row_num, col_num) = help_array(row_num, col_num)
             Else
                 If m_enumLevelControl = eBaseChartType.STR_MIN_MAX_WEIGHT Then
@@ -234,7 +234,7 @@ Public Class MinMaxLevelWeight
                         Case 0
                             mymin = 0
                             mymax = 999
-                            If CheckMinMaxValue(tmp, mymin, mymax) = True Then
+                            If CheckMinMaxValue(cell_value, mymin, mymax) = True Then
                                 help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 ' Day 0 marks an unused row, so its other cells are zeroed; the
                                 ' chart stops counting rows at the first day 0.
@@ -284,7 +284,7 @@ Public Class MinMaxLevelWeight
                         Case 1
                             mymin = 1
                             mymax = 99.9
-                            If Min_Max_Transmit(CSng(Val(tmp))) < min_max_level(row_num + 1).Cfm_Lb(0) Then min_max_level(row_num + 1).Cfm_Lb(0) = Min_Max_Transmit(CSng(Val(tmp)))
+                            If Min_Max_Transmit(CSng(Val(cell_value))) < min_max_level(row_num + 1).Cfm_Lb(0) Then min_max_level(row_num + 1).Cfm_Lb(0) = Min_Max_Transmit(CSng(Val(cell_value)))
                         Case 2
                             mymin = 1
                             mymax = 30
@@ -295,7 +295,7 @@ Public Class MinMaxLevelWeight
                         Case 0
                             mymin = 0
                             mymax = 999
-                            If CheckMinMaxValue(tmp, mymin, mymax) = True Then
+                            If CheckMinMaxValue(cell_value, mymin, mymax) = True Then
                                 help_array(row_num, col_num) = dg_table(row_num, col_num)
                                 If Val(dg_table(row_num, col_num)) = 0 Then 'if day = 0 cfm_lb=0 and max=0
                                     For ii = 1 To 3
@@ -334,10 +334,10 @@ Public Class MinMaxLevelWeight
                         Case 1
                             mymin = 0
                             mymax = 99.9
-                            If CheckMinMaxValue(tmp, mymin, mymax) = True Then
+                            If CheckMinMaxValue(cell_value, mymin, mymax) = True Then
                                 ' Raising the minimum above the maximum pushes the maximum up to
                                 ' the same value, which keeps column 1 <= column 2.
-                                If Val(tmp) > Val(dg_table(row_num, 2)) Then
+                                If Val(cell_value) > Val(dg_table(row_num, 2)) Then
                                     dg_table(row_num, 2) = dg_table(row_num, col_num)
                                     help_array(row_num, 2) = dg_table(row_num, col_num)
                                     help_array(row_num, col_num) = dg_table(row_num, col_num)
@@ -362,11 +362,11 @@ Public Class MinMaxLevelWeight
                 End If
                 ' This is the shared range check for the columns that only set mymin and mymax
                 ' above; an accepted value becomes the new fallback in help_array.
-                If CheckMinMaxValue(tmp, mymin, mymax) = False Then
+                If CheckMinMaxValue(cell_value, mymin, mymax) = False Then
                     ShowMinMaxMsg(CStr(Language("PPE_Message3")), mymin, mymax)
                     dg_table(row_num, col_num) = help_array(row_num, col_num)
                 Else
-                    help_array(row_num, col_num) = tmp
+                    help_array(row_num, col_num) = cell_value
                 End If
 
             End If

@@ -26,10 +26,10 @@ Public Class ScaleHistory
         m_intTableCommandID = 97
         _ShowColumnsHeader = True
         select_last_row = True
-        Dim tmp As New ScaleHistory_Struct
+        Dim one_record As New ScaleHistory_Struct
         ' Len gives the byte size of one history record. It is used both as the record size and as
         ' the read stride.
-        struct_size = Len(tmp)
+        struct_size = Len(one_record)
         m_intRecordSize = struct_size
     End Sub
 

@@ -187,7 +187,7 @@ Public Class SpeedFanLevels
     'Put the data from the array to the data grid.
     '----------------------------------------------------------
     Private Sub UpdateDataGridVer1(ByRef dg_table As datagridTable)
-        Dim temp As Single = 0
+        Dim level_capacity As Single = 0
         Try
 
             For r = 0 To m_intTableTotalRows - 1
@@ -206,16 +206,16 @@ Public Class SpeedFanLevels
                     'calculate only if '_d_' is numeric
                     If IsNumeric(dg_table(r, c + 1, -1)) Then
                         'Size sum of lines
-                        temp = temp + (speed_level(r + 1, c) * m_objFanAirCapacity.m_sngVarSpeedCapacity(c)) / 100
+                        level_capacity = level_capacity + (speed_level(r + 1, c) * m_objFanAirCapacity.m_sngVarSpeedCapacity(c)) / 100
                     End If
 
                 Next
                 ' Column 5 is the sum of percentage times output capacity / 100. For example, 50%
                 ' of 1000 plus 100% of 400 gives 500 + 400 = 900.
-                dg_table(r, 5, -1) = temp
-                ' temp must be reset for each row, or each level would also include the capacity
+                dg_table(r, 5, -1) = level_capacity
+                ' level_capacity must be reset for each row, or each level would also include the capacity
                 ' of all levels before it.
-                temp = 0
+                level_capacity = 0
             Next
 
             MyBase.UpdateHelpArray(dg_table)

@@ -725,8 +725,8 @@ Public Class SystemParameters
 
         Dim i As Integer = 0
         Dim j As Integer = 0
-        Dim tmp As UInt16
-        Dim tmp2 As UInt16
+        Dim curtain_set As UInt16
+        Dim curtain_mask As UInt16
 
         With dg_table
             ' Diffs go through DiffToTransmit and temperatures through TempToTransmit, the
@@ -771,15 +771,15 @@ Public Class SystemParameters
             m_structSystemParameters.pressure.Tunnel_Low_Press = CByte(GetValueFromGridByName(dg_table, "Sys_StaticPressure_Struct.Tunnel_Low_Press", 0, 0, Nothing))
             m_structSystemParameters.pressure.Press_Produce_Time = CByte(GetValueFromGridByName(dg_table, "Sys_StaticPressure_Struct.Press_Produce_Time", 0, 0, Nothing))
             ' Rebuilds the curtain bit mask from the twelve Yes/No combos, the inverse of the
-            ' split in UpdateDataGridVer6. tmp2 starts at 0 as a fresh local, and each combo
+            ' split in UpdateDataGridVer6. curtain_mask starts at 0 as a fresh local, and each combo
             ' position (0 or 1) is weighted by 2^i. With curtains 1 and 3 set, the result is 1 + 4
             ' = 5. Bits above bit 11 always come back as 0, and twelve bits top out at 4095,
             ' inside the UInt16 range.
             For i = 0 To 11
-                tmp = CByte(dg_display.Item(CInt(GetRowNumFromGridByName(dg_table, "natural_min_vent.Curtain" & CStr(i + 1), 0, Nothing)), 1))
-                tmp2 = CUShort(tmp2 + tmp * (2 ^ i))
+                curtain_set = CByte(dg_display.Item(CInt(GetRowNumFromGridByName(dg_table, "natural_min_vent.Curtain" & CStr(i + 1), 0, Nothing)), 1))
+                curtain_mask = CUShort(curtain_mask + curtain_set * (2 ^ i))
             Next
-            m_structSystemParameters.natural_min_vent.Curtain = tmp2
+            m_structSystemParameters.natural_min_vent.Curtain = curtain_mask
 
             m_structSystemParameters.vent_levels.Max_levels = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.Max_levels", 0, 0, Nothing))
             m_structSystemParameters.vent_levels.First_Natural_Level = CByte(GetValueFromGridByName(dg_table, "Sys_VentLevels_Struct.First_Natural_Level", 0, 0, Nothing))
