@@ -89,7 +89,7 @@ Public Class BirdScaleSetting
                 RemoveUnUsedRelatedTables(New String() {"BirdScaleSetting_MIXED"})
             End If
             'Get the active objects
-            For OBJ As Integer = 0 To CInt(_RelatedObjects.Count - 1) Step 1
+            For OBJ As Integer = 0 To _RelatedObjects.Count - 1 Step 1
                 Select Case _RelatedObjects(OBJ).GetType().Name
                     Case "BirdScaleSetting_SEXED"
                         _ActiveScaleSettingMode = _RelatedObjects(OBJ)

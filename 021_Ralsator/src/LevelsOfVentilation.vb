@@ -309,13 +309,13 @@ Public Class LevelsOfVentilation
 
             ' Every level lists its devices in the same order, so the headers are taken from level
             ' 0's DeviceIDs.
-            dg_display.TheDataGrid.Columns(CInt(j)).HeaderText = strTitle & GetDeviceNumber(GetRelayLanguageString(Me.m_objListAllLevelsData(0).DeviceID(i)))
+            dg_display.TheDataGrid.Columns(j).HeaderText = strTitle & GetDeviceNumber(GetRelayLanguageString(Me.m_objListAllLevelsData(0).DeviceID(i)))
 
             dg_display.ColumnAlignment(j) = DataGridViewContentAlignment.MiddleCenter
 
             For factor = 0 To m_intTableTotalRows - 1
                 m_structLevelCompleteInfo = Me.m_objListAllLevelsData(factor)
-                dg_display.TheDataGrid.Rows(CInt(factor)).Cells(CInt(j)) = PutImages(m_structLevelCompleteInfo.DeviceFanModes(i))
+                dg_display.TheDataGrid.Rows(factor).Cells(j) = PutImages(m_structLevelCompleteInfo.DeviceFanModes(i))
 
                 ' Fix truncates toward zero, so 1234.9 is shown as 1234.
                 dg_display.TheDataGrid.Rows(factor).Cells(AIR_CAPACITY_COLUMN).Value = Fix(m_structLevelCompleteInfo.LevelTotalCapacity)

@@ -245,7 +245,7 @@ Public Class NewHistoryView
 
 
     Public Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalRows = CInt(m_dtObjTableDB.Rows.Count)
+        m_intTableTotalRows = m_dtObjTableDB.Rows.Count
         ' RecordIndex is removed before display, so it is not counted.
         m_intTableTotalColumns = m_dtObjTableDB.Columns.Count - 1 'the first column is the index
     End Sub
