@@ -992,10 +992,7 @@ Public Class LevelsOfVentilation
     ''' 2.
     ''' </summary>
     Protected Function GetDeviceFanMode(ByVal val As Integer, ByVal fan_num As Integer) As Byte
-        Dim temp As Byte
-        temp = (val >> (fan_num * 2)) And &H3
-
-        Return temp
+        Return (val >> (fan_num * 2)) And &H3
 
     End Function
 

@@ -489,9 +489,7 @@ Public Class ScaleHistory
             ' growth_day starts at 1 and is converted to a zero-based list index. Days beyond the
             ' stored list return 0.
             Me._scaleSexedHistoryData.GetItem(growth_day - 1, History, scale_device)
-            Dim TempWeight As Single
-            TempWeight = Me.WeightToViewNoFormat(History.Weight)
-            Return TempWeight
+            Return Me.WeightToViewNoFormat(History.Weight)
         End If
     End Function
 #End Region
@@ -672,9 +670,7 @@ Public Class ScaleHistory
             Return 0
         Else
             Me._scaleMixedHistoryData.GetItem(growth_day, History, scale_device)
-            Dim TempWeight As Single
-            TempWeight = History.Weight
-            Return TempWeight
+            Return History.Weight
         End If
     End Function
 

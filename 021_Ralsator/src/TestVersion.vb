@@ -96,15 +96,12 @@ Public Class TestVersion
 
 
     Public Function ReadDataAndControlType(ByVal Primery As Byte, ByVal offset As Short) As Boolean
-        Dim my_result As Boolean = False
-
         m_intControllerID = Primery
         ' ReDim bounds are inclusive, so the buffer holds m_intTotalTableDataSize + 1 bytes.
         ReDim conv_buf(m_intTotalTableDataSize)
 
         ' The table version is passed along so the read matches the layout CopyData expects.
-        my_result = ReadData(conv_buf, Primery, m_intTableCommandID, m_intTotalTableDataSize, offset, MyBase.Table_Version)
-        Return my_result
+        Return ReadData(conv_buf, Primery, m_intTableCommandID, m_intTotalTableDataSize, offset, MyBase.Table_Version)
     End Function
 
     Public Overrides Sub CopyData(data_direction As DalnoMex.DataDirection)
@@ -154,11 +151,8 @@ Public Class TestVersion
     End Function
 
     Public Function DisplaySoftVersion() As String
-        Dim my_text As String = ""
-
         ' Minor and revision are zero-padded to two digits, e.g. "2.05  r03".
-        my_text = CStr(VerSoftMajor) & "." & String.Format("{0:00}", VerSoftMinor) & "  r" & String.Format("{0:00}", VerSoftRevision)
-        Return my_text
+        Return CStr(VerSoftMajor) & "." & String.Format("{0:00}", VerSoftMinor) & "  r" & String.Format("{0:00}", VerSoftRevision)
 
 
     End Function

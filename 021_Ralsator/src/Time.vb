@@ -246,10 +246,7 @@ Partial Public Class Time
     End Sub
     '
     Private Function FromNumToDay(ByRef Day_Renamed As Byte) As String
-        Dim out_str As String = ""
-
-        out_str = Language("WeekDays_" & CType(Day_Renamed, WeekDays).ToString)
-        Return out_str
+        Return Language("WeekDays_" & CType(Day_Renamed, WeekDays).ToString)
     End Function
 
     Public Sub ShowCalendar2(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)

@@ -77,8 +77,6 @@ Public MustInherit Class cHisTable
 
     Public Overrides Function ReadData(Primary As Byte, offset As UShort) As Boolean
 
-        Dim RetValue As Boolean = False
-
         ' Zero bytes requested means the whole table.
         If _BytesToRead = 0 Then _BytesToRead = m_intTotalTableDataSize
 
@@ -87,9 +85,7 @@ Public MustInherit Class cHisTable
 
         ' _Offset counts records, so it is scaled by struct_size before the caller's byte offset
         ' is added.
-        RetValue = Me.ReadData(conv_buf, Primary, m_intTableCommandID, _BytesToRead, CInt(_Offset * struct_size + offset), Table_Version) 'Reading the new updated values
-
-        Return RetValue
+        Return Me.ReadData(conv_buf, Primary, m_intTableCommandID, _BytesToRead, CInt(_Offset * struct_size + offset), Table_Version) 'Reading the new updated values
 
     End Function
 

@@ -73,11 +73,8 @@ Public Class Sys_C02 : Inherits SolnoLio.cTable
     End Sub
 
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
-        Dim ret_val As Boolean
-
         ' The offset argument is ignored; transmits always start at 0.
-        ret_val = MyBase.TransmitData(Primery, 0US)
-        Return ret_val
+        Return MyBase.TransmitData(Primery, 0US)
     End Function
 
 
