@@ -54,7 +54,7 @@ Public Class Last100Weights
 			RemoveUnUsedRelatedTables({"GlobalSetting"})
 		End If
 
-		If Me.Table_Version = 1 Then
+		If Me.Table_Version = table_version_num.Ver1 Then
 			m_intRecordSize = 2
 			m_strListColumnHeaderText.AddRange({Language("PP_Count") & " 1", _
 									  Language("PP_Scale") & " 1", _
@@ -71,7 +71,7 @@ Public Class Last100Weights
 										  Language("PP_Male") & " 2"})
 
 			End If
-		ElseIf Me.Table_Version = 9 Then
+		ElseIf Me.Table_Version = table_version_num.Ver9 Then
 			m_intRecordSize = 4
 			m_strListColumnHeaderText.Clear()
 			m_strListColumnHeaderText.AddRange({Language("PP_Count") & " 1", _

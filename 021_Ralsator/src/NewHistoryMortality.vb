@@ -6,6 +6,6 @@ Imports SolnoLio
 Public Class NewHistoryMortality
     Inherits PlatinumHistoryMortality
     Public Sub New()
-        m_intTableCommandID = 88
+        m_intTableCommandID = Table_Number_List.History_Mortality
     End Sub
 End Class

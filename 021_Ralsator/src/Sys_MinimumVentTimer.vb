@@ -14,7 +14,7 @@ Public Class Sys_MinimumVentTimer
     Dim curtains(ARRAY_SIZE - 1) As Byte
 
     Sub New()
-        m_intTableCommandID = 57
+        m_intTableCommandID = TableCommandType.SystemParameters
         _ShowColumnsHeader = False
         m_strTableName = ""
     End Sub

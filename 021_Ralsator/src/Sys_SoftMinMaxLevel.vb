@@ -12,7 +12,7 @@ Public Class Sys_SoftMinMaxLevel
 	Dim soft As Sys_MinMaxLevel_Struct
 
 	Public Sub New()
-        m_intTableCommandID = 57
+        m_intTableCommandID = TableCommandType.SystemParameters
 		_ShowColumnsHeader = False 'No Columns Header
 		m_strTableName = "" 'No Table Name
 	End Sub
