@@ -1,5 +1,5 @@
 Imports System.Security.Permissions
-Imports DundasWinChart
+Imports Dundas.Charting.WinControl
 Imports SolnoLio.cPlatinumTable
 Imports DalnoMex.Utilities
 
