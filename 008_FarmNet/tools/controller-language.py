@@ -407,7 +407,7 @@ if __name__ == '__main__':
     # ControllerType's numbers: a member takes its given number, another member's, or the last plus one
     # (an alias may name a later member: a second pass settles it)
     members = re.findall(r'^[ \t]*(\w+)[ \t]*(?:=[ \t]*([\w.]+))?', re.sub(r"'.*", '', re.search(
-        r'Enum ControllerType\b.*?\n(.*?)\n\s*End Enum', open(os.path.join(root, '024_DalnoMex', 'src', 'Enums.2.vb'), encoding='utf-8-sig').read(), re.S).group(1)), re.M)
+        r'Enum ControllerType\b.*?\n(.*?)\n\s*End Enum', open(os.path.join(root, '024_DalnoMex', 'src', 'Enums.ControllerTypeAndAlarmSettings.vb'), encoding='utf-8-sig').read(), re.S).group(1)), re.M)
     types = {}
     for _ in range(2):
         last = -1
