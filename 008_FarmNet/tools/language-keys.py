@@ -185,7 +185,7 @@ for f, text in sources.items():
                 for body in re.findall(r'^Public Class ' + cls + r'\b(.*?)^End Class', parts.get(g, ''), re.M | re.S):
                     keys['Language'].update(re.findall(r'\bLanguage(?:\.Item)?\(\s*"([^"]+)"\s*\)', body))
 # The sensors server's answers: Language("COMMON_WCF_" & error code name) (frmSensorsDBServiceRegister).
-codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsSensorDBManager.8.vb'), encoding='utf-8-sig').read()
+codes = open(os.path.join(here, '..', '..', '026_SensorsDBManager', 'src', 'clsSensorDBManager.EnumsAndStructures.vb'), encoding='utf-8-sig').read()
 keys['Language'].update('COMMON_WCF_' + c for c in re.findall(r'^\s*(Err_\w+) = -', codes, re.M))
 # The alarm texts: "Alarm_List_" & (alarm code And 255) (histories, active alarms, the alarm upload).
 keys['Language_Alarm'].update('Alarm_List_%d' % n for n in range(256))
