@@ -669,7 +669,7 @@ Partial Public Class Utilities
                                                Optional ByVal SearchTheWholeString As Boolean = False) As Integer
 
         Dim str As String
-        Dim tmp As Integer = -1
+        Dim line_index As Integer = -1
         Try
             If SearchTheWholeString Then
                 ' Returns the index of the first line equal to, or containing, SearchedString, and
@@ -679,12 +679,12 @@ Partial Public Class Utilities
             Else
                 str = Lines.FirstOrDefault(Function(line) line.Contains(SearchedString))
             End If
-            tmp = Lines.IndexOf(str)
+            line_index = Lines.IndexOf(str)
         Catch ex As Exception
             WriteErrorToFile("Utilities", "SearchStringInLines", 0, 0, ex.ToString)
         End Try
 
-        Return tmp
+        Return line_index
     End Function
 
 #End Region

@@ -385,43 +385,43 @@ Public Class clsWMI
     Public Function RunQuery(ByVal namespace_to_query As String, ByVal class_to_query As String, _
                           Optional ByVal query As String = Nothing, Optional ByVal properties As Object = Nothing) As String
 
-        Dim stra2 As String = ""
-        Dim mo2 As ManagementObject
+        Dim report As String = ""
+        Dim wmi_object As ManagementObject
 
         If query Is Nothing Then query = BuildQuery(class_to_query)
-        Dim wsearch2 As New ManagementObjectSearcher(namespace_to_query, query)
-        Dim moc2 As ManagementObjectCollection = Nothing
+        Dim searcher As New ManagementObjectSearcher(namespace_to_query, query)
+        Dim wmi_objects As ManagementObjectCollection = Nothing
 
         Try
 
-            moc2 = wsearch2.Get()
-            For Each mo2 In moc2
+            wmi_objects = searcher.Get()
+            For Each wmi_object In wmi_objects
 
                 ' Each device starts with two dashed lines and ends with two blank lines.
-                stra2 = stra2 & "-----------------------------------" & vbCrLf
-                stra2 = stra2 & "-----------------------------------" & vbCrLf
+                report = report & "-----------------------------------" & vbCrLf
+                report = report & "-----------------------------------" & vbCrLf
 
                 If properties IsNot Nothing AndAlso properties.count > 0 Then
 
                     For Each key As String In properties
-                        stra2 += key + ": " + mo2(key) + vbCrLf
+                        report += key + ": " + wmi_object(key) + vbCrLf
 
                     Next
                 Else
 
                     ' With no properties given, only Name and Caption are reported.
-                    stra2 += "Name : " + mo2("Name") + vbCrLf
-                    stra2 += "Caption : " + mo2("Caption") + vbCrLf
+                    report += "Name : " + wmi_object("Name") + vbCrLf
+                    report += "Caption : " + wmi_object("Caption") + vbCrLf
                 End If
 
 
-                stra2 = stra2 + vbCrLf + vbCrLf
-                mo2.Dispose()
+                report = report + vbCrLf + vbCrLf
+                wmi_object.Dispose()
 
 
             Next
 
-            Return stra2
+            Return report
 
         Catch ex2 As Exception
 
@@ -429,8 +429,8 @@ Public Class clsWMI
             Return "Error: " + ex2.ToString()
 
         Finally
-            If moc2 IsNot Nothing Then moc2.Dispose()
-            wsearch2.Dispose()
+            If wmi_objects IsNot Nothing Then wmi_objects.Dispose()
+            searcher.Dispose()
         End Try
     End Function
 
