@@ -97,8 +97,8 @@ Public Class cNetAlarm
             End If
             If (Me.Alarm.Count > 0) Then
                 Dim localalarmcodelist(Me.Alarm.Count - 1) As Short
-                For ikl As Short = 0 To (Me.Alarm.Count - 1)
-                    localalarmcodelist(ikl) = ((Me.Alarm(ikl)) And &HFF)
+                For alarm_index As Short = 0 To (Me.Alarm.Count - 1)
+                    localalarmcodelist(alarm_index) = ((Me.Alarm(alarm_index)) And &HFF)
                 Next
                 Return localalarmcodelist
             Else

@@ -95,7 +95,7 @@ Public Class PlatinumHistoryHeaters
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         'type conversion local variables declaration
         Dim offset As Integer = 1
-        Dim o8 As Short
+        Dim heater_value As Short
 
         For y = 0 To (MyBase.m_intNofRecordsInBlock - 1)
             ' A new record is created for each block entry.
@@ -104,11 +104,11 @@ Public Class PlatinumHistoryHeaters
                 ' Each heater is read as Low then High, so the controller buffer must be
                 ' interleaved per heater in that order. ElementConverterA is called with offset
                 ' each time.
-                ElementConverterA(conv_buf, o8, data_direction, offset)
-                MyBase.m_objHistoryRecord.UpdateData(HeatersStructMember.Low, o8, i)
+                ElementConverterA(conv_buf, heater_value, data_direction, offset)
+                MyBase.m_objHistoryRecord.UpdateData(HeatersStructMember.Low, heater_value, i)
                 If m_boolDuelHeater Then
-                    ElementConverterA(conv_buf, o8, data_direction, offset)
-                    MyBase.m_objHistoryRecord.UpdateData(HeatersStructMember.High, o8, i)
+                    ElementConverterA(conv_buf, heater_value, data_direction, offset)
+                    MyBase.m_objHistoryRecord.UpdateData(HeatersStructMember.High, heater_value, i)
                 End If
             Next
             MyBase.AdvancedOffsetsAndGrowthDay()

@@ -432,7 +432,7 @@ Public Class cPlatinumPigsTable : Inherits cTable
     ''' </summary>
     Public Overrides Function Pressure_Convert(Pressure As Single, Zero_Press As Single, convert As Single) As Object
 
-        Dim r2 As Object
+        Dim converted As Object
         Dim convert_val As Single
         Dim display_format As String = "{0:0}"
         Dim resolution As String = "0"
@@ -476,23 +476,23 @@ Public Class cPlatinumPigsTable : Inherits cTable
 
             ' Example with inchWC and range 890: 445 * 0.41 / 890 * 1 = 0.205, returned as
             ' "0.205".
-            r2 = Pressure * 0.41 / PressureRange * convert_val
+            converted = Pressure * 0.41 / PressureRange * convert_val
 
         ElseIf convert = 2 Then ' pressure unit  dont convert 
-            r2 = Pressure
+            converted = Pressure
 
         Else
             ' Inverse of the read path. The value is clamped so that value / factor is at most
             ' 0.41, then scaled back to counts. Example: 0.205 inchWC gives 0.205 / 1 * 890 /
             ' 0.41 = 445, returned as "445".
             If Pressure < 0 Then Pressure = 0 Else If (Pressure / convert_val > 0.41) Then Pressure = CSng(0.41 * convert_val)
-            r2 = Pressure / convert_val * PressureRange / 0.41
+            converted = Pressure / convert_val * PressureRange / 0.41
 
         End If
 
-        r2 = String.Format(display_format, r2)
+        converted = String.Format(display_format, converted)
 
-        Return r2
+        Return converted
 
     End Function
 

@@ -129,18 +129,18 @@ Public Class cUnits
         ElseIf temp = 10100 Then
             Return "N/A"
         Else
-            Dim numb As Single
-            Dim numb2
-            numb2 = temp / 100
+            Dim view_temp As Single
+            Dim degrees
+            degrees = temp / 100
             If temp_unit = 1 Then
-                numb = 1.8 * numb2 + 32
-                If numb = 32 Or numb < 0 Then
-                    numb = 0
+                view_temp = 1.8 * degrees + 32
+                If view_temp = 32 Or view_temp < 0 Then
+                    view_temp = 0
                 End If
             Else
-                numb = numb2
+                view_temp = degrees
             End If
-            Return String.Format("{0:0.0}", numb)
+            Return String.Format("{0:0.0}", view_temp)
         End If
     End Function
 
@@ -335,25 +335,25 @@ Public Class cUnits
         ' Change and turned back into a count. The result is text in the unit's format in every
         ' case; count 445 in inHg gives "0.205".
         Dim Change As Single
-        Dim Prs2 As String = "{0:0}"
+        Dim PressureFormat As String = "{0:0}"
         Dim avit As String = "0"
 
         Select Case _PressureUnit
             Case PressureUnits.PressurePSI
                 Change = 2.49
-                Prs2 = "{0:0.000}"
+                PressureFormat = "{0:0.000}"
             Case PressureUnits.PressureInHg
                 Change = 1
-                Prs2 = "{0:0.000}"
+                PressureFormat = "{0:0.000}"
             Case PressureUnits.pressurePka
                 Change = 249.08
-                Prs2 = "{0:0}"
+                PressureFormat = "{0:0}"
             Case PressureUnits.PressureBar
                 Change = 2.54
-                Prs2 = "{0:0.000}"
+                PressureFormat = "{0:0.000}"
             Case PressureUnits.PressureKgCm2
                 Change = 25.4
-                Prs2 = "{0:0.00}"
+                PressureFormat = "{0:0.00}"
         End Select
 
         If convert = 1 Then
@@ -373,7 +373,7 @@ Public Class cUnits
             End If
             Pressure_Convert = Pressure / Change * 890 / 0.41
         End If
-        Pressure_Convert = String.Format(Prs2, Pressure_Convert)
+        Pressure_Convert = String.Format(PressureFormat, Pressure_Convert)
         Return Pressure_Convert
     End Function
     ''' <summary>
@@ -382,28 +382,28 @@ Public Class cUnits
     ''' becomes a Single again; count 548 in kg/cm² gives 12.7.
     ''' </summary>
     Public Function PressureConvert_AC2000PLUS_SE(pressure As Single, data_direction As DalnoMex.DataDirection) As Single
-        Dim change As Single, prs2 As String = "0.00", num_digit As Integer
+        Dim change As Single, pressure_format As String = "0.00", num_digit As Integer
         Select Case PressureUnit
             Case PressureUnits.PressurePSI
                 change = 2.49
                 num_digit = 4
-                prs2 = "0.00"
+                pressure_format = "0.00"
             Case PressureUnits.PressureInHg
                 change = 1.0
                 num_digit = 4
-                prs2 = "0.00"
+                pressure_format = "0.00"
             Case PressureUnits.pressurePka
                 change = 249.08
                 num_digit = -1
-                prs2 = "0"
+                pressure_format = "0"
             Case PressureUnits.PressureBar
                 change = 2.54
                 num_digit = 4
-                prs2 = "0.00"
+                pressure_format = "0.00"
             Case PressureUnits.PressureKgCm2
                 change = 25.4
                 num_digit = 3
-                prs2 = "0.0"
+                pressure_format = "0.0"
         End Select
         Dim ret_val As Single = 0
         If data_direction = DalnoMex.DataDirection.From_Bord_Data Then
@@ -419,9 +419,9 @@ Public Class cUnits
             Dim temp = Str(ret_val).Trim
             If temp.StartsWith(".") Then temp = "0" & temp
             Try
-                temp = Format(ret_val, prs2)
+                temp = Format(ret_val, pressure_format)
             Catch ex As Exception
-                temp = Format(ret_val, prs2)
+                temp = Format(ret_val, pressure_format)
             End Try
             Return temp
         End If
@@ -431,10 +431,10 @@ Public Class cUnits
         ' order; values above 5 throw. The formatted text goes back to Single, so the format acts
         ' as rounding.
         Dim change() As Single = {0.00999F, 0.0040147F, 1.0F, 0.010197F, 0.10197F, 0.0F}
-        Dim prs2() As String = {"{0:0.000}", "{0:0.00}", "{0:0}", "{0:0.000}", "{0:0.00}", "{0:0}"}
+        Dim formats() As String = {"{0:0.000}", "{0:0.00}", "{0:0}", "{0:0.000}", "{0:0.00}", "{0:0}"}
         Dim ret_val As Single = 0
         ret_val = (pressure * change(_PressureUnit))
-        Return String.Format(prs2(_PressureUnit), ret_val)
+        Return String.Format(formats(_PressureUnit), ret_val)
 
     End Function
 
@@ -717,8 +717,8 @@ Public Class cUnits
         ' 1024 steps over 5 V, then a fifth-degree polynomial in Horner form; count 0 gives 114.76
         ' and then 114.8 after the one-decimal format.
         Dim volt As Single = (5 * atd) / 1024.0
-        Dim Temp2 As Single = ((((((-0.2248721909) * volt + (2.9909486759)) * volt + (-16.6217229506)) * volt + (48.5398038616)) * volt + (-92.1811366151)) * volt + (114.761218991))
-        A_D_Temp = Temp2
+        Dim degrees As Single = ((((((-0.2248721909) * volt + (2.9909486759)) * volt + (-16.6217229506)) * volt + (48.5398038616)) * volt + (-92.1811366151)) * volt + (114.761218991))
+        A_D_Temp = degrees
         A_D_Temp = String.Format("{0:0.0}", A_D_Temp)
         Return A_D_Temp
 
@@ -732,16 +732,16 @@ Public Class cUnits
     Public Function A_D_Convert_Thai(ByVal Temp As Single, ByVal A_D_multiplier As Single) As Single
 
         On Error Resume Next
-        Dim temp2 As Single
+        Dim converted As Single
 
-        temp2 = Temp / A_D_multiplier * (1 + 0.8 * CType(temp_unit, Byte)) + 32 * CType(temp_unit, Byte)
+        converted = Temp / A_D_multiplier * (1 + 0.8 * CType(temp_unit, Byte)) + 32 * CType(temp_unit, Byte)
 
         ' A raw 0 stays 0 in Fahrenheit, as in TempToView.
         If Temp = 0 And temp_unit = TempUnits.Fahrenhait Then
-            temp2 = 0
+            converted = 0
         End If
 
-        Return temp2
+        Return converted
 
     End Function
     Public Function A_D_Convert(ByVal Temp As Single, ByVal A_D_multiplier As Single) As Single
@@ -777,21 +777,21 @@ Public Class cUnits
     ''' but still gets the half added, giving ±0.5 / 10^Fraction.
     ''' </summary>
     Protected Function RoundNumber(ByVal InputNumber As Double, ByVal Fraction As Integer) As Double
-        Dim num As Double
-        num = InputNumber
-        If (num < 0) Then
-            num = (num * -1)
+        Dim magnitude As Double
+        magnitude = InputNumber
+        If (magnitude < 0) Then
+            magnitude = (magnitude * -1)
         End If
-        Dim num2 As Integer = sgn(CType(InputNumber, Single))
-        Dim num3 As Long = 1
+        Dim direction As Integer = sgn(CType(InputNumber, Single))
+        Dim scale As Long = 1
         Do While (Fraction > 0)
-            num3 = (num3 * 10)
+            scale = (scale * 10)
             Fraction = (Fraction - 1)
         Loop
-        If num < 0.99 / num3 Then
+        If magnitude < 0.99 / scale Then
             InputNumber = 0
         End If
-        Return (InputNumber + ((num2 * 0.5) / num3))
+        Return (InputNumber + ((direction * 0.5) / scale))
     End Function
 
     Private Function sgn(ByVal number As Single) As Integer
