@@ -9,7 +9,7 @@ Public Class PlatinumHistoryHeaters
         MyBase.New()
         ' Passing TOTAL_HEATERS - 1 gives arrays of TOTAL_HEATERS elements, because the ReDim
         ' bound is the last index: 7 gives Low(0..7).
-        MyBase.m_objHistoryRecord = New HeatersHistoryRecordData(CInt(TOTAL_HEATERS - 1))
+        MyBase.m_objHistoryRecord = New HeatersHistoryRecordData(TOTAL_HEATERS - 1)
         MyBase.struct_size = sizeof(MyBase.m_objHistoryRecord.ControllerData)
         DisposeObject(MyBase.m_objHistoryRecord)
         MyBase.m_strTableName = "Heaters"
@@ -29,7 +29,7 @@ Public Class PlatinumHistoryHeaters
         MyBase.New()
         m_boolDuelHeater = DuelHeater
 
-        MyBase.m_objHistoryRecord = New HeatersHistoryRecordData(CInt(TOTAL_HEATERS - 1))
+        MyBase.m_objHistoryRecord = New HeatersHistoryRecordData(TOTAL_HEATERS - 1)
         MyBase.struct_size = sizeof(MyBase.m_objHistoryRecord.ControllerData)
         DisposeObject(MyBase.m_objHistoryRecord)
         MyBase.m_strTableName = TableName
@@ -99,8 +99,8 @@ Public Class PlatinumHistoryHeaters
 
         For y = 0 To (MyBase.m_intNofRecordsInBlock - 1)
             ' A new record is created for each block entry.
-            MyBase.m_objHistoryRecord = New HeatersHistoryRecordData(CInt(TOTAL_HEATERS - 1))
-            For i = 0 To CInt(TOTAL_HEATERS - 1)
+            MyBase.m_objHistoryRecord = New HeatersHistoryRecordData(TOTAL_HEATERS - 1)
+            For i = 0 To TOTAL_HEATERS - 1
                 ' Each heater is read as Low then High, so the controller buffer must be
                 ' interleaved per heater in that order. ElementConverterA is called with offset
                 ' each time.

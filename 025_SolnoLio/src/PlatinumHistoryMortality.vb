@@ -15,7 +15,7 @@ Public Class PlatinumHistoryMortality
 
         ' The record size counts only the controller payload, not GrowthDay or RecordIndex. The
         ' instance exists only for this measurement.
-        struct_size = CInt(sizeof(m_objHistoryRecord.ControllerData))
+        struct_size = sizeof(m_objHistoryRecord.ControllerData)
         DisposeObject(m_objHistoryRecord)
 
         m_strTableName = "Mortality"
@@ -32,7 +32,7 @@ Public Class PlatinumHistoryMortality
         m_intRecordSize = struct_size
         ' The multiplication runs in Long before narrowing, so the buffer holds 80 records; CInt
         ' throws OverflowException if the product exceeds the Integer range.
-        m_intControllersHistoryBufferSizeInBytes = CInt(80 * CLng(m_intRecordSize))
+        m_intControllersHistoryBufferSizeInBytes = CInt(80 * m_intRecordSize)
 
     End Sub
 

@@ -336,7 +336,6 @@ Public Class cUnits
         ' case; count 445 in inHg gives "0.205".
         Dim Change As Single
         Dim PressureFormat As String = "{0:0}"
-        Dim avit As String = "0"
 
         Select Case _PressureUnit
             Case PressureUnits.PressurePSI
@@ -747,10 +746,8 @@ Public Class cUnits
     Public Function A_D_Convert(ByVal Temp As Single, ByVal A_D_multiplier As Single) As Single
 
         On Error Resume Next
-        Dim temp2 As Single
         ' 350 with multiplier 10 gives 25.
-        temp2 = (Temp / A_D_multiplier) - 10
-        Return temp2
+        Return (Temp / A_D_multiplier) - 10
 
     End Function
     ''' <summary>
