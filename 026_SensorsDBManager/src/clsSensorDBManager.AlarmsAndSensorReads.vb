@@ -312,7 +312,7 @@ Partial Public Class clsSensorDBManager
     ''' </summary>
     Private Function IsSensorReadGrowthDayExist(ByVal GrowthDay As Integer, ByVal SensorId As String) As Boolean
         Dim query = From row In m_dtSensorsOnDB
-                    Where CInt(row.Field(Of Integer)("GrowthDay")) = GrowthDay AndAlso
+                    Where row.Field(Of Integer)("GrowthDay") = GrowthDay AndAlso
                             row.Field(Of String)("TagID") = SensorId
 
         Return query.Any()
@@ -327,7 +327,7 @@ Partial Public Class clsSensorDBManager
 
     Private Function IsFlockAllreadyExist(ByVal FlockId As Integer, ByVal SensorId As String) As Boolean
         Dim query = From row In m_dtSensorsOnDB
-                    Where CInt(row.Field(Of Integer)("FlockID")) = FlockId AndAlso row.Field(Of String)("TagID") = SensorId
+                    Where row.Field(Of Integer)("FlockID") = FlockId AndAlso row.Field(Of String)("TagID") = SensorId
 
         Return query.Any()
     End Function
