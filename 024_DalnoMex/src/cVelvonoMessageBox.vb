@@ -108,7 +108,7 @@ Public Class cVelvonoMessageBox
         If message_time = 0 Then
             ' An OK-only box (value 0) accepts WM_CLOSE. Other boxes get Enter, which presses
             ' their default button.
-            If message_buttons = 0 Then 'handle different MsgBoxStyle types for the different buttons available
+            If message_buttons = MessageBoxButtons.OK Then 'handle different MsgBoxStyle types for the different buttons available
                 PostMessage(msgBoxHWND, WM_CLOSE, 0, 0)
             Else
                 PostMessage(msgBoxHWND, WM_SETFOCUS, 0, 0)
