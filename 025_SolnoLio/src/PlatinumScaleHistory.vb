@@ -262,7 +262,7 @@ Public Class PlatinumScaleHistory
         m_strKeyListLanguageColumnsNames.Clear()
         ' The per-mode lists only hold entries 0 and 1, so mode 4 returns with the name lists left
         ' empty.
-        If m_enumScaleMode = CType(4, ScaleMode) Then Return
+        If m_enumScaleMode = ScaleMode.UN_KNOWN Then Return
         ' Keys are built by position, for example ScaleHistoryColumnsHeader_Sexed0 to
         ' ScaleHistoryColumnsHeader_Sexed18, and must match the column order made in
         ' InitializeTable.
