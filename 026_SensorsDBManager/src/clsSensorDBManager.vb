@@ -150,7 +150,7 @@ Partial Public Class clsSensorDBManager
             ' While no account is connected, a fixed default is returned. Unlike most setters
             ' here, the setter below still writes the configuration.
             If Not m_boolAccountConnected Then
-                Return CType(12, COLLECT_RESULOTION)
+                Return COLLECT_RESULOTION.OnceADay
             Else
                 Return m_objStructConfig.UploadIntervals
             End If
@@ -374,7 +374,7 @@ Partial Public Class clsSensorDBManager
         ' The timer is stopped before its interval is changed, so it cannot fire during
         ' initialization.
         m_objTimer.Stop()
-        m_objTimer.Interval = DalnoMex.Utilities.ConvertCollectTimeResulotion(CType(1, COLLECT_RESULOTION), CType(0, COLLECT_RESULOTION_TIME_FORMAT), CType(3, REFERENCE_TIME), DateTime.MinValue, False)
+        m_objTimer.Interval = DalnoMex.Utilities.ConvertCollectTimeResulotion(COLLECT_RESULOTION.One_Minute, COLLECT_RESULOTION_TIME_FORMAT.InMiliSecoconds, REFERENCE_TIME.Customize, DateTime.MinValue, False)
         m_strServerIP = ServerIP
         InitWCFEndPointAddress()
         m_listStrSensorsMapColumnsNames = New List(Of String) From {"ID", "TagID", "TagName", "TagDiscription", "SensorType", "TagUnits", "ControllerType"}
