@@ -13,7 +13,7 @@ namespace TeldaRo
     public class cTeldaRo
     {
         private static readonly Microsoft.VisualBasic.Devices.Computer computer = new Microsoft.VisualBasic.Devices.Computer();
-        private static readonly Microsoft.VisualBasic.MyServices.FileSystemProxy teldaro = computer.FileSystem;
+        private static readonly Microsoft.VisualBasic.MyServices.FileSystemProxy fileSystem = computer.FileSystem;
         private static readonly Microsoft.VisualBasic.ApplicationServices.AssemblyInfo project_info = new Microsoft.VisualBasic.ApplicationServices.ApplicationBase().Info;
 
         public enum DEBUG_MODULES
@@ -185,12 +185,12 @@ namespace TeldaRo
                     // Encoding is reset to the system ANSI default on every error write.
                     encode = Encoding.Default;
                     if (!WriteToDebugModuleOnly)
-                        teldaro.WriteAllText(FileName, "ERROR MSG: " + log_str + "\r\n", true, encode);
+                        fileSystem.WriteAllText(FileName, "ERROR MSG: " + log_str + "\r\n", true, encode);
 
                     // Unlike WriteLoggerFile, this uses the module name passed on each call and
                     // does no size check on the module file.
                     if (Operators.CompareString(DebugModule, "", false) != 0)
-                        teldaro.WriteAllText(LoggerFilePath + @"\" + DebugModule.ToString() + ".log", "ERROR MSG: " + log_str + "\r\n", true, encode);
+                        fileSystem.WriteAllText(LoggerFilePath + @"\" + DebugModule.ToString() + ".log", "ERROR MSG: " + log_str + "\r\n", true, encode);
                 }
                 catch (Exception ex)
                 {
@@ -228,7 +228,7 @@ namespace TeldaRo
                         m_strDebugModule = DebugModule;
 
                     if (!WriteToDebugModuleOnly)
-                        teldaro.WriteAllText(FileName, log_str + "\r\n", true, encode);
+                        fileSystem.WriteAllText(FileName, log_str + "\r\n", true, encode);
 
                     // The module file is written when a module name is passed or
                     // WriteToDebugModuleOnly is true. The flag only makes the main log be skipped.
@@ -240,7 +240,7 @@ namespace TeldaRo
                         if (LoggerFileToBig(LoggerFilePath + @"\" + m_strDebugModule + ".log"))
                             MoveLoggerFileToArchive(LoggerFilePath + @"\" + m_strDebugModule + ".log");
 
-                        teldaro.WriteAllText(LoggerFilePath + @"\" + m_strDebugModule + ".log", log_str + "\r\n", true, encode);
+                        fileSystem.WriteAllText(LoggerFilePath + @"\" + m_strDebugModule + ".log", log_str + "\r\n", true, encode);
                     }
                 }
                 catch (Exception ex)
@@ -267,13 +267,13 @@ namespace TeldaRo
             try
             {
                 // A missing file counts as not too big, so the first write creates it.
-                if (!teldaro.FileExists(LogFile))
+                if (!fileSystem.FileExists(LogFile))
                 {
                     return false;
                 }
                 else
                 {
-                    System.IO.FileInfo fileInfo = teldaro.GetFileInfo(LogFile);
+                    System.IO.FileInfo fileInfo = fileSystem.GetFileInfo(LogFile);
                     if (fileInfo.Length >= LoggerFileMaxLength)
                     {
                         //true = is tooo big
@@ -298,15 +298,15 @@ namespace TeldaRo
         {
             try
             {
-                System.IO.FileInfo fileInfo = teldaro.GetFileInfo(LogFile);
+                System.IO.FileInfo fileInfo = fileSystem.GetFileInfo(LogFile);
 
                 // make sure Archive folder exists
-                if (!teldaro.DirectoryExists(Archive))
-                    teldaro.CreateDirectory(Archive);
+                if (!fileSystem.DirectoryExists(Archive))
+                    fileSystem.CreateDirectory(Archive);
 
                 // get current count of Archive files
                 // also create new string array with more room to use in the next step
-                System.Collections.ObjectModel.ReadOnlyCollection<string> myReadOnlyCollection = teldaro.GetFiles(Archive);
+                System.Collections.ObjectModel.ReadOnlyCollection<string> myReadOnlyCollection = fileSystem.GetFiles(Archive);
                 // The copy has one spare slot beyond the archive file count.
                 string[] filesInArchive = new string[myReadOnlyCollection.Count + 1];
                 myReadOnlyCollection.CopyTo(filesInArchive, 0);
@@ -318,7 +318,7 @@ namespace TeldaRo
                 // and count the archived files of this product
                 foreach (string item in myReadOnlyCollection)
                 {
-                    fileInfo = teldaro.GetFileInfo(item);
+                    fileInfo = fileSystem.GetFileInfo(item);
 
                     // Only files whose name contains the product name are counted in the loop.
                     if (fileInfo.Name.Contains(project_info.ProductName))
@@ -326,7 +326,7 @@ namespace TeldaRo
                         iArchivecounter = iArchivecounter + 1;
 
                         // The counter is bumped again when the numbered name already exists.
-                        if (teldaro.FileExists(Archive + @"\" + project_info.ProductName + "_" + Conversions.ToString(iArchivecounter) + ".Log"))
+                        if (fileSystem.FileExists(Archive + @"\" + project_info.ProductName + "_" + Conversions.ToString(iArchivecounter) + ".Log"))
                             iArchivecounter = iArchivecounter + 1;
                     }
                 }
@@ -336,14 +336,14 @@ namespace TeldaRo
                 // one gets a numbered suffix.
                 string strDate = DateAndTime.Now.ToLocalTime().ToString().Replace("/", "_").Replace(" ", "_").Replace(":", "_");
                 string strArchiveFile = Archive + @"\" + project_info.ProductName + "_" + strDate + ".Log";
-                while (teldaro.FileExists(strArchiveFile))
+                while (fileSystem.FileExists(strArchiveFile))
                 {
                     strArchiveFile = Archive + @"\" + project_info.ProductName + "_" + strDate + "_" + Conversions.ToString(iArchivecounter) + ".Log";
                     iArchivecounter = iArchivecounter + 1;
                 }
 
                 // now we move the file to archive
-                teldaro.MoveFile(teldaro.GetFileInfo(LogFile).FullName, strArchiveFile);
+                fileSystem.MoveFile(fileSystem.GetFileInfo(LogFile).FullName, strArchiveFile);
 
                 // write log header
                 string strMainLogFile = LoggerFileName;
@@ -356,7 +356,7 @@ namespace TeldaRo
             {
                 // This write is outside any try block, so an exception here propagates to the
                 // caller.
-                teldaro.WriteAllText(LoggerFilePath + @"\loglog.log", "MoveLoggerFileToArchive" + "\r\n" + ex.ToString() + "\r\n", true, encode);
+                fileSystem.WriteAllText(LoggerFilePath + @"\loglog.log", "MoveLoggerFileToArchive" + "\r\n" + ex.ToString() + "\r\n", true, encode);
                 return false;
             }
         }
@@ -365,13 +365,13 @@ namespace TeldaRo
         private bool LogIsEmpty()
         {
             // A missing file is reported as not empty.
-            if (!teldaro.FileExists(LoggerFileName))
+            if (!fileSystem.FileExists(LoggerFileName))
             {
                 return false;
             }
             else
             {
-                System.IO.FileInfo fileInfo = teldaro.GetFileInfo(LoggerFileName);
+                System.IO.FileInfo fileInfo = fileSystem.GetFileInfo(LoggerFileName);
 
                 if (fileInfo.Length == 0)
                 {
@@ -479,7 +479,7 @@ namespace TeldaRo
                 int headerLength = 0;
 
                 // Find Longest Lines
-                for (int i = 0, loopTo = columnDataList.Count - 1; i <= loopTo; i++)
+                for (int i = 0, lastIndex = columnDataList.Count - 1; i <= lastIndex; i++)
                 {
                     if (maxFirstLineLenth < (columnDataList[i].Length + 4))
                         maxFirstLineLenth = columnDataList[i].Length + 4;
@@ -489,7 +489,7 @@ namespace TeldaRo
                 }
 
                 // Format String Acording To Longest Lines
-                for (int i = 0, loopTo1 = columnDataList.Count - 1; i <= loopTo1; i++)
+                for (int i = 0, lastIndex = columnDataList.Count - 1; i <= lastIndex; i++)
                 {
                     // Column widths are the longest name and the longest value plus 4. For
                     // example, "Dot Net Framework Version" (25 chars) gives a name column of 29.
@@ -503,7 +503,7 @@ namespace TeldaRo
                 }
 
                 // Create The Header With Twice as Much ***** at the Header
-                for (int i = 0, loopTo2 = currentLineList.Count - 1; i <= loopTo2; i++)
+                for (int i = 0, lastIndex = currentLineList.Count - 1; i <= lastIndex; i++)
                 {
                     // Half of the spare width goes before the title. With headerLength 60 and a
                     // 25-char title, extraSpacing is 17, and the remaining 60-17-4 = 39 pads the
@@ -535,7 +535,7 @@ namespace TeldaRo
                 System.Diagnostics.Debug.WriteLine(new_line);
 
                 // write the header to File
-                teldaro.WriteAllText(FileName, new_line + "\r\n", true, encode);
+                fileSystem.WriteAllText(FileName, new_line + "\r\n", true, encode);
             }
             // Write Header And Debug
             catch (Exception ex)
@@ -563,11 +563,11 @@ namespace TeldaRo
 
                 try
                 {
-                    System.Collections.ObjectModel.ReadOnlyCollection<string> myReadOnlyCollection = teldaro.GetFiles(Archive);
+                    System.Collections.ObjectModel.ReadOnlyCollection<string> myReadOnlyCollection = fileSystem.GetFiles(Archive);
                     // Check For Archived Log Files And Delete Logs That are More Than 3 Days Old
                     foreach (string item in myReadOnlyCollection)
                     {
-                        System.IO.FileInfo fileInfo = teldaro.GetFileInfo(item);
+                        System.IO.FileInfo fileInfo = fileSystem.GetFileInfo(item);
                         DateTime oDateLastWrite = fileInfo.LastWriteTime;
                         // DateDiff with DateInterval.Day counts calendar-day boundaries crossed,
                         // not elapsed 24-hour spans. Math.Abs makes a file dated in the future age
@@ -575,7 +575,7 @@ namespace TeldaRo
                         // deleted, so the cutoff is the 4th day boundary.
                         if (Math.Abs(DateAndTime.DateDiff(DateInterval.Day, DateAndTime.Now, oDateLastWrite, Microsoft.VisualBasic.FirstDayOfWeek.Sunday, Microsoft.VisualBasic.FirstWeekOfYear.Jan1)) > 3)
                         {
-                            teldaro.DeleteFile(fileInfo.FullName);
+                            fileSystem.DeleteFile(fileInfo.FullName);
                         }
                     }
                 }
