@@ -186,26 +186,26 @@ Partial Public Class Utilities
 
     End Function
     Public Shared Function Sign_to_Unsign_Byte(ByRef Sign As Int16) As Integer
-        Dim conver_str As Int16
+        Dim magnitude As Int16
         Dim plus_256 As Integer = 256
         ' -56 gives 256 - 56 = 200. Non-negative values pass through unchanged, so 300 stays 300.
         If Sign < 0 Then
-            conver_str = Math.Abs(Sign)
+            magnitude = Math.Abs(Sign)
 
-            Return plus_256 - conver_str
+            Return plus_256 - magnitude
         Else
             Return Sign
 
         End If
     End Function
     Public Shared Function Sign_to_Unsign_Int(ByRef Sign As Int16) As Integer
-        Dim conver_str As Int16
-        Dim plus_256 As Integer = 256 * 256
+        Dim magnitude As Int16
+        Dim plus_65536 As Integer = 256 * 256
         ' -1 gives 65535. Math.Abs throws for Int16.MinValue.
         If Sign < 0 Then
-            conver_str = Math.Abs(Sign)
+            magnitude = Math.Abs(Sign)
 
-            Return plus_256 - conver_str
+            Return plus_65536 - magnitude
         Else
             Return Sign
 

@@ -155,7 +155,7 @@ Partial Public Class Utilities
     ''' <summary>
     ''' Value is ByRef, so the caller's variable is rewritten to HH:MM or back to OldValue.
     ''' </summary>
-    Public Shared Function Check_Time(ByRef Value As Object, ByRef OldValue As Object, Optional ByVal str_Renamed As String = "Value must be in range 00:00 ... 23:59")
+    Public Shared Function Check_Time(ByRef Value As Object, ByRef OldValue As Object, Optional ByVal RangeMessage As String = "Value must be in range 00:00 ... 23:59")
         Dim ReturnBack As Boolean
         Dim x
         Dim y
@@ -229,7 +229,7 @@ Partial Public Class Utilities
                         y = Right(Value, 2)
                     Else
                         Value = OldValue
-                        MsgBox(str_Renamed)
+                        MsgBox(RangeMessage)
                         Return Value
                     End If
                     If x > 23 Then
@@ -247,7 +247,7 @@ Partial Public Class Utilities
             End Select
             If ReturnBack Then
                 Value = OldValue
-                MessageBox.Show(str_Renamed, "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(RangeMessage, "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         End If
         ' Returning here keeps the normal path from running into the L0 handler.
@@ -255,7 +255,7 @@ Partial Public Class Utilities
 
 L0:
         Value = OldValue
-        MessageBox.Show(str_Renamed)
+        MessageBox.Show(RangeMessage)
         Return Value
     End Function
 
