@@ -131,11 +131,11 @@ Partial Public Class clsSensorDBManager
                     ' This can also be true from an earlier change in this parse, in which
                     ' case the house list is reloaded too.
                     If r_boolCheckAgainstDB Then
-                        Dim objTempList2 As List(Of String)
-                        objTempList2 = New List(Of String)(dtWEBConfig.Rows(0).Item("CollectHouses").ToString.Split(CType(",", Char())))
+                        Dim objHousesList As List(Of String)
+                        objHousesList = New List(Of String)(dtWEBConfig.Rows(0).Item("CollectHouses").ToString.Split(CType(",", Char())))
                         UploadHouses.Clear()
-                        If ValidateList(objTempList2) Then
-                            For Each strValue As String In objTempList2
+                        If ValidateList(objHousesList) Then
+                            For Each strValue As String In objHousesList
                                 ' Entries are converted to Integer as they are added.
                                 UploadHouses.Add(strValue)
                             Next
