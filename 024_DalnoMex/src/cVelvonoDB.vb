@@ -447,8 +447,8 @@ Public Class cVelvonoDB
                 If GetAllRows Then ToRow = m_dtWorkingTable.Rows.Count - 1
             End If
 
-            For intForI As Integer = FromRow To ToRow
-                lsObjectsToReturn.Add(m_dtWorkingTable.Rows.Item(intForI).Item(RequestedColumnName))
+            For intRowIndex As Integer = FromRow To ToRow
+                lsObjectsToReturn.Add(m_dtWorkingTable.Rows.Item(intRowIndex).Item(RequestedColumnName))
             Next
 
 

@@ -262,9 +262,9 @@ Public Class clsWMI
         ls = New List(Of String)
         _MngClass.Options.UseAmendedQualifiers = True
 
-        For Each prprt As PropertyData In _MngClass.Properties
+        For Each property_data As PropertyData In _MngClass.Properties
 
-            ls.Add(prprt.Name)
+            ls.Add(property_data.Name)
         Next
         Return ls.ToArray()
     End Function
