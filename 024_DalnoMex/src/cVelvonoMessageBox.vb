@@ -88,9 +88,7 @@ Public Class cVelvonoMessageBox
             ' MessageBox.Show blocks until the box closes, so the timer must start before it.
             msg_timer.Start()
         End If
-        Dim result As DialogResult = Windows.Forms.MessageBox.Show(text, caption, buttons, icon, defaultButton)
-
-        Return result
+        Return Windows.Forms.MessageBox.Show(text, caption, buttons, icon, defaultButton)
     End Function
 
     Private Sub msg_timer_Elapsed(ByVal sender As Object, ByVal e As ElapsedEventArgs) Handles msg_timer.Elapsed

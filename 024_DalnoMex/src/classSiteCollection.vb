@@ -567,9 +567,7 @@ Public Class MyCol
             Try
                 ' A missing key returns "" instead of throwing.
                 If Not Col.ContainsKey(key) Then Return ""
-                Dim t = Col.Item(key)
-
-                Return t
+                Return Col.Item(key)
             Catch ex As Exception
                 Utilities.WriteErrorToFile("MyCol", "Item", 0, 0, "Searched Key:" & key & vbCrLf & ex.ToString, 0, False, "", False)
                 Return ""
@@ -583,9 +581,7 @@ Public Class MyCol
         Get
             Try
                 If Not Col.ContainsKey(key) Then Return ""
-                Dim t = Col.Item(key)
-
-                Return t
+                Return Col.Item(key)
             Catch ex As Exception
                 Utilities.WriteErrorToFile("MyCol", "Item", 0, 0, "Searched Key:" & key & vbCrLf & ex.ToString, 0, False, "", False)
                 Return ""

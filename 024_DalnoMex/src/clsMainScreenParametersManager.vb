@@ -224,8 +224,7 @@ Public Class clsMainScreenParametersManager
     ''' </summary>
     Public ReadOnly Property NumberOfHiddenItems() As Integer
         Get
-            Dim NumberOfHidden As Integer = NumberOfItems - NumberOfDisplayedItems
-            Return NumberOfHidden
+            Return NumberOfItems - NumberOfDisplayedItems
         End Get
     End Property
 
@@ -864,8 +863,7 @@ Public Class clsMainScreenParametersManager
         Dim retvalue As Object = Nothing
         ' Only negative indexes return ""; an index at or past Count throws.
         If m_intItemIndex > -1 Then
-            Dim retVal As Object = m_structListMainScreenParamsDef(m_intItemIndex).Value(srcControllerNumber)
-            Return retVal
+            Return m_structListMainScreenParamsDef(m_intItemIndex).Value(srcControllerNumber)
         End If
         Return ""
     End Function
