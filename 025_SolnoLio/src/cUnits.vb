@@ -160,8 +160,7 @@ Public Class cUnits
         If temp_unit = TempUnits.Fahrenhait And temp = 0 Then
             Return 0
         Else
-            Dim ret As Single = (temp - 32 * CType(temp_unit, Byte)) / (1 + 0.8 * CType(temp_unit, Byte))
-            Return ret
+            Return (temp - 32 * CType(temp_unit, Byte)) / (1 + 0.8 * CType(temp_unit, Byte))
         End If
 
     End Function
@@ -170,8 +169,7 @@ Public Class cUnits
     ''' </summary>
     Public Function DiffToTransmit(ByVal temp As Single) As Single
 
-        Dim ret As Single = temp / (1 + 0.8 * CType(temp_unit, Byte))
-        Return ret
+        Return temp / (1 + 0.8 * CType(temp_unit, Byte))
 
     End Function
     ''' <summary>
