@@ -394,19 +394,19 @@ Partial Public Class clsSensorDBManager
             ElseIf CurrentSampleReadGrowthDay > CInt(LastSampleReadParamsList(1)) Then
                 SensorIsNew = True
             ElseIf Not SensorIsNew Then
-                Dim d As Date
-                Dim d2 As Date
-                Dim e As Long
+                Dim dtCurrentSampleTime As Date
+                Dim dtLastSampleTime As Date
+                Dim lngTimeDiff As Long
 
                 Try
                     ' Both times must parse as TimeSpan text. Only their ticks are compared, on
                     ' the same base day.
-                    d = New Date(TimeSpan.Parse(CurrentSampleReadSampleTime).Ticks)
-                    d2 = New Date(TimeSpan.Parse(LastSampleReadParamsList(2)).Ticks)
-                    ' DateDiff returns d2 minus d in TimeCheckIntrvals units. With minutes,
+                    dtCurrentSampleTime = New Date(TimeSpan.Parse(CurrentSampleReadSampleTime).Ticks)
+                    dtLastSampleTime = New Date(TimeSpan.Parse(LastSampleReadParamsList(2)).Ticks)
+                    ' DateDiff returns dtLastSampleTime minus dtCurrentSampleTime in TimeCheckIntrvals units. With minutes,
                     ' current 14:05 and last 14:00 gives -5, so the read is newer and new.
-                    e = DateDiff(TimeCheckIntrvals, d, d2, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
-                    If e < 0 Then
+                    lngTimeDiff = DateDiff(TimeCheckIntrvals, dtCurrentSampleTime, dtLastSampleTime, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
+                    If lngTimeDiff < 0 Then
                         SensorIsNew = True
                     End If
                 Catch ex As Exception
