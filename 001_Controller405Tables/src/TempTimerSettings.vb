@@ -316,7 +316,7 @@ Public Class TempTimerSettings
 
     ''' <summary>
     ''' set_temp is found first because every other row is stored as an offset from it. It stays 0
-    ''' if no set temperature row exists. STD changes go into the copy teststruct and reach STDData
+    ''' if no set temperature row exists. STD changes go into the copy std_data and reach STDData
     ''' only after every row converts. A failing row is logged and rethrown, so STDData is left
     ''' unchanged.
     ''' </summary>
@@ -325,9 +325,9 @@ Public Class TempTimerSettings
         Dim i As Integer
         Dim j As Integer
         Dim set_temp As Single
-        Dim teststruct As STD_Struct
+        Dim std_data As STD_Struct
 
-        teststruct = _STD.STDData
+        std_data = _STD.STDData
         For i = 0 To m_intTableTotalRows - 1
             If Stage(i) = Relays.SET_TEMPERATURE Then
                 set_temp = dg_table(i, 1)
@@ -341,13 +341,13 @@ Public Class TempTimerSettings
                 Select Case Stage(i)
                     Case Relays.NATURAL
 
-                        teststruct.Natural_On = DiffToTransmit(dg_table(i, 1) - set_temp)
-                        teststruct.Natural_Off = DiffToTransmit(dg_table(i, 2) - set_temp)
+                        std_data.Natural_On = DiffToTransmit(dg_table(i, 1) - set_temp)
+                        std_data.Natural_Off = DiffToTransmit(dg_table(i, 2) - set_temp)
                     Case Relays.TUNNEL
-                        teststruct.Tunnel_On = DiffToTransmit(dg_table(i, 1) - set_temp)
-                        teststruct.Tunnel_Off = DiffToTransmit(dg_table(i, 2) - set_temp)
+                        std_data.Tunnel_On = DiffToTransmit(dg_table(i, 1) - set_temp)
+                        std_data.Tunnel_Off = DiffToTransmit(dg_table(i, 2) - set_temp)
                     Case Relays.SET_TEMPERATURE
-                        teststruct.Set_Temperature = TempToTransmit(dg_table(i, 1))
+                        std_data.Set_Temperature = TempToTransmit(dg_table(i, 1))
 
 
                     Case Relays.FAN_ON_ZERO To Relays.TANK, Relays.ON2 To Relays.HEATER6
@@ -374,7 +374,7 @@ Public Class TempTimerSettings
                 Throw
             End Try
         Next
-        _STD.STDData = teststruct
+        _STD.STDData = std_data
     End Sub
 
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)

@@ -205,18 +205,18 @@ Public Class TempTimerSettings
 		Dim r As Integer
 		Dim p As Integer
 		Dim curr_stage As Short
-		Dim pom_STD As Controller_405_Tables.STD_Struct
-		Dim tmp_var As Single
+		Dim std_data As Controller_405_Tables.STD_Struct
+		Dim set_temp As Single
 
-		' Edits go into pom_STD and reach _STD.STDData only after every row converts; a failing
+		' Edits go into std_data and reach _STD.STDData only after every row converts; a failing
 		' row rethrows before that assignment.
-		pom_STD = _STD.STDData
+		std_data = _STD.STDData
 		curr_stage = CShort(modConsts.Relays.SET_TEMPERATURE)
 		' The set temperature row is read first because every other row is sent as an offset from
 		' it; without that row the offset base stays 0.
 		For r = 0 To m_intTableTotalRows - 1
 			If CShort(Stage(r)) = curr_stage Then
-				tmp_var = CSng(dg_table(r, 1))
+				set_temp = CSng(dg_table(r, 1))
 				Exit For
 			End If
 		Next
@@ -228,17 +228,17 @@ Public Class TempTimerSettings
 					Case modConsts.Relays.NATURAL
 
 						' Example: on 23.5 with set 20.0 sends an offset of 3.5.
-						pom_STD.Natural_On = DiffToTransmit(CSng(dg_table(r, 1)) - tmp_var)
-						pom_STD.Natural_Off = DiffToTransmit(CSng(dg_table(r, 2)) - tmp_var)
+						std_data.Natural_On = DiffToTransmit(CSng(dg_table(r, 1)) - set_temp)
+						std_data.Natural_Off = DiffToTransmit(CSng(dg_table(r, 2)) - set_temp)
 
 					Case modConsts.Relays.TUNNEL
 
-						pom_STD.Tunnel_On = DiffToTransmit(CSng(dg_table(r, 1)) - tmp_var)
-						pom_STD.Tunnel_Off = DiffToTransmit(CSng(dg_table(r, 2)) - tmp_var)
+						std_data.Tunnel_On = DiffToTransmit(CSng(dg_table(r, 1)) - set_temp)
+						std_data.Tunnel_Off = DiffToTransmit(CSng(dg_table(r, 2)) - set_temp)
 
 					Case modConsts.Relays.SET_TEMPERATURE
 
-						pom_STD.Set_Temperature = TempToTransmit(CSng(dg_table(r, 1)))
+						std_data.Set_Temperature = TempToTransmit(CSng(dg_table(r, 1)))
 
 					' These relays have no timer choice, so their timer is always reset to 0.
 					Case 1 To 16, 17 To 63, 118 To 121
@@ -249,8 +249,8 @@ Public Class TempTimerSettings
 						Else
 							timer_set(CShort(Stage(r))).Stage = 1
 						End If
-						timer_set(CShort(Stage(r))).P_On = (DiffToTransmit(CSng(dg_table(r, 1)) - tmp_var))
-						timer_set(CShort(Stage(r))).Off = DiffToTransmit(CSng(dg_table(r, 2)) - tmp_var)
+						timer_set(CShort(Stage(r))).P_On = (DiffToTransmit(CSng(dg_table(r, 1)) - set_temp))
+						timer_set(CShort(Stage(r))).Off = DiffToTransmit(CSng(dg_table(r, 2)) - set_temp)
 						timer_set(CShort(Stage(r))).Timer = 0
 
 					Case Else
@@ -259,8 +259,8 @@ Public Class TempTimerSettings
 						Else
 							timer_set(CShort(Stage(r))).Stage = 1
 						End If
-						timer_set(CShort(Stage(r))).P_On = DiffToTransmit(CSng(dg_table(r, 1)) - tmp_var)
-						timer_set(CShort(Stage(r))).Off = DiffToTransmit(CSng(dg_table(r, 2)) - tmp_var)
+						timer_set(CShort(Stage(r))).P_On = DiffToTransmit(CSng(dg_table(r, 1)) - set_temp)
+						timer_set(CShort(Stage(r))).Off = DiffToTransmit(CSng(dg_table(r, 2)) - set_temp)
 						timer_set(CShort(Stage(r))).Timer = CByte(dg_display(r, 3))
 
 				End Select
@@ -271,7 +271,7 @@ Public Class TempTimerSettings
 			End Try
 		Next
 
-		_STD.STDData = pom_STD
+		_STD.STDData = std_data
 
 	End Sub
 End Class

@@ -72,7 +72,7 @@ Public Class TempTimerSettings
 
     Protected Overrides Sub SetRowsAndColsNumVer3()
         Dim i As Integer
-        Dim T() As modConsts.Relays
+        Dim stages() As modConsts.Relays
         Dim iStage As Integer
 
         m_intTableTotalColumns = 4
@@ -80,11 +80,11 @@ Public Class TempTimerSettings
 
         For i = 0 To 135 '0...>135
             If Me.timer_set(i).Stage = 1 Then
-                ReDim Preserve T(iStage - 1)
+                ReDim Preserve stages(iStage - 1)
                 ' The row stage is the timer_set index, so UpdateStruct writes back to the same
                 ' slot.
                 Me.P_Set(iStage - 1).Stage = i
-                T(iStage - 1) = Me.P_Set(iStage - 1).Stage
+                stages(iStage - 1) = Me.P_Set(iStage - 1).Stage
                 ' The controller stores offsets from the set temperature, while the grid shows
                 ' absolute values. For example, a set temperature of 24.0 with an offset of 2.5
                 ' shows 26.5.
@@ -122,12 +122,12 @@ Public Class TempTimerSettings
         Dim Changed As Boolean
         Dim iLoop As Integer
         Changed = True
-        Dim ilenoY = iStage - 1
+        Dim sort_end = iStage - 1
         While Changed
 
             Changed = False
 
-            For iLoop = 1 To ilenoY
+            For iLoop = 1 To sort_end
                 ' Bubble sort into descending on temperature. A zero on value counts as empty and
                 ' is pushed toward the end. Sorting stops after a pass with no swap.
                 If Me.P_Set(iLoop - 1).P_On < Me.P_Set(iLoop).P_On Or Me.P_Set(iLoop - 1).P_On = 0 Then
@@ -189,16 +189,16 @@ Public Class TempTimerSettings
         UpdateHelpArray(dg_table)
     End Sub
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        Dim temp As Single
+        Dim set_temp As Single
         Dim row As Integer
-        Dim Stt As STD_Struct = Me._STD.STDData
+        Dim std_data As STD_Struct = Me._STD.STDData
 
         ' Offsets are taken against the set temperature as edited in the grid. Moving the set
         ' point and a device by the same amount keeps that device's stored offset. If no set
-        ' temperature row exists, temp stays 0.
+        ' temperature row exists, set_temp stays 0.
         For row = 0 To m_intTableTotalRows - 1
             If Me.Stage(row) = Relays.SET_TEMPERATURE Then
-                temp = CSng(dg_table(row, 1))
+                set_temp = CSng(dg_table(row, 1))
                 Exit For
             End If
         Next row
@@ -207,13 +207,13 @@ Public Class TempTimerSettings
             Try
                 Dim aRelay As Relays = Me.Stage(row)
                 If aRelay = CInt(Relays.NATURAL) Then
-                    Stt.Natural_On = DiffToTransmit(CSng(dg_table(row, 1)) - temp)
-                    Stt.Natural_Off = DiffToTransmit(CSng(dg_table(row, 2)) - temp)
+                    std_data.Natural_On = DiffToTransmit(CSng(dg_table(row, 1)) - set_temp)
+                    std_data.Natural_Off = DiffToTransmit(CSng(dg_table(row, 2)) - set_temp)
                 ElseIf aRelay = CInt(Relays.TUNNEL) Then
-                    Stt.Tunnel_On = DiffToTransmit(CSng(dg_table(row, 1)) - temp)
-                    Stt.Tunnel_Off = DiffToTransmit(CSng(dg_table(row, 2)) - temp)
+                    std_data.Tunnel_On = DiffToTransmit(CSng(dg_table(row, 1)) - set_temp)
+                    std_data.Tunnel_Off = DiffToTransmit(CSng(dg_table(row, 2)) - set_temp)
                 ElseIf aRelay = CInt(Relays.SET_TEMPERATURE) Then
-                    Stt.Set_Temperature = TempToTransmit((CSng(dg_table(row, 1))))
+                    std_data.Set_Temperature = TempToTransmit((CSng(dg_table(row, 1))))
                 ElseIf (aRelay >= 1 AndAlso aRelay <= 16) OrElse _
                     (aRelay >= 17 AndAlso aRelay <= 63) OrElse _
                     (aRelay >= 118 AndAlso aRelay <= 121) Then
@@ -222,8 +222,8 @@ Public Class TempTimerSettings
                     Else
                         Me.timer_set(Me.Stage(row)).Stage = 0
                     End If
-                    Me.timer_set(Me.Stage(row)).P_On = DiffToTransmit(CSng(dg_table(row, 1)) - temp)
-                    Me.timer_set(Me.Stage(row)).Off = DiffToTransmit(CSng(dg_table(row, 2)) - temp)
+                    Me.timer_set(Me.Stage(row)).P_On = DiffToTransmit(CSng(dg_table(row, 1)) - set_temp)
+                    Me.timer_set(Me.Stage(row)).Off = DiffToTransmit(CSng(dg_table(row, 2)) - set_temp)
                     ' These relays have no timer, so any stored timer is cleared.
                     Me.timer_set(Me.Stage(row)).Timer = 0
                 Else
@@ -232,8 +232,8 @@ Public Class TempTimerSettings
                     Else
                         Me.timer_set(Me.Stage(row)).Stage = 0
                     End If
-                    Me.timer_set(Me.Stage(row)).P_On = DiffToTransmit(CSng(dg_table(row, 1)) - temp)
-                    Me.timer_set(Me.Stage(row)).Off = DiffToTransmit(CSng(dg_table(row, 2)) - temp)
+                    Me.timer_set(Me.Stage(row)).P_On = DiffToTransmit(CSng(dg_table(row, 1)) - set_temp)
+                    Me.timer_set(Me.Stage(row)).Off = DiffToTransmit(CSng(dg_table(row, 2)) - set_temp)
                     Me.timer_set(Me.Stage(row)).Timer = CByte(dg_display(row, 3))
                 End If
             Catch ex As Exception
@@ -245,7 +245,7 @@ Public Class TempTimerSettings
 
         ' Struct fields are assigned back only after every row converts. timer_set entries are
         ' written row by row, so an exception leaves earlier rows' timer changes in place.
-        Me._STD.STDData = Stt
+        Me._STD.STDData = std_data
 
     End Sub
 End Class
