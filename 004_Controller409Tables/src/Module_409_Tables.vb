@@ -317,7 +317,7 @@ Public Class ScaleCalibration
     End Sub
     Private Sub UpdateDataGridVer(ByRef dg_table As DalnoMex.datagridTable)
         Dim i As Integer
-        Dim s1 As Object
+        Dim shown_factor As Object
         Dim l_format As String = "{0:0}"
         For i = 0 To m_intTableTotalRows - 1
             dg_table(i, 0) = i + 1
@@ -330,14 +330,14 @@ Public Class ScaleCalibration
                 Case Else
                     l_format = "{0:0.000}"
             End Select
-            s1 = scale_calibration.Scale_Factor(i)
+            shown_factor = scale_calibration.Scale_Factor(i)
             ' Metric display divides the stored factor by 2.2026; a stored 100 shows as 45.401, or
             ' 45 with the whole-number format. Only offsets are written back, so this converted
             ' factor never reaches the structure.
             If WeightUnit = DalnoMex.WeightUnits.Metric Then
-                s1 /= 2.2026
+                shown_factor /= 2.2026
             End If
-            dg_table(i, 2) = String.Format(l_format, s1)
+            dg_table(i, 2) = String.Format(l_format, shown_factor)
             dg_table(i, 3) = scale_calibration.Scale_Offset(i)
         Next
         ' Stores the shown values so ValueValidation can restore the last accepted one.

@@ -221,29 +221,29 @@ Public Class Sys_Humidity
 
     Public Sub CopyDataVer1(ByVal data_direction As DataDirection)
 
-        Dim strin As Integer = 1
+        Dim pos As Integer = 1
         ' The same running-offset rule applies for versions 1 to 3, where these three fields are
         ' the whole record.
-        Utilities.ElementConverterA(conv_buf, m_structHumidty.Ventilation_Compensation, data_direction, strin)
-        Utilities.ElementConverterA(conv_buf, m_structHumidty.Humidity_Hyst, data_direction, strin)
-        Utilities.ElementConverterA(conv_buf, m_structHumidty.Humidity_Below_heat, data_direction, strin)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty.Ventilation_Compensation, data_direction, pos)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty.Humidity_Hyst, data_direction, pos)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty.Humidity_Below_heat, data_direction, pos)
     End Sub
 
     Public Sub CopyDataVer4(ByVal data_direction As DataDirection)
 
-        Dim strin As Integer = 1
+        Dim pos As Integer = 1
         ' Fields are read or written in this order at a running offset starting at 1, so this
         ' order must match the device layout for version 4 and later.
-        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Outside_Temp_to_Treat_by_Heaters, data_direction, strin)
-        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Diff_to_Stop_Treatment_by_Heaters, data_direction, strin)
-        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Fan, data_direction, strin)
-        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Humidity_Hyst, data_direction, strin)
-        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Humidity_Below_heat, data_direction, strin)
-        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Humidity_Treatment_by_Heaters, data_direction, strin)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Outside_Temp_to_Treat_by_Heaters, data_direction, pos)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Diff_to_Stop_Treatment_by_Heaters, data_direction, pos)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Fan, data_direction, pos)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Humidity_Hyst, data_direction, pos)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Humidity_Below_heat, data_direction, pos)
+        Utilities.ElementConverterA(conv_buf, m_structHumidty_New.Humidity_Treatment_by_Heaters, data_direction, pos)
         Dim Dummy As Byte
         ' Consumes one more byte after the last field so the running offset covers the whole
         ' record. On input its value is discarded.
-        Utilities.ElementConverterA(conv_buf, Dummy, data_direction, strin)
+        Utilities.ElementConverterA(conv_buf, Dummy, data_direction, pos)
 
         If data_direction = DalnoMex.DataDirection.Inp Then
 

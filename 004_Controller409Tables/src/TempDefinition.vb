@@ -12,7 +12,7 @@ Public Class TempDefinition
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         Dim i, j As Integer
-        Dim mp As Short
+        Dim sensor_bit As Short
         Dim y As String = ""
 
         j = 1
@@ -22,9 +22,9 @@ Public Class TempDefinition
             If (m_listStructTemperatureDefinition(i + 1).device > 0) Then
                 j = 1
                 For x = 1 To m_intTableTotalColumns
-                    mp = CShort((m_listStructTemperatureDefinition(i + 1).sensors And j) / mul2(j))
+                    sensor_bit = CShort((m_listStructTemperatureDefinition(i + 1).sensors And j) / mul2(j))
 
-                    dg_table.AddData(mp, i, x)
+                    dg_table.AddData(sensor_bit, i, x)
                 Next
                 ' Devices 134 and 135 are labelled by group name alone. All others append the
                 ' number taken from the device name.

@@ -91,16 +91,16 @@ Public Class FeedConversion
     End Function
 
     Protected Overrides Sub SetLanguageColumns()
-        Dim integ As Integer
+        Dim column_index As Integer
 
         Me.m_strListLanguageColumnsNames.Clear()
         Me.m_strKeyListLanguageColumnsNames.Clear()
 
         ' Stops one short of the column-name count, so there is one header label fewer than there
         ' are names in the list.
-        For integ = 0 To Me.m_strListDBTableColumnsNames.Count - 2
+        For column_index = 0 To Me.m_strListDBTableColumnsNames.Count - 2
             Me.m_strListLanguageColumnsNames.Add(Me.Language("PP_P_Feed_Conversion" & _
-                                                             integ))
+                                                             column_index))
         Next
 
         Me.m_strKeyListLanguageColumnsNames.Add(Me.m_strTableName, _

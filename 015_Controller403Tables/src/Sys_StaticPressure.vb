@@ -128,12 +128,12 @@ Public Class Sys_StaticPressure
     ''' </summary>
     ''' <remarks></remarks>
     Protected Overridable Sub SetScondPressureDeviceCombo(ByRef dg_display As datagridDisplay)
-        Dim wNum As Short = Asc("A")
+        Dim relay_code As Short = Asc("A")
         dg_display.ComboCellList(10, 1) = GetRelayLanguageString(0)
         ' 65 to 94 runs 30 times, giving 31 entries with the "none" entry. This matches the 0 to
         ' 30 range that Get2ndPressureString names.
         For bIndex As Short = 65 To 94 'charcter representation for 30 pressure devices
-            dg_display.ComboCellList(10, 1) = GetRelayLanguageString(increase(wNum))
+            dg_display.ComboCellList(10, 1) = GetRelayLanguageString(increase(relay_code))
         Next
     End Sub
     Public Overrides Sub SetRowsAndColsNum()

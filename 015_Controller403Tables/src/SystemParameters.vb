@@ -560,12 +560,12 @@ Partial Public Class SystemParameters
         dg(intTableTotalRow, CNS_DES, GRID) = Me.Language.Item("Sys_Light_Struct.Signal")
         ' The stored Signal value is copied here so it can be shifted for the lookup without
         ' changing the struct field.
-        Dim r1 = Me.m_objSys_Light.m_structSysLight.Signal
+        Dim signal_relay = Me.m_objSys_Light.m_structSysLight.Signal
         ' Zero is kept as it is. Any other stored signal number is shifted by 145 before the relay
         ' text lookup, so a stored 2 is looked up as 147. The cell shows only the resulting text,
         ' not the stored number.
-        r1 = If(r1 = 0, r1, r1 + 145)
-        dg(intTableTotalRow, CNS_VALUE, GRID) = Me.GetRelayLanguageString(r1)
+        signal_relay = If(signal_relay = 0, signal_relay, signal_relay + 145)
+        dg(intTableTotalRow, CNS_VALUE, GRID) = Me.GetRelayLanguageString(signal_relay)
         dg(intTableTotalRow, CNS_COL_NAME_LANG_KEY, GRID) = "Sys_Light_Struct.Signal"
         dg(intTableTotalRow, CNS_CONTROL_TYPE, GRID) = intTableTotalRow
         ' This combo draws its options from the "Sys_Light_Struct.Signal" key itself rather than

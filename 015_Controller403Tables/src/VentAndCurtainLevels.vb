@@ -270,7 +270,7 @@ Public Class VentAndCurtainLevels
         'This sub update the Data Table (dg_table) which is connected to the grid
         'with info from the vent and curtain list (which was update by copyData)
 
-        Dim inInd As Integer
+        Dim level_index As Integer
         Dim i As Integer = 1
         Dim d As New VentAndCurtain
 
@@ -282,12 +282,12 @@ Public Class VentAndCurtainLevels
 
                 d = Me.m_structVentAndCurtain.Item(i - 1)
 
-                For inInd = 0 To Me.m_intTableTotalRows - 1
+                For level_index = 0 To Me.m_intTableTotalRows - 1
 
                     ' Level numbers are filled once and run from 1 to 30.
-                    If dg_table(inInd, 0) Is DBNull.Value Then dg_table(inInd, 0) = inInd + 1
+                    If dg_table(level_index, 0) Is DBNull.Value Then dg_table(level_index, 0) = level_index + 1
 
-                    dg_table(inInd, i) = d.VentPosition(inInd)
+                    dg_table(level_index, i) = d.VentPosition(level_index)
 
                 Next
 
