@@ -38,17 +38,17 @@ Public Class RelayCurrent
                         m_objRelayCurrentData = New CompleteRelayCurrentRecord
                     End If
                 End If
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Calibrated, CType(data_direction, DataDirection), intTempSize)
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Alarm, CType(data_direction, DataDirection), intTempSize)
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Voltage, CType(data_direction, DataDirection), intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Calibrated, data_direction, intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Alarm, data_direction, intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Voltage, data_direction, intTempSize)
                 ' One byte between Voltage and Cal_off passes through Trash and is not kept.
                 ' Dropping it would shift every later field.
-                ElementConverterA(conv_buf, Trash, CType(data_direction, DataDirection), intTempSize)
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Cal_off, CType(data_direction, DataDirection), intTempSize)
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Cal_on, CType(data_direction, DataDirection), intTempSize)
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Nominal, CType(data_direction, DataDirection), intTempSize)
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Min, CType(data_direction, DataDirection), intTempSize)
-                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Max, CType(data_direction, DataDirection), intTempSize)
+                ElementConverterA(conv_buf, Trash, data_direction, intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Cal_off, data_direction, intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Cal_on, data_direction, intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Nominal, data_direction, intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Min, data_direction, intTempSize)
+                ElementConverterA(conv_buf, m_objRelayCurrentData.ControllerData.Max, data_direction, intTempSize)
                 If m_enumListRelaySwitchCardType(idxCurrent) = SWITCHED_CARD_TYPE.Precision And data_direction = DataDirection.ENCODE Then
                     ' Relay numbers and _RelaysLayout are 1-based, so record idxCurrent 0 is
                     ' relay 1.

@@ -203,29 +203,29 @@ Public Class TempDefinition
         sensor_num = sensor_num.ToLower.Replace("_op", "")
         Select Case m
             Case 1 To 16
-                sgroup = CType(Temp_Sensors_Groups.Heaters, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Heaters.ToString
             Case 17 To 64
-                sgroup = CType(Temp_Sensors_Groups.Rad_Heaters, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Rad_Heaters.ToString
             Case 65 To 84
-                sgroup = CType(Temp_Sensors_Groups.Tunnels, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Tunnels.ToString
             Case 85 To 94
-                sgroup = CType(Temp_Sensors_Groups.Exh_Fan, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Exh_Fan.ToString
             Case 95 To 109
-                sgroup = CType(Temp_Sensors_Groups.Stir_Fan, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Stir_Fan.ToString
             Case 110 To 113
-                sgroup = CType(Temp_Sensors_Groups.Cool, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Cool.ToString
             Case 114 To 117
-                sgroup = CType(Temp_Sensors_Groups.Cool_Pad, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Cool_Pad.ToString
             Case 118 To 121
-                sgroup = CType(Temp_Sensors_Groups.Foggers, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Foggers.ToString
             Case 122 To 129
-                sgroup = CType(Temp_Sensors_Groups.Curtains, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Curtains.ToString
             Case 130 To 133
-                sgroup = CType(Temp_Sensors_Groups.Ext_Sys, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Ext_Sys.ToString
             ' Select Case takes the first match, so these members are reached only if their
             ' values fall outside the ranges above.
             Case Relays.TUNNEL_OP, Relays.TUNNEL_CL
-                sgroup = CType(Temp_Sensors_Groups.Tunnel_Curtain, Temp_Sensors_Groups).ToString
+                sgroup = Temp_Sensors_Groups.Tunnel_Curtain.ToString
             Case Else
                 sgroup = CType(sensor, Temp_Sensors_Groups).ToString
 
