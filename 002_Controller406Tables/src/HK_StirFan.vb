@@ -51,7 +51,7 @@ Partial Public Class HK_StirFan
 
     Public Sub New()
         MyBase.New()
-        m_intTableCommandID = 162
+        m_intTableCommandID = TableCommand.Stir_Fan
         _ShowColumnsHeader = True
         For i As Short = 0 To 3
             FanModeImages.Images.Add(FanModeIcons(i))
