@@ -65,12 +65,12 @@ Public Class AnalogOutput
     Public Overrides Sub CopyData(data_direction As DataDirection)
         Dim buf_index As Integer = 1
         Dim i As Integer
-        Dim intTemprary As Byte
+        Dim skipped_byte As Byte
         For i = 0 To 7
             ElementConverterA(conv_buf, m_objArrayAnalogOutput(i).Func, data_direction, buf_index)
             ' The extra byte goes through a local, so its value read from the buffer is not kept
             ' in the structure.
-            ElementConverterA(conv_buf, intTemprary, data_direction, buf_index)
+            ElementConverterA(conv_buf, skipped_byte, data_direction, buf_index)
             ElementConverterA(conv_buf, m_objArrayAnalogOutput(i).MinimumVolt_Out, data_direction, buf_index)
             ElementConverterA(conv_buf, m_objArrayAnalogOutput(i).MaxsimumVolt_Out, data_direction, buf_index)
         Next i

@@ -55,34 +55,34 @@ Public Class HK_WaterAndFeed : Inherits cPlatinumTable
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
         Dim i As Integer
         Dim recv_val As Byte
-        Dim tmp As Integer = 1
-        ' Fields are read in record order through the shared tmp position. Reordering these calls
+        Dim buf_index As Integer = 1
+        ' Fields are read in record order through the shared buf_index position. Reordering these calls
         ' shifts every field after the change.
-        ElementConverterA(conv_buf, m_structHK.Cycle, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.CycleSize, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.CycleDay, data_direction, tmp)
+        ElementConverterA(conv_buf, m_structHK.Cycle, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.CycleSize, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.CycleDay, data_direction, buf_index)
         For i = 0 To 3
-            ElementConverterA(conv_buf, recv_val, data_direction, tmp)
+            ElementConverterA(conv_buf, recv_val, data_direction, buf_index)
             ' A byte of 0xFF becomes -1, which shows the placeholder. Only -1, 0 and 1 have a
             ' status text.
             m_structHK.WaterRelay(i) = If(recv_val = &HFF, -1, recv_val)
         Next
         For i = 0 To 1
-            ElementConverterA(conv_buf, recv_val, data_direction, tmp)
+            ElementConverterA(conv_buf, recv_val, data_direction, buf_index)
             m_structHK.FeedRelay(i) = If(recv_val = &HFF, -1, recv_val)
         Next
         For i = 0 To 1
-            ElementConverterA(conv_buf, recv_val, data_direction, tmp)
+            ElementConverterA(conv_buf, recv_val, data_direction, buf_index)
             m_structHK.AugerRelay(i) = If(recv_val = &HFF, -1, recv_val)
         Next
         ' This byte is read but not stored. The call must stay so the quantities are read from
         ' their place in the record.
-        ElementConverterA(conv_buf, recv_val, data_direction, tmp)
+        ElementConverterA(conv_buf, recv_val, data_direction, buf_index)
         For i = 0 To 3
-            ElementConverterA(conv_buf, m_structHK.WaterQty(i), data_direction, tmp)
+            ElementConverterA(conv_buf, m_structHK.WaterQty(i), data_direction, buf_index)
         Next
         For i = 0 To 1
-            ElementConverterA(conv_buf, m_structHK.FeedQty(i), data_direction, tmp)
+            ElementConverterA(conv_buf, m_structHK.FeedQty(i), data_direction, buf_index)
         Next
     End Sub
 
@@ -187,32 +187,32 @@ Public Class HK_AirStatus : Inherits cPlatinumTable
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
-        Dim tmp As Integer = 1
-        ElementConverterA(conv_buf, m_structHK.AverageTemperature, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.OutsideTemperature, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.InsideHumidiy, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.Weight, data_direction, tmp)
+        Dim buf_index As Integer = 1
+        ElementConverterA(conv_buf, m_structHK.AverageTemperature, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.OutsideTemperature, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.InsideHumidiy, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.Weight, data_direction, buf_index)
         ' The record order is minimum, maximum, current, each as level, on time, off time, total
         ' air and air per kg. This differs from the column order on screen.
-        ElementConverterA(conv_buf, m_structHK.MinimumAir.Level, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MinimumAir.CycleOnTime, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MinimumAir.CycleOffTime, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MinimumAir.TotalAir, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MinimumAir.AirPerKg, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.Level, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.CycleOnTime, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.CycleOffTime, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.TotalAir, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.AirPerKg, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.CurrentAir.Level, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.CurrentAir.CycleOnTime, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.CurrentAir.CycleOffTime, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.CurrentAir.TotalAir, data_direction, tmp)
-        ElementConverterA(conv_buf, m_structHK.CurrentAir.AirPerKg, data_direction, tmp)
+        ElementConverterA(conv_buf, m_structHK.MinimumAir.Level, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MinimumAir.CycleOnTime, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MinimumAir.CycleOffTime, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MinimumAir.TotalAir, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MinimumAir.AirPerKg, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.Level, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.CycleOnTime, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.CycleOffTime, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.TotalAir, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.MaxsimumAir.AirPerKg, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.CurrentAir.Level, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.CurrentAir.CycleOnTime, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.CurrentAir.CycleOffTime, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.CurrentAir.TotalAir, data_direction, buf_index)
+        ElementConverterA(conv_buf, m_structHK.CurrentAir.AirPerKg, data_direction, buf_index)
 
         ' Only version 2 and later records carry this byte. Older records end after CurrentAir.
         If m_enumTableVersion >= 2 Then
-            ElementConverterA(conv_buf, m_structHK.FanDefineInCurrentLevel, data_direction, tmp)
+            ElementConverterA(conv_buf, m_structHK.FanDefineInCurrentLevel, data_direction, buf_index)
         End If
     End Sub
 

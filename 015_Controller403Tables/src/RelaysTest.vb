@@ -368,19 +368,19 @@ Public Class RelaysTest
     ''' means NO. Example: nibble &amp;HB (1011) gives status 3 and type NO.
     ''' </summary>
     Protected Sub GetRelayInfo(input_data As Byte, from_part As String, ByRef relay_info As Relay_Info)
-        Dim tmp As Byte
+        Dim nibble As Byte
 
         If from_part = "Low" Then
-            tmp = GetLowPartOfByte(input_data)
+            nibble = GetLowPartOfByte(input_data)
         Else
-            tmp = GetHighPartOfByte(input_data)
+            nibble = GetHighPartOfByte(input_data)
         End If
 
 
-        relay_info.relay_status = tmp And 7
-        ' (tmp And 8) / 8 is 0 or 1. / is floating division, and the result is converted back
+        relay_info.relay_status = nibble And 7
+        ' (nibble And 8) / 8 is 0 or 1. / is floating division, and the result is converted back
         ' to Byte.
-        Dim res As Byte = (tmp And 8) / 8
+        Dim res As Byte = (nibble And 8) / 8
         relay_info.relay_type = DalnoMex.SWITCHED_CARD_TYPE.NC
 
         If (res = 1) Then

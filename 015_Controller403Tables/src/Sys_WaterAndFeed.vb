@@ -392,16 +392,16 @@ Partial Public Class Sys_WaterAndFeed
     End Sub
 
     Private Sub UpdateCycleDays()
-        Dim tmpVal As Integer
+        Dim day_bit As Integer
         Dim MaskData As Byte = m_intSelectedFeedDays(m_enumCycleMode)
         For Inx As Integer = 1 To m_enumCycleDays
-            tmpVal = CInt(m_objDtForDownGrid.Rows(1)(Inx))
+            day_bit = CInt(m_objDtForDownGrid.Rows(1)(Inx))
             ' Any nonzero cell value counts as a feed day, so only one bit is ever set per day.
-            If tmpVal <> 0 Then tmpVal = 1
+            If day_bit <> 0 Then day_bit = 1
             ' Clearing the bit before OR-ing lets a day be switched off as well as on. Bits above
             ' the cycle length are left as they were.
             MaskData = MaskData And Not (1 << (Inx - 1))
-            MaskData = MaskData Or (tmpVal << (Inx - 1))
+            MaskData = MaskData Or (day_bit << (Inx - 1))
         Next
         m_intSelectedFeedDays(m_enumCycleMode) = MaskData
 
