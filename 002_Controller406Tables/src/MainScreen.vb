@@ -53,18 +53,18 @@ Public Class MainScreen
     End Property
 
 
-    Private tmpValue
+    Private breaker_temp
 
     Public ReadOnly Property CircuitBreaker() As String
         Get
-            tmpValue = m_structMainScreen.circuit_breaker_temp
+            breaker_temp = m_structMainScreen.circuit_breaker_temp
 
             ' -10000 marks a missing breaker sensor; any other value goes to the temperature
             ' formatter.
-            If tmpValue = -10000 Then
+            If breaker_temp = -10000 Then
                 Return "- - -"
             Else
-                Return TempToView_Int(tmpValue)
+                Return TempToView_Int(breaker_temp)
             End If
 
         End Get
