@@ -2,7 +2,7 @@ Imports DalnoMex
 Imports SolnoLio
 
 ''' <summary>
-''' The value checks (and one grid fold) of the tables whose calls name a method that no file held.
+''' The value checks (and one grid fold) that the partial tables call.
 ''' Each follows the rule of the tables beside it (Sys_Foggers, Sys_Humidity): an empty,
 ''' non-numeric or trailing-minus entry quietly gets the last accepted value (help_array) back, a
 ''' number outside the row's range shows PP_Message5 with the limits and gets it back too, and an
