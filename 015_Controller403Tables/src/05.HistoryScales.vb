@@ -187,12 +187,12 @@ Public Class HistoryScales : Inherits cHistoryTable
             ' Reads must follow the field order of each scale block in the buffer. The index is
             ' passed by reference, so the next field and the next scale continue from where this
             ' one ended.
-            Utilities.ElementConverterA(conv_buf, OutputRecordData.Type, 1, index)
-            Utilities.ElementConverterA(conv_buf, OutputRecordData.CV, 1, index)
-            Utilities.ElementConverterA(conv_buf, OutputRecordData.Uniformity, 1, index)
-            Utilities.ElementConverterA(conv_buf, OutputRecordData.NumOfWeights, 1, index)
-            Utilities.ElementConverterA(conv_buf, OutputRecordData.StandardDev, 1, index)
-            Utilities.ElementConverterA(conv_buf, OutputRecordData.Weight, 1, index)
+            Utilities.ElementConverterA(conv_buf, OutputRecordData.Type, DataDirection.DATA_TO_PC, index)
+            Utilities.ElementConverterA(conv_buf, OutputRecordData.CV, DataDirection.DATA_TO_PC, index)
+            Utilities.ElementConverterA(conv_buf, OutputRecordData.Uniformity, DataDirection.DATA_TO_PC, index)
+            Utilities.ElementConverterA(conv_buf, OutputRecordData.NumOfWeights, DataDirection.DATA_TO_PC, index)
+            Utilities.ElementConverterA(conv_buf, OutputRecordData.StandardDev, DataDirection.DATA_TO_PC, index)
+            Utilities.ElementConverterA(conv_buf, OutputRecordData.Weight, DataDirection.DATA_TO_PC, index)
         Catch ex As Exception
             Utilities.WriteErrorToFile("HistoryScale", "GetScaleData", Me.m_intControllerID, Me.m_intTableCommandID, ex.ToString, 0, False, "", False)
             OutputRecordData = New ControllerScaleHistoryData
