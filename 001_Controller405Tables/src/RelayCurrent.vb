@@ -100,32 +100,32 @@ Public Class RelayCurrent
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
         dg_display.TheDataGrid.Columns(0).HeaderText = Me.Language.Item("PP_Relay")
         dg_display.TheDataGrid.Columns(1).HeaderText = Me.Language.Item("PP_Function")
-        dg_display.TheDataGrid.Columns(2).HeaderText = Me.Language.Item("PP_Min")
-        dg_display.TheDataGrid.Columns(3).HeaderText = Me.Language.Item("PP_Nominal")
-        dg_display.TheDataGrid.Columns(4).HeaderText = Me.Language.Item("PP_Max")
-        dg_display.TheDataGrid.Columns(5).HeaderText = Me.Language.Item("PP_Alarm")
-        dg_display.TheDataGrid.Columns(6).HeaderText = Me.Language.Item("PP_Volt")
+        dg_display.TheDataGrid.Columns(MIN_COLUMN).HeaderText = Me.Language.Item("PP_Min")
+        dg_display.TheDataGrid.Columns(NOMINAL_COLUMN).HeaderText = Me.Language.Item("PP_Nominal")
+        dg_display.TheDataGrid.Columns(MAX_COLUMN).HeaderText = Me.Language.Item("PP_Max")
+        dg_display.TheDataGrid.Columns(ALARM_COLUMN).HeaderText = Me.Language.Item("PP_Alarm")
+        dg_display.TheDataGrid.Columns(VOLT_COLUMN).HeaderText = Me.Language.Item("PP_Volt")
 
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
         dg_display.TheDataGrid.Columns(1).ReadOnly = True
         ' Nominal is read-only, so Min and Max are always checked against the stored nominal.
-        dg_display.TheDataGrid.Columns(3).ReadOnly = True
+        dg_display.TheDataGrid.Columns(NOMINAL_COLUMN).ReadOnly = True
 
         For i As Integer = 0 To Me.m_intTableTotalColumns - 1
             dg_display.ColumnAlignment(i) = DataGridViewContentAlignment.MiddleCenter
         Next
-        dg_display.ColumnFormat(2) = "{0:0.0}"
-        dg_display.ColumnFormat(3) = "{0:0.0}"
-        dg_display.ColumnFormat(4) = "{0:0.0}"
+        dg_display.ColumnFormat(MIN_COLUMN) = "{0:0.0}"
+        dg_display.ColumnFormat(NOMINAL_COLUMN) = "{0:0.0}"
+        dg_display.ColumnFormat(MAX_COLUMN) = "{0:0.0}"
         For r As Integer = 0 To Me.m_intTableTotalRows - 1
             ' Combo entries are in index order, so the list position is the stored byte value.
-            dg_display.CellPresentation(r, 5) = New DataGridViewComboBoxCell
+            dg_display.CellPresentation(r, ALARM_COLUMN) = New DataGridViewComboBoxCell
             For i As Integer = 0 To Me.m_listStrAlarmCombo.Count - 1
-                dg_display.ComboCellList(r, 5) = Me.m_listStrAlarmCombo(i)
+                dg_display.ComboCellList(r, ALARM_COLUMN) = Me.m_listStrAlarmCombo(i)
             Next
-            dg_display.CellPresentation(r, 6) = New DataGridViewComboBoxCell
+            dg_display.CellPresentation(r, VOLT_COLUMN) = New DataGridViewComboBoxCell
             For i As Integer = 0 To Me.m_listStrVoltCombo.Count - 1
-                dg_display.ComboCellList(r, 6) = Me.m_listStrVoltCombo(i)
+                dg_display.ComboCellList(r, VOLT_COLUMN) = Me.m_listStrVoltCombo(i)
             Next
         Next
         Return True
@@ -142,13 +142,13 @@ Public Class RelayCurrent
             Me.m_objRelayCurrentData = Me.m_objListRelayCurrent.Item(Me.m_objListRelayCurrent.Keys(j))
             dg_table.AddData(Me.m_objRelayCurrentData.RelayNumber, j, 0)
             dg_table.AddData(Me.GetRelayLanguageString(Me.m_objRelayCurrentData.RelayFunction), j, 1)
-            dg_table.AddData(Me.m_objRelayCurrentData.ControllerData.Min, j, 2)
-            dg_table.AddData(Me.m_objRelayCurrentData.ControllerData.Nominal, j, 3)
-            dg_table.AddData(Me.m_objRelayCurrentData.ControllerData.Max, j, 4)
+            dg_table.AddData(Me.m_objRelayCurrentData.ControllerData.Min, j, MIN_COLUMN)
+            dg_table.AddData(Me.m_objRelayCurrentData.ControllerData.Nominal, j, NOMINAL_COLUMN)
+            dg_table.AddData(Me.m_objRelayCurrentData.ControllerData.Max, j, MAX_COLUMN)
             ' An Alarm above 2 or a Voltage above 1 throws here, because it is used as a list
             ' index.
-            dg_table.AddData(Me.m_listStrAlarmCombo(Me.m_objRelayCurrentData.ControllerData.Alarm), j, 5)
-            dg_table.AddData(Me.m_listStrVoltCombo(Me.m_objRelayCurrentData.ControllerData.Voltage), j, 6)
+            dg_table.AddData(Me.m_listStrAlarmCombo(Me.m_objRelayCurrentData.ControllerData.Alarm), j, ALARM_COLUMN)
+            dg_table.AddData(Me.m_listStrVoltCombo(Me.m_objRelayCurrentData.ControllerData.Voltage), j, VOLT_COLUMN)
         Next
         MyBase.UpdateHelpArray(dg_table)
     End Sub
@@ -160,11 +160,11 @@ Public Class RelayCurrent
             ' position j.
             Me.m_objRelayCurrentData = Me.m_objListRelayCurrent.Item(Me.m_objListRelayCurrent.Keys(j))
             Me.m_objListRelayCurrent.Remove(Me.m_objListRelayCurrent.Keys(j))
-            Me.m_objRelayCurrentData.ControllerData.Min = CSng(dg_table(j, 2))
-            Me.m_objRelayCurrentData.ControllerData.Nominal = CSng(dg_table(j, 3))
-            Me.m_objRelayCurrentData.ControllerData.Max = CSng(dg_table(j, 4))
-            Me.m_objRelayCurrentData.ControllerData.Alarm = CByte(dg_display(j, 5))
-            Me.m_objRelayCurrentData.ControllerData.Voltage = CByte(dg_display(j, 6))
+            Me.m_objRelayCurrentData.ControllerData.Min = CSng(dg_table(j, MIN_COLUMN))
+            Me.m_objRelayCurrentData.ControllerData.Nominal = CSng(dg_table(j, NOMINAL_COLUMN))
+            Me.m_objRelayCurrentData.ControllerData.Max = CSng(dg_table(j, MAX_COLUMN))
+            Me.m_objRelayCurrentData.ControllerData.Alarm = CByte(dg_display(j, ALARM_COLUMN))
+            Me.m_objRelayCurrentData.ControllerData.Voltage = CByte(dg_display(j, VOLT_COLUMN))
             Me.m_objListRelayCurrent.Add(Me.m_objRelayCurrentData.RelayNumber, Me.m_objRelayCurrentData)
         Next
     End Sub
