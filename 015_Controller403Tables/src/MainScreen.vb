@@ -164,9 +164,9 @@ Public Class MainScreen
         Get
             ' Code 1 shows off and code 2 shows on, each followed by the cycle time. Any other
             ' code shows off with no time.
-            If m_structMainScreen.Cycle = 1 Then
+            If m_structMainScreen.Cycle = CYCLE_STATUS_OFF Then
                 Return language.Item("PP_On_Off0") & ": " & m_structMainScreen.Cycle_Time
-            ElseIf m_structMainScreen.Cycle = 2 Then
+            ElseIf m_structMainScreen.Cycle = CYCLE_STATUS_ON Then
                 Return language.Item("PP_On_Off1") & ": " & m_structMainScreen.Cycle_Time
             Else
                 Return language.Item("PP_On_Off0")
