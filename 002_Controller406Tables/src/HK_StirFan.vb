@@ -198,7 +198,7 @@ Partial Public Class HK_StirFan
 
     End Sub
     Public Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalRows = 6
+        m_intTableTotalRows = TOTAL_ROWS
         ' This is one column for level names. AddImageAndCalculatedDataCellsToGrid raises the
         ' count for each fan column it adds.
         m_intTableTotalColumns = 1

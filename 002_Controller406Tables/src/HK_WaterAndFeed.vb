@@ -146,8 +146,8 @@ Public Class HK_WaterAndFeed
 
         ' The key becomes "PP_Yes_No" plus the Cycle digit, e.g. "PP_Yes_No1".
         dg_table.Item(dg_row, 0) = Language.Item("PP_Yes_No" + m_structHK.Cycle.ToString)
-        ' 6 is the WEEK value. Only a weekly cycle shows CycleDay as a weekday name.
-        If m_structHK.CycleSize = 6 Then 'week
+        ' Only a weekly cycle shows CycleDay as a weekday name.
+        If m_structHK.CycleSize = WEEK Then
             dg_table.Item(dg_row, 1) = Language.Item("PP_Time_Date_Day" + m_structHK.CycleDay.ToString())
             dg_table.Item(dg_row, 2) = Language.Item("Skip_A_Day_Options_Week")
         ElseIf m_structHK.CycleSize = 0 Then ' None

@@ -17,8 +17,8 @@ Public Class WaterOnDemand
     End Sub
 
     ''' <summary>
-    ''' The loops below use 0 To 49 and SetRowsAndColsNum uses 50 rows, so these must stay equal to
-    ''' ARRAY_SIZE.
+    ''' The loops below use 0 To 49 and SetRowsAndColsNum uses ARRAY_SIZE rows, so the loop bounds
+    ''' must stay equal to ARRAY_SIZE - 1.
     ''' </summary>
     Private Const ARRAY_SIZE As Short = 50
     Private m_structWaterOnDemand(ARRAY_SIZE - 1) As WaterOnDemand_Struct
@@ -74,7 +74,7 @@ Public Class WaterOnDemand
     End Function
 
     Public Overrides Sub SetRowsAndColsNum()
-        m_intTableTotalRows = 50
+        m_intTableTotalRows = ARRAY_SIZE
         m_intTableTotalColumns = 4 'Valve , Day, Start Time , End Time
     End Sub
 

@@ -133,7 +133,7 @@ Public Class FeederAndDrinkers
     ''' </summary>
     Public Overrides Sub SetRowsAndColsNum()
         If Table_Version = 7 Then
-            m_intTableTotalRows = 10
+            m_intTableTotalRows = ARRAY_SIZE
             m_intTableTotalColumns = 0
             SearchedValue = Relays.FEEDER_WIN_OP
             Dim feed_pos_op As Boolean = Array.Exists(DirectCast(_RelaysLayout, Object()), AddressOf FindItemInArray)

@@ -165,7 +165,7 @@ Public Class HK_Scales
 
     Public Overrides Sub SetRowsAndColsNum()
         m_intTableTotalColumns = 5
-        m_intTableTotalRows = 3
+        m_intTableTotalRows = TOTAL_SCALES
     End Sub
 
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As DalnoMex.datagridTable)
