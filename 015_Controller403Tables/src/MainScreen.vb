@@ -148,8 +148,7 @@ Public Class MainScreen
                 Return "- - -"
             End If
 
-            Dim ret = Pressure_Convert(m_structMainScreen.target_Pressure, ZeroPressure, 2)
-            Return ret
+            Return Pressure_Convert(m_structMainScreen.target_Pressure, ZeroPressure, 2)
         End Get
 
     End Property
@@ -189,8 +188,7 @@ Public Class MainScreen
     Public ReadOnly Property CycleTime() As String
         Get
 
-            Dim min As String = m_structMainScreen.Cycle_Time
-            Return min
+            Return m_structMainScreen.Cycle_Time
         End Get
     End Property
 
@@ -298,8 +296,7 @@ Public Class MainScreen
                 Return "- - -"
             End If
 
-            Dim ret = Pressure_Convert(m_structMainScreen.Pressure, ZeroPressure, 2)
-            Return ret
+            Return Pressure_Convert(m_structMainScreen.Pressure, ZeroPressure, 2)
 
 
         End Get

@@ -51,26 +51,22 @@ Public Class ReciveOnce : Inherits cPlatinumTable
     End Property
     Public ReadOnly Property GrowingZones As Byte
         Get
-            Dim buff As Byte = m_structReceiveOnce.Growing_Zone
-            Return buff
+            Return m_structReceiveOnce.Growing_Zone
         End Get
     End Property
     Public ReadOnly Property Tunnel As Byte
         Get
-            Dim buff As Byte = m_structReceiveOnce.C_Tunnel
-            Return buff
+            Return m_structReceiveOnce.C_Tunnel
         End Get
     End Property
     Public ReadOnly Property NaturalVent As Byte
         Get
-            Dim buff As Byte = m_structReceiveOnce.C_Natural
-            Return buff
+            Return m_structReceiveOnce.C_Natural
         End Get
     End Property
     Public ReadOnly Property MinimumVent As Byte
         Get
-            Dim buff As Byte = m_structReceiveOnce.MinimumVent
-            Return buff
+            Return m_structReceiveOnce.MinimumVent
         End Get
     End Property
     ''' <summary>
@@ -97,14 +93,12 @@ Public Class ReciveOnce : Inherits cPlatinumTable
     End Property
     Public ReadOnly Property EmptyHouseMode As Byte
         Get
-            Dim buff As Byte = m_structReceiveOnce.empte_house
-            Return buff
+            Return m_structReceiveOnce.empte_house
         End Get
     End Property
     Public ReadOnly Property Zero_Pressure As Single
         Get
-            Dim buff As Single = m_structReceiveOnce.zero_pressure
-            Return buff
+            Return m_structReceiveOnce.zero_pressure
         End Get
     End Property
     Public ReadOnly Property RelayCard(ByVal index As Integer) As Byte
@@ -112,8 +106,7 @@ Public Class ReciveOnce : Inherits cPlatinumTable
             ' Cards 1 to 16 map to relay_cards(0) to relay_cards(15). Out of range returns
             ' Nothing, which is 0 for a Byte.
             If index > 0 And index < 17 Then
-                Dim buff As Byte = m_structReceiveOnce.relay_cards(index - 1)
-                Return buff
+                Return m_structReceiveOnce.relay_cards(index - 1)
             Else
                 MessageBox.Show("No relay card " & index)
                 Return Nothing
@@ -151,8 +144,7 @@ Public Class ReciveOnce : Inherits cPlatinumTable
     End Property
     Public ReadOnly Property Reminder As Single
         Get
-            Dim buff As Single = m_structReceiveOnce.reminder
-            Return buff
+            Return m_structReceiveOnce.reminder
         End Get
     End Property
     Public ReadOnly Property Temp As Short
