@@ -111,19 +111,19 @@ Public Class SetupPig
     ''' reordering or inserting a field shifts every later byte for both reading and writing.
     ''' </summary>
     Public Overrides Sub CopyData(ByVal data_direction As DataDirection)
-        Dim N As Integer = 1
-        ElementConverterA(conv_buf, install_setup.Vent_Mode, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.Language, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.Temp_Unit, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.Pressure_Unit, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.Growing_Zone, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.MinimumVent, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.C_Natural, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.C_Tunnel, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.History_Setup, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.Length_Unit, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.Capacity_unit, data_direction, N)
-        ElementConverterA(conv_buf, install_setup.Weight_Unit, data_direction, N)
+        Dim pos As Integer = 1
+        ElementConverterA(conv_buf, install_setup.Vent_Mode, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.Language, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.Temp_Unit, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.Pressure_Unit, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.Growing_Zone, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.MinimumVent, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.C_Natural, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.C_Tunnel, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.History_Setup, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.Length_Unit, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.Capacity_unit, data_direction, pos)
+        ElementConverterA(conv_buf, install_setup.Weight_Unit, data_direction, pos)
     End Sub
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
