@@ -93,8 +93,8 @@ Public Class Sys_WaterAndFeed
         If m_enumProductionType = PP_ProductionType.PP_Live_Production Then
             If m_enumVentMode = FAN_VENT_MODE Then
                 dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
-                For fanulator As Integer = 0 To CInt(m_listStrFanCombo.Count - 1)
-                    dg_display.ComboCellList(0, 1) = m_listStrFanCombo(fanulator)
+                For fan_index As Integer = 0 To CInt(m_listStrFanCombo.Count - 1)
+                    dg_display.ComboCellList(0, 1) = m_listStrFanCombo(fan_index)
                 Next
             End If
             dg_display.CellFormat(2, 1) = "{0:0.0}"
