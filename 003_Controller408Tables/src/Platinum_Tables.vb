@@ -93,19 +93,19 @@ Public Class Sys_WaterAndFeed
         If m_enumProductionType = PP_ProductionType.PP_Live_Production Then
             If m_enumVentMode = FAN_VENT_MODE Then
                 dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
-                For fan_index As Integer = 0 To CInt(m_listStrFanCombo.Count - 1)
+                For fan_index As Integer = 0 To m_listStrFanCombo.Count - 1
                     dg_display.ComboCellList(0, 1) = m_listStrFanCombo(fan_index)
                 Next
             End If
             dg_display.CellFormat(2, 1) = "{0:0.0}"
             dg_display.CellPresentation(3, 1) = New DataGridViewComboBoxCell
-            For cycle_index As Integer = 0 To CInt(m_strListCycleOptions.Count - 1)
+            For cycle_index As Integer = 0 To m_strListCycleOptions.Count - 1
 
                 dg_display.ComboCellList(3, 1) = m_strListCycleOptions(cycle_index)
             Next
         Else
             dg_display.CellPresentation(0, 1) = New DataGridViewComboBoxCell
-            For cycle_index As Integer = 0 To CInt(m_strListCycleOptions.Count - 1)
+            For cycle_index As Integer = 0 To m_strListCycleOptions.Count - 1
 
                 dg_display.ComboCellList(0, 1) = m_strListCycleOptions(cycle_index)
             Next
