@@ -7,7 +7,7 @@ Public Class ACGrowthDay : Inherits cTable
 
 
     Public Sub New()
-        m_intTableCommandID = 16
+        m_intTableCommandID = Tablesi.ManagementGrowthDay
         enable_send_to = True
 
     End Sub

@@ -26,7 +26,7 @@ Public Class ACTimeTable : Inherits cEmptyTable
         End Set
     End Property
     Public Sub New()
-        m_intTableCommandID = 52
+        m_intTableCommandID = Tablesi.ManagementTime
         enable_send_to = True
 
     End Sub

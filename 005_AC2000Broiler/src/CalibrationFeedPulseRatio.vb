@@ -27,7 +27,7 @@ Public Class CalibrationFeedPulseRatio
 
     Sub New()
         MyBase.New()
-        m_intTableCommandID = 28
+        m_intTableCommandID = Tablesi.CalibrationFeedPulseRatio
     End Sub
 
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)

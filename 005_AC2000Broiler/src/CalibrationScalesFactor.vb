@@ -18,7 +18,7 @@ Public Class CalibrationScalesFactor
     Sub New()
         MyBase.New()
         ReDim m_sngScaleFactor(1)
-        m_intTableCommandID = 33
+        m_intTableCommandID = Tablesi.CalibrationScalesFactor
     End Sub
 
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)

@@ -14,7 +14,7 @@ Public Class CalibrationScalesRef
 
         MyBase.New()
 
-        m_intTableCommandID = 51
+        m_intTableCommandID = Tablesi.CalibrationScalesRef
 
         ' Scale_Ref is Nothing until Init runs, and CopyData loops over it.
         ScaleRef_Struct.Init()

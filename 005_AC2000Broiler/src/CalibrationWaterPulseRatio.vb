@@ -11,7 +11,7 @@ Public Class CalibrationWaterPulseRatio
 
     Sub New()
         MyBase.New()
-        m_intTableCommandID = 27
+        m_intTableCommandID = Tablesi.CalibrationWaterPulseRatio
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)

@@ -84,7 +84,7 @@ Public Class Configuration
 #End Region
 
     Public Sub New()
-        m_intTableCommandID = 18
+        m_intTableCommandID = Tablesi.Configuration
         m_strTableName = "Configuration"
         enable_send_to = True
     End Sub

@@ -47,7 +47,7 @@ Partial Public Class ControlCooling
 
         Dim i As Integer
 
-        m_intTableCommandID = 13
+        m_intTableCommandID = Tablesi.Control_Cooling
         'cooling init
         For i = 0 To m_structCooling.Length - 1
             m_structCooling(i).initialize()

@@ -26,7 +26,7 @@ Partial Public Class ControlExtraSystems
     Private m_structExtra_sys(2) As EXTRA_SYS
 
     Public Sub New()
-        m_intTableCommandID = 36
+        m_intTableCommandID = Tablesi.Control_ExtraSystems
         For i As Integer = 0 To m_structExtra_sys.Length - 1
             m_structExtra_sys(i).initialize()
         Next

@@ -39,7 +39,7 @@ Partial Public Class ControlFeeding
 
         Dim i As Integer
 
-        m_intTableCommandID = 17
+        m_intTableCommandID = Tablesi.Control_Feeding
 
         For i = 0 To 9
             Feed_Struct(i).init()

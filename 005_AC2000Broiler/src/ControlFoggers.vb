@@ -27,7 +27,7 @@ Partial Public Class ControlFoggers
     Private m_structFooger(4) As Fooger
 
     Public Sub New()
-        m_intTableCommandID = 38
+        m_intTableCommandID = Tablesi.Control_Foggers
 
         For i As Integer = 0 To m_structFooger.Length - 1
             m_structFooger(i).initialize()

@@ -27,7 +27,7 @@ Public Class ControlHumidity
 
     Public Sub New()
 
-        m_intTableCommandID = 12
+        m_intTableCommandID = Tablesi.Control_Humidity
         m_strTableName = "Humidity"
         enable_send_to = True
 

@@ -38,7 +38,7 @@ Partial Public Class ControlLighting
 
         Dim i As Integer
 
-        m_intTableCommandID = 14
+        m_intTableCommandID = Tablesi.Control_Lighting
         'define the table name
         m_strTableName = "Lighting"
         enable_send_to = True

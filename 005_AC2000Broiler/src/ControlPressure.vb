@@ -57,7 +57,7 @@ Public Class ControlPressure
 
     Sub New()
         '' Self table id
-        MyBase.m_intTableCommandID = 26
+        MyBase.m_intTableCommandID = Tablesi.Control_Pressure
 
         '' Self Table Name - Deafult table name
         MyBase.m_strTableName = "Pressure"

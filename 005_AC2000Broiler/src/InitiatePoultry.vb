@@ -6,7 +6,7 @@ Public Class InitiatePoultry
 
     Public Sub New()
         MyBase.New()
-        m_intTableCommandID = 24
+        m_intTableCommandID = Tablesi.InitiatePoultry
     End Sub
 
     Public Property InitPoultry() As Int32

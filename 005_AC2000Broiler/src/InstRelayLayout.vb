@@ -21,7 +21,7 @@ Public Class InstRelayLayout
 
     Public Sub New()
         MyBase.New()
-        m_intTableCommandID = 21
+        m_intTableCommandID = Tablesi.InstRelayLayout
         _ShowColumnsHeader = True
         m_strTableName = "Relay layout"
         enable_send_to = True

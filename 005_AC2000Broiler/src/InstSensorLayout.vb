@@ -9,7 +9,7 @@ Public Class InstSensorLayout
 
     Public Sub New()
         MyBase.New()
-        m_intTableCommandID = 22
+        m_intTableCommandID = Tablesi.InstSensorLayout
         m_strTableName = "Sensors layout"
         enable_send_to = True
     End Sub

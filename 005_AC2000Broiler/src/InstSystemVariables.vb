@@ -16,7 +16,7 @@ Public Class InstSystemVariables
         MyBase.new()
 
         'update table name and ID
-        m_intTableCommandID = 23  'System Variables
+        m_intTableCommandID = Tablesi.InstSystemVariables  'System Variables
         m_strTableName = "System Variables"
         enable_send_to = True
 

@@ -40,7 +40,7 @@ Public Class InstVentLevels : Inherits cAC2000Table
     End Class
 
     Public Sub New()
-        m_intTableCommandID = 19
+        m_intTableCommandID = Tablesi.InstVentLevels
         m_strTableName = "Vent levels"
         enable_send_to = True
         _ShowColumnsHeader = True

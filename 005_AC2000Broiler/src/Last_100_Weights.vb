@@ -17,7 +17,7 @@ Public Class Last_100_Weights
         ' Row 0 is scale 1 and row 1 is scale 2, with one slot per reading.
         ReDim weights_reads(1, NOF_READ - 1)
         ReDim new_weight_pointer(1)
-        m_intTableCommandID = 76
+        m_intTableCommandID = Tablesi.Last100Weights
         struct_size = 18
         m_intRecordSize = struct_size
         m_strTableName = "AC_Menu_3_10"

@@ -11,7 +11,7 @@ Public Class MainScreen
     ''' main_screen starts as the base layout and is replaced per table version in InitializeTable.
     ''' </summary>
     Sub New()
-        m_intTableCommandID = 50
+        m_intTableCommandID = Tablesi.MainScreen
         main_screen = New MainScreen_Struct()
     End Sub
     ''' <summary>

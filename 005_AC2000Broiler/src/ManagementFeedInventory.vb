@@ -8,7 +8,7 @@ Public Class ManagementFeedInventory : Inherits cTable
     Public m_structFeed As FeedInventory
 
     Public Sub New()
-        m_intTableCommandID = 54
+        m_intTableCommandID = Tablesi.ManagementFeedInventory
 
         m_listStrColumnsCaptionsKeys = New List(Of String)({"Feed Supply", "Feed Inventory"})
         m_boolConvertDataForUpload = True

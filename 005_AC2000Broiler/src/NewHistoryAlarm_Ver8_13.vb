@@ -40,7 +40,7 @@ Public Class NewHistoryAlarm_Ver8_13
         m_intRecordSize = struct_size
         ' Buffer size is 99 records. With 8-byte records this gives 792 bytes.
         m_intControllersHistoryBufferSizeInBytes = 99L * m_intRecordSize
-        m_intTableCommandID = 62
+        m_intTableCommandID = Tablesi.History_Alarm
         m_intRecordsCounter = 0
         m_boolUseGraph = False
     End Sub

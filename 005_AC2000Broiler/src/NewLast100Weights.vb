@@ -43,7 +43,7 @@ Public Class NewLast100Weights
 	Public Sub New()
 		MyBase.New()
 
-		MyBase.m_intTableCommandID = 76
+		MyBase.m_intTableCommandID = Tablesi.Last100Weights
 		'decide struct size and record size
 		struct_size = 2
 		' Each element is an Int16, which is 2 bytes.

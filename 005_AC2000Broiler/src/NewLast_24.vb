@@ -46,7 +46,7 @@ Public Class NewLast_24
 		m_strListDBTableColumnsNames.Remove("GrowthDay")
 		DisposeObject(m_objHistoryRecord)
 		m_strListDBTableColumnsNames.AddRange(New String() {"Time", "Temperature", "Humidity", "Water", "Feed"})
-		m_intTableCommandID = 63
+		m_intTableCommandID = Tablesi.History_Last24
 		m_strTableName = "Last 24"
 
 		CreateHistoryDBTable()

@@ -105,7 +105,7 @@ Public Class NewScaleHistory_Ver8_13
         CreateHistoryDBTable()
 
         m_intRecordSize = struct_size
-        m_intTableCommandID = 75
+        m_intTableCommandID = Tablesi.History_ScaleVer8_13
     End Sub
 
     Protected Overrides Sub AddReceivedRecordToDB()

@@ -20,7 +20,7 @@ Public Class ManagementFlockNumber
 
     Public Sub New()
         ' Command 25 selects this table on the device.
-        m_intTableCommandID = 25
+        m_intTableCommandID = Tablesi.ManagementFlockNumber
         m_strTableName = "AC_Menu_2_5"
         Me.enable_send_to = True
     End Sub
@@ -156,7 +156,7 @@ Public Class ManagementNewFlock
     Inherits cAC2000Table
 
     Public Sub New()
-        m_intTableCommandID = 53
+        m_intTableCommandID = Tablesi.ManagementNewFlock
         m_strTableName = "AC_Menu_2_6"
         Me.enable_send_to = True
     End Sub
@@ -309,7 +309,7 @@ Public Class ManagementAlarm
     Public m_structAlarmReset As AlarmReset
 
     Public Sub New()
-        m_intTableCommandID = 3
+        m_intTableCommandID = Tablesi.ManagementAlarmReset
         m_strTableName = "AC_Menu_2_7"
         Me.enable_send_to = True
     End Sub
@@ -421,7 +421,7 @@ Partial Public Class ManagementAlarmTest
     Dim m_intDuration As Int16
 
     Public Sub New()
-        m_intTableCommandID = 31
+        m_intTableCommandID = Tablesi.ManagementAlarmTest
         m_strTableName = "Alarm Test"
         Me.enable_send_to = True
     End Sub

@@ -11,7 +11,7 @@ Public Class RelaysStatus
 	Public Relays_Status As UInt32
 
 	Public Sub New()
-		Me.m_intTableCommandID = 56
+		Me.m_intTableCommandID = Tablesi.RelaysStatus
 	End Sub
 
 	Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)

@@ -30,7 +30,7 @@ Public Class InstCurtainLevel
 
     Public Sub New()
         MyBase.New()
-        m_intTableCommandID = &H14
+        m_intTableCommandID = Tablesi.InstCurtainLevel
         enable_send_to = True
     End Sub
     Private p_Curt(19, 4) As Byte
@@ -92,7 +92,7 @@ Public Class WindChillControl
     Private Const TOTAL_FANS As Integer = 12
     Public Sub New()
         MyBase.New()
-        m_intTableCommandID = &H27
+        m_intTableCommandID = Tablesi.WindChill
         enable_send_to = True
         _ShowColumnsHeader = False
         ' An argument of 11 gives FansAirCapacity indexes 0 to 11, which is 12 fans and
@@ -437,7 +437,7 @@ Public Class CurveMale
     ''' </summary>
     Sub New()
         MyBase.New()
-        m_intTableCommandID = 32
+        m_intTableCommandID = Tablesi.CurveMale
         m_strTableName = "Male Female Curve"
     End Sub
 End Class
@@ -447,7 +447,7 @@ Public Class CurveFemale
 
     Sub New()
         MyBase.New()
-        m_intTableCommandID = 29
+        m_intTableCommandID = Tablesi.CurveFemale
         m_strTableName = "Male Female Curve"
     End Sub
 End Class

@@ -9,7 +9,7 @@ Public Class TestAnalogInput
     Public Sub New()
         MyBase.New()
         m_boolRefreshTable = True  ' In AC2000 we always want the latest data
-        MyBase.m_intTableCommandID = 64 'TEST_ANALOG_INPUT_VALUES
+        MyBase.m_intTableCommandID = Tablesi.TestAnalogInput 'TEST_ANALOG_INPUT_VALUES
         ' All four Short values are always converted. The fourth appears only when the controller
         ' qualifies for four columns.
         m_structAnalog.init()

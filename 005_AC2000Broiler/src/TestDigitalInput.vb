@@ -9,7 +9,7 @@ Public Class TestDigitalInput
 
     Public Sub New()
         MyBase.New()
-        MyBase.m_intTableCommandID = 65 'TEST_DIGITAL_INPUT_VALUES
+        MyBase.m_intTableCommandID = Tablesi.TestDigitalInput 'TEST_DIGITAL_INPUT_VALUES
 
         ' init sizes DigIn to two bytes. CopyData converts one byte per element, so the array
         ' length sets how many bytes are taken from the buffer.

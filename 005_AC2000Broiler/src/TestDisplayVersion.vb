@@ -9,7 +9,7 @@ Public Class TestDisplayVersion
 
     Public Sub New()
         MyBase.New()
-        MyBase.m_intTableCommandID = 1 'VERSION
+        MyBase.m_intTableCommandID = Tablesi.Version 'VERSION
         _ShowColumnsHeader = False
         m_boolRefreshTable = True
     End Sub

@@ -10,7 +10,7 @@ Public Class TestPulse
     Public Sub New()
         MyBase.New()
         m_boolRefreshTable = True  ' In AC2000 we always want the latest data
-        MyBase.m_intTableCommandID = 60 'TEST_PULSE
+        MyBase.m_intTableCommandID = Tablesi.TestPulse 'TEST_PULSE
     End Sub
 
     Public Overrides Function ReadData(ByVal Primary As Byte, ByVal offset As UShort) As Boolean

@@ -10,7 +10,7 @@ Public Class TestPulseNew
     Public Sub New()
         MyBase.New()
         m_boolRefreshTable = True  ' In AC2000 we always want the latest data
-        MyBase.m_intTableCommandID = 60 'TEST_PULSE
+        MyBase.m_intTableCommandID = Tablesi.TestPulse 'TEST_PULSE
     End Sub
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)

@@ -10,7 +10,7 @@ Public Class TestScales
     Public Sub New()
         MyBase.New()
         m_boolRefreshTable = True  ' In AC2000 we always want the latest data
-        MyBase.m_intTableCommandID = 74 'TEST_SCALE_VALUES
+        MyBase.m_intTableCommandID = Tablesi.TestScales 'TEST_SCALE_VALUES
 
         ' init sizes Scale to two Short elements, one per scale, at the same zero-based positions
         ' as the SCALES enum.

@@ -26,7 +26,7 @@ Public Class TestTemperature
 	End Structure
 
 	Public Sub New()
-		Me.m_intTableCommandID = 55
+		Me.m_intTableCommandID = Tablesi.TestTemperature
 		Me.Temp_Struct.init()
 		Me.m_boolRefreshTable = True
 	End Sub

@@ -10,7 +10,7 @@ Public Class WeightPointer
     Private weight_pointer_array() As Integer
     Public Sub New()
         ReDim weight_pointer_array(1)
-        m_intTableCommandID = 78
+        m_intTableCommandID = Tablesi.WeightPointer
     End Sub
     Default Public Property Item(ByVal i As Integer) As Integer
         Get

@@ -216,7 +216,7 @@ Public Class InitiatePoultry
 
     Public Sub New()
 
-        m_intTableCommandID = &H18
+        m_intTableCommandID = Tablesi.InitiatePoultry
 
     End Sub
 

@@ -139,7 +139,7 @@ Public Class CurveMale
 
     Public Sub New()
         _BirdSex = BirdSex.Male
-        m_intTableCommandID = 32
+        m_intTableCommandID = AC2000_Broiler.Tablesi.CurveMale
         m_strTableName = "Male Female Curve"
     End Sub
 End Class
@@ -152,7 +152,7 @@ Public Class CurveFemale
 
     Public Sub New()
         _BirdSex = BirdSex.Female
-        m_intTableCommandID = 29
+        m_intTableCommandID = AC2000_Broiler.Tablesi.CurveFemale
         m_strTableName = "Male Female Curve"
     End Sub
 
