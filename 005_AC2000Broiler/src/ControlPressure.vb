@@ -294,7 +294,7 @@ Public Class ControlPressure
             dg_table(4, 1, -1) = MyBase.PressureConvert_AC2000PLUS_SE(m_structPressure.alarm_lo, DalnoMex.DataDirection.VIEW) '' Pressure 
             dg_table(5, 1, -1) = MyBase.PressureConvert_AC2000PLUS_SE(m_structPressure.alarm_hi, DalnoMex.DataDirection.VIEW) '' Pressure 
             dg_table(9, 1, -1) = MyBase.PressureConvert_AC2000PLUS_SE(m_structPressure.hys, DalnoMex.DataDirection.VIEW)      '' Pressure 
-        ElseIf MyBase.ControllerType = 8 Then
+        ElseIf MyBase.ControllerType = ControllerTypeEnum.ACB5 Then
             dg_table(0, 1, -1) = MyBase.TempToView(m_structPressure.t_winter, False)                  '' Temperature offset
             dg_table(1, 1, -1) = MyBase.PressureConvertHP(m_structPressure.max, 1).ToString          '' Pressure 
             dg_table(2, 1, -1) = MyBase.TempToView(m_structPressure.t_summer, False)                  '' Temperature offset
@@ -345,7 +345,7 @@ Public Class ControlPressure
             dg_table(4, 1, -1) = MyBase.PressureConvert_AC2000PLUS_SE(m_structPressure_Ver2.alarm_lo, DalnoMex.DataDirection.VIEW) '' Pressure 
             dg_table(5, 1, -1) = MyBase.PressureConvert_AC2000PLUS_SE(m_structPressure_Ver2.alarm_hi, DalnoMex.DataDirection.VIEW) '' Pressure 
             dg_table(6, 1, -1) = MyBase.PressureConvert_AC2000PLUS_SE(m_structPressure_Ver2.hys, DalnoMex.DataDirection.VIEW)      '' Pressure 
-        ElseIf MyBase.ControllerType = 8 Then
+        ElseIf MyBase.ControllerType = ControllerTypeEnum.ACB5 Then
             dg_table(0, 1, -1) = MyBase.TempToView(m_structPressure_Ver2.t_winter, False)                  '' Temperature offset
             dg_table(1, 1, -1) = MyBase.PressureConvertHP(m_structPressure_Ver2.max, 1).ToString          '' Pressure 
             dg_table(2, 1, -1) = MyBase.TempToView(m_structPressure_Ver2.t_summer, False)                  '' Temperature offset
@@ -419,7 +419,7 @@ Public Class ControlPressure
         ' UpdateDataGridVer1 that condition is tested first. A type 8 controller with
         ' ControllerVersionMajor of 8 or more is therefore shown through
         ' PressureConvert_AC2000PLUS_SE but sent through PressureConvertHP.
-        If MyBase.ControllerType = 8 Then
+        If MyBase.ControllerType = ControllerTypeEnum.ACB5 Then
             m_structPressure.t_winter = MyBase.TempToTransmit(dg_table(0, 1, -1))             '' Temperature offset
             m_structPressure.max = MyBase.PressureConvertHP(dg_display(1, 1), 0)              '' Pressure 
             m_structPressure.t_summer = MyBase.TempToTransmit(dg_table(2, 1, -1))             '' Temperature offset
@@ -456,7 +456,7 @@ Public Class ControlPressure
 
         ' Same branch order as UpdateStructVer1: type 8 is checked first, unlike
         ' UpdateDataGridVer2.
-        If MyBase.ControllerType = 8 Then
+        If MyBase.ControllerType = ControllerTypeEnum.ACB5 Then
             m_structPressure_Ver2.t_winter = MyBase.TempToTransmit(dg_table(0, 1, -1))             '' Temperature offset
             m_structPressure_Ver2.max = MyBase.PressureConvertHP(dg_display(1, 1), 0)              '' Pressure 
             m_structPressure_Ver2.t_summer = MyBase.TempToTransmit(dg_table(2, 1, -1))             '' Temperature offset

@@ -31,7 +31,7 @@ Public Class InstRelayLayout
         Get
             ' An out-of-range index returns an empty struct with Func and Mode both 0. Type 8
             ' allows indexes 0 to 31, and other types allow 0 to 27.
-            If ControllerType = 8 Then
+            If ControllerType = ControllerTypeEnum.ACB5 Then
                 If index >= 0 And index < 32 Then Return m_structP_Relay_Layout(index) Else Return Nothing
             Else
                 If index >= 0 And index < 28 Then Return m_structP_Relay_Layout(index) Else Return Nothing
@@ -119,7 +119,7 @@ Public Class InstRelayLayout
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
 
         Dim ff_index As Integer = 28
-        If ControllerType = 8 Then ff_index = 32
+        If ControllerType = ControllerTypeEnum.ACB5 Then ff_index = 32
         For i As Integer = 0 To ff_index - 1
             ' With a number and a string, + adds numerically, so row i is labelled i + 1.
             dg_display.Item(i, 0) = (i + (1).ToString())
