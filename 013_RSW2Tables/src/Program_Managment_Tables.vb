@@ -404,7 +404,7 @@ Public Class ManagmentGrowthDayFlockBreeder : Inherits cRSW2Table
 		Select Case row_num
 			Case 0
 				minVal = 1
-				maxVal = 999
+				maxVal = MAX_DAY_NEW
 			Case 1
 				minVal = 1
 				' 99999 does not fit in a Short, which is why the flock number is an Int32.
@@ -582,7 +582,7 @@ Public Class ManagmentGrowthDay : Inherits cRSW2Table
 				minVal = 1
 				' This table accepts growth days up to 400, while the breeder table accepts up
 				' to 999.
-				maxVal = 400
+				maxVal = MAX_DAY
 			Case 1
 				minVal = 1
 				maxVal = 99999
