@@ -30,10 +30,10 @@ Public Class MaleFemaleCurve
 
         ' Matching is on GetType.Name, so only an object whose type is named exactly CurveMale is
         ' picked up, and a later match replaces an earlier one.
-        For i As Integer = 0 To CType(_RelatedObjects, List(Of Object)).Count - 1
-            Select Case CType(_RelatedObjects, List(Of Object))(i).GetType.Name
+        For i As Integer = 0 To _RelatedObjects.Count - 1
+            Select Case _RelatedObjects(i).GetType.Name
                 Case "CurveMale"
-                    m_objCurveMale = CType(CType(_RelatedObjects, List(Of Object))(i), CurveMale)
+                    m_objCurveMale = CType(_RelatedObjects(i), CurveMale)
             End Select
         Next
     End Sub
@@ -153,10 +153,10 @@ Public Class NewManagementMortality
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
-        For i As Integer = 0 To CType(_RelatedObjects, List(Of Object)).Count - 1
-            Select Case CType(_RelatedObjects, List(Of Object))(i).GetType.Name
+        For i As Integer = 0 To _RelatedObjects.Count - 1
+            Select Case _RelatedObjects(i).GetType.Name
                 Case "NewMortalityUpdate"
-                    m_objMortalityUpdate = CType(CType(_RelatedObjects, List(Of Object))(i), NewMortalityUpdate)
+                    m_objMortalityUpdate = CType(_RelatedObjects(i), NewMortalityUpdate)
             End Select
         Next
 
@@ -322,10 +322,10 @@ Public Class NewManagementMortalityVer13
     Public Overrides Sub InitializeTable(ByVal TablePreferncesSet As Object, Optional ByVal RelatedObjects As List(Of Object) = Nothing)
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
 
-        For i As Integer = 0 To CType(_RelatedObjects, List(Of Object)).Count - 1
-            Select Case CType(_RelatedObjects, List(Of Object))(i).GetType.Name
+        For i As Integer = 0 To _RelatedObjects.Count - 1
+            Select Case _RelatedObjects(i).GetType.Name
                 Case "NewMortalityUpdate"
-                    m_objMortalityUpdate = CType(CType(_RelatedObjects, List(Of Object))(i), NewMortalityUpdate)
+                    m_objMortalityUpdate = CType(_RelatedObjects(i), NewMortalityUpdate)
             End Select
         Next
 

@@ -24,7 +24,7 @@ Public Class Internet
 
         ' ReDim takes an upper bound, so a size of 1024 gives 1025 elements; the timer reads at
         ' most m_intTCPClientReceiveBufferSize bytes, so the extra slot is never filled.
-        ReDim m_byteArrayInputBuffer(CInt(_TCPClientReceiveBufferSize))
+        ReDim m_byteArrayInputBuffer(_TCPClientReceiveBufferSize)
 
 
         ' Polling must stay off until a connection succeeds; ConnectTCPClient is the only place

@@ -336,12 +336,12 @@ Public Class ReciveOnce : Inherits cRFS6Table
     End Property
     Public ReadOnly Property Lines() As Byte
         Get
-            Return CType(m_structReceiveOnce.Lines, Byte)
+            Return m_structReceiveOnce.Lines
         End Get
     End Property
     Public ReadOnly Property Unit() As Byte
         Get
-            Return CType(m_structReceiveOnce.Unit, Byte)
+            Return m_structReceiveOnce.Unit
         End Get
     End Property
     Public Overrides Sub InitializeTable(TablePreferncesSet As Object, Optional RelatedObjects As List(Of Object) = Nothing)
