@@ -611,9 +611,9 @@ Public Class CommunicationManager
 
         ' The IChip serial is sent ASCII-encoded with a CRLF ending. A serial of ABC gives the
         ' bytes of "R_ABC_1" followed by 13 and 10. Any non-ASCII character is sent as '?'.
-        Dim sa As String = "R_" & m_strIChipSerialNumber & "_1" & vbNewLine
-        Dim temp As Byte() = System.Text.Encoding.ASCII.GetBytes(sa)
-        m_objTransporter.Send(temp)
+        Dim closePortRequest As String = "R_" & m_strIChipSerialNumber & "_1" & vbNewLine
+        Dim closePortBytes As Byte() = System.Text.Encoding.ASCII.GetBytes(closePortRequest)
+        m_objTransporter.Send(closePortBytes)
 
     End Sub
 

@@ -632,7 +632,7 @@ Public Class Modem : Inherits BaseTransport
         Dim LocalStransporterName As String = System.Reflection.MethodInfo.GetCurrentMethod.Name
         Dim CounterForStringStart As Integer = 0
         Dim CounterForStringEnd As Integer = 0
-        Dim tmp As String = ""
+        Dim connectDigits As String = ""
 
         Dim ConnectBaudRate As Long = 9600
         CounterForStringStart = InStr(m_strModemResponse, "CONNECT ")
@@ -647,21 +647,21 @@ Public Class Modem : Inherits BaseTransport
                     If CounterForStringEnd = -1 Then CounterForStringEnd = InStr(Commands(LoopCounter), vbCrLf)
 
                     If CounterForStringStart > 0 And CounterForStringEnd > 0 Then
-                        Dim tmp1 As String = "Connect Baud rate: "
+                        Dim baudRateNote As String = "Connect Baud rate: "
 
                         ' Every digit from "CONNECT " up to the "/" is collected.
                         ' Example: "CONNECT 28800/ARQ" yields 28800, which is raised to 38400.
                         For i As Integer = CounterForStringStart To CounterForStringEnd - 1
                             If IsNumeric(Mid(Commands(LoopCounter), i, 1)) Then
-                                tmp &= Mid(Commands(LoopCounter), i, 1)
+                                connectDigits &= Mid(Commands(LoopCounter), i, 1)
                             End If
                         Next
 
-                        tmp1 &= tmp & vbCrLf
-                        ConnectBaudRate = GetNextHighBaudRate(CLng(tmp))
-                        tmp1 = "Set the Baud Rate to: " & ConnectBaudRate.ToString & vbCrLf
+                        baudRateNote &= connectDigits & vbCrLf
+                        ConnectBaudRate = GetNextHighBaudRate(CLng(connectDigits))
+                        baudRateNote = "Set the Baud Rate to: " & ConnectBaudRate.ToString & vbCrLf
                         m_objSerialComm.BaudRate = CInt(ConnectBaudRate)
-                        tmp1 = "Baud rate changed to " & CStr(m_objSerialComm.BaudRate) & vbCrLf
+                        baudRateNote = "Baud rate changed to " & CStr(m_objSerialComm.BaudRate) & vbCrLf
                         ' Connect SJ/62 SJ/V42B
                         Exit Sub
                     End If

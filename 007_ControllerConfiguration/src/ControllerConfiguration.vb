@@ -465,15 +465,15 @@ Public Class clsControllerConfiguratorManager
   ''' ignored.
   ''' </summary>
   Public Function SignatureHasChanged() As Boolean
-    Dim Flag As Boolean = False
-    If m_listBoolSignatureChange(0) = True Then Flag = True
-    If Flag = False Then
-      If m_listBoolSignatureChange(1) = True Then Flag = True
+    Dim anyChanged As Boolean = False
+    If m_listBoolSignatureChange(0) = True Then anyChanged = True
+    If anyChanged = False Then
+      If m_listBoolSignatureChange(1) = True Then anyChanged = True
     End If
-    If Flag = False Then
-      If m_listBoolSignatureChange(2) = True Then Flag = True
+    If anyChanged = False Then
+      If m_listBoolSignatureChange(2) = True Then anyChanged = True
     End If
-    Return Flag
+    Return anyChanged
   End Function
 
   Public Function SignatureHasChanged(ByVal SignatureType As DalnoMex.SignatureType) As Boolean

@@ -312,7 +312,7 @@ namespace RN_MultiCommPortAdapter
                     }
                     else
                     {
-                        var z = m_objWatcher.WaitForFile(ResponseLocation, ResponseFile, Convert.ToInt32(m_intWaitTimeForResponse)).Result;
+                        var fileFound = m_objWatcher.WaitForFile(ResponseLocation, ResponseFile, Convert.ToInt32(m_intWaitTimeForResponse)).Result;
                         m_funcWriteToLog?.Invoke("MultiPortAPI", "execMessage", 0, 0, "Response file found, NumberOfRetrays: " + NumberOfRetrays + "  m_boolIsReadyResponse:" + m_boolIsReadyResponse.ToString(), 0, false, false, "", false, false);
                         log.InfoFormat("Response file found, NumberOfRetrays:{0}  m_boolIsReadyResponse:{1}", NumberOfRetrays, m_boolIsReadyResponse.ToString());
                         m_boolIsReadyResponse = m_objWatcher.IsFileReady;
