@@ -174,9 +174,9 @@ Public Class CalibrationScalesFactor
         Dim min As Object = 0
         Dim max As Object = 0
 
-        Dim ob = dg_table(row_num, col_num)
+        Dim entered_value = dg_table(row_num, col_num)
 
-        If Not (Utilities.CheckMinus(ob)) Or Not (IsNumeric(ob)) Then
+        If Not (Utilities.CheckMinus(entered_value)) Or Not (IsNumeric(entered_value)) Then
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
@@ -204,13 +204,13 @@ Public Class CalibrationScalesFactor
 
         End Select
 
-        If Not Utilities.CheckMinMaxValue(ob, min, max) Then
+        If Not Utilities.CheckMinMaxValue(entered_value, min, max) Then
             Utilities.ShowMinMaxMsg(CStr(Language.Item("Ac2_Msg0")), min, max)
             dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
 
-        help_array(row_num, col_num) = ob
+        help_array(row_num, col_num) = entered_value
 
     End Sub
 

@@ -118,9 +118,9 @@ Public Class InstRelayLayout
 
         dg_display.TheDataGrid.Columns(0).ReadOnly = True
 
-        Dim ff_index As Integer = 28
-        If ControllerType = ControllerTypeEnum.ACB5 Then ff_index = 32
-        For i As Integer = 0 To ff_index - 1
+        Dim relay_count As Integer = 28
+        If ControllerType = ControllerTypeEnum.ACB5 Then relay_count = 32
+        For i As Integer = 0 To relay_count - 1
             ' With a number and a string, + adds numerically, so row i is labelled i + 1.
             dg_display.Item(i, 0) = (i + (1).ToString())
             dg_display.CellPresentation(i, 1) = New DataGridViewComboBoxCell()
@@ -129,7 +129,7 @@ Public Class InstRelayLayout
 
 
         ' initialize combobox
-        For _Index = 0 To ff_index - 1
+        For _Index = 0 To relay_count - 1
             Try
 
                 Dim combocell = New DataGridViewComboBoxCell()
@@ -211,10 +211,10 @@ Public Class InstRelayLayout
     End Function
 
     Public Sub UpdateVariables(ByRef relay_array As List(Of Object))
-        Dim violenc As Byte
+        Dim relay_function As Byte
         ' Appends one display name per listed function, without clearing relay_array first.
-        For Each violenc In m_listIntInstalledRelaysFunc
-            relay_array.Add(GetRelayLanguageString(violenc))
+        For Each relay_function In m_listIntInstalledRelaysFunc
+            relay_array.Add(GetRelayLanguageString(relay_function))
         Next
     End Sub
 

@@ -403,9 +403,9 @@ Public Class InstVentLevels : Inherits cAC2000Table
 
             For j = 1 To m_intTotaFans
 
-                Dim ff = Val(dg_table(i, j, -1))
+                Dim fan_number = Val(dg_table(i, j, -1))
 
-                If (ff = 0) Then
+                If (fan_number = 0) Then
                     Data_Index = 0
                 Else
                     ' This reverses the bit unpacking in UpdateDataGridVer1: fan n adds 2^(n-1)

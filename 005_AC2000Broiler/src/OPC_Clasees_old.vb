@@ -629,7 +629,7 @@ Public Class NewMortalityUpdate
         Dim max_value = 0
 
         Dim Changed_val = dg_table(row_num, col_num)
-        Dim tmpdifference As Int16 = 0
+        Dim runningTotal As Int16 = 0
         Dim mortalityType As MortalityTypes = MortalityTypes.Mortality
 
         If CheckMinus(Changed_val) = False Or IsNumeric(Changed_val) = False Then
@@ -638,7 +638,7 @@ Public Class NewMortalityUpdate
 
             ' This reads the row below before the value is checked. Val returns a Double and the
             ' Int16 holds it, so a sum above 32767 raises an overflow.
-            tmpdifference = Val(dg_table(row_num + 1, 1))
+            runningTotal = Val(dg_table(row_num + 1, 1))
 
             Select Case row_num
 
@@ -654,15 +654,15 @@ Public Class NewMortalityUpdate
                         dg_table(row_num, col_num) = help_array(row_num, col_num)
                         Exit Sub
                     Else
-                        tmpdifference -= Val(help_array(row_num, col_num))
+                        runningTotal -= Val(help_array(row_num, col_num))
                         help_array(row_num, col_num) = Changed_val
 
-                        tmpdifference += Changed_val
+                        runningTotal += Changed_val
                         ' Rows 0 and 2 take the amount to add, and the read-only row below each
                         ' shows the running total. An accepted entry replaces the previous entry
                         ' in that total, so typing 5 under a total of 12 shows 17, and typing 3
                         ' next shows 15.
-                        dg_table(row_num + 1, col_num) = tmpdifference
+                        dg_table(row_num + 1, col_num) = runningTotal
                         Exit Sub
 
                     End If

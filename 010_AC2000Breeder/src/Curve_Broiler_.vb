@@ -90,12 +90,12 @@ Public Class Curve
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As DalnoMex.datagridTable)
         Dim min_limit As Object = 0
         Dim max_limit As Object = 0
-        Dim tmp As Object = dg_table.Item(row_num, col_num, -1)
+        Dim entered_value As Object = dg_table.Item(row_num, col_num, -1)
 
         Try
             ' Or evaluates both checks. Any exception they raise is caught below and handled the
             ' same way, by restoring the last accepted value.
-            If CheckMinus(tmp) = False Or IsNumeric(tmp) = False Then
+            If CheckMinus(entered_value) = False Or IsNumeric(entered_value) = False Then
                 dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
                 Exit Sub
             End If
@@ -114,12 +114,12 @@ Public Class Curve
                 max_limit = 32.766
         End Select
 
-        If CheckMinMaxValue(tmp, min_limit, max_limit) = False Then
+        If CheckMinMaxValue(entered_value, min_limit, max_limit) = False Then
             ShowMinMaxMsg(Language("Ac2_Msg0"), min_limit, max_limit)
             dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
         Else
             ' The accepted value becomes the fallback for the next rejected entry.
-            help_array(row_num, col_num) = tmp
+            help_array(row_num, col_num) = entered_value
         End If
     End Sub
 

@@ -131,8 +131,8 @@ Public Class MortalityManagement
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim min_limit As Object = 0 'AC2000 Enhancement
         Dim max_limit As Object = 0 'AC2000 Enhancement
-        Dim tmp As Object = dg_table.Item(row_num, col_num, -1)
-        If CheckMinus(tmp) = False Or IsNumeric(tmp) = False Then
+        Dim entered_value As Object = dg_table.Item(row_num, col_num, -1)
+        If CheckMinus(entered_value) = False Or IsNumeric(entered_value) = False Then
             dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
             Exit Sub
         End If
@@ -142,25 +142,25 @@ Public Class MortalityManagement
             Case 1, 3
                 min_limit = 0
                 max_limit = 9999
-                If CheckMinMaxValue(tmp, min_limit, max_limit) = False Then
+                If CheckMinMaxValue(entered_value, min_limit, max_limit) = False Then
                     ShowMinMaxMsg(Language("Ac2_Msg0"), min_limit, max_limit)
                     dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
                 Else
-                    help_array(row_num, col_num) = tmp
+                    help_array(row_num, col_num) = entered_value
                 End If
             Case 0, 2
                 min_limit = 0
                 max_limit = 9999
-                If CheckMinMaxValue(tmp, min_limit, max_limit) = False Then
+                If CheckMinMaxValue(entered_value, min_limit, max_limit) = False Then
                     ShowMinMaxMsg(Language("Ac2_Msg0"), min_limit, max_limit)
 
                     dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
                 Else
-                    help_array(row_num, col_num) = tmp
+                    help_array(row_num, col_num) = entered_value
                     ' The base is the last value accepted for the total row, held in help_array,
                     ' and this branch does not update it. Example: a total of 12 and an entry of 3
                     ' show 15. The sum is at most 19998, which fits in a Short.
-                    dg_table.Item(row_num + 1, col_num, -1) = Val(help_array(row_num + 1, col_num)) + Val(tmp)
+                    dg_table.Item(row_num + 1, col_num, -1) = Val(help_array(row_num + 1, col_num)) + Val(entered_value)
                 End If
         End Select
 
@@ -398,9 +398,9 @@ Public Class NewMortalityManagement
     Public Overrides Sub ValueValidation(ByVal row_num As Integer, ByVal col_num As Integer, ByRef dg_table As datagridTable)
         Dim min_limit As Object = 0 'AC2000 Enhancement
         Dim max_limit As Object = 0 'AC2000 Enhancement
-        Dim tmp As Object = dg_table.Item(row_num, col_num, -1)
+        Dim entered_value As Object = dg_table.Item(row_num, col_num, -1)
         Dim prev_value As Short = 0
-        If CheckMinus(tmp) = False Or IsNumeric(tmp) = False Then
+        If CheckMinus(entered_value) = False Or IsNumeric(entered_value) = False Then
             dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
             Exit Sub
         End If
@@ -411,16 +411,16 @@ Public Class NewMortalityManagement
             Case 0, 2
                 min_limit = 0
                 max_limit = 9999
-                If CheckMinMaxValue(tmp, min_limit, max_limit) = False Then
+                If CheckMinMaxValue(entered_value, min_limit, max_limit) = False Then
                     ShowMinMaxMsg(Language("Ac2_Msg0"), min_limit, max_limit)
 
                     dg_table.Item(row_num, col_num, -1) = help_array(row_num, col_num)
                 Else
-                    help_array(row_num, col_num) = tmp
+                    help_array(row_num, col_num) = entered_value
                     ' As in MortalityManagement, the base is the total row's value held in
                     ' help_array. Example: 12 plus an entry of 3 gives 15. prev_value
                     ' is a Short, so the total must stay within 32767.
-                    prev_value += tmp
+                    prev_value += entered_value
                     dg_table.Item(row_num + 1, col_num, -1) = prev_value
                 End If
         End Select
