@@ -93,12 +93,12 @@ Public Class ControlFeedCycle
 
     Private Sub UpdateStructVer2(ByVal dg_table As datagridTable, _
                                    ByVal dg_display As datagridDisplay)
-        Dim Zweite_potenz As Short
+        Dim column_bit As Short
         RSW2_Feed_Cycle = 0
         For Column As Integer = 0 To 6
             If dg_table.Item(0, Column) <> "False" And dg_table.Item(0, Column) <> "0" Then
-                Zweite_potenz = 2 ^ Column
-                RSW2_Feed_Cycle = RSW2_Feed_Cycle + Zweite_potenz
+                column_bit = 2 ^ Column
+                RSW2_Feed_Cycle = RSW2_Feed_Cycle + column_bit
             End If
 
         Next

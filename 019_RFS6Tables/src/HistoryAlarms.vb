@@ -142,30 +142,30 @@ Public Class HistoryAlarms
     ''' </summary>
     Private Function GetAlaramMessage(ByVal AlarmCode As Integer) As String
         Dim message As String
-        Dim s2 As String
+        Dim alarmText As String
         Dim pos As Integer
 
         If AlarmCode = 0 Then
-            s2 = "....."
+            alarmText = "....."
         Else
             'get the alarm message number and parameters
-            s2 = m_objLanguage("Alarm_List_" & Trim(Str(AlarmCode And 255)))
+            alarmText = m_objLanguage("Alarm_List_" & Trim(Str(AlarmCode And 255)))
         End If
 
         'if old or test alarm
-        pos = InStr(s2, "#")
+        pos = InStr(alarmText, "#")
         If pos > 0 Then
 
-            message = Microsoft.VisualBasic.Left(s2, pos - 1)
+            message = Microsoft.VisualBasic.Left(alarmText, pos - 1)
 
             ' When the high byte is 0, the "#" is dropped and nothing takes its place.
             If Fix(AlarmCode / 256) <> 0 Then message = message & Fix(AlarmCode / 256)
 
-            message = message & Microsoft.VisualBasic.Right(s2, Len(s2) - pos)
-            s2 = message
+            message = message & Microsoft.VisualBasic.Right(alarmText, Len(alarmText) - pos)
+            alarmText = message
         End If
 
-        Return s2
+        Return alarmText
     End Function
 
     ''' <summary>

@@ -147,7 +147,7 @@ Public Class HistoryHopperConsumption
     ''' Dequeue throws InvalidOperationException.
     ''' </summary>
     Protected Overrides Sub AddReceivedRecordToDB()
-        Dim tmp As Object
+        Dim hopperQty As Object
         m_objQueueRecord = m_objRecordsQueue.Dequeue()
 
         m_objTableRecordToAdd = m_dtObjTableDB.NewRow()
@@ -161,9 +161,9 @@ Public Class HistoryHopperConsumption
         ' Only the first Lines_Qty hoppers are stored. Daily_Feed and Total_Qty are read but
         ' not written to the row.
         For hopper = 0 To m_ByteRFS6LineQty - 1
-            tmp = m_objQueueRecord.hopper(hopper)
+            hopperQty = m_objQueueRecord.hopper(hopper)
             ' "{0:0}" formats with no decimals, so 125 becomes "125".
-            m_objTableRecordToAdd.Item("Hopper" & (hopper + 1).ToString) = String.Format("{0:0}", tmp)
+            m_objTableRecordToAdd.Item("Hopper" & (hopper + 1).ToString) = String.Format("{0:0}", hopperQty)
         Next
 
         m_dtObjTableDB.Rows.Add(m_objTableRecordToAdd)

@@ -25,8 +25,8 @@ Public Class TestFeedScale
 
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         ' The offset starts at 1, so the first byte of conv_buf is not read.
-        Dim nullint As Integer = 1
-        ElementConverter(conv_buf, Feed_Scale, data_direction, nullint, IsBigEndian)
+        Dim index As Integer = 1
+        ElementConverter(conv_buf, Feed_Scale, data_direction, index, IsBigEndian)
     End Sub
 
     Public Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

@@ -27,9 +27,9 @@ Public Class TestRelays
 
     Private Sub CopyDataVer1(ByVal data_direction As DataDirection)
         ' The offset starts at 1, so the first byte of conv_buf is not read.
-        Dim nullint As Integer = 1
+        Dim index As Integer = 1
         For i As Byte = 0 To 9
-            ElementConverter(conv_buf, m_Relays.Relays(i), data_direction, nullint, IsBigEndian)
+            ElementConverter(conv_buf, m_Relays.Relays(i), data_direction, index, IsBigEndian)
         Next
     End Sub
 
