@@ -172,16 +172,12 @@ Public Class NewManagementMortality
     End Sub
 
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
-        Dim ret As Boolean
-
         ' The totals go into the update record. The offset argument is not used, and the record is
         ' always sent at offset 0.
         m_objMortalityUpdate.AddMortality = m_intMortality
         m_objMortalityUpdate.AddedCulled = m_intCulled
         m_objMortalityUpdate.CopyData(DataDirection.StructToArray)
-        ret = m_objMortalityUpdate.TransmitData(Primery, 0)
-
-        Return ret
+        Return m_objMortalityUpdate.TransmitData(Primery, 0)
     End Function
 
     ''' <summary>
@@ -340,15 +336,11 @@ Public Class NewManagementMortalityVer13
     End Sub
 
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
-        Dim ret As Boolean
-
         ' The offset argument is not used, and the update record is always sent at offset 0.
         m_objMortalityUpdate.AddMortality = m_intMortality
         m_objMortalityUpdate.AddedCulled = m_intCulled
         m_objMortalityUpdate.CopyData(DataDirection.StructToArray)
-        ret = m_objMortalityUpdate.TransmitData(Primery, 0)
-
-        Return ret
+        Return m_objMortalityUpdate.TransmitData(Primery, 0)
     End Function
 
     ''' <summary>

@@ -254,13 +254,11 @@ Public Class NewScaleHistory_Ver8_13
     ''' floating division, so the 16-bit values are not truncated.
     ''' </summary>
     Private Function CalcCV(ByVal ForScale As ScalesTypes) As Single
-        Dim ScaleCV As Single = 0
         ' A zero weight returns 0 instead of dividing by zero.
         If m_objHistoryRecord.ScalesData(ForScale).Weight = 0 Then
             Return 0
         Else
-            ScaleCV = m_objHistoryRecord.ScalesData(ForScale).StandardDev / m_objHistoryRecord.ScalesData(ForScale).Weight * 100
-            Return ScaleCV
+            Return m_objHistoryRecord.ScalesData(ForScale).StandardDev / m_objHistoryRecord.ScalesData(ForScale).Weight * 100
         End If
     End Function
 

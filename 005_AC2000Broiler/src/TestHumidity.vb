@@ -183,12 +183,8 @@ Public Class TestHumidity
 
     'reduced format in order to show a smaller number.
     Private Function A_D_Hum(ByVal atd As Single) As Single
-        Dim t As Single
-
         ' Example: 500 * 0.163 = 81.5.
-        t = atd * 0.163
-
-        Return t
+        Return atd * 0.163
     End Function
 
 	Public Overrides Function LoadChart(ByRef dg_table As datagridTable, ByVal file_path As String, ByVal form_title As String) As Boolean

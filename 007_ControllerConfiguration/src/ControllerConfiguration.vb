@@ -426,9 +426,7 @@ Public Class clsControllerConfiguratorManager
   ''' True if any flag in the list is set, however many entries it holds.
   ''' </summary>
   Private Function SignatureChange() As Boolean
-    Dim TempSignatureChange As Boolean
-    TempSignatureChange = m_listBoolSignatureChange.Contains(True)
-    Return TempSignatureChange
+    Return m_listBoolSignatureChange.Contains(True)
   End Function
 
   Public Enum DeviceSpecailData

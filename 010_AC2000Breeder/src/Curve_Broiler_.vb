@@ -125,8 +125,7 @@ Public Class Curve
 
     Public Overloads Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
         ' Sends conv_buf as it stands, so CopyData must have filled it before this call.
-        Dim _ok As Boolean = TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2)
-        Return _ok
+        Return TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2)
     End Function
 
 End Class

@@ -58,15 +58,12 @@ Partial Public Class ManagmentTime
 
     Public Overrides Function TransmitData(ByVal [Primery] As Byte, ByVal offset As UInt16) As Boolean
 
-        Dim status As Boolean = False
         m_intControllerID = Primery
         ' The time table is sent first, then the date table at offset 0. Only the date
         ' transmission's result is returned.
         MyBase.TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2)
 
-        status = m_MangmentDate.TransmitData(Primery, 0)
-
-        Return status
+        Return m_MangmentDate.TransmitData(Primery, 0)
     End Function
 
 #Region " Copy Lab class to streem data for transmition. "
@@ -219,11 +216,9 @@ Partial Public Class ManagmentTime
 #End Region
 
     Private Function FromNumToDay(ByRef Day_ As Byte) As String
-        Dim _day As String = ""
         ' The enum member name builds the language key; e.g. day 0 looks up "WeekDays_" plus that
         ' member's name.
-        _day = Language.Item("WeekDays_" & CType(Day_, WeekDays).ToString)
-        Return _day
+        Return Language.Item("WeekDays_" & CType(Day_, WeekDays).ToString)
     End Function
 
     Public Sub ShowCalendar2(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)

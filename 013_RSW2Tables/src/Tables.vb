@@ -181,7 +181,6 @@ Public Class HistoryAlarmsNew
     End Sub
 
     Private Function GetAlaramMessage(ByVal AlarmCode As Integer) As String
-        Dim temp_mess_str As String
         Dim l_alarm As String
         Dim i As Integer
         Dim l_alarm_text As String
@@ -204,8 +203,7 @@ Public Class HistoryAlarmsNew
             l_alarm_text = l_alarm_text & Right(l_alarm, Len(l_alarm) - i)
             l_alarm = l_alarm_text
         End If
-        temp_mess_str = l_alarm
-        Return temp_mess_str
+        Return l_alarm
     End Function
 
     Protected Overrides Sub SetLanguageColumns()

@@ -100,15 +100,13 @@ Public Class TestVersion
 
 
     Public Function ReadDataAndControlType(ByVal Primery As Byte, ByVal offset As Short) As Boolean
-        Dim rsp As Boolean = False
         ' The controller ID is stored before the read, whether or not the read succeeds.
         m_intControllerID = Primery
         ' The upper bound equals the data size, so the buffer holds one byte more than the data.
         ' The converters start at index 1, so the fields fit in bytes 1 through
         ' m_intTotalTableDataSize.
         ReDim conv_buf(m_intTotalTableDataSize)
-        rsp = ReadData(conv_buf, Primery, m_intTableCommandID, m_intTotalTableDataSize, offset, Table_Version)
-        Return rsp
+        Return ReadData(conv_buf, Primery, m_intTableCommandID, m_intTotalTableDataSize, offset, Table_Version)
     End Function
 
 
@@ -122,16 +120,12 @@ Public Class TestVersion
     End Sub
 
     Public Function DisplayCommVersion() As String
-        Dim str As String = ""
         ' The minor number is padded to two digits, so minor 5 shows as "3.05" and not "3.5".
-        str = VerCommMajor & "." & String.Format("{0:00}", VerCommMinor)
-        Return str
+        Return VerCommMajor & "." & String.Format("{0:00}", VerCommMinor)
     End Function
 
     Public Function DisplaySoftVersion() As String
-        Dim str As String = ""
-        str = VerSoftMajor & "." & String.Format("{0:00}", VerSoftMinor) & "  r" & String.Format("{0:00}", VerSoftRevision)
-        Return str
+        Return VerSoftMajor & "." & String.Format("{0:00}", VerSoftMinor) & "  r" & String.Format("{0:00}", VerSoftRevision)
     End Function
 End Class
 

@@ -149,11 +149,9 @@ Partial Public Class ManagmentTime
     ''' only the date send decides the returned status; the time send's result is not kept.
     ''' </summary>
     Public Overrides Function TransmitData(ByVal Primery As Byte, ByVal offset As UShort) As Boolean
-        Dim tran_status = False
         m_intControllerID = Primery
         MyBase.TransmitData(conv_buf, Primery, m_intTableCommandID, Table_Version, m_intTotalTableDataSize, offset, 2)
-        tran_status = m_MangmentDate.TransmitData(Primery, 0)
-        Return tran_status
+        Return m_MangmentDate.TransmitData(Primery, 0)
     End Function
 
     Public Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
