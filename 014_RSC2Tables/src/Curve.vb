@@ -33,15 +33,15 @@ Public Class Curve
     End Sub
 
     Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
-        Dim arrorder As Int32 = 1
+        Dim index As Int32 = 1
         Try
 
 
             ' Each entry is Dday followed by Weight, both UInt16. This order must match the device
             ' buffer. The same position counter is passed to every call.
             For i As Int32 = 0 To CURVE_SIZE - 1
-                Utilities.ElementConverter(conv_buf, m_objCurve(i).Dday, data_direction, arrorder, IsBigEndian)
-                Utilities.ElementConverter(conv_buf, m_objCurve(i).Weight, data_direction, arrorder, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objCurve(i).Dday, data_direction, index, IsBigEndian)
+                Utilities.ElementConverter(conv_buf, m_objCurve(i).Weight, data_direction, index, IsBigEndian)
             Next
         Catch ex As Exception
             ' An exception stops the loop, so later entries are left as they were.

@@ -74,13 +74,13 @@ Partial Public Class SystemBro
 
         ' Buffer order is Ttime (Short), dd, MM, yy, Day_Of_Week and kg_lb (Short). Day_Of_Week is
         ' moved but never shown or edited here.
-        Dim A As Int32 = 1
-        Utilities.ElementConverter(conv_buf, m_objSysVar.Ttime, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysVar.dd, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysVar.MM, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysVar.yy, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysVar.Day_Of_Week, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysVar.kg_lb, data_direction, A, IsBigEndian)
+        Dim index As Int32 = 1
+        Utilities.ElementConverter(conv_buf, m_objSysVar.Ttime, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysVar.dd, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysVar.MM, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysVar.yy, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysVar.Day_Of_Week, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysVar.kg_lb, data_direction, index, IsBigEndian)
     End Sub
 
     Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

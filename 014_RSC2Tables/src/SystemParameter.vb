@@ -32,11 +32,11 @@ Public Class SystemParameter
 
     Overrides Sub CopyData(ByVal data_direction As DalnoMex.DataDirection)
 
-        Dim A As Int32 = 1
-        Utilities.ElementConverter(conv_buf, m_objSysPar.UpperRange, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysPar.LowerRange, data_direction, A, IsBigEndian)
+        Dim index As Int32 = 1
+        Utilities.ElementConverter(conv_buf, m_objSysPar.UpperRange, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysPar.LowerRange, data_direction, index, IsBigEndian)
         ' Order is UpperRange, LowerRange, Count. It must match the device buffer.
-        Utilities.ElementConverter(conv_buf, m_objSysPar.Count, data_direction, A, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysPar.Count, data_direction, index, IsBigEndian)
     End Sub
 
     Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean

@@ -32,11 +32,11 @@ Public Class SystemParameterBre
 
         ' Buffer order is Scale1 upper, Scale1 lower, Scale2 upper, Scale2 lower. This differs
         ' from the grid, which is laid out by row.
-        Dim A As Int32 = 1
-        Utilities.ElementConverter(conv_buf, m_objSysPar.UpperRangeScale1, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysPar.LowerRangeScale1, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysPar.UpperRangeScale2, data_direction, A, IsBigEndian)
-        Utilities.ElementConverter(conv_buf, m_objSysPar.LowerRangeScale2, data_direction, A, IsBigEndian)
+        Dim index As Int32 = 1
+        Utilities.ElementConverter(conv_buf, m_objSysPar.UpperRangeScale1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysPar.LowerRangeScale1, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysPar.UpperRangeScale2, data_direction, index, IsBigEndian)
+        Utilities.ElementConverter(conv_buf, m_objSysPar.LowerRangeScale2, data_direction, index, IsBigEndian)
     End Sub
 
     Overrides Function PrepareGridForDisplay(ByRef dg_display As datagridDisplay) As Boolean
