@@ -40,21 +40,21 @@ Partial Public Class ControlMin_MAX
 
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
         Dim i As Integer
-        Dim element_size As Integer = 1
+        Dim index As Integer = 1
 
         ' MinMaxMode is read on every conversion. It must have the same value when reading and
         ' when writing, or the bytes land in the other array.
         If MyBase.MinMaxMode = 1 Then
             For i = 0 To m_structMin_MAx.Length - 1
-                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx(i).Day, data_direction, element_size, MyBase.IsBigEndian)
-                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx(i).Min, data_direction, element_size, MyBase.IsBigEndian)
-                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx(i).Max, data_direction, element_size, MyBase.IsBigEndian)
+                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx(i).Day, data_direction, index, MyBase.IsBigEndian)
+                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx(i).Min, data_direction, index, MyBase.IsBigEndian)
+                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx(i).Max, data_direction, index, MyBase.IsBigEndian)
             Next
         Else
             For i = 0 To m_structMin_MAx_Time.Length - 1
-                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx_Time(i).From, data_direction, element_size, MyBase.IsBigEndian)
-                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx_Time(i).min, data_direction, element_size, MyBase.IsBigEndian)
-                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx_Time(i).max, data_direction, element_size, MyBase.IsBigEndian)
+                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx_Time(i).From, data_direction, index, MyBase.IsBigEndian)
+                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx_Time(i).min, data_direction, index, MyBase.IsBigEndian)
+                DalnoMex.Utilities.ElementConverter(conv_buf, m_structMin_MAx_Time(i).max, data_direction, index, MyBase.IsBigEndian)
             Next
         End If
 

@@ -38,14 +38,14 @@ Public Class ControlTemperature
 
     Private Sub CopyDataVer1(ByVal data_direction As DalnoMex.DataDirection)
         Dim i As Integer
-        Dim element_size As Integer = 1
+        Dim index As Integer = 1
         ' Both directions walk the same sequence (day, vent, heat, cool per row), so reading and
         ' writing share one layout.
         For i = 0 To temp.Length - 1
-            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).day, data_direction, element_size, MyBase.IsBigEndian)
-            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).Vent, data_direction, element_size, MyBase.IsBigEndian)
-            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).Heat, data_direction, element_size, MyBase.IsBigEndian)
-            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).cool, data_direction, element_size, MyBase.IsBigEndian)
+            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).day, data_direction, index, MyBase.IsBigEndian)
+            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).Vent, data_direction, index, MyBase.IsBigEndian)
+            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).Heat, data_direction, index, MyBase.IsBigEndian)
+            DalnoMex.Utilities.ElementConverter(conv_buf, temp(i).cool, data_direction, index, MyBase.IsBigEndian)
         Next
     End Sub
 
