@@ -274,9 +274,9 @@ Partial Public MustInherit Class BaseTransport
         ' The limit is 5,000,000 bytes. When the file does not exist, the function returns the
         ' default False.
         If My.Computer.FileSystem.FileExists(m_strLoggerPath & "Transporter.log") Then
-            Dim A As IO.FileInfo
-            A = My.Computer.FileSystem.GetFileInfo(m_strLoggerPath & "Transporter.log")
-            If A.Length >= 5000000 Then
+            Dim logFileInfo As IO.FileInfo
+            logFileInfo = My.Computer.FileSystem.GetFileInfo(m_strLoggerPath & "Transporter.log")
+            If logFileInfo.Length >= 5000000 Then
                 Return True
             Else
                 Return False
