@@ -1,7 +1,7 @@
 Option Strict Off
 Imports Ralsator
-Imports DundasWinChart.dll.Chart
-Imports DundasWinChart.dll
+Imports Dundas.Charting.WinControl.Chart
+Imports Dundas.Charting.WinControl
 Partial Public Class Dashboard
     Inherits cPlatinumProTable
     ''' <summary>

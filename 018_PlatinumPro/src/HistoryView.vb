@@ -6,8 +6,7 @@ Imports Controller_406_Tables.modConsts
 Imports ZalviNo
 Imports System.ComponentModel
 Imports SolnoLio.cVelvonoTable
-Imports DundasWinChart
-Imports DundasWinChart.Solrirex
+Imports Dundas.Charting.WinControl
 
 ''' <summary>
 ''' A table for the history table

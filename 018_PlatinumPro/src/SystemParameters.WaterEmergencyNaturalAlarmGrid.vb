@@ -1,4 +1,4 @@
-Imports DundasWinChart
+Imports Dundas.Charting.WinControl
 Imports SolnoLio
 Imports DalnoMex
 Imports System.Windows.Forms
