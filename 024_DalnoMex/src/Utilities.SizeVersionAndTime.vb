@@ -187,7 +187,7 @@ Partial Public Class Utilities
 
     'used to define a combo to grid to set values to the combo before assiging it
     Public Shared Sub define_grid_cell_combo(ByVal row_in_grid As Integer, ByVal num_of_combo_items As Integer, ByVal combo_name As String, ByRef combo_rows As Object, _
-                                             Optional ByVal combo_type As Type = Nothing, Optional ByVal kuku As Object = Nothing)
+                                             Optional ByVal combo_type As Type = Nothing, Optional ByVal combo_values As Object = Nothing)
         Dim combo As New combo_def
         Dim i As Integer = 0
 
@@ -201,7 +201,7 @@ Partial Public Class Utilities
         End If
         combo.nof_combo_rows = num_of_combo_items
         combo.ComboAlreadyAddedToGrid = False       'when first defined, it is not added to the combo
-        If kuku IsNot Nothing Then combo.kuku = kuku
+        If combo_values IsNot Nothing Then combo.combo_values = combo_values
         ' New combos are always appended at the end of combo_rows.
         combo_rows.Insert(combo_rows.Count, combo)
     End Sub

@@ -8,7 +8,7 @@ Public Structure combo_def
 
     Public name As String
 
-    Public kuku As Object
+    Public combo_values As Object
 
     Public ComboAlreadyAddedToGrid As Boolean
     ''' <summary>

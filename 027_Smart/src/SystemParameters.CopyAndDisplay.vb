@@ -178,18 +178,18 @@ Partial Public Class SystemParameters
             ' are added.
             dg_display.CellPresentation(combo_ref.grid_row, 1) = New DataGridViewComboBoxCell
             For i As Integer = 0 To combo_ref.nof_combo_rows - 1
-                If combo_ref.kuku IsNot Nothing Then
-                    Dim strTypeName As String = combo_ref.kuku.GetType.Name
+                If combo_ref.combo_values IsNot Nothing Then
+                    Dim strTypeName As String = combo_ref.combo_values.GetType.Name
                     ' Test for "SortedList" before "List", because the name "SortedList" also
                     ' contains "List" and would otherwise be indexed as a plain list rather than
-                    ' through its values. A kuku whose type name has neither word adds no choices.
+                    ' through its values. A combo_values list whose type name has neither word adds no choices.
                     If strTypeName.Contains("SortedList") Then
-                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku.values(i)
+                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.combo_values.values(i)
                     ElseIf strTypeName.Contains("List") Then
-                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku(i)
+                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.combo_values(i)
                     End If
                 Else
-                    ' With no kuku list, each choice is a language text whose key is the row name
+                    ' With no combo_values list, each choice is a language text whose key is the row name
                     ' followed by the choice index, from 0 up to nof_combo_rows - 1.
                     dg_display.ComboCellList(combo_ref.grid_row, 1) = Language(combo_ref.name & CStr(i))
                 End If
@@ -224,12 +224,12 @@ Partial Public Class SystemParameters
             combo_ref = combo_rows(byte_index)
             dg_display.CellPresentation(combo_ref.grid_row, 1) = New DataGridViewComboBoxCell
             For i As Integer = 0 To combo_ref.nof_combo_rows - 1
-                If combo_ref.kuku IsNot Nothing Then
-                    Dim strTypeName As String = combo_ref.kuku.GetType.Name
+                If combo_ref.combo_values IsNot Nothing Then
+                    Dim strTypeName As String = combo_ref.combo_values.GetType.Name
                     If strTypeName.Contains("SortedList") Then
-                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku.values(i)
+                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.combo_values.values(i)
                     ElseIf strTypeName.Contains("List") Then
-                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.kuku(i)
+                        dg_display.ComboCellList(combo_ref.grid_row, 1) = combo_ref.combo_values(i)
                     End If
                 Else
                     dg_display.ComboCellList(combo_ref.grid_row, 1) = Language(combo_ref.name & CStr(i))
