@@ -23,7 +23,7 @@ Public Class frmSplash
     End Sub
 
     ''' <summary>
-    ''' The found event carries the house ID, the not-found event the ID minus one (clsSite.4).
+    ''' The found event carries the house ID, the not-found event the ID minus one (clsSite.PingAndControllerCreation).
     ''' </summary>
     Private Sub HouseFound(ByVal PingData As Object)
         ShowHouse(CInt(CType(PingData, List(Of Object))(0)), True)
