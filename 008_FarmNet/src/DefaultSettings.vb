@@ -272,7 +272,7 @@ Public Structure SiteControllersNames
 	Public Sub Initialize()
 		ControllersNames = New List(Of String)
 		' The loop index is converted to text, so the default names are "1" to "64".
-		For i As Integer = 1 To 64
+		For i As Integer = 1 To MAXIMUM_CONTROLLER_NUM
 			ControllersNames.Add(i)
 		Next
 	End Sub

@@ -306,7 +306,7 @@ End Class
         AutoCollect_set.initialize()
         global_set.TempReminderFlag = New List(Of Integer)
         ' 65 reminder flags, indices 0 to 64, all starting at 0.
-        For i As Integer = 0 To 64
+        For i As Integer = 0 To MAXIMUM_CONTROLLER_NUM
             global_set.TempReminderFlag.Add(0)
         Next
 

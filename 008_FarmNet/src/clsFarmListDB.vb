@@ -118,7 +118,7 @@ Public Class clsFarmListDB
 
     Public Sub New()
         'Create list with all 64 controller names
-        For i As Integer = 1 To 64 Step 1
+        For i As Integer = 1 To MAXIMUM_CONTROLLER_NUM Step 1
             ' The integers are stored as text, giving default names "1" to "64".
             m_listStrCurrentRecordControllersNames.Add(i)
         Next
@@ -250,7 +250,7 @@ Public Class clsFarmListDB
         NumberOfControllersInSite = 1
         'Assume one controller in site. Set the controllers names to be a sequence of 1,2,3...64
         ' (not the names of the record current before, which the list still holds).
-        m_listStrCurrentRecordControllersNames = Enumerable.Range(1, 64).Select(Function(i) CStr(i)).ToList()
+        m_listStrCurrentRecordControllersNames = Enumerable.Range(1, MAXIMUM_CONTROLLER_NUM).Select(Function(i) CStr(i)).ToList()
         PrimaryControllersNames = SetControllerNames()
     End Sub
 

@@ -379,7 +379,7 @@ Partial Class clsSite
 
         Utilities.WriteLoggerFile("clsSite", "ReadHouseCollectedTablesToPCDataBase", m_objHouseInCollect.ControlNumber, , "START COLLECTING HOUSE " & m_objHouseInCollect.ControlNumber.ToString & " TABELS", , True, , , , False)
 
-        m_objCollect.StartCollecting(m_objHouseInCollect, m_objListHistoryTablesToCollect, m_objdtCollectedHouseDetails, objCollectPreferences, CType(1, Lang), False)
+        m_objCollect.StartCollecting(m_objHouseInCollect, m_objListHistoryTablesToCollect, m_objdtCollectedHouseDetails, objCollectPreferences, Lang.ENGLISH, False)
 
         'get Next Table to collect
         _NEXT_COLLECT_STATE()

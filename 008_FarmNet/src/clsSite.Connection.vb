@@ -475,7 +475,7 @@ Partial Friend Class clsSite
     ''' <summary>
     ''' By default, 64 controllers are searched.
     ''' </summary>
-    Public Sub StartNewImage(Optional ByVal NumberOfConterollersToSearch As Byte = 64)
+    Public Sub StartNewImage(Optional ByVal NumberOfConterollersToSearch As Byte = MAXIMUM_CONTROLLER_NUM)
         m_structSiteHousesImage.StartNewImage(NumberOfConterollersToSearch)
     End Sub
     Private Sub SaveSiteImage()

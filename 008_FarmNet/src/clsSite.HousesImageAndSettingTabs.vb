@@ -63,7 +63,7 @@ Partial Friend Class clsSite
 		''' IDs run from 1 to NumberOfControllers. Values above 255 cannot be stored in the Byte
 		''' list and throw on conversion.
 		''' </summary>
-		Private Sub Initialize(Optional NumberOfControllers As Short = 64)
+		Private Sub Initialize(Optional NumberOfControllers As Short = MAXIMUM_CONTROLLER_NUM)
 			HousesIDs = New LinkedList(Of Byte)
 			ControllersVersions = New List(Of String)
 

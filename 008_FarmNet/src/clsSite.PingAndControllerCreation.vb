@@ -201,7 +201,7 @@ Partial Friend Class clsSite
             ' When the unanswered house is ID 64 the search is marked done here. Once the ping
             ' list ends, DonePing still raises PingControllerProcessCompleted, because its early
             ' exit applies only after a stop.
-            If m_intPingTargetControllerID.Value = 64 Then
+            If m_intPingTargetControllerID.Value = MAXIMUM_CONTROLLER_NUM Then
                 m_enumSreachProcessState = SearchProcessStates.DONE_SEARCH_PROCESS
             End If
             m_enumPingProcessState = PingControllersStates.SET_NEXT_CONTROLLER_ID_NUMBER_STATE

@@ -438,10 +438,10 @@ Partial Class clsSite
 #Region "Structures"
     Private Partial Structure SiteHousesImage
 
-        Public Sub StartNewImage(Optional ByVal NumberOfControllersToSearch As Byte = 64)
+        Public Sub StartNewImage(Optional ByVal NumberOfControllersToSearch As Byte = MAXIMUM_CONTROLLER_NUM)
             Me.NumberOfHousesToSearch = NumberOfControllersToSearch
             ' Initialize always receives 64, whatever count was passed.
-            Me.Initialize(64)
+            Me.Initialize(MAXIMUM_CONTROLLER_NUM)
             Me.NewImage = True
         End Sub
 

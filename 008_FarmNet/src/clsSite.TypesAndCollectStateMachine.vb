@@ -117,7 +117,7 @@ Partial Class clsSite
                     Case CollectStates.COLLECT_FINISHED
                         ' No code here leaves COLLECT_FINISHED, so this event is raised again
                         ' on every pass until the state is changed elsewhere.
-                        EventManagerObj.Raise_Event(CType(41, clsEventsManager.Events), Nothing)
+                        EventManagerObj.Raise_Event(clsEventsManager.Events.CollectProcessFinished, Nothing)
                     Case CollectStates.COLLECT_ERROR
                         ' error handling
                     Case CollectStates.COLLECT_NONE_HISTORY_TABLE
@@ -137,13 +137,13 @@ Partial Class clsSite
                 DalnoMex.Utilities.WriteErrorToFile("clsSite", "CollectStateMachine", 0, 0, "Task Exception TaskCanceledException {" & ex.ToString() & "}" & vbCrLf, 0, False, "", False)
                 DalnoMex.Utilities.WriteLoggerFile("clsSITE", "CollectStateMachine", 0, 0, vbCrLf & vbCrLf & vbTab & vbTab & vbTab & "*******************   COLLECTING PROCESS ENDED ******************* ", 0, True, True, "", False, False)
                 m_boolCollectTaskCanceled = True
-                EventManagerObj.Raise_Event(CType(41, clsEventsManager.Events), Nothing)
+                EventManagerObj.Raise_Event(clsEventsManager.Events.CollectProcessFinished, Nothing)
                 Exit Do
             Catch ex As OperationCanceledException
                 DalnoMex.Utilities.WriteErrorToFile("clsSite", "CollectStateMachine", 0, 0, "Task Exception OperationCanceledException {" & ex.ToString() & "}" & vbCrLf, 0, False, "", False)
                 DalnoMex.Utilities.WriteLoggerFile("clsSITE", "CollectStateMachine", 0, 0, vbCrLf & vbCrLf & vbTab & vbTab & vbTab & "*******************   COLLECTING PROCESS ENDED ******************* ", 0, True, True, "", False, False)
                 m_boolCollectTaskCanceled = True
-                EventManagerObj.Raise_Event(CType(41, clsEventsManager.Events), Nothing)
+                EventManagerObj.Raise_Event(clsEventsManager.Events.CollectProcessFinished, Nothing)
                 Exit Do
             Catch ex As Exception
                 ' Any other failure also ends the collecting loop for good. Nothing escapes
@@ -151,7 +151,7 @@ Partial Class clsSite
                 DalnoMex.Utilities.WriteErrorToFile("clsSite", "CollectStateMachine", 0, 0, "Task Exception  {" & ex.ToString() & "}" & vbCrLf, 0, False, "", False)
                 DalnoMex.Utilities.WriteLoggerFile("clsSITE", "CollectStateMachine", 0, 0, vbCrLf & vbCrLf & vbTab & vbTab & vbTab & "*******************   COLLECTING PROCESS ENDED ******************* ", 0, True, True, "", False, False)
                 m_boolCollectTaskCanceled = True
-                EventManagerObj.Raise_Event(CType(41, clsEventsManager.Events), Nothing)
+                EventManagerObj.Raise_Event(clsEventsManager.Events.CollectProcessFinished, Nothing)
                 Exit Do
             End Try
         Loop
