@@ -743,20 +743,20 @@ Public Class clsHistoryCollectManager
                 If IsControllerTableEqualPCTable(objDT.Copy) Then
                     HandleOldPPHistoryViewFormat(objDT.Copy, AddedIndexes)
                     Dim objRows() As DataRow
-                    Dim tmpStr As String
+                    Dim addedRowsLog As String
 
                     Dim NumOfFormat As Integer
-                    tmpStr = vbNewLine + vbTab + vbTab + vbTab + "Rows added for:" + m_objTable.TableName + vbNewLine + _
+                    addedRowsLog = vbNewLine + vbTab + vbTab + vbTab + "Rows added for:" + m_objTable.TableName + vbNewLine + _
                             vbTab + vbTab + vbTab + "================================================" + vbNewLine
 
                     If m_objTable.TableName.Contains("View") Then
-                        tmpStr += vbTab + vbTab + vbTab + "  Index  |  Day  |  Time  |  New Index" & vbNewLine
+                        addedRowsLog += vbTab + vbTab + vbTab + "  Index  |  Day  |  Time  |  New Index" & vbNewLine
                         NumOfFormat = -4
                     ElseIf m_objTable.TableName.Contains("Alarm") Then
-                        tmpStr += vbTab + vbTab + vbTab + "  Index  |                Alarm Message                |  Alarm Day  |  New Index" & vbNewLine
+                        addedRowsLog += vbTab + vbTab + vbTab + "  Index  |                Alarm Message                |  Alarm Day  |  New Index" & vbNewLine
                         NumOfFormat = -40
                     Else
-                        tmpStr += vbTab + vbTab + vbTab + "  Index  |  Day  |  Value  |  New Index" & vbNewLine
+                        addedRowsLog += vbTab + vbTab + vbTab + "  Index  |  Day  |  Value  |  New Index" & vbNewLine
                         NumOfFormat = -5
                     End If
 
@@ -768,7 +768,7 @@ Public Class clsHistoryCollectManager
                         ' The negative alignment left-pads nothing and left-aligns the third
                         ' column to NumOfFormat characters. For example, an alarm message is
                         ' padded to 40 characters.
-                        tmpStr &= vbTab + vbTab + vbTab & String.Format("  {0,-5}  |  {1,-3}  |  {2," & NumOfFormat & "}  |  {3}  {4}", _
+                        addedRowsLog &= vbTab + vbTab + vbTab & String.Format("  {0,-5}  |  {1,-3}  |  {2," & NumOfFormat & "}  |  {3}  {4}", _
                                                                                             objRows(0).Item(0), objRows(0).Item(1), _
                                                                                             objRows(0).Item(2), NewIndex, vbNewLine)
                         If GetParamFromDT("RecordIndex", m_objCollectDataBase.GetTable(objDT.TableName), "RecordIndex = '" & NewIndex & "'").ToString <> "" Then
@@ -778,7 +778,7 @@ Public Class clsHistoryCollectManager
                         m_objCollectDataBase.InsertData(objRows(0))
                     Next
                     WriteLoggerFile("HistoryCollectManager", "UpdateCollectDB", m_objController.ControlNumber, _
-                                    m_objTable.TableCmd, tmpStr, , True, True)
+                                    m_objTable.TableCmd, addedRowsLog, , True, True)
 
                 End If
             End If
@@ -860,21 +860,21 @@ Public Class clsHistoryCollectManager
                                       m_objTable.TableCmd, "", , True, True)
 
         For Each addedIndex In AddedRowsIndexes
-            Dim tmp As String = String.Format("The New Data added is ==> Day:,{0}, Time:,{1}", addedIndex(0), addedIndex(1))
+            Dim addedRowLogLine As String = String.Format("The New Data added is ==> Day:,{0}, Time:,{1}", addedIndex(0), addedIndex(1))
             ' Only the first column name is bracketed. The second must be a name that is valid
             ' unbracketed in a DataTable filter. Example: "[Day] = '5' AND Time = '10:00'".
-            Dim tmp2 As String = "[" & CollectedTableData.Columns(1).ColumnName & "] = '" & addedIndex(0) & "' AND " & CollectedTableData.Columns(2).ColumnName & " = '" & addedIndex(1) & "'"
+            Dim dayAndTimeFilter As String = "[" & CollectedTableData.Columns(1).ColumnName & "] = '" & addedIndex(0) & "' AND " & CollectedTableData.Columns(2).ColumnName & " = '" & addedIndex(1) & "'"
 
             WriteLoggerFile("HistoryCollectManager", "UpdateCollectDB", m_objController.ControlNumber,
-                            m_objTable.TableCmd, tmp, , True, True)
+                            m_objTable.TableCmd, addedRowLogLine, , True, True)
 
-            objRows = CollectedTableData.Select(tmp2)
+            objRows = CollectedTableData.Select(dayAndTimeFilter)
 
             If objRows.Length > 0 Then
                 ' Existing rows with the same day and time are deleted first, so a changed row
                 ' replaces the stored one.
-                If GetParamFromDT("RecordIndex", m_objCollectDataBase.GetTable(CollectedTableData.TableName), tmp2).ToString <> "" Then
-                    m_objCollectDataBase.DeleteFromTable(CollectedTableData.TableName, tmp2)
+                If GetParamFromDT("RecordIndex", m_objCollectDataBase.GetTable(CollectedTableData.TableName), dayAndTimeFilter).ToString <> "" Then
+                    m_objCollectDataBase.DeleteFromTable(CollectedTableData.TableName, dayAndTimeFilter)
                 End If
 
                 m_objCollectDataBase.InsertData(objRows(0))
@@ -939,7 +939,7 @@ Public Class clsHistoryCollectManager
 
         Dim tableName As String = ""
         Dim lastIndex As Integer
-        Dim tmpDT As DataTable
+        Dim savedTable As DataTable
 
         m_dtObjPCHistoryTablesProperty = m_objCollectDataBase.GetTable("TabelsIndexes")
         m_dtObjPCHistoryTablesProperty.TableName = "TabelsIndexes"
@@ -950,20 +950,20 @@ Public Class clsHistoryCollectManager
             ' A table with no TabelsIndexes row gives "" here, which Val turns into 0.
             lastIndex = Val(GetParamFromDT("TableIndex", m_dtObjPCHistoryTablesProperty, "TableName='" & tableName & "'"))
             If (m_objCollectDataBase.TableExist(tableName)) Then
-                tmpDT = m_objCollectDataBase.GetTable(tableName)
+                savedTable = m_objCollectDataBase.GetTable(tableName)
                 ' Exit Sub ends the whole load, so tables listed after a missing or empty one are
                 ' not put into the dataset.
-                If tmpDT Is Nothing Then Exit Sub 'there is no existing db for the collect target
-                If tmpDT.Rows.Count = 0 Then Exit Sub 'there is no existing db for the collect target
+                If savedTable Is Nothing Then Exit Sub 'there is no existing db for the collect target
+                If savedTable.Rows.Count = 0 Then Exit Sub 'there is no existing db for the collect target
                 If (Not tableName.Contains("History View") And Not tableName.Contains("Alarm") And Not tableName.Contains("Event")) Then ''for power point 1 -5 days but no need for intervals cause the interval are always one 
                     ' The DB row is matched by the stored TableIndex, while the in-memory row
                     ' removed is the last one by position. Both must be the same record, so that
                     ' the latest day is collected again rather than duplicated.
-                    If (tmpDT.Columns.Contains("RecordIndex")) Then m_objCollectDataBase.DeleteFromTable(tableName, "RecordIndex=" & Val(lastIndex)) 'delete the last row in DB cause of there may be several changes in the last index, the last day and the one before the last day of history
-                    tmpDT.Rows.RemoveAt(tmpDT.Rows.Count - 1)
+                    If (savedTable.Columns.Contains("RecordIndex")) Then m_objCollectDataBase.DeleteFromTable(tableName, "RecordIndex=" & Val(lastIndex)) 'delete the last row in DB cause of there may be several changes in the last index, the last day and the one before the last day of history
+                    savedTable.Rows.RemoveAt(savedTable.Rows.Count - 1)
                 End If
-                tmpDT.TableName = m_listObjCollectTables(iTable).TableName
-                m_dsObjPCHistoryTablesData.Tables.Add(tmpDT.Copy)
+                savedTable.TableName = m_listObjCollectTables(iTable).TableName
+                m_dsObjPCHistoryTablesData.Tables.Add(savedTable.Copy)
             End If
         Next
 

@@ -801,8 +801,8 @@ Public Class clsHistoryTableReadManager
 			m_dtObjPCHistoryTableData = Nothing
 			' Assumes a property row exists for the table. On the HandleDBExist path,
 			' CompareTableSignature has already added one if it was missing.
-			Dim drTmp As DataRow = m_dtObjPCHistoryTablesProperty.Select("Name='" & m_strRequestedHistoryTable & "'")(0)
-			m_dtObjPCHistoryTablesProperty.Rows.Remove(drTmp)
+			Dim tableRow As DataRow = m_dtObjPCHistoryTablesProperty.Select("Name='" & m_strRequestedHistoryTable & "'")(0)
+			m_dtObjPCHistoryTablesProperty.Rows.Remove(tableRow)
 			Dim drNew As DataRow = m_dtObjPCHistoryTablesProperty.NewRow()
 			drNew("Signature") = m_strTableSignature
 			drNew("ReadRelatedTable") = True

@@ -444,9 +444,9 @@ Public Class clsSaveAndLoad
             End If
             m_listObjExistControllersIDsInFile.Clear()
             For IndexController As Integer = 0 To m_listObjExistControllersInSiteInfo.Count - 1
-                Dim Controllerv3 As ControllerInfo = m_listObjExistControllersInSiteInfo(m_listObjExistControllersInSiteInfo.Keys(IndexController))
-                If m_listObjExistControllersIDsInFile.Contains(Controllerv3.ControllerID) = False Then
-                    GetMatchControllerFromSettingFileByControllerType(Controllerv3.strControllerType)
+                Dim siteControllerInfo As ControllerInfo = m_listObjExistControllersInSiteInfo(m_listObjExistControllersInSiteInfo.Keys(IndexController))
+                If m_listObjExistControllersIDsInFile.Contains(siteControllerInfo.ControllerID) = False Then
+                    GetMatchControllerFromSettingFileByControllerType(siteControllerInfo.strControllerType)
                 End If
             Next
             If m_listObjExistControllersIDsInFile.Count = 0 Then
@@ -1252,14 +1252,14 @@ Public Class clsSaveAndLoad
         m_strReportText = String.Format("{0}{1}{2,-120}{2}{1}{2,-41}{3,-79}{2}{1}{2,-41}{4,-79}{2}{1}{2,-120}{2}{1}",
                                          m_strHeaderFrame, vbCrLf, m_strFrame, Language.Item(m_listStrReportTitle.Item(CInt(m_enumProcessType))), m_strUnderLineHeader)
 
-        Dim Tmp As New List(Of String) From {m_strFarmName, Now.ToString, m_strSaveAndLoadSettingFile}
+        Dim reportValues As New List(Of String) From {m_strFarmName, Now.ToString, m_strSaveAndLoadSettingFile}
 
         Dim titles As New List(Of String) From {Language.Item("COMMON_Farm_Name") & ":",
                                                 Language.Item("COMMON_StartTime") & ":",
                                                 Language.Item("COMMON_Result") & " " & Language.Item("COMMON_Menu_File0") & ":"}
 
-        For i = 0 To Tmp.Count - 1
-            m_strReportText &= String.Format("{0,-14}{1,-27}{2,-79}{0}{3}", m_strFrame, titles(i), Tmp(i), vbCrLf)
+        For i = 0 To reportValues.Count - 1
+            m_strReportText &= String.Format("{0,-14}{1,-27}{2,-79}{0}{3}", m_strFrame, titles(i), reportValues(i), vbCrLf)
         Next
         m_strReportText &= String.Format("{0,-120}{0}{1}{2}{1}", m_strFrame, vbCrLf, m_strHeaderFrame)
 

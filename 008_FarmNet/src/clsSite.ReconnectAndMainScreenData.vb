@@ -325,7 +325,7 @@ Partial Class clsSite
 
     End Sub
     Public Sub SetMainScreenColsHeadersTextAndVisible()
-        Dim htmp As cController
+        Dim columnController As cController
         Dim objMainScreenColumn As Short = 1
         Dim intHiddenHouses As Integer
 
@@ -347,7 +347,7 @@ Partial Class clsSite
             ' Grid columns run from 1 to the number of IDs; column 0 is the house name column,
             ' whose width is set after this loop.
             For objMainScreenColumn = 1 To m_listIntSiteExistControllersIDs.Count
-                htmp = Me.NodeByMainGridIndex(objMainScreenColumn)?.Value
+                columnController = Me.NodeByMainGridIndex(objMainScreenColumn)?.Value
                 ShowController(objMainScreenColumn)
 
                 ' hidden_columns holds one bit mask per connection type, and bit (column - 1) set
@@ -556,68 +556,68 @@ Partial Class clsSite
     End Sub
 
     Public Sub UpdateControllerMainScreenData()
-        Dim nodeTmp As LinkedListNode(Of cController)
-        nodeTmp = Me.controllers_list.First
-        nodeTmp = Me.controllers_list.First
+        Dim controllerNode As LinkedListNode(Of cController)
+        controllerNode = Me.controllers_list.First
+        controllerNode = Me.controllers_list.First
         ' An empty list does nothing; each controller takes its defaults from the current
         ' parameters manager.
-        While (nodeTmp IsNot Nothing)
-            nodeTmp.Value.DefaultMainScreen(Me.m_objMainScreenParametersManager)
-            nodeTmp = nodeTmp.Next
+        While (controllerNode IsNot Nothing)
+            controllerNode.Value.DefaultMainScreen(Me.m_objMainScreenParametersManager)
+            controllerNode = controllerNode.Next
         End While
     End Sub
 
 
     Private Sub GetReleventTypesMainScreenParameters(ByRef listControllerTypeToLoad As List(Of ControllerInfo))
-        Dim nodeTmp As LinkedListNode(Of cController)
+        Dim controllerNode As LinkedListNode(Of cController)
 
-        nodeTmp = Me.controllers_list.First
+        controllerNode = Me.controllers_list.First
         ' The type, version and language lists are cleared here; the language list ends with
         ' the languages that every controller supports.
         m_enumListSiteControllersTypes.Clear()
         m_strListSiteControllersVersion.Clear()
         m_enumListAvailableLangauges.Clear()
         Dim blnFirstController As Boolean = True
-        While (nodeTmp IsNot Nothing)
+        While (controllerNode IsNot Nothing)
             ' The version key joins major, minor and revision with dots; for example, 2, 13 and 5
             ' give "2.13.5".
-            If (Not Me(nodeTmp.Value.ControlType) Or Not Me.ControllerVersionExistInSite(New String() {nodeTmp.Value.CtrlVerMajor.ToString() + "." + nodeTmp.Value.CtrlVerMinor.ToString() + "." + nodeTmp.Value.CtrlVerRevision.ToString()})) Then 'condition for adding if write if only one controller is in the site or the Shortened controller with below reversion coes not existing in the list
+            If (Not Me(controllerNode.Value.ControlType) Or Not Me.ControllerVersionExistInSite(New String() {controllerNode.Value.CtrlVerMajor.ToString() + "." + controllerNode.Value.CtrlVerMinor.ToString() + "." + controllerNode.Value.CtrlVerRevision.ToString()})) Then 'condition for adding if write if only one controller is in the site or the Shortened controller with below reversion coes not existing in the list
 
                 ' Platinum controllers pass their own ControllerInfo, while AC family controllers
                 ' are loaded as Alpha with their own version numbers.
-                If Utilities.IsPLatinumFamily(nodeTmp.Value.ControlType) Then 'check if the controller is kind of platinum
-                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(nodeTmp.Value.ControllerInfo))
+                If Utilities.IsPLatinumFamily(controllerNode.Value.ControlType) Then 'check if the controller is kind of platinum
+                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(controllerNode.Value.ControllerInfo))
                 End If
-                If Utilities.IsACFamily(nodeTmp.Value.ControlType) Then
-                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.Alpha, CShort(nodeTmp.Value.CtrlVerMajor), CShort(nodeTmp.Value.CtrlVerMinor), CShort(nodeTmp.Value.CtrlVerRevision)))
+                If Utilities.IsACFamily(controllerNode.Value.ControlType) Then
+                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.Alpha, CShort(controllerNode.Value.CtrlVerMajor), CShort(controllerNode.Value.CtrlVerMinor), CShort(controllerNode.Value.CtrlVerRevision)))
                 End If
-                If nodeTmp.Value.ControlType = ControllerType.POULTRY_ONYX2 Then
-                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.POULTRY_ONYX2, CShort(nodeTmp.Value.CtrlVerMajor), CShort(nodeTmp.Value.CtrlVerMinor), CShort(nodeTmp.Value.CtrlVerRevision)))
+                If controllerNode.Value.ControlType = ControllerType.POULTRY_ONYX2 Then
+                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.POULTRY_ONYX2, CShort(controllerNode.Value.CtrlVerMajor), CShort(controllerNode.Value.CtrlVerMinor), CShort(controllerNode.Value.CtrlVerRevision)))
                 End If
-                If nodeTmp.Value.ControlType = ControllerType.WaterX Then
-                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.WaterX, CShort(nodeTmp.Value.CtrlVerMajor), CShort(nodeTmp.Value.CtrlVerMinor), CShort(nodeTmp.Value.CtrlVerRevision)))
+                If controllerNode.Value.ControlType = ControllerType.WaterX Then
+                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.WaterX, CShort(controllerNode.Value.CtrlVerMajor), CShort(controllerNode.Value.CtrlVerMinor), CShort(controllerNode.Value.CtrlVerRevision)))
                 End If
-                If nodeTmp.Value.ControlType = ControllerType.PLATINUM_ALONE_ETHERNET_TAP10 Then
-                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.PLATINUM_ALONE_ETHERNET_TAP10, CShort(nodeTmp.Value.CtrlVerMajor), CShort(nodeTmp.Value.CtrlVerMinor), CShort(nodeTmp.Value.CtrlVerRevision)))
+                If controllerNode.Value.ControlType = ControllerType.PLATINUM_ALONE_ETHERNET_TAP10 Then
+                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.PLATINUM_ALONE_ETHERNET_TAP10, CShort(controllerNode.Value.CtrlVerMajor), CShort(controllerNode.Value.CtrlVerMinor), CShort(controllerNode.Value.CtrlVerRevision)))
                 End If
-                If nodeTmp.Value.ControlType = ControllerType.RSW2 Or nodeTmp.Value.ControlType = ControllerType.RFS6 Or nodeTmp.Value.ControlType = ControllerType.SMART Or nodeTmp.Value.ControlType = ControllerType.PLATINUM_2_82 Then
-                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(nodeTmp.Value.ControllerInfo))
+                If controllerNode.Value.ControlType = ControllerType.RSW2 Or controllerNode.Value.ControlType = ControllerType.RFS6 Or controllerNode.Value.ControlType = ControllerType.SMART Or controllerNode.Value.ControlType = ControllerType.PLATINUM_2_82 Then
+                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(controllerNode.Value.ControllerInfo))
                 End If
-                If nodeTmp.Value.ControlType = ControllerType.IrrigationX Then
-                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.IrrigationX, CShort(nodeTmp.Value.CtrlVerMajor), CShort(nodeTmp.Value.CtrlVerMinor), CShort(nodeTmp.Value.CtrlVerRevision)))
+                If controllerNode.Value.ControlType = ControllerType.IrrigationX Then
+                    listControllerTypeToLoad.Add(New DalnoMex.ControllerInfo(DalnoMex.ControllerType.IrrigationX, CShort(controllerNode.Value.CtrlVerMajor), CShort(controllerNode.Value.CtrlVerMinor), CShort(controllerNode.Value.CtrlVerRevision)))
                 End If
-                If Not Me(nodeTmp.Value.ControlType) Then
-                    m_enumListSiteControllersTypes.Add(nodeTmp.Value.ControlType)
+                If Not Me(controllerNode.Value.ControlType) Then
+                    m_enumListSiteControllersTypes.Add(controllerNode.Value.ControlType)
                 End If
 
-                m_strListSiteControllersVersion.Add(nodeTmp.Value.CtrlVerMajor.ToString() + "." + nodeTmp.Value.CtrlVerMinor.ToString() + "." + nodeTmp.Value.CtrlVerRevision.ToString())
+                m_strListSiteControllersVersion.Add(controllerNode.Value.CtrlVerMajor.ToString() + "." + controllerNode.Value.CtrlVerMinor.ToString() + "." + controllerNode.Value.CtrlVerRevision.ToString())
             End If
 
             ' Languages are gathered for every controller, including ones skipped by the condition
             ' above.
             Dim arrPrevLangs As DalnoMex.Lang() = m_enumListAvailableLangauges.ToArray()
             m_enumListAvailableLangauges.Clear()
-            GetControllerAvailableLangauges(nodeTmp.Value.ControlType)
+            GetControllerAvailableLangauges(controllerNode.Value.ControlType)
             If Not blnFirstController Then
                 For Each objLang As DalnoMex.Lang In m_enumListAvailableLangauges.ToArray()
                     If Not arrPrevLangs.Contains(objLang) Then
@@ -626,7 +626,7 @@ Partial Class clsSite
                 Next
             End If
             blnFirstController = False
-            nodeTmp = nodeTmp.Next
+            controllerNode = controllerNode.Next
         End While
 
     End Sub

@@ -290,21 +290,21 @@ Public Class frmNewHistoryBrowser
     Private Sub frmNewHistoryBrowser_SizeChanged(sender As System.Object, e As System.EventArgs) Handles MyBase.SizeChanged
 
 
-        Dim yy As Double
-        Dim xx As Double
+        Dim gridTop As Double
+        Dim gridLeft As Double
 
         ' Centres the grid over tabBarns. With left 216, width 565 and grid width 216:
         ' 216+282.5-108=390.5, which CInt rounds to 390.
-        xx = Me.tabBarns.Left + (Me.tabBarns.Width / 2) - (Me.grid.Width / 2)
-        yy = Me.tabBarns.Top + (Me.tabBarns.Height / 2) - (Me.grid.Height / 2)
+        gridLeft = Me.tabBarns.Left + (Me.tabBarns.Width / 2) - (Me.grid.Width / 2)
+        gridTop = Me.tabBarns.Top + (Me.tabBarns.Height / 2) - (Me.grid.Height / 2)
 
         ' check if x is less than left right location
-        If xx < Me.tabBarns.Left Then xx = Me.tabBarns.Left
+        If gridLeft < Me.tabBarns.Left Then gridLeft = Me.tabBarns.Left
         ' Keeps the grid below the tab headers and the info panel.
-        If yy < Me.tabBarns.Top + Me.tabBarns.ItemSize.Height + PanelInfo.Height Then yy = Me.tabBarns.Top + Me.tabBarns.ItemSize.Height + PanelInfo.Height
+        If gridTop < Me.tabBarns.Top + Me.tabBarns.ItemSize.Height + PanelInfo.Height Then gridTop = Me.tabBarns.Top + Me.tabBarns.ItemSize.Height + PanelInfo.Height
 
-        grid.Left = CInt(xx)
-        grid.Top = CInt(yy)
+        grid.Left = CInt(gridLeft)
+        grid.Top = CInt(gridTop)
         gridCaption.Width = grid.Width
         gridCaption.Height = 30
         gridCaption.Top = grid.Top - grid.ColumnHeadersHeight - 2

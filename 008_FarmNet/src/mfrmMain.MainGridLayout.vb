@@ -272,19 +272,19 @@ Partial Class mfrmMain
         LocateGridLeftPoint()
     End Sub
     Private Sub LocateGridTopPoint(ShowUpperInfoLabel As Boolean)
-        Dim intTemp As Integer = cmdSend.Height + 10 + 10
+        Dim sendButtonSpace As Integer = cmdSend.Height + 10 + 10
         Dim intAvailableHeight As Integer = StatusBar1.Top
         'Center the grid on the screen
         dogGrid.Top = (HousesSettingTablesTabs.TabPages(0).Top) + (HousesSettingTablesTabs.TabPages(0).Height / 2 - dogGrid.Height / 2)
         If Not dogGrid.ReadOnly Then
-            dogGrid.Top -= intTemp
+            dogGrid.Top -= sendButtonSpace
         End If
 
         ' If the grid would reach into the send button area above the status bar, it is moved up.
         ' Its height then shrinks one header height at a time until it fits.
-        If dogGrid.Bottom >= intAvailableHeight - intTemp Then
-            dogGrid.Top = intAvailableHeight - intTemp - dogGrid.Height + HousesSettingTablesTabs.TabPages(0).Top
-            While dogGrid.Top + dogGrid.Height >= intAvailableHeight - intTemp
+        If dogGrid.Bottom >= intAvailableHeight - sendButtonSpace Then
+            dogGrid.Top = intAvailableHeight - sendButtonSpace - dogGrid.Height + HousesSettingTablesTabs.TabPages(0).Top
+            While dogGrid.Top + dogGrid.Height >= intAvailableHeight - sendButtonSpace
                 dogGrid.Height -= dogGrid.ColumnHeadersHeight
             End While
         ElseIf dogGrid.Bottom >= intAvailableHeight Then
@@ -499,16 +499,16 @@ Partial Class mfrmMain
         my_grid_designer.ConfigureGrid(doggrid2, DownGridProperties.TotalRows * dogGrid.ColumnHeadersHeight, dogGrid.Width, DownGridProperties.TotalRows, Nothing, DownGridProperties.TotalColumns, dogGrid.Font, "", Nothing, config_set.AppColorsSettings.ColCaptionBackColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.ColCaptionForeColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.ColCaptionBackColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.OddRowsBackColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.OddRowsForeColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.EvenRowsBackColor(config_set.comm_set.conn_type), config_set.AppColorsSettings.EvenRowsForeColor(config_set.comm_set.conn_type), DownGridProperties.ShowColumnsHeaders, False, False, False, True, dogGrid.ColumnHeadersHeight, -1)
         Dim NeedToReLocateTheSendBtn As Boolean = False
         'Move the details grid up
-        Dim btmp As Integer = 0
+        Dim sendButtonSpace As Integer = 0
         If Not dogGrid.ReadOnly Then
-            btmp = cmdSend.Height + 10 + 10
+            sendButtonSpace = cmdSend.Height + 10 + 10
 
         End If
         ' If the lower grid would reach the send button area, the upper grid is moved up and
         ' shrunk one header height at a time. A shrink means the send button must be relocated.
-        If dogGrid.Bottom + doggrid2.Height + HousesSettingTablesTabs.Parent.Top >= StatusBar1.Top - btmp Then
-            dogGrid.Top = StatusBar1.Top - btmp - dogGrid.Height - doggrid2.Height - HousesSettingTablesTabs.Parent.Top
-            While (dogGrid.Top) + dogGrid.Height + doggrid2.Height + HousesSettingTablesTabs.Parent.Top >= StatusBar1.Top - btmp
+        If dogGrid.Bottom + doggrid2.Height + HousesSettingTablesTabs.Parent.Top >= StatusBar1.Top - sendButtonSpace Then
+            dogGrid.Top = StatusBar1.Top - sendButtonSpace - dogGrid.Height - doggrid2.Height - HousesSettingTablesTabs.Parent.Top
+            While (dogGrid.Top) + dogGrid.Height + doggrid2.Height + HousesSettingTablesTabs.Parent.Top >= StatusBar1.Top - sendButtonSpace
                 dogGrid.Height -= dogGrid.ColumnHeadersHeight
                 NeedToReLocateTheSendBtn = True
             End While

@@ -43,9 +43,9 @@ Partial Friend Class mfrmMain
         ' The name is looked up among subkeys, not values, and Array.IndexOf matches
         ' case-sensitively.
         Dim ValueNames() As String = key.GetSubKeyNames
-        Dim iDary As Integer = Array.IndexOf(ValueNames, "NewFoldersStructureCreateDate")
+        Dim subKeyIndex As Integer = Array.IndexOf(ValueNames, "NewFoldersStructureCreateDate")
         ' Returns True only when that subkey exists under the product key.
-        If iDary < 0 Then blnInstallNeeded = False
+        If subKeyIndex < 0 Then blnInstallNeeded = False
         key.Close()
         Return blnInstallNeeded
     End Function
@@ -56,8 +56,8 @@ Partial Friend Class mfrmMain
         Dim key As Microsoft.Win32.RegistryKey = LocalMachine.OpenSubKey("SOFTWARE\" & My.Application.Info.ProductName, True)
         ValueNames = key.GetSubKeyNames()
         ' The same subkey lookup as above, for "UpdateInstalled".
-        Dim iDary As Integer = Array.IndexOf(ValueNames, "UpdateInstalled")
-        If iDary < 0 Then blnInstallNeeded = False
+        Dim subKeyIndex As Integer = Array.IndexOf(ValueNames, "UpdateInstalled")
+        If subKeyIndex < 0 Then blnInstallNeeded = False
         key.Close()
         Return blnInstallNeeded
     End Function

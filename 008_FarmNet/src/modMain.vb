@@ -291,14 +291,14 @@ Module modMain
             Dim xmlDoc As New Xml.XmlDocument
             xmlDoc.Load(SettingFolder & "Config.xml")
 
-            Dim sitr As Xml.XmlElement = xmlDoc.DocumentElement.SelectSingleNode("control_set/search_image_settings")
+            Dim searchImageSettings As Xml.XmlElement = xmlDoc.DocumentElement.SelectSingleNode("control_set/search_image_settings")
 
-            If sitr Is Nothing Then
+            If searchImageSettings Is Nothing Then
                 xmlDoc = Nothing
                 Exit Sub
             End If
 
-            Dim oldTemplate As Xml.XmlElement = sitr.SelectSingleNode("controllers_image_settings[comm_type_image_setting='Serial']/num_of_controllers")
+            Dim oldTemplate As Xml.XmlElement = searchImageSettings.SelectSingleNode("controllers_image_settings[comm_type_image_setting='Serial']/num_of_controllers")
             If TypeOf oldTemplate.FirstChild Is Xml.XmlText Then
                 ' The text reaches an Integer (and a ULong below) through implicit conversion, so
                 ' non-numeric text throws. There is no Try here, so the caller then skips the
@@ -306,7 +306,7 @@ Module modMain
                 NumOfControllers = CStr(oldTemplate.FirstChild.Value)
             End If
             oldTemplate = Nothing
-            oldTemplate = sitr.SelectSingleNode("controllers_image_settings[comm_type_image_setting='Serial']/exist_controllers")
+            oldTemplate = searchImageSettings.SelectSingleNode("controllers_image_settings[comm_type_image_setting='Serial']/exist_controllers")
             If TypeOf oldTemplate.FirstChild Is Xml.XmlText Then
                 ExistControllers = CStr(oldTemplate.FirstChild.Value)
                 If ExistControllers > 0 Then
@@ -325,19 +325,19 @@ Module modMain
     ''' </summary>
     Public Function ParseImage(ByVal oldImage As ULong) As List(Of Byte)
         Dim run = True
-        Dim temp As ULong
-        Dim temp2 As ULong
+        Dim remainingBits As ULong
+        Dim lowestBit As ULong
         Dim OnesCounter As Integer = 0
         Dim OldImageHousesIDList As New List(Of Byte)
-        temp = oldImage
+        remainingBits = oldImage
 
-        Do Until temp <= 0
+        Do Until remainingBits <= 0
             run = True
             If oldImage >> OnesCounter > 0 Then
                 While run = True
-                    temp2 = 1
-                    temp2 = temp And temp2
-                    If temp2 = 1 Then
+                    lowestBit = 1
+                    lowestBit = remainingBits And lowestBit
+                    If lowestBit = 1 Then
                         OnesCounter = OnesCounter + 1
                         OldImageHousesIDList.Add(CByte(OnesCounter))
                         run = False
@@ -345,7 +345,7 @@ Module modMain
                         If OnesCounter >= 64 Then
                             run = False
                         Else
-                            temp = temp >> 1
+                            remainingBits = remainingBits >> 1
                             OnesCounter = OnesCounter + 1
                         End If
                     End If
@@ -355,7 +355,7 @@ Module modMain
             ' This shift consumes the bit just recorded. The inner loop shifts out clear bits
             ' itself, so each bit is shifted once and OnesCounter grows by one per bit, keeping it
             ' equal to the ID of the last bit examined.
-            temp = temp >> 1
+            remainingBits = remainingBits >> 1
         Loop
 
         Return OldImageHousesIDList
