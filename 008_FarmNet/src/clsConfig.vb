@@ -48,12 +48,12 @@ Public Structure CollectPreferences
         With exist_set
             ' Every child element must be present. A missing one makes Element return Nothing, and
             ' reading Value then throws.
-            If has_valid_value(CType(.Element("Seperator"), XElement).Value, Nothing, ",") Then Seperator = exist_set.Element("Seperator").Value
+            If has_valid_value(.Element("Seperator").Value, Nothing, ",") Then Seperator = exist_set.Element("Seperator").Value
             ' XmlSerializer writes booleans as "true"/"false", which CBool accepts.
-            If has_valid_value(CType(.Element("CollectToAscii"), XElement).Value, Nothing, True) Then CollectToAscii = CBool(exist_set.Element("CollectToAscii").Value)
-            If has_valid_value(CType(.Element("CollectToExcel"), XElement).Value, Nothing, True) Then CollectToExcel = CBool(exist_set.Element("CollectToExcel").Value)
-            If has_valid_value(CType(.Element("CollectDir"), XElement).Value, Nothing, My.Application.Info.DirectoryPath) Then CollectDir = exist_set.Element("CollectDir").Value
-            If has_valid_value(CType(.Element("SelectedUploadMethod"), XElement).Value, Nothing, "NONE") Then SelectedUploadMethod = exist_set.Element("SelectedUploadMethod").Value
+            If has_valid_value(.Element("CollectToAscii").Value, Nothing, True) Then CollectToAscii = CBool(exist_set.Element("CollectToAscii").Value)
+            If has_valid_value(.Element("CollectToExcel").Value, Nothing, True) Then CollectToExcel = CBool(exist_set.Element("CollectToExcel").Value)
+            If has_valid_value(.Element("CollectDir").Value, Nothing, My.Application.Info.DirectoryPath) Then CollectDir = exist_set.Element("CollectDir").Value
+            If has_valid_value(.Element("SelectedUploadMethod").Value, Nothing, "NONE") Then SelectedUploadMethod = exist_set.Element("SelectedUploadMethod").Value
         End With
     End Sub
 
@@ -221,8 +221,7 @@ Public Class FarmCollectDefinition
         HousesToCollect = New List(Of HouseCollectSet)
     End Sub
     Public Function GetHouseSet(ByVal HouseNumber As Integer) As HouseCollectSet
-        Dim x As HouseCollectSet = (From Ho As HouseCollectSet In HousesToCollect Where Ho.HouseNumber = HouseNumber).FirstOrDefault
-        Return x
+        Return (From Ho As HouseCollectSet In HousesToCollect Where Ho.HouseNumber = HouseNumber).FirstOrDefault
     End Function
     Public Sub UpdateHousesList(ByVal SiteFoundHouses As List(Of Integer))
         Dim HouseMissingFromCollection As New List(Of Integer)

@@ -361,8 +361,8 @@ Public Class clsSaveAndLoad
     Private Sub SetControllerElement()
 
         Dim ControllerList = From el In m_objSiteElement.Elements
-                             Where CType(el.Attribute("Type").Value = m_objControllerInProcessInfo.strControllerType.ToString, Boolean) And
-                             CType(el.Attribute("Major_Version").Value = m_objControllerInProcessInfo.ControllerVersionMajor, Boolean)
+                             Where el.Attribute("Type").Value = m_objControllerInProcessInfo.strControllerType.ToString And
+                             el.Attribute("Major_Version").Value = m_objControllerInProcessInfo.ControllerVersionMajor
                              Select el
 
         If ControllerList.Count > 0 Then
@@ -388,7 +388,7 @@ Public Class clsSaveAndLoad
         For TypeIndex As Integer = 0 To ControllerCompatibleTypes.Count - 1
             Dim CompatibleType As String = ControllerCompatibleTypes(TypeIndex)
             ControllerList = From el In m_objSiteElement.Elements
-                             Where CType(el.Attribute("Type").Value = CompatibleType, Boolean)
+                             Where el.Attribute("Type").Value = CompatibleType
                              Select el
             For IndexSame As Integer = 0 To ControllerList.Count - 1
                 m_objControllerNodeElement = ControllerList(IndexSame)
@@ -414,13 +414,13 @@ Public Class clsSaveAndLoad
         Dim ControllerIDInFile As Integer = m_listIntUploadMap(m_objControllerToProcess.Value.ControlNumber)
 
         ControllerList = From el In m_objSiteElement.Elements
-                         Where CType(el.Attribute("HouseNumber").Value = ControllerIDInFile, Boolean)
+                         Where el.Attribute("HouseNumber").Value = ControllerIDInFile
                          Select el
         If ControllerList.Count > 0 Then
             m_objControllerNodeElement = ControllerList(0)
         Else
             ControllerList = From el In m_objSiteElement.Elements
-                             Where CType(el.Attribute("House").Value = ControllerIDInFile, Boolean)
+                             Where el.Attribute("House").Value = ControllerIDInFile
                              Select el
             If ControllerList.Count > 0 Then
                 m_objControllerNodeElement = ControllerList(0)
@@ -471,8 +471,8 @@ Public Class clsSaveAndLoad
         m_objTableElementNode = Nothing
 
         TableList = From el In m_objControllerNodeElement.Elements
-                         Where CType(el.Attribute("TableName").Value = TableKeyName, Boolean) And
-                         CType(el.Attribute("TableCommand").Value = TableCommand, Boolean)
+                         Where el.Attribute("TableName").Value = TableKeyName And
+                         el.Attribute("TableCommand").Value = TableCommand
                          Select el
         If TableList.Count > 0 Then
             m_objTableElementNode = TableList(0)

@@ -261,10 +261,9 @@ Partial Class mfrmMain
         Return intHeightLimit
     End Function
     Public Function CalculateMaxAvailableWidthForTheGrid() As Integer
-        ' 95% of the tab width. Assigning the result to an Integer rounds it, so 801 gives 760.95,
-        ' stored as 761.
-        Dim intWidthLimit As Integer = HousesSettingTablesTabs.Width * 95 / 100
-        Return intWidthLimit
+        ' 95% of the tab width. Returning the result as an Integer rounds it, so 801 gives 760.95,
+        ' returned as 761.
+        Return HousesSettingTablesTabs.Width * 95 / 100
     End Function
 #Region "Position grid"
     Public Sub LocateTheGrid(ShowUpperInfoLabel As Boolean)
