@@ -387,13 +387,13 @@ Public Class clsRelayTestLayoutManager
 
         SetPanelLayout(m_intControllerID)
         If m_objRelayContainer IsNot Nothing Then
-            Dim lblTmp As New Label
-            lblTmp.Height = 15
+            Dim bottomMarginLabel As New Label
+            bottomMarginLabel.Height = 15
             ' CreateRelayContainer adds any emergency label before its container is added, so the
             ' last control here is a relay container. The empty 15-pixel label below it gives
             ' AutoScroll a bottom margin.
-            lblTmp.Location = New Point(10, m_objMainPanel.Controls.Item(m_objMainPanel.Controls.Count - 1).Location.Y + m_objMainPanel.Controls.Item(m_objMainPanel.Controls.Count - 1).Height)
-            m_objMainPanel.Controls.Add(lblTmp)
+            bottomMarginLabel.Location = New Point(10, m_objMainPanel.Controls.Item(m_objMainPanel.Controls.Count - 1).Location.Y + m_objMainPanel.Controls.Item(m_objMainPanel.Controls.Count - 1).Height)
+            m_objMainPanel.Controls.Add(bottomMarginLabel)
         End If
 
     End Sub

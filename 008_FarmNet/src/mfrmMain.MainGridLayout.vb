@@ -519,12 +519,12 @@ Partial Class mfrmMain
             End While
         End If
 
-        ' Example: lower grid 600 wide, upper 590 and 4 columns give iDif 10 and iDiv 40, so
-        ' column 0 grows by 50.
-        Dim iDif = doggrid2.Width - dogGrid.Width
-        Dim iDiv As Integer = Fix(iDif * DownGridProperties.TotalColumns)
+        ' Example: lower grid 600 wide, upper 590 and 4 columns give widthDifference 10 and
+        ' differenceTimesColumns 40, so column 0 grows by 50.
+        Dim widthDifference = doggrid2.Width - dogGrid.Width
+        Dim differenceTimesColumns As Integer = Fix(widthDifference * DownGridProperties.TotalColumns)
 
-        doggrid2.Columns(0).Width = dogGrid.Columns(0).Width + iDif + iDiv
+        doggrid2.Columns(0).Width = dogGrid.Columns(0).Width + widthDifference + differenceTimesColumns
         ' Copies the upper grid's column widths, so the upper grid needs at least TotalColumns
         ' columns.
         For inti As Byte = 1 To DownGridProperties.TotalColumns - 1

@@ -38,17 +38,17 @@ Partial Friend Class mfrmMain
 
         ' The column widths are built into the format string. Each is the length of its text plus
         ' 4, so a 40-character text gets {1,-44}.
-        Dim subsmallStrerImmage As String = String.Format("{3}{0,-" & senderTxt.Length + 4 & "}{1,-" & text.Length + 4 & "}{0}{2}", senderTxt, text, vbCrLf, tab)
-        subsmallStrerImmage += e.ExceptionObject.ToString() + vbCrLf
+        Dim exceptionLogText As String = String.Format("{3}{0,-" & senderTxt.Length + 4 & "}{1,-" & text.Length + 4 & "}{0}{2}", senderTxt, text, vbCrLf, tab)
+        exceptionLogText += e.ExceptionObject.ToString() + vbCrLf
         ' Resetting text to one space makes the closing line a star block padded to width 5, so
         ' the exception text is framed.
         text = " "
-        subsmallStrerImmage += String.Format("{3}{0,-" & senderTxt.Length + 4 & "}{1,-" & text.Length + 4 & "}{0}{2}", senderTxt, text, vbCrLf, tab)
+        exceptionLogText += String.Format("{3}{0,-" & senderTxt.Length + 4 & "}{1,-" & text.Length + 4 & "}{0}{2}", senderTxt, text, vbCrLf, tab)
 
         ' The two-line star separator is placed above and below the whole block.
-        subsmallStrerImmage = String.Format("{0}{1}{0}", startSeperator, subsmallStrerImmage)
+        exceptionLogText = String.Format("{0}{1}{0}", startSeperator, exceptionLogText)
 
-        Utilities.WriteLoggerFile("", "", Nothing, 0, subsmallStrerImmage, 0, True, True, "", False, False)
+        Utilities.WriteLoggerFile("", "", Nothing, 0, exceptionLogText, 0, True, True, "", False, False)
 
         If Me.InvokeRequired Then
             Me.BeginInvoke(New MethodInvoker(Sub() Me.Cursor = Cursors.Default))
