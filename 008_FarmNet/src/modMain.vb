@@ -715,7 +715,7 @@ Module modMain
                 g_frmMainForm.CloseCommunicationInfoForm()
             Case 135
                 g_frmMainForm.CloseCommunicationInfoForm()
-            Case 300
+            Case TableGuiState.TABLE_DISPLAYED
                 g_frmMainForm.CloseCommunicationInfoForm()
             Case 301
                 Exit Sub
