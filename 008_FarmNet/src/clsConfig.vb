@@ -197,8 +197,8 @@ Public Class FarmCollectDefinition
     Public Function IsAnyTableSelectedForCollectInFarm() As Boolean
         If HousesToCollect.Count = 0 Then Return False
         ' True when at least one house has one or more selected tables.
-        Dim q As Integer = (From x In HousesToCollect Where x.IsAnyTableSelectedForCollectInFarm).LongCount
-        If q > 0 Then Return True
+        Dim housesWithSelectedTables As Integer = (From x In HousesToCollect Where x.IsAnyTableSelectedForCollectInFarm).LongCount
+        If housesWithSelectedTables > 0 Then Return True
         Return False
     End Function
 

@@ -557,18 +557,18 @@ Partial Friend Class clsSite
 
 	Public Function NetworkTypeString(Optional AddFarmNm As Boolean = True) As String
 
-		Dim Temp As String
+		Dim networkText As String
 
 		If config_set.comm_set.conn_type = Utilities.TransportDevices.DEMO_ Then 'Demo
-			Temp = Language.Item("COMMON_Demo")
+			networkText = Language.Item("COMMON_Demo")
 		ElseIf config_set.comm_set.conn_type = Utilities.TransportDevices.SERIAL_PORT_ Then 'Local network
-			Temp = Language.Item("COMMON_Local_Network")
+			networkText = Language.Item("COMMON_Local_Network")
 		ElseIf config_set.comm_set.conn_type = Utilities.TransportDevices.MODEM_ Then 'Modem
-			Temp = Language.Item("COMMON_Modem")
+			networkText = Language.Item("COMMON_Modem")
 		ElseIf config_set.comm_set.conn_type = Utilities.TransportDevices.MODEM_INTERNET_ Then 'Modem Internet
-			Temp = Language.Item("COMMON_Modem_Internet")
+			networkText = Language.Item("COMMON_Modem_Internet")
 		Else
-			Temp = ""
+			networkText = ""
 		End If
 
 
@@ -576,11 +576,11 @@ Partial Friend Class clsSite
 		' is modem internet. An unknown connection type gives only the farm part.
 		If AddFarmNm Or (Not config_set.comm_set.conn_type = Utilities.TransportDevices.MODEM_INTERNET_) Then
 
-			Temp += "   " + Language.Item("COMMON_Farm_") + " " & m_strFarmName
+			networkText += "   " + Language.Item("COMMON_Farm_") + " " & m_strFarmName
 
 		End If
 
-		Return Temp
+		Return networkText
 
 	End Function
 

@@ -803,10 +803,10 @@ Public Class clsTimers
         ' Stopped for the whole pass so DoEvents cannot re-enter this handler. It is restarted at
         ' the end even after an error.
         CountdownTimer.Stop()
-        If m_objQueue2 Is Nothing Then
-            m_objQueue2 = New Queue
+        If m_objUnexpiredCountdowns Is Nothing Then
+            m_objUnexpiredCountdowns = New Queue
         End If
-        m_objQueue2.Clear()
+        m_objUnexpiredCountdowns.Clear()
 
         If m_objCountdownTargetList Is Nothing Then
             m_objCountdownTargetList = New Queue
@@ -817,40 +817,40 @@ Public Class clsTimers
                     ' DoEvents lets other handlers run mid-drain. Anything they enqueue through
                     ' StartCoundown is picked up by this same loop and counted down on this tick.
                     Application.DoEvents()
-                    Dim Level1List As CountdownEventDef
+                    Dim countdownEntry As CountdownEventDef
                     SyncLock m_objCountdownTargetList
-                        Level1List = m_objCountdownTargetList.Dequeue
+                        countdownEntry = m_objCountdownTargetList.Dequeue
                     End SyncLock
-                    If Level1List IsNot Nothing Then
+                    If countdownEntry IsNot Nothing Then
                         ' The counter is decremented before the zero test, so a Counter of 1 fires
                         ' on the very next tick. A Counter of 0 or less never equals zero here, so
                         ' that entry stays queued and never raises.
-                        Level1List.Counter -= 1
+                        countdownEntry.Counter -= 1
 
-                        If Level1List.Counter = 0 Then
+                        If countdownEntry.Counter = 0 Then
                             ' Handlers get the entry itself, and it is disposed right after, which
                             ' drops EventParameters. A handler that needs the parameters later
                             ' must copy them during the event.
-                            EventManagerObj.Raise_Event(clsEventsManager.Events.CountdownTimeFinish, Level1List)
-                            Utilities.DisposeObject(Level1List)
+                            EventManagerObj.Raise_Event(clsEventsManager.Events.CountdownTimeFinish, countdownEntry)
+                            Utilities.DisposeObject(countdownEntry)
                         Else
-                            m_objQueue2.Enqueue(Level1List)
+                            m_objUnexpiredCountdowns.Enqueue(countdownEntry)
                         End If
 
                     End If
 
                 End While
 
-                ' Unexpired entries were parked in m_objQueue2 so the drain loop could end.
+                ' Unexpired entries were parked in m_objUnexpiredCountdowns so the drain loop could end.
                 ' Refilling from it keeps their original order; entries queued since the loop
                 ' ended go after them.
                 SyncLock m_objCountdownTargetList
-                    If m_objQueue2.Count > 0 Then
+                    If m_objUnexpiredCountdowns.Count > 0 Then
                         While m_objCountdownTargetList.Count > 0
-                            m_objQueue2.Enqueue(m_objCountdownTargetList.Dequeue)
+                            m_objUnexpiredCountdowns.Enqueue(m_objCountdownTargetList.Dequeue)
                         End While
-                        While m_objQueue2.Count > 0
-                            m_objCountdownTargetList.Enqueue(m_objQueue2.Dequeue)
+                        While m_objUnexpiredCountdowns.Count > 0
+                            m_objCountdownTargetList.Enqueue(m_objUnexpiredCountdowns.Dequeue)
                         End While
                     End If
                 End SyncLock
@@ -861,7 +861,7 @@ Public Class clsTimers
         End If
     End Sub
 
-    Private m_objQueue2 As New Queue
+    Private m_objUnexpiredCountdowns As New Queue
 
 #End Region
 

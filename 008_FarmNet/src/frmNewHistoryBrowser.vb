@@ -573,20 +573,20 @@ Public Class frmNewHistoryBrowser
     End Sub
 
     Private Sub SortTableForDisplay()
-        Dim TempStringPath As String = ""
+        Dim sortColumns As String = ""
         Dim _TempDataTr As DataTable = m_objDTSelectedTable.Clone()
         Dim _TempDataView As DataView
         Dim dgrDataTableRows As DataRow
         Try
-            TempStringPath = "RecordIndex"
+            sortColumns = "RecordIndex"
             If m_objDTSelectedTable.TableName = "History View" Then
-                TempStringPath = m_objDTSelectedTable.Columns(1).ColumnName & "," & m_objDTSelectedTable.Columns(2).ColumnName
+                sortColumns = m_objDTSelectedTable.Columns(1).ColumnName & "," & m_objDTSelectedTable.Columns(2).ColumnName
             End If
 
             ' Only tables that have a RecordIndex column are copied and sorted. Other tables,
             ' including one named History View without that column, are left as loaded.
             If m_objDTSelectedTable.Columns.Contains("RecordIndex") Then
-                TempStringPath = "RecordIndex"
+                sortColumns = "RecordIndex"
 
                 ' A column's DataType can only change while the table has no rows, so this is done
                 ' on the empty Clone. Clone keeps the schema and TableName, which later lookups
@@ -611,16 +611,16 @@ Public Class frmNewHistoryBrowser
                 _TempDataView = New DataView(_TempDataTr)
 
                 Try
-                    _TempDataView.Sort = TempStringPath
+                    _TempDataView.Sort = sortColumns
                 Catch ex As Exception
                     Utilities.WriteErrorToFile("cVelvonoDB", "GetTableSortedForDisplay", 0, 0, "While try to sort " & "'" & m_objDTSelectedTable.TableName & "' (Original table will return):" & vbNewLine & ex.ToString, 0, False, "", False)
                     If m_objDTSelectedTable.TableName = "History View" Then
-                        TempStringPath = CStr(m_objSelectedCollectResultDB.GetOneColumnDataFromTable("TabelsColumnsLanguages", "TableColumnLanguages", 0, 0, False, "TableName = 'History View'").Item(0))
+                        sortColumns = CStr(m_objSelectedCollectResultDB.GetOneColumnDataFromTable("TabelsColumnsLanguages", "TableColumnLanguages", 0, 0, False, "TableName = 'History View'").Item(0))
                     End If
 
                     ' The fallback sorts by the first two comma-separated names. With fewer than
                     ' two entries, Split(...)(1) throws into the outer catch.
-                    _TempDataView.Sort = TempStringPath.Split(","c)(0) & "," & TempStringPath.Split(","c)(1)
+                    _TempDataView.Sort = sortColumns.Split(","c)(0) & "," & sortColumns.Split(","c)(1)
                 End Try
 
                 _TempDataTr = _TempDataView.ToTable

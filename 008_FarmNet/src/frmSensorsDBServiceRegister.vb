@@ -23,14 +23,14 @@ Public Class frmSensorsDBServiceRegister
         txtServerIP1.Focus()
 
         If config_set.SensorsUpload_Set.ServerIP <> "" Then
-            Dim strTempString As String = config_set.SensorsUpload_Set.ServerIP.Split("."c)(3)
-            If strTempString.Contains(":") Then
-                strTempString = strTempString.Substring(0, strTempString.IndexOf(":"))
+            Dim lastOctet As String = config_set.SensorsUpload_Set.ServerIP.Split("."c)(3)
+            If lastOctet.Contains(":") Then
+                lastOctet = lastOctet.Substring(0, lastOctet.IndexOf(":"))
             End If
             txtServerIP1.Text = config_set.SensorsUpload_Set.ServerIP.Split("."c)(0)
             txtServerIP2.Text = config_set.SensorsUpload_Set.ServerIP.Split("."c)(1)
             txtServerIP3.Text = config_set.SensorsUpload_Set.ServerIP.Split("."c)(2)
-            txtServerIP4.Text = strTempString
+            txtServerIP4.Text = lastOctet
         End If
 
         If g_objSensorsDBManager.IsActive Then
