@@ -647,20 +647,20 @@ Partial Friend Class clsSite
 
         ' The list always has at least one entry, because the current process matches its own
         ' name.
-        Dim pp() As Process = Diagnostics.Process.GetProcessesByName(pname)
+        Dim sameNameProcesses() As Process = Diagnostics.Process.GetProcessesByName(pname)
 
 
         Utilities.WriteLoggerFile("", "", 0, 0, "START THREAD LIST:", 0, True, False, "", False, True)
 
-        Utilities.WriteLoggerFile("", "", 0, 0, vbCrLf & vbCrLf & "        pp.count:   " & pp.Length, 0, True, False, "", False, False)
+        Utilities.WriteLoggerFile("", "", 0, 0, vbCrLf & vbCrLf & "        pp.count:   " & sameNameProcesses.Length, 0, True, False, "", False, False)
         Dim process As Process
-        For Each process In pp
+        For Each process In sameNameProcesses
             Utilities.WriteLoggerFile("", "", 0, 0, "        p1 name:   " & process.ProcessName & "   number of thread " & process.Threads.Count, 0, True, False, "", False, False)
         Next
 
 
         Dim thread As ProcessThread
-        For Each thread In pp(0).Threads
+        For Each thread In sameNameProcesses(0).Threads
 
             Utilities.WriteLoggerFile("", "", 0, 0, vbCrLf, 0, True, False, "", False, False)
             Utilities.WriteLoggerFile("", "", 0, 0, "Thread Info:", 0, True, False, "", False, True)

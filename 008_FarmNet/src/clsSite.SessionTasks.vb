@@ -165,7 +165,7 @@ Partial Class clsSite
         UpdateUserMessage(Language("COMMON_MSG_Closing_Hotkey"), 30)
         WriteLoggerFile("clsSite", "CreateHotKey", enumSeverityLevel.Info, 0, "Close the form for Hot Key Number:" & HotKeyData(0) & " for house " & HotKeyData(1))
 
-        Dim li As cController
+        Dim houseController As cController
         Dim link As LinkedListNode(Of cController) = controllers_list.First()
 
 
@@ -176,9 +176,9 @@ Partial Class clsSite
             ' Every controller with a matching ControlNumber loses the table, not just the first
             ' match.
             If link.Value.ControlNumber = HotKeyData(1) Then
-                li = link.Value
+                houseController = link.Value
 
-                li.RemoveHotKeyTable(currHotKey.m_objHotKey.ToString, currHotKey.m_intHotKeyHouseID, currHotKey.m_intHotKeyNumber)
+                houseController.RemoveHotKeyTable(currHotKey.m_objHotKey.ToString, currHotKey.m_intHotKeyHouseID, currHotKey.m_intHotKeyNumber)
             End If
             link = link.Next()
         End While
@@ -367,13 +367,13 @@ Partial Class clsSite
 #Region "house_functions"
     Public Sub HideController(ByVal ControllerCulomnInMainScreen As Byte)
         Dim linkList As LinkedListNode(Of cController) = Me.controllers_list.First()
-        Dim li As cController
+        Dim houseController As cController
         While linkList IsNot Nothing
-            li = linkList.Value
+            houseController = linkList.Value
             ' Only the first controller in that main-screen column is changed. If no column
             ' matches, nothing happens.
-            If li.ColumnIndexInMainScreenGrid = ControllerCulomnInMainScreen Then
-                li.IsHidden = True
+            If houseController.ColumnIndexInMainScreenGrid = ControllerCulomnInMainScreen Then
+                houseController.IsHidden = True
                 Return
             End If
             linkList = linkList.Next
@@ -382,13 +382,13 @@ Partial Class clsSite
     End Sub
     Public Sub ShowController(ByVal ControllerCulomnInMainScreen As Byte)
         Dim linkList As LinkedListNode(Of cController) = Me.controllers_list.First()
-        Dim li As cController
+        Dim houseController As cController
         While linkList IsNot Nothing
-            li = linkList.Value
+            houseController = linkList.Value
             ' Same matching rule as HideController: first match only, and no change when nothing
             ' matches.
-            If li.ColumnIndexInMainScreenGrid = ControllerCulomnInMainScreen Then
-                li.IsHidden = False
+            If houseController.ColumnIndexInMainScreenGrid = ControllerCulomnInMainScreen Then
+                houseController.IsHidden = False
                 Return
             End If
             linkList = linkList.Next
