@@ -574,8 +574,8 @@ Public Class frmNewHistoryBrowser
 
     Private Sub SortTableForDisplay()
         Dim sortColumns As String = ""
-        Dim _TempDataTr As DataTable = m_objDTSelectedTable.Clone()
-        Dim _TempDataView As DataView
+        Dim sortedTable As DataTable = m_objDTSelectedTable.Clone()
+        Dim sortView As DataView
         Dim dgrDataTableRows As DataRow
         Try
             sortColumns = "RecordIndex"
@@ -592,10 +592,10 @@ Public Class frmNewHistoryBrowser
                 ' on the empty Clone. Clone keeps the schema and TableName, which later lookups
                 ' and renames depend on. Sorting RecordIndex as Int32 puts 10 after 9; as text,
                 ' "10" would sort before "2".
-                _TempDataTr.Columns("RecordIndex").DataType = System.Type.GetType("System.Int32")
+                sortedTable.Columns("RecordIndex").DataType = System.Type.GetType("System.Int32")
 
                 For Each dgrSelectedTableRows As DataRow In m_objDTSelectedTable.Rows
-                    dgrDataTableRows = _TempDataTr.NewRow
+                    dgrDataTableRows = sortedTable.NewRow
 
                     For Each dgcSelectedTableClmns As DataColumn In m_objDTSelectedTable.Columns
                         If dgcSelectedTableClmns.ColumnName = "RecordIndex" Then
@@ -605,13 +605,13 @@ Public Class frmNewHistoryBrowser
                         End If
                     Next
 
-                    _TempDataTr.Rows.Add(dgrDataTableRows)
+                    sortedTable.Rows.Add(dgrDataTableRows)
                 Next
 
-                _TempDataView = New DataView(_TempDataTr)
+                sortView = New DataView(sortedTable)
 
                 Try
-                    _TempDataView.Sort = sortColumns
+                    sortView.Sort = sortColumns
                 Catch ex As Exception
                     Utilities.WriteErrorToFile("cVelvonoDB", "GetTableSortedForDisplay", 0, 0, "While try to sort " & "'" & m_objDTSelectedTable.TableName & "' (Original table will return):" & vbNewLine & ex.ToString, 0, False, "", False)
                     If m_objDTSelectedTable.TableName = "History View" Then
@@ -620,23 +620,23 @@ Public Class frmNewHistoryBrowser
 
                     ' The fallback sorts by the first two comma-separated names. With fewer than
                     ' two entries, Split(...)(1) throws into the outer catch.
-                    _TempDataView.Sort = sortColumns.Split(","c)(0) & "," & sortColumns.Split(","c)(1)
+                    sortView.Sort = sortColumns.Split(","c)(0) & "," & sortColumns.Split(","c)(1)
                 End Try
 
-                _TempDataTr = _TempDataView.ToTable
+                sortedTable = sortView.ToTable
                 ' RecordIndex is used only for ordering and is removed so it is not shown in the
                 ' grid.
-                _TempDataTr.Columns.Remove("RecordIndex")
+                sortedTable.Columns.Remove("RecordIndex")
 
-                m_objDTSelectedTable = _TempDataTr
+                m_objDTSelectedTable = sortedTable
             End If
         Catch ex As Exception
-            ' After any failure m_objDTSelectedTable becomes _TempDataTr as it stands only when it
+            ' After any failure m_objDTSelectedTable becomes sortedTable as it stands only when it
             ' holds every row, such as the unsorted copy still holding RecordIndex; otherwise the
             ' original table is kept.
             Utilities.WriteErrorToFile("cVelvonoDB", "GetTableSortedForDisplay", 0, 0, "While try to sort " & "'" & m_objDTSelectedTable.TableName & "' (Original table will return):" & vbNewLine & ex.ToString, 0, False, "", False)
-            If Not _TempDataTr Is Nothing AndAlso _TempDataTr.Rows.Count = m_objDTSelectedTable.Rows.Count Then
-                m_objDTSelectedTable = _TempDataTr
+            If Not sortedTable Is Nothing AndAlso sortedTable.Rows.Count = m_objDTSelectedTable.Rows.Count Then
+                m_objDTSelectedTable = sortedTable
             End If
         End Try
     End Sub
