@@ -2,7 +2,7 @@ Imports DalnoMex
 Imports Xunit
 
 ''' <summary>
-''' A history opened again (issue 41 point 6) reads on from the rows the program stored of it,
+''' A history opened again reads on from the rows the program stored of it,
 ''' each controller record once: on a 4.09 house the Temperature (its last stored day read again,
 ''' the controller having updated it) and, opened between, the Alarms (read on after their last).
 ''' </summary>

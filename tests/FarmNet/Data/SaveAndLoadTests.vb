@@ -154,7 +154,7 @@ Public Class SaveAndLoadTests
             Dim row As DataGridViewRow = map.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value) = "2")
             row.Cells(1).Value = "1"
             map.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value) = "1").Cells(1).Value = "-"
-            ' The window shows the house and each table as it is sent, the bar a step a table (issue 61, point 2).
+            ' The window shows the house and each table as it is sent, the bar a step a table.
             Assert.Equal(Shown("House 2"), Run(load).Where(Function(text) Shown("House 2").Contains(text)))
             Dim loaded As Byte() = program.StandIn.Controllers(2).Tables(FEEDING).Bytes
             Assert.Equal(saved.Take(80), loaded.Take(80))
@@ -166,7 +166,7 @@ Public Class SaveAndLoadTests
 
     ''' <summary>
     ''' The save window shows the house and each table as it is read, the bar a step a table, in a
-    ''' first save and in a second one in the same window (issue 61, point 1).
+    ''' first save and in a second one in the same window.
     ''' </summary>
     <Fact>
     Public Sub TheSaveWindowShowsEachTableAsItIsRead()

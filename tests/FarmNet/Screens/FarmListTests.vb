@@ -108,7 +108,7 @@ Public Class FarmListTests
 
     ''' <summary>
     ''' House 2, renamed North Barn in FarmList.DB, keeps its name at the next start when its farm, the
-    ''' list's first row, is dialled (issue 103: the names list kept "1".."64" and the connect saved them
+    ''' list's first row, is dialled (the names list kept "1".."64" and the connect saved them
     ''' over the stored names); a farm added next takes the names "1".."64", not that farm's.
     ''' </summary>
     <Fact>

@@ -4,7 +4,7 @@ Imports DalnoMex
 Imports Xunit
 
 ''' <summary>
-''' The main window's screens as a user meets them (issue 35): the main grid in a larger font, a
+''' The main window's screens as a user meets them: the main grid in a larger font, a
 ''' timed message while a modal box is open, the house tab the table screen opens on.
 ''' </summary>
 <Collection("WinForms")>
@@ -43,7 +43,7 @@ Public Class MainWindowScreensTests
     ''' <summary>
     ''' The house columns' headers show the house names in their 16 pt font; house 2, renamed from its
     ''' header menu, shows its new name and the menu closes; gone from the stand-in and taken for lost,
-    ''' it blinks "Reconnecting Barn" / " " (issue 98): Mono drew no header text in the 23 px header
+    ''' it blinks "Reconnecting Barn" / " ": Mono drew no header text in the 23 px header
     ''' row, repainted no header whose text changed, and left the menu open once the pointer had moved
     ''' to the rename dialog.
     ''' </summary>
@@ -131,7 +131,7 @@ Public Class MainWindowScreensTests
 
     ''' <summary>
     ''' House 1's Set window (Temperature Curve) left open across Main Screen: a click on house 2's
-    ''' column closes it, as a house tab switch does; its edits and Send went to house 2 (issue 60).
+    ''' column closes it, as a house tab switch does; its edits and Send went to house 2.
     ''' </summary>
     <Fact>
     Public Sub AClickOnAnotherHousesColumnClosesTheSetWindow()
