@@ -250,11 +250,8 @@ Partial Public Class AlarmSettingTableVer5Layers
                                     Case EnumAlarmSettingTableVer5_Layers.AlarmLayerAlarmTemperatureParameter, _
                                         EnumAlarmSettingTableVer5_Layers.AlarmLayerCOsensorParameter, _
                                         EnumAlarmSettingTableVer5_Layers.AlarmLayerPDifferentialParameter, _
-                                        EnumAlarmSettingTableVer5_Layers.AlarmLayerTimeInPpOrErlParameter, _
                                         EnumAlarmSettingTableVer5_Layers.AlarmLayerSpeedLimitationParameter, _
                                         EnumAlarmSettingTableVer5_Layers.AlarmLayerPpOrErlStillOpenParameter, _
-                                        EnumAlarmSettingTableVer5_Layers.AlarmLayerOutputVaccumParameter, _
-                                        EnumAlarmSettingTableVer5_Layers.AlarmLayerCOInputParameter, _
                                         EnumAlarmSettingTableVer5_Layers.AlarmLayerSpeedParameter
 
                                         dg_table.AddRow()

@@ -322,6 +322,38 @@ Public Class PlatinumProTests
     End Sub
 
     ''' <summary>
+    ''' Alarm Setting on a layer controller, memory version 19: an output vacuum limit (title 0) is
+    ''' shown in bar and an edit is sent back in pascal, as it is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub AlarmSettingVer5LayersShowsAPressureInBarAndSendsItBackInPascal()
+        ' Three records and the two bytes the table ends with.
+        Dim bytes(49) As Byte
+        BitConverter.GetBytes(CInt(EnumAlarmSettingTableVer5_Layers.AlarmLayerOutputVaccumParameter)).CopyTo(bytes, 0)
+        BitConverter.GetBytes(150000.0F).CopyTo(bytes, 8)
+        BitConverter.GetBytes(1S).CopyTo(bytes, 14)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes = bytes
+        Dim table As New PlatinumPro.AlarmSettingTableVer5Layers()
+
+        table.InitializeTable(Preferences(59, 50, 1))
+        table.TableSize = 50
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal(1.5F, CSng(dg_table(0, 1)))
+        dg_table(0, 1) = "2"
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+
+        Assert.Equal(200000.0F, BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes, 8))
+    End Sub
+
+    ''' <summary>
     ''' Scale / Feed Scale Program from table version 2: a day that is no number is refused and the
     ''' row's day comes back, as in every other column.
     ''' </summary>
