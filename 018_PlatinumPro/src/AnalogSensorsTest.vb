@@ -96,14 +96,15 @@ Public Class AnalogSensorsTest
     End Sub
 
     ''' <summary>
-    ''' Always reads from the controller whatever the direction, and appends to the list;
-    ''' InitializeTable is what clears it.
+    ''' Always reads from the controller whatever the direction, and refills the list on each
+    ''' read.
     ''' </summary>
     Private Sub CopyDataVer1(data_direction As DalnoMex.DataDirection)
         Dim currentStruct As Short
         Dim i As Integer
         Dim len As Integer = 1
 
+        m_listStructanalog.Clear()
         Try
             For i = 0 To (m_objConfigurator.TotalAnalogInChannels - 1)
                 ElementConverterA(conv_buf, currentStruct, DalnoMex.DataDirection.FromController, len)

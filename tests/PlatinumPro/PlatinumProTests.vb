@@ -41,6 +41,7 @@ Public Class PlatinumProTests
                     <Table Command="34" Size="168"/>
                     <Table Command="18" Size="14"/>
                     <Table Command="143" Size="32"/>
+                    <Table Command="122" Size="4"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -567,6 +568,36 @@ Public Class PlatinumProTests
 
         Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(143).Bytes
         Assert.Equal({20.0F, 22.0F}, {BitConverter.ToSingle(sent, 0), BitConverter.ToSingle(sent, 4)})
+    End Sub
+
+    ''' <summary>
+    ''' Test / Analog Sensors, table version 1 (two analog inputs): each refresh shows the values
+    ''' the controller sends now.
+    ''' </summary>
+    <Fact>
+    Public Sub TheAnalogSensorsTestShowsEachRefreshsValues()
+        Dim configurator As New ControllerConfiguration.clsControllerConfiguratorManager(m_strFolder, "Farm1", New ControllerInfo(ControllerType.PLATINUM_PRO, 3, 20, 1, 1, 20), New List(Of String) From {"HW1", "PRG1", "IO1"})
+        Dim cards As New CardsConfigData
+        cards.Add(New CardAttribute With {.CardKind = CARD_KIND.ANALOG_IN_CARD, .CardFirstAbsChannel = 1, .CardTotalChannels = 2, .CardBox = 1})
+        configurator.UpdateConfiguration(ConfigurationType.Hardware, cards)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(122).Bytes = {5, 0, 6, 0}
+        Dim prefs As TablesPreferencesInitiator = Preferences(122, 4, 1)
+        prefs.Configurator = configurator
+        Dim table As New PlatinumPro.AnalogSensorsTest()
+        table.InitializeTable(prefs)
+        table.TableSize = 4
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal({"5", "6"}, {dg_table(0, 1).ToString, dg_table(1, 1).ToString})
+
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(122).Bytes = {7, 0, 8, 0}
+        table.DoRefresh(dg_table)
+        Assert.Equal({"7", "8"}, {dg_table(0, 1).ToString, dg_table(1, 1).ToString})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
