@@ -174,7 +174,7 @@ Partial Public Class Dashboard
         End Get
     End Property
 
-    Public ReadOnly Property WindSpeed() As Single
+    Public ReadOnly Property WindSpeed() As String
         Get
 
             ' A speed of -1 means no reading and shows as dashes. Otherwise the speed is converted
