@@ -370,6 +370,29 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>
+    ''' The vision items of the natural vents (COOL_PAD1-4) run on from Natural1: vent 3, the only
+    ''' one in the layout, is written to its own item, and vent 1's stays unwritten.
+    ''' </summary>
+    <Fact>
+    Public Sub VisionWritesNaturalVent3ToItsOwnItem()
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        Dim layout = CType(GetType(FarmNet.cController).GetField("_RelaysLayout", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(control), Object())
+        layout(1) = Belrirel.modConsts.Relays.COOL_PAD3
+        Dim site As Object = GetType(FarmNet.modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(Nothing)
+        site.controllers_list.AddLast(control)
+        site.LoadMainScreenData()
+        modConsts.VisionFolder = m_strFolder
+        Dim vision As FarmNet.cVision = FarmNet.modGlobals.g_objVision
+        FarmNet.modGlobals.g_objVision = New FarmNet.cVision
+        Try
+            control.UpdateVision()
+            Assert.Equal({Nothing, "0"}, {FarmNet.modGlobals.g_objVision(VISION_ITEMS.Natural1), FarmNet.modGlobals.g_objVision(VISION_ITEMS.Natural1 + 2)})
+        Finally
+            FarmNet.modGlobals.g_objVision = vision
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' History > Temperature as the menu opens it: the site's history manager reads the days up to
     ''' the growth day into the table grid; the Graph button charts them.
     ''' </summary>
