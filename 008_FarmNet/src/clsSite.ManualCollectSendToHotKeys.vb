@@ -465,7 +465,7 @@ Partial Friend Class clsSite
             m_dtCollectErrors.Rows.Add()
 
 
-            m_dtCollectErrors.Rows.Item(m_dtCollectErrors.Rows.Count - 1).Item(0) = objTargetController.Value.ControlNumber
+            m_dtCollectErrors.Rows.Item(m_dtCollectErrors.Rows.Count - 1).Item(0) = m_listIntSendToTargetHouseIds.Item(i)
             m_dtCollectErrors.Rows.Item(m_dtCollectErrors.Rows.Count - 1).Item(1) = Language.Item("COMMON_Send_To1")
 
 

@@ -74,6 +74,35 @@ Public Class SendToAndCollectEndTests
     End Sub
 
     ''' <summary>
+    ''' Send To a house still to validate (the site finds no such house to send to): the send's
+    ''' thread reports the house as not sent and ends without an exception, which would end FarmNet.
+    ''' The thread's work runs here, on the targets SendTo hands it.
+    ''' </summary>
+    <Fact>
+    Public Sub SendToAHouseStillToValidateReportsItAsNotSent()
+        Using program As New ProgramController(Rsw2ControllerTests.StandIn())
+            Dim control As New cControl_Rsw2(program.Communication.MessageAssembly)
+            program.Load(control, DalnoMex.ControllerType.RSW2)
+            Dim site As Object = GetType(modGlobals).GetField("mySite", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+            site.m_objHouseInFocus = site.controllers_list.AddFirst(control)
+            site.controllers_list.AddLast(New cControl_Rsw2(program.Communication.MessageAssembly) With {.ControlNumber = 8, .NameItem = "8", .ControllerNeedToValidate = True})
+            Dim sendTo As Form = OpenSendTo(site)
+            Try
+                Dim errors As New DataTable()
+                errors.Columns.Add("House")
+                errors.Columns.Add("Result")
+                site.GetType().GetField("m_dtCollectErrors", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(site, errors)
+                site.GetType().GetField("m_listIntSendToTargetHouseIds", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(site, New List(Of Integer) From {8})
+                site.GetType().GetMethod("SendTo_Thread", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(site, Nothing)
+                Dim shown As DataTable = CType(sendTo.Controls.Find("DataGridView1", True).OfType(Of DataGridView)().Single().DataSource, DataTable)
+                Assert.Equal("8", CStr(shown.Rows.Cast(Of DataRow)().Single()(0)))
+            Finally
+                sendTo.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' An exit during a collect disposes the house's collect manager, its collect DB with it, while the collect's
     ''' thread runs on: the thread's next table loads (LoadDataBaseToTableObject) with no exception. The collect DB
     ''' read there, Nothing, threw NullReferenceException on that thread and ended FarmNet.
