@@ -73,7 +73,6 @@ Public Class HistoryFeedBroiler
         End Select
 
 
-        struct_size = Utilities.sizeof(m_objHistoryRecord)
         DisposeObject(m_objHistoryRecord)
         CreateHistoryDBTable()
         SetLanguageColumns()
