@@ -34,7 +34,6 @@ Public Class HistoryFeedBreeder
                 m_strListDBTableColumnsNames.AddRange({"PerBird", "FeederTotal", "ChangeTotal", "Feeder_1", "ChangeFeeder_1", "Feeder_2", "ChangeFeeder_2", "Feeder_3", "ChangeFeeder_3", "Feeder_4", "ChangeFeeder_4", _
                                          "Feeder_5", "ChangeFeeder_5", "Feeder_6", "ChangeFeeder_6", "Feeder_7", "ChangeFeeder_7", "Feeder_8", "ChangeFeeder_8", "Feeder_9", "ChangeFeeder_9", "Feeder_10", "ChangeFeeder_10"})
         End Select
-        struct_size = Utilities.sizeof(m_objHistoryRecord)
 
         Utilities.DisposeObject(m_objHistoryRecord)
         CreateHistoryDBTable()

@@ -14,6 +14,7 @@ Partial Public Class PlatinumProTests
     ''' </summary>
     <Theory>
     <InlineData(GetType(PlatinumPro.HistoryFeedBroiler))>
+    <InlineData(GetType(PlatinumPro.HistoryFeedBreeder))>
     Public Sub TheVersion2FeedHistoryReadsRecordsWithoutPerBird(tableType As Type)
         Dim table As cTable = CType(Activator.CreateInstance(tableType), cTable)
 
