@@ -267,12 +267,12 @@ Public Class Sys_FeedInventory
                     Exit Sub
                 Else
                     silo_min_val = 0
-                    ' The upper limit depends on the weight unit: 99999 for imperial pounds,
-                    ' 220258 otherwise.
+                    ' The upper limit depends on the weight unit: 220258 for imperial pounds
+                    ' (99999 kg, as WeightToTransmit sends it), 99999 otherwise.
                     If (weight_unit = WeightUnits.ImperialPounds) Then
-                        silo_max_val = 99999
-                    Else
                         silo_max_val = 220258
+                    Else
+                        silo_max_val = 99999
                     End If
                 End If
             ' The active-silo row is a combo box and is not range-checked here.
