@@ -1805,7 +1805,7 @@ Public Class cControl2_82
             UpdateVisionRelaysStatus(VISION_ITEMS.PadCooling, Belrirel.modConsts.Relays.STIRFAN11, Belrirel.modConsts.Relays.STIRFAN16, True)
             UpdateVisionRelaysStatus(VISION_ITEMS.Tunnel1, Belrirel.modConsts.Relays.FOGGER1, Belrirel.modConsts.Relays.FOGGER4, True)
             UpdateVisionRelaysStatus(VISION_ITEMS.Natural1, Belrirel.modConsts.Relays.COOL_PAD1, Belrirel.modConsts.Relays.COOL_PAD2, True)
-            UpdateVisionRelaysStatus(VISION_ITEMS.Natural1 + 2, Belrirel.modConsts.Relays.COOL_PAD3, Belrirel.modConsts.Relays.COOL_PAD4, True)
+            UpdateVisionRelaysStatus(VISION_ITEMS.Natural3, Belrirel.modConsts.Relays.COOL_PAD3, Belrirel.modConsts.Relays.COOL_PAD4, True)
 
             UpdateVisionLightsStatus()
 

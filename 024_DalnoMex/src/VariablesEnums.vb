@@ -488,6 +488,9 @@ Public Enum VISION_ITEMS As Integer
     max_air_temperature
     mini_air_temperature
     Natural1
+    Natural2
+    Natural3
+    Natural4
     OtherAnalogReading1
     OtherAnalogReading2
     OtherAnalogReading3

@@ -370,8 +370,8 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>
-    ''' The vision items of the natural vents (COOL_PAD1-4) run on from Natural1: vent 3, the only
-    ''' one in the layout, is written to its own item, and vent 1's stays unwritten.
+    ''' The natural vents (COOL_PAD1-4) have the vision items Natural1-4: vent 3, the only one in the
+    ''' layout, is written to its own item, and vent 1's stays unwritten.
     ''' </summary>
     <Fact>
     Public Sub VisionWritesNaturalVent3ToItsOwnItem()
@@ -386,7 +386,7 @@ Public Class Control282Tests
         FarmNet.modGlobals.g_objVision = New FarmNet.cVision
         Try
             control.UpdateVision()
-            Assert.Equal({Nothing, "0"}, {FarmNet.modGlobals.g_objVision(VISION_ITEMS.Natural1), FarmNet.modGlobals.g_objVision(VISION_ITEMS.Natural1 + 2)})
+            Assert.Equal({Nothing, "0"}, {FarmNet.modGlobals.g_objVision(VISION_ITEMS.Natural1), FarmNet.modGlobals.g_objVision(VISION_ITEMS.Natural3)})
         Finally
             FarmNet.modGlobals.g_objVision = vision
         End Try
