@@ -148,7 +148,7 @@ Public Class Setup
   "PP_Instl_Setup8",
   "PP_Instl_Setup9",
   "PP_Instl_Setup10",
-   "PP_Instl_Setup12",
+   "PP_Instl_Setup13",
   "PP_Instl_Setup11" _
   })
 
