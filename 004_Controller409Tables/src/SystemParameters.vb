@@ -261,9 +261,9 @@ Public Class SystemParameters
                     .item(row_num, 3, -1) = row_num
                     Utilities.define_grid_cell_combo(Utilities.increase(row_num), m_objSys_CO2New.TotalComboItems - 1, "CO2_Treatment_By_New", combo_rows, Nothing, Nothing)
                     dg_table.AddRow()
-                    .item(row_num, 0, -1) = Language("Sys_CO2Level_Struct.CO2TreatmentBelowHeat")
+                    .item(row_num, 0, -1) = Language("Sys_Humidity_Treatment_By_Heaters")
                     .item(row_num, 1, -1) = Language("PP_Yes_No" & m_objSys_CO2New.HumidityTreatmentbyHeaters_New)
-                    .item(row_num, 2, -1) = "Sys_CO2Level_Struct.CO2TreatmentBelowHeat"
+                    .item(row_num, 2, -1) = "m_objSys_CO2New.HumidityTreatmentbyHeaters_New"
                     .item(row_num, 3, -1) = row_num
                     Utilities.define_grid_cell_combo(Utilities.increase(row_num), 1, "PP_Yes_No", combo_rows, Nothing, Nothing)
                     dg_table.AddRow()

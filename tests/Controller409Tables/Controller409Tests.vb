@@ -249,6 +249,32 @@ Public Class Controller409Tests
         Assert.Equal(0.125F, BitConverter.ToSingle(Bytes(FEEDING_PLAN), 2))
     End Sub
 
+    ''' <summary>
+    ''' System Parameters with the new card's CO2 table (version 5): its treat-by-heaters row has its
+    ''' own label and key, apart from the below-heat row.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemParametersNamesTheCO2TreatByHeatersRowApartFromBelowHeat()
+        Dim prefs As PP409Preferences = Preferences(108, 16, 4)
+        prefs.m_objControllerCommandsSet.Add(<Command_134><Size>12</Size><Version>5</Version></Command_134>)
+        prefs.RelaysLayout = Enumerable.Repeat(Of Object)(0, 140).ToArray()
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim related As New List(Of Object) From {New Ralsator.ActiveSilo, New Ralsator.FeedQuantityUpdate, New Controller_403_Tables.Sys_Temp_Curve, New Controller_403_Tables.Sys_RadiantHeaters,
+            New Controller_403_Tables.Sys_VentilationLevels, New Controller_403_Tables.Sys_StirFan, New Controller_406_Tables.Sys_StaticPressure, New Controller_403_Tables.Sys_CoolPad,
+            New Controller_403_Tables.Sys_Foggers, New Controller_409_Tables.Sys_Humidity, New Controller_403_Tables.Sys_SoftMinMaxLevel, New Controller_406_Tables.Sys_VentAndCurtainLevels,
+            New Controller_406_Tables.Sys_Light, New Controller_403_Tables.Sys_EmergencySet, New Ralsator.Sys_Alarm_Setting, New Controller_403_Tables.Sys_MinimumVentTimer,
+            New Controller_409_Tables.Sys_CO2New, New Controller_403_Tables.Sys_WaterAndFeed, New Controller_405_Tables.Sys_STDFoggers, New Controller_405_Tables.Sys_STDVar_Speed,
+            New Controller_406_Tables.Sys_VariabletHeaters}
+        For Each tbl As cTable In related
+            tbl.InitializeTable(prefs)
+        Next
+        Dim table As New Controller_409_Tables.SystemParameters()
+        table.InitializeTable(prefs, related)
+        Dim keys = ShownTable(table).GetDataTable.AsEnumerable().Select(Function(r) r(2).ToString).ToList()
+        Assert.Equal(1, keys.Where(Function(k) k = "Sys_CO2Level_Struct.CO2TreatmentBelowHeat").Count())
+        Assert.Contains("m_objSys_CO2New.HumidityTreatmentbyHeaters_New", keys)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         m_objCommunication.Disconnect()
         m_objStandIn.Stop()
