@@ -77,8 +77,8 @@ Public Class TempTimerSettings
 
         If Not _STD Is Nothing Then
             ' Tunnel, natural ventilation and set temperature are edited here but live in STD, so
-            ' STD is refreshed and sent after this table.
-            _STD.CopyData(DataDirection.FromPlatinumToPrg)
+            ' STD's buffer is filled from its structure and sent after this table.
+            _STD.CopyData(DataDirection.FromStructureToBuffer)
             rv = _STD.TransmitData(Primery, 0)
         End If
         Return rv

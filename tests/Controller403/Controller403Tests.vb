@@ -245,6 +245,36 @@ Public Class Controller403Tests
     End Sub
 
     ''' <summary>
+    ''' A set temperature typed in the grid goes out in STD, not the one STD held when read.
+    ''' </summary>
+    <Fact>
+    Public Sub TempTimerSettingsSendTheSetTemperatureTypedInSTD()
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(SETUP).Bytes = New Byte(11) {}
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes = BitConverter.GetBytes(20.0F).Concat(New Byte(15) {}).ToArray()
+        Dim setupTable As New Controller_403_Tables.Setup()
+        ReadTable(setupTable, Preferences(SETUP, 12, 1))
+        Dim stdTable As New Ralsator.STD()
+        ReadTable(stdTable, Preferences(STD_TABLE, 20, 1))
+        Dim prefs As TablesPreferencesInitiator = Preferences(TEMP_TIMER_SETTINGS, 1360, 1)
+        prefs.SetRelayLanguageGetStringFunction = Function(code) "Relay " & code
+        Dim table As New Controller_403_Tables.TempTimerSettings()
+        table.InitializeTable(prefs, New List(Of Object) From {stdTable, setupTable})
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+
+        dg_table(0, 1) = "25"
+        table.UpdateStruct(dg_table, Nothing)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(25.0F, BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(STD_TABLE).Bytes, 0), 3)
+    End Sub
+
+    ''' <summary>
     ''' FarmNet's main screen read of the 4.03 table: 0 (PROTOCOL_OK) and the day after the alarms,
     ''' flags, lights, curtains and 81 relays; a humidity of -100 is a missing sensor. A controller
     ''' that refuses the table gives a protocol error instead.
