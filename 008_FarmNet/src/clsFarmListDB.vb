@@ -318,8 +318,8 @@ Public Class clsFarmListDB
             Exit Sub
         End If
         ' Requires a current record. Selecting the row already current returns without parsing its
-        ' names again.
-        If m_drCurrentRecord.Item(FIELDS_NAMES_STRING(0)) = RecordID Then Exit Sub
+        ' names again; a current row deleted or purged is not read.
+        If Not RowIsDeleted() AndAlso m_drCurrentRecord.Item(FIELDS_NAMES_STRING(0)) = RecordID Then Exit Sub
         ' The DataTable converts the quoted ID for the Int32 column. If nothing matches, the
         ' current record and its state stay unchanged.
         m_arrayDrFarmListRecords = m_dtActiveConnectionList.Select("RecordID='" & RecordID & "'")
@@ -371,7 +371,7 @@ Public Class clsFarmListDB
 
         ' Rows.Remove detaches the row rather than marking it Deleted, and the change is written
         ' to the file immediately. After a default delete the current record still points at the
-        ' detached row, which SaveRecord skips through RowIsDeleted.
+        ' detached row, which SaveRecord and SetCurrentRecord skip through RowIsDeleted.
         m_dtActiveConnectionList.Rows.Remove(DrDelete)
         SaveRecord()
 

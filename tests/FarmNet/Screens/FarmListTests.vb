@@ -107,6 +107,25 @@ Public Class FarmListTests
     End Sub
 
     ''' <summary>
+    ''' A record left unsaved at the head of the stored list is dropped when the list is chosen; the
+    ''' farm selected next is the current one (reading the dropped row threw).
+    ''' </summary>
+    <Fact>
+    Public Sub AFarmIsSelectedAfterTheUnsavedFirstRecordIsDropped()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "farmlist_" & Guid.NewGuid().ToString("N")) & "\"
+        Directory.CreateDirectory(folder)
+        modConsts.DBFolder = folder
+        File.WriteAllText(folder & "FarmList.DB", "<NewDataSet><ModemList><RecordID>1</RecordID><NewRowIndicator>True</NewRowIndicator></ModemList>" &
+                          "<ModemList><RecordID>2</RecordID><Farm_Name>Hill</Farm_Name><PRIMARY_controllers_names>1-1</PRIMARY_controllers_names><NewRowIndicator>False</NewRowIndicator></ModemList></NewDataSet>")
+        Dim farms As New FarmNet.clsFarmListDB
+        farms.LoadDB()
+        farms.ActiveList = FarmNet.clsFarmListDB.enumConnectionModeListType.ModemList
+        farms.SetCurrentRecord(2)
+        Assert.Equal("Hill", farms.FarmName)
+        Directory.Delete(folder, True)
+    End Sub
+
+    ''' <summary>
     ''' House 2, renamed North Barn in FarmList.DB, keeps its name at the next start when its farm, the
     ''' list's first row, is dialled (the names list kept "1".."64" and the connect saved them
     ''' over the stored names); a farm added next takes the names "1".."64", not that farm's.
