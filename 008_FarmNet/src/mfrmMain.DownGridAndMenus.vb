@@ -30,15 +30,15 @@ Partial Friend Class mfrmMain
 
     ''' <summary>
     ''' Safe to call from any thread. Off the UI thread it re-enters itself through Invoke, which
-    ''' waits until the grid update has finished, so frmSet is shown only afterwards, and only when
-    ''' SetTableObj is set.
+    ''' waits until the grid update has finished, so the open Set window (set_form) is shown only
+    ''' afterwards, on the UI thread, and only when SetTableObj is set.
     ''' </summary>
     Public Sub UpdateDownGrid(ByVal DownGridProperties As DalnoMex.GridProperties)
 
         If Me.doggrid2.InvokeRequired = True Then
             Me.doggrid2.Invoke(New UpdateDownGridDelegate(AddressOf UpdateDownGrid), New Object() {DownGridProperties})
 
-            If Not SetTableObj Is Nothing Then frmSet.Show()
+            If Not SetTableObj Is Nothing Then Me.Invoke(New MethodInvoker(AddressOf set_form.Show))
 
         Else
             Try
