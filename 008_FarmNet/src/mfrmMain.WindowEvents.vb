@@ -178,7 +178,8 @@ Partial Class mfrmMain
         btnSetting.Enabled = False
         btnCollect.Enabled = False
 
-        StatusBarPanel1.Text = ""
+        StatusBarPanel1.Text = Language("COMMON_LostConnectionToSite")
+        StatusBarFontColor = Color.Red
 
     End Sub
 
@@ -187,8 +188,7 @@ Partial Class mfrmMain
         btnSetting.Enabled = True
         btnCollect.Enabled = True
 
-        StatusBarPanel1.Text = Language("COMMON_LostConnectionToSite")
-        StatusBarFontColor = Color.Red
+        StatusBarPanel1.Text = ""
 
         ' An empty first tab title is filled with the display name of the house in focus.
         If TabMainScreen.TabPages(0).Text = "" Then

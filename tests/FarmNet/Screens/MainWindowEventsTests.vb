@@ -146,4 +146,20 @@ Public Class MainWindowEventsTests
         Assert.True(m_objProgram.Program.Main.Visible)
     End Sub
 
+    ''' <summary>
+    ''' The connection to the site lost, the status bar says so; back, the text goes.
+    ''' </summary>
+    <Fact>
+    Public Sub TheStatusBarShowsTheLostConnectionUntilItComesBack()
+        Dim main As Form = m_objProgram.Program.Main
+        Dim status As StatusBarPanel = m_objProgram.Program.Member(Of StatusBarPanel)(main, "StatusBarPanel1")
+        ' The main screen's house tab, which the end of the lost mode names, is made once the site has loaded.
+        Dim tabs As TabControl = m_objProgram.Program.Member(Of TabControl)(main, "TabMainScreen")
+        Assert.NotNull(ProgramWindow.WaitFor(Function() If(tabs.TabCount > 0, "", Nothing), 40))
+        main.GetType().GetMethod("EnterLostConnectionToSiteMode", ProgramWindow.FLAGS).Invoke(main, Nothing)
+        Assert.Equal(CStr(FarmNet.modGlobals.Language("COMMON_LostConnectionToSite")), status.Text)
+        main.GetType().GetMethod("LeaveLostConnectionToSiteMode", ProgramWindow.FLAGS).Invoke(main, Nothing)
+        Assert.Equal("", status.Text)
+    End Sub
+
 End Class
