@@ -907,7 +907,7 @@ Public Class clsHistoryCollectManager
                         AddTableToDB(CType(CType(m_objTable, cHistoryTable).RelatedObjects(i), cHistoryTable).TableDB.Copy)
                     End If
                 Else
-                    If m_dsObjPCHistoryTablesData.Tables.Contains(m_objTable.TableName) > 0 Then
+                    If m_dsObjPCHistoryTablesData.Tables.Contains(m_objTable.TableName) Then
                         Return False
                     Else
                         'add the missing history table to the DB 

@@ -43,6 +43,7 @@ Public Class HistoryViewItemsDefinition
                 Case Else
                     'no change
             End Select
+            m_strTableName = "History Setup"
             CreateHistoryDBTable()
         End Set
     End Property

@@ -449,6 +449,29 @@ Public Class CollectTests
     End Sub
 
     ''' <summary>
+    ''' A house's history data holding its History View but not the History Setup the view reads by:
+    ''' the related data are reported as not matching (an empty History Setup went to the collect DB).
+    ''' </summary>
+    <Fact>
+    Public Sub AHistoryViewStoredWithoutItsHistorySetupIsReportedAsNotMatching()
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "collect_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim view As New Controller_403_Tables.HistoryView()
+        Dim setup As New DataTable("History Setup")
+        setup.Columns.Add("RecordIndex")
+        view.RelatedObjects = New List(Of Object) From {New Controller_403_Tables.HistoryView() With {.TableDB = setup}}
+        Dim data As New DataSet
+        data.Tables.Add(view.TableName)
+        Dim collect As New FarmNet.clsHistoryCollectManager()
+        GetType(FarmNet.clsHistoryTableReadManager).GetField("m_objTable", flags).SetValue(collect, view)
+        GetType(FarmNet.clsHistoryTableReadManager).GetField("m_dsObjPCHistoryTablesData", flags).SetValue(collect, data)
+        GetType(FarmNet.clsHistoryCollectManager).GetField("m_objCollectDataBase", flags).SetValue(collect, New DalnoMex.cVelvonoDB(folder, "Collect.RDB"))
+        Assert.False(CBool(GetType(FarmNet.clsHistoryCollectManager).GetMethod("CheckRelatedTableData", flags).Invoke(collect, Nothing)))
+        Directory.Delete(folder, True)
+    End Sub
+
+    ''' <summary>
     ''' A 4.06's History View and Temperature collected at 2 records, the view opened on screen at 4,
     ''' then collected at 5 and at 6: each collect reads on from what the house's history file holds,
     ''' so the file (History/farm/signature.xml, the rows History View shows) holds each record once,
