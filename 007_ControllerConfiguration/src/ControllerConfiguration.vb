@@ -281,7 +281,7 @@ Public Class clsControllerConfiguratorManager
       If (m_objCardsConfiguration.FirstAbsChannel(CardType)) > 0 Then
         Return m_objCardsConfiguration.LastExistChannelNumber(CardType)
       Else
-        Return m_objIOMap.FirstExistChannelNumber(CardType)
+        Return m_objIOMap.LastExistChannelNumber(CardType)
       End If
     End Get
   End Property
@@ -648,6 +648,16 @@ Friend Class clsIOMap
     End If
 
   End Sub
+
+  ' The highest AbsChannel of the kind's output devices; 0 when the kind has none.
+  Friend ReadOnly Property LastExistChannelNumber(ByVal CardKind As DalnoMex.CARD_KIND) As Int16
+    Get
+      Dim CardInfo = From DataFromList As DalnoMex.DeviceConfigData In m_ObjIOMap.OutputDevicesMap
+              Where DataFromList.CardKind = CardKind
+      If CardInfo.Count > 0 Then Return CardInfo.Max(Function(y As DalnoMex.DeviceConfigData) y.AbsChannel)
+      Return 0
+    End Get
+  End Property
 
   Default Friend ReadOnly Property FirstExistChannelNumber(ByVal CardKind As DalnoMex.CARD_KIND) As Int16
     Get

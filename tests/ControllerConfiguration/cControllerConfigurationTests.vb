@@ -111,7 +111,9 @@ Public Class cControllerConfigurationTests
     Public Sub AnswersCardAndIOMapQuestions()
         Dim objManager As clsControllerConfiguratorManager = Manager("HW1", "PRG1", "IO1")
         objManager.UpdateConfiguration(ConfigurationType.Hardware, CardsMap())
-        objManager.UpdateConfiguration(ConfigurationType.IOMap, IOMap())
+        Dim objMap As IOMap = IOMap()
+        objMap.OutputDevicesMap.Add(Device(2, 2, DeviceIOType.AnalogOutput, CARD_KIND.ANALOG_OUT_CARD, 2))
+        objManager.UpdateConfiguration(ConfigurationType.IOMap, objMap)
 
         Assert.True(objManager.CardExist(CARD_KIND.RELAY_CARD))
         Assert.False(objManager.CardExist(CARD_KIND.SCALE_CARD))
@@ -127,6 +129,9 @@ Public Class cControllerConfigurationTests
         Assert.True(objManager.IsRelayActualyConnected(16))
         Assert.False(objManager.IsRelayActualyConnected(17))
         Assert.Equal(17, objManager.LastExistChannelNumber(CARD_KIND.RELAY_CARD))
+        ' No analog output card is configured: the IO map's devices give the channels, 1 to 2.
+        Assert.Equal(1, objManager.FirstExistChannelNumber(CARD_KIND.ANALOG_OUT_CARD))
+        Assert.Equal(2, objManager.LastExistChannelNumber(CARD_KIND.ANALOG_OUT_CARD))
         ' RelayLayout asks under the RelayNC name.
         Assert.Equal(CByte(1), objManager.DeviceSpecailDataValue(10, clsControllerConfiguratorManager.DeviceSpecailData.RelayNC))
         Assert.Equal(CByte(0), objManager.DeviceSpecailDataValue(3, clsControllerConfiguratorManager.DeviceSpecailData.RelayNC))
