@@ -120,12 +120,13 @@ Public Class clsMail
         Try
 
             m_objUploadDefinitionSet = New UploadDefinitionSet()
-            ' No parameter is named UploadedFilePath or MailTargetAddress, so these read the
-            ' instance properties. FarmName, MailSenderName, MailBody and MailSubject are the
-            ' parameters.
-            m_objUploadDefinitionSet.UploadedFilePath = UploadedFilePath
+            m_objUploadDefinitionSet.Domain = Domain
+            m_objUploadDefinitionSet.DomainPortNumber = DomainPortNumber
+            m_objUploadDefinitionSet.CredentialUserName = CredentialUserName
+            m_objUploadDefinitionSet.CredentialPassword = CredentialPassword
+            m_objUploadDefinitionSet.UploadedFilePath = New List(Of String) From {FileFilePath}
             m_objUploadDefinitionSet.FarmName = FarmName
-            m_objUploadDefinitionSet.MailTargetAddress = MailTargetAddress
+            m_objUploadDefinitionSet.MailTargetAddress = New List(Of String) From {TargetMailAddress}
             m_objUploadDefinitionSet.MailSenderName = MailSenderName
             m_objUploadDefinitionSet.MailBody = MailBody
             m_objUploadDefinitionSet.MailSubject = MailSubject

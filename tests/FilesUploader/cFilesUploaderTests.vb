@@ -57,6 +57,23 @@ Public Class cFilesUploaderTests
     End Sub
 
     <Fact>
+    Public Sub MailUploadOfOneFileToOneAddressReachesTheMailServer()
+        Dim strMailFolder As String = Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N"))
+        Dim objServer As New SmtpStandIn(strMailFolder, USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim objMail As New clsMail()
+
+        Dim boolSent As Boolean = objMail.UploadFile("127.0.0.1", objServer.Port.ToString(), "", "North", USER, PWD, CollectedFiles(bytContent)(0), "farmer@example.com", "", "Collect")
+        objServer.Stop()
+
+        Assert.True(boolSent, objMail.ErrorDescription)
+        Dim strMail As String = File.ReadAllText(Directory.GetFiles(strMailFolder, "*.eml").Single())
+        Assert.Contains("farmer@example.com", strMail)
+        Assert.Contains(Convert.ToBase64String(bytContent), strMail.Replace(vbCrLf, ""))
+    End Sub
+
+    <Fact>
     Public Sub FtpUploadStoresTheFileInTheTargetFolder()
         Dim strRoot As String = Path.Combine(m_strFolder, "ftp_" & Guid.NewGuid().ToString("N"))
         Dim objServer As New FtpStandIn(strRoot, USER, PWD)
