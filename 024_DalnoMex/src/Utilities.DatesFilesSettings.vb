@@ -85,9 +85,9 @@ Partial Public Class Utilities
                 End Select
 
         End Select
-        ' With ReturnValueAsDate = True, a non-InTime result is added to Now as a number of
-        ' seconds. By default the number itself is returned.
-        If returnFormat <> COLLECT_RESULOTION_TIME_FORMAT.InTime And ReturnValueAsDate = True Then ret_val = DateAdd(DateInterval.Second, CDbl(ret_val), Now)
+        ' With ReturnValueAsDate = True, a non-InTime result is the interval added to Now,
+        ' whatever its unit. By default the number itself is returned.
+        If returnFormat <> COLLECT_RESULOTION_TIME_FORMAT.InTime And ReturnValueAsDate = True Then ret_val = DateAdd(DateInterval.Second, time_in_sec, Now)
         Return ret_val
     End Function
 

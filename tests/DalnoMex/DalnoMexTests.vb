@@ -83,6 +83,13 @@ Public Class DalnoMexTests
         Assert.Equal("10:20:30", Utilities.FromDosTimeFormatToTime(stamp, Date_Part.Time_Only))
     End Sub
 
+    ''' <summary>A collect interval asked in hours as a date is that many hours from now.</summary>
+    <Fact>
+    Public Sub ACollectIntervalInHoursAskedAsADateIsThatIntervalFromNow()
+        Dim due As Date = CDate(Utilities.ConvertCollectTimeResulotion(COLLECT_RESULOTION.Two_Hours, COLLECT_RESULOTION_TIME_FORMAT.InHour, REFERENCE_TIME.Now, , True))
+        Assert.InRange((due - Now).TotalMinutes, 119.0, 120.0)
+    End Sub
+
     <Fact>
     Public Sub ExcelWorkbookIsWrittenAndReadBack()
         ' The export takes its headers and sheet names from the house database beside the file.
