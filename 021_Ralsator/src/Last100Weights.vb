@@ -262,9 +262,9 @@ Public Class Last100Weights
 				End If
 				' The raw pointer counts every weighing, so it is reduced to a slot count and
 				' written back into _WeightPointer. For example, 250 becomes 50. A multiple of
-				' 100 is left unchanged.
-				If _WeightPointer(j) Mod 100 <> 0 Then
-					_WeightPointer(j) = _WeightPointer(j) Mod 100
+				' 100 becomes 100, the full buffer.
+				If _WeightPointer(j) > 100 Then
+					_WeightPointer(j) = ((_WeightPointer(j) - 1) Mod 100) + 1
 				End If
 
 				total_points(j) = _WeightPointer(j) - 1
@@ -383,8 +383,8 @@ Public Class Last100Weights
 						new_weight_pointer(j) = 512 - _WeightPointer(j) Mod 512
 
 					End If
-					If _WeightPointer(j) Mod 512 <> 0 Then
-						_WeightPointer(j) = _WeightPointer(j) Mod 512
+					If _WeightPointer(j) > 512 Then
+						_WeightPointer(j) = ((_WeightPointer(j) - 1) Mod 512) + 1
 					End If
 					k = _WeightPointer(j) - 1
 					For i = 0 To k
@@ -426,8 +426,8 @@ Public Class Last100Weights
 						new_weight_pointer(j) = 512 - _WeightPointer(j) Mod 512
 
 					End If
-					If _WeightPointer(j) Mod 512 <> 0 Then
-						_WeightPointer(j) = _WeightPointer(j) Mod 512
+					If _WeightPointer(j) > 512 Then
+						_WeightPointer(j) = ((_WeightPointer(j) - 1) Mod 512) + 1
 					End If
 					k = _WeightPointer(j) - 1
 					For i = 0 To k
@@ -464,8 +464,8 @@ Public Class Last100Weights
 					new_weight_pointer(0) = 512 - _WeightPointer(0) Mod 512
 
 				End If
-				If _WeightPointer(0) Mod 512 <> 0 Then
-					_WeightPointer(0) = _WeightPointer(0) Mod 512
+				If _WeightPointer(0) > 512 Then
+					_WeightPointer(0) = ((_WeightPointer(0) - 1) Mod 512) + 1
 				End If
 				' _WeightPointer(0) - 1 = last element in array
 				k = _WeightPointer(0) - 1
@@ -502,8 +502,8 @@ Public Class Last100Weights
 					new_weight_pointer(1) = 512 - _WeightPointer(1) Mod 512
 
 				End If
-				If _WeightPointer(1) Mod 512 <> 0 Then
-					_WeightPointer(1) = _WeightPointer(1) Mod 512
+				If _WeightPointer(1) > 512 Then
+					_WeightPointer(1) = ((_WeightPointer(1) - 1) Mod 512) + 1
 				End If
 
 				' _WeightPointer(1) - 1 = last element in array

@@ -30,6 +30,8 @@ Public Class RalsatorFlockTests
     Private Const TIME_OF_DAY As Integer = 93
     Private Const ALARM_SETTING As Integer = 59
     Private Const ALARM_SET_POINTS As Integer = 114
+    Private Const LAST_100_WEIGHTS As Integer = 98
+    Private Const WEIGHT_POINTER As Integer = 99
 
     ' Command, size, version of each table the stand-in holds.
     Private ReadOnly m_arrTables As Integer(,) = {
@@ -37,7 +39,7 @@ Public Class RalsatorFlockTests
         {NEW_FLOCK, 1, 5}, {BIRD_INVENTORY_ADD, 36, 1}, {FEEDERS_AND_DRINKERS, 6, 7},
         {REFERENCE_WEIGHT, 8, 1}, {BIRD_SCALE_SETTING, 4, 5}, {SCALE_TIMES, 4, 5},
         {BIRD_CURVE, 780, 1}, {SCALE_GENERAL_SETTING, 5, 5}, {TIME_OF_DAY, 2, 1},
-        {ALARM_SETTING, 70, 6}, {ALARM_SET_POINTS, 1, 2}}
+        {ALARM_SETTING, 70, 6}, {ALARM_SET_POINTS, 1, 2}, {LAST_100_WEIGHTS, 800, 1}, {WEIGHT_POINTER, 16, 1}}
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ralsator_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -133,6 +135,13 @@ Public Class RalsatorFlockTests
     ''' Runs an edit's validation, closing the range message it may show (as the user would).
     ''' </summary>
     Private Sub Validate(table As cTable, row As Integer, col As Integer, dg_table As datagridTable)
+        ClosingMessages(Sub() table.ValueValidation(row, col, dg_table))
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action, closing any message it shows (as the user would).
+    ''' </summary>
+    Private Sub ClosingMessages(action As Action)
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
                                     For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -141,7 +150,7 @@ Public Class RalsatorFlockTests
                                 End Sub
         closer.Start()
         Try
-            table.ValueValidation(row, col, dg_table)
+            action()
         Finally
             closer.Stop()
             closer.Dispose()
@@ -322,6 +331,46 @@ Public Class RalsatorFlockTests
         table.CopyData(DataDirection.TO_BYTES)
         Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
         Assert.Equal(CByte(9), Bytes(ALARM_SETTING)(0))
+    End Sub
+
+    <Fact>
+    Public Sub Last100WeightsShowsTheWholeBufferWhenTheCounterIsAMultipleOfItsSize()
+        ' Scale 1 has weighed 200 times, so all 100 slots are in use and slot 99 is the newest;
+        ' scale 2 has weighed 30 times.
+        Dim weights(799) As Byte
+        For i As Integer = 0 To 99
+            BitConverter.GetBytes(CShort(1000 + i)).CopyTo(weights, i * 2)
+            BitConverter.GetBytes(CShort(2000 + i)).CopyTo(weights, 200 + i * 2)
+        Next
+        SetBytes(LAST_100_WEIGHTS, weights)
+        SetBytes(WEIGHT_POINTER, {200, 30, 0, 0}.SelectMany(Function(count) BitConverter.GetBytes(count)).ToArray())
+        Dim prefs As TablesPreferencesInitiator = Preferences()
+        prefs.WeightUnit = WeightUnits.KG
+        Dim dg_table As datagridTable = Nothing
+        ClosingMessages(Sub() dg_table = OpenTable(New Last100Weights, prefs, New GlobalSetting, New WeightPointer))
+        Assert.Equal(100, dg_table.GetDataTable.Rows.Count)
+        Assert.Equal(1.099, CDbl(dg_table(0, 1)), 3)
+        Assert.Equal(1.0, CDbl(dg_table(99, 1)), 3)
+        Assert.Equal(2.029, CDbl(dg_table(0, 3)), 3)
+
+        ' Version 9 keeps 512 weights and times a channel; scale 1 has weighed 1024 times.
+        Dim samples(8191) As Byte
+        For i As Integer = 0 To 511
+            BitConverter.GetBytes(CUShort(1000 + i)).CopyTo(samples, i * 4)
+            BitConverter.GetBytes(CUShort(2000 + i)).CopyTo(samples, 2048 + i * 4)
+        Next
+        SetBytes(LAST_100_WEIGHTS, samples)
+        SetBytes(WEIGHT_POINTER, {1024, 20, 0, 0}.SelectMany(Function(count) BitConverter.GetBytes(count)).ToArray())
+        prefs = Preferences()
+        prefs.WeightUnit = WeightUnits.KG
+        Dim command As XElement = prefs.m_objControllerCommandsSet.Element("Command_" & LAST_100_WEIGHTS)
+        command.<Size>.Value = "8192"
+        command.<Version>.Value = "9"
+        ClosingMessages(Sub() dg_table = OpenTable(New Last100Weights, prefs, New GlobalSetting, New WeightPointer))
+        Assert.Equal(512, dg_table.GetDataTable.Rows.Count)
+        Assert.Equal(1.511, CDbl(dg_table(0, 2)), 3)
+        Assert.Equal(1.0, CDbl(dg_table(511, 2)), 3)
+        Assert.Equal(2.019, CDbl(dg_table(0, 5)), 3)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
