@@ -252,12 +252,12 @@ Public Class RelayLayout
         Dim index As Integer
         Dim temp_outputs(2) As Byte
 
-        ' Slot 0 is not a grid row. It gets this fixed code before rows 0 to 39 are copied into
-        ' slots 1 to 40.
+        ' Slot 0 is not a grid row and gets this fixed code. Column 1 shows each relay's function by
+        ' its name and the grid is read-only, so slots 1 to 40 keep the codes they were read with.
         P_Relay_Layout(0).Func = 10
 
         For index = 0 To (m_intTableTotalRows - 1)
-            P_Relay_Layout(index + 1).Func = dg_display.Item(index, 1)
+            P_Relay_Layout(index + 1).Func = Relay(index + 1)
         Next
 
     End Sub

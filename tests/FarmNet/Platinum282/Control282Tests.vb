@@ -656,6 +656,34 @@ Public Class Control282Tests
     End Sub
 
     ''' <summary>
+    ''' Installation > Relay Layout sent back as it was read: the grid shows the relays' names (HEAT1,
+    ''' TUN FAN1), and the controller gets their codes (1, 41) with relay 0's fixed code 10.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayLayoutSendsTheCodesOfTheNamesItShows()
+        Dim tables = m_objStandIn.Controllers(CONTROLLER_ID).Tables
+        tables(59) = New ControllerStandIn.Table With {.Command = 59, .Bytes = New Byte(12) {}}
+        tables(60).Bytes(2) = 1
+        tables(60).Bytes(4) = 41
+        Dim strProgram As String = Path.GetDirectoryName(New Uri(GetType(FarmNet.modGlobals).Assembly.CodeBase).LocalPath)
+        File.Copy(Path.Combine(strProgram, "LanguageFiles", "Language282.CSV"), modConsts.LanguageFolder & "Language282.CSV", True)
+        Dim control As FarmNet.cControl2_82 = Controller282()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DB", "ControllersCommands.DB"), modConsts.DBFolder & "ControllersCommands.DB", True)
+        control.CommandsData = Utilities.GetControllerCommandsData(New XElement("CommandsSet"), control.ControlType, 2, 82, 5, -1)
+        FocusOn(control)
+        CType(MainFormField("_SettingTablesScreenPanel"), Panel).Visible = True
+
+        control.SetReferenceToRequestedControllerTable("INSTALLATION", "Relay Layout", "Relay Layout", New List(Of TableGridEventsHandlerDefinition))
+        Dim dogGrid As DataGridView = CType(MainFormField("_dogGrid"), DataGridView)
+        Assert.True(Pumped(Function() dogGrid.Visible AndAlso dogGrid.Rows.Count = 40), "state " & control.ReadingTableProcessState().ToString)
+        Assert.Equal("HEAT1", CStr(dogGrid.Rows(0).Cells(1).Value))
+
+        control.TransmitAll()
+        Assert.True(Pumped(Function() control.ReadingTableProcessState() = ReadWriteTablesStates.TRANSMIT_PROCESS_COMPLETED), "state " & control.ReadingTableProcessState().ToString)
+        Assert.Equal(New Byte() {10, 1, 41}, {tables(60).Bytes(0), tables(60).Bytes(2), tables(60).Bytes(4)})
+    End Sub
+
+    ''' <summary>
     ''' Relay Layout's lower grid shows the card type of the relay selected in the table grid
     ''' (switch cards 1-3 Cooling, Heating, Stage Relay): the main window raises the cell's entry to
     ''' the table's registration (SelectionChanged), whether a click or a key moved it there.
