@@ -37,6 +37,7 @@ Friend Class frmProperties
         Me.chart_form = chart_form
         table_settings = t_settings
         table_index = tbl_index
+        table_property = t_settings.table(tbl_index)
         ' InitializeComponent sets both NumericUpDown values, which raises ValueChanged. This flag
         ' stops those handlers from writing designer defaults into the settings or the chart.
         first_load = True

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports Xunit
 
 Public Class ChartTests
@@ -74,6 +75,30 @@ Public Class ChartTests
             Assert.True(again.Active3DMode)
         Finally
             again.CloseChart()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PropertiesOpenedFromTablesSettingsShowTheIndexedTable()
+        NewSettingFolder()
+        Dim chart As New ZalviNo.Chart(MortalityTable(), "Controller:7", "", "Mortality", DalnoMex.table_index.HistoryMortality)
+        chart.InitializeChart()
+        chart.ShowChart()
+        Dim settings As New ZalviNo.Tables_Settings
+        ReDim settings.table(1)
+        settings.table(1).wall_width = 12
+        settings.table(1).series_width = 20
+        settings.table(1).show_legend = True
+        Dim chart_form As Object = GetType(ZalviNo.Chart).GetField("chart_form", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(chart)
+        Dim properties As Form = Activator.CreateInstance(GetType(ZalviNo.Chart).Assembly.GetType("ZalviNo.frmProperties"), chart_form, settings, 1)
+        Try
+            properties.Show()
+            Assert.Equal(12D, CType(properties.Controls.Find("NumericUpDownWall", True)(0), NumericUpDown).Value)
+            Assert.Equal(20D, CType(properties.Controls.Find("NumericUpDownSeriesWidth", True)(0), NumericUpDown).Value)
+            Assert.True(CType(properties.Controls.Find("CheckBoxLegends", True)(0), CheckBox).Checked)
+        Finally
+            properties.Dispose()
+            chart.CloseChart()
         End Try
     End Sub
 End Class
