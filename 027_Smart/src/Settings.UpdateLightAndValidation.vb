@@ -97,7 +97,7 @@ Partial Public Class Settings
                 ShowMinMaxMsg(Language("Smart_Msg0"), m_intMinValue, m_intMaxValue)
                 dg_table(RowIndex, columnIndex) = help_array(RowIndex, columnIndex)
             Else
-                help_array(RowIndex, columnIndex) = m_intValue
+                help_array(RowIndex, columnIndex) = dg_table(RowIndex, columnIndex)
             End If
         End If
     End Sub

@@ -299,6 +299,25 @@ Public Class SmartTests
         Assert.Equal("2.6", dg_table(onRow, 1))
     End Sub
 
+    <Fact>
+    Public Sub SettingsValidationRestoresTheClampedCoolingOnValue()
+        Dim dg_table As datagridTable = Nothing, dg_display As datagridDisplay = Nothing
+        Dim table As Settings = OpenSettings(dg_table, dg_display)
+        Dim onRow As Integer = RowOf(dg_table, "CoolingSetting.Temp_On")
+        Dim offRow As Integer = RowOf(dg_table, "CoolingSetting.Temp_Off")
+
+        ' Within 0.2 of the minimum: on becomes 0.2 and off 0.
+        dg_table(onRow, 1) = "0.1"
+        table.ValueValidation(onRow, 1, dg_table)
+        Assert.Equal(0.2, CDbl(dg_table(onRow, 1)), 3)
+        Assert.Equal(0.0, CDbl(dg_table(offRow, 1)), 3)
+
+        ' A rejected entry brings back the clamped 0.2, not the 0.1 that was typed.
+        dg_table(onRow, 1) = "abc"
+        table.ValueValidation(onRow, 1, dg_table)
+        Assert.Equal(0.2, CDbl(dg_table(onRow, 1)), 3)
+    End Sub
+
     ''' <summary>
     ''' A System block (layout 2) of a Smart Cool: relay 2 holds the cooler, which is none of its
     ''' choices, relay 3 the cooler; curtain 1 opens 30 and closes 45; the clock 12:30.
