@@ -227,7 +227,7 @@ Public Class MainScreen
         Public daily_feed As Short
         Public weight(2) As Short
         Public daily_water As UShort
-        <VBFixedArray(27)> Public Outputs() As Byte
+        <VBFixedArray(27)> Public Outputs(27) As Byte
     End Class
     ''' <summary>
     ''' Each subclass adds the fields of one newer table version, so later versions can be cast to

@@ -127,6 +127,8 @@ Public Class AC2000Tests
         Assert.Equal(12S, screen.growth_day)
         Assert.Equal(23.5, CDbl(screen.TemperatureSensor_1))
         Assert.Equal("- - -", screen.TemperatureSensor_2)
+        ' The table carries no relay outputs, so each one reads off.
+        Assert.Equal(RelayStatus.OFF, table(27, 0))
     End Sub
 
     <Fact>
