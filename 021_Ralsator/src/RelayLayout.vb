@@ -338,10 +338,11 @@ Public Class RelayLayout
 		' Slot 0 is not a relay row and is always written as 10.
 		P_Relay_Layout(0).Func = 10
 
-		' Row i fills slot i+1. CByte throws when the displayed value lies outside 0 to 255.
+		' Row i fills slot i+1. Column 1 shows the function's name and is read-only, so Func keeps
+		' the code it was read with.
 		For i = 0 To m_intTableTotalRows - 1
 			' Set Relay number
-			P_Relay_Layout(i + 1).Func = CByte(dg_display(i, 1))
+			P_Relay_Layout(i + 1).Func = Me.Relay(i + 1)
 
 			' Mode is rewritten only in MultiVent; otherwise the stored flags stay. Only the exact
 			' text "True" counts as ticked, so ticks in columns 2 and 4 give 1 + 4 = 5.

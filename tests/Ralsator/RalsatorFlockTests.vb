@@ -32,6 +32,7 @@ Public Class RalsatorFlockTests
     Private Const ALARM_SET_POINTS As Integer = 114
     Private Const LAST_100_WEIGHTS As Integer = 98
     Private Const WEIGHT_POINTER As Integer = 99
+    Private Const RELAY_LAYOUT As Integer = 50
 
     ' Command, size, version of each table the stand-in holds.
     Private ReadOnly m_arrTables As Integer(,) = {
@@ -39,7 +40,8 @@ Public Class RalsatorFlockTests
         {NEW_FLOCK, 1, 5}, {BIRD_INVENTORY_ADD, 36, 1}, {FEEDERS_AND_DRINKERS, 6, 7},
         {REFERENCE_WEIGHT, 8, 1}, {BIRD_SCALE_SETTING, 4, 5}, {SCALE_TIMES, 4, 5},
         {BIRD_CURVE, 780, 1}, {SCALE_GENERAL_SETTING, 5, 5}, {TIME_OF_DAY, 2, 1},
-        {ALARM_SETTING, 70, 6}, {ALARM_SET_POINTS, 1, 2}, {LAST_100_WEIGHTS, 800, 1}, {WEIGHT_POINTER, 16, 1}}
+        {ALARM_SETTING, 70, 6}, {ALARM_SET_POINTS, 1, 2}, {LAST_100_WEIGHTS, 800, 1}, {WEIGHT_POINTER, 16, 1},
+        {RELAY_LAYOUT, 162, 7}}
 
     Private ReadOnly m_strFolder As String = Path.Combine(Path.GetTempPath(), "ralsator_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_objEventManager As New clsEventsManager
@@ -371,6 +373,26 @@ Public Class RalsatorFlockTests
         Assert.Equal(1.511, CDbl(dg_table(0, 2)), 3)
         Assert.Equal(1.0, CDbl(dg_table(511, 2)), 3)
         Assert.Equal(2.019, CDbl(dg_table(0, 5)), 3)
+    End Sub
+
+    ''' <summary>
+    ''' Relay Layout of a 2.23 before 3.01 (layout 7: a byte function and a byte mode a relay) sent
+    ''' back: the grid shows the functions by name, and the controller gets their codes.
+    ''' </summary>
+    <Fact>
+    Public Sub RelayLayoutVersion7SendsTheFunctionsItShowsByName()
+        Dim layout(161) As Byte
+        layout(2) = 1
+        layout(4) = 41
+        SetBytes(RELAY_LAYOUT, layout)
+        Dim table As New RelayLayout
+        Dim dg_table As datagridTable = OpenTable(table, Preferences())
+        Assert.Equal("relay 1", dg_table(0, 1).ToString)
+
+        table.UpdateStruct(dg_table, ShowGrid(dg_table))
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(New Byte() {10, 1, 41}, {Bytes(RELAY_LAYOUT)(0), Bytes(RELAY_LAYOUT)(2), Bytes(RELAY_LAYOUT)(4)})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
