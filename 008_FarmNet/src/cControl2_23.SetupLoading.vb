@@ -284,7 +284,7 @@ Partial Public Class cControl2_23
                     ' name fails only at run time.
                     _PCI = New Ralsator.PCI_Info(structReciveOnse.PCI)
                     _PCI.InitializeTable(m_objTablesConfigurator)
-                    _RelayExtensionExist = _PCI.CardExist(Ralsator.modConsts.CARDS_NAMES.AnalogInput)
+                    _RelayExtensionExist = _PCI.CardExist(Ralsator.modConsts.CARDS_NAMES.RelayExtetention)
 
                     m_objTablesConfigurator.NofAnalogInputCards = _PCI.NumberOfAnalogInputCards
                     m_objTablesConfigurator.EmergencyCardSlotLocation = _PCI.EmergencyCardSlotLocation

@@ -46,4 +46,34 @@ Public Class RelayLayout223Tests
         Next
         Assert.Equal({"Normally Open", "Normally Closed", "Winch"}, shown)
     End Sub
+
+    ''' <summary>
+    ''' Test / Relays Extension on a 2.23 from firmware 3.01 whose receive once (144) names the
+    ''' relay extension card (byte 123, after the 16 relay cards) and no analog input card: the
+    ''' relays test window opens, with no "no relay extension" message (the analog card was asked for).
+    ''' </summary>
+    <Fact>
+    Public Sub TheRelaysExtensionTestOpensWithTheExtensionCardAndNoAnalogCard()
+        Start(ControllerType.Classic_Platinum_23, {3, 23, 1})
+        Dim receiveOnce(123) As Byte
+        receiveOnce(123) = 1
+        SetBytes(144, receiveOnce)
+        Control.ReceiveOnce()
+        Dim boxes As New List(Of String)
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name.Contains("MessageBox")).ToList()
+                                        boxes.Add(f.Text) : f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Control.SetReferenceToRequestedControllerTable("TEST", "Relays Extension", "Relays Extension", New List(Of TableGridEventsHandlerDefinition))
+        Dim opened As Boolean = RunUntil(Function() boxes.Count > 0 OrElse Application.OpenForms.Cast(Of Form)().Any(Function(f) f.GetType().Name = "frmRelays"))
+        closer.Stop()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.GetType().Name = "frmRelays").ToList()
+            f.Close()
+        Next
+        Assert.Empty(boxes)
+        Assert.True(opened, "the relays test window opens")
+    End Sub
 End Class
