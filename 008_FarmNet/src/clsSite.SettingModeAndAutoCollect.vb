@@ -145,13 +145,7 @@ Partial Friend Class clsSite
                 ' No action in this state; the loop only sleeps and the state is left unchanged.
                 Case SettingModeState.READ_ALARM_FAILED
                 Case SettingModeState.READ_ALARM_OK
-                    ' Only memory versions below 15 are checked here; newer versions go straight
-                    ' to the next controller.
-                    If ControlData.CtrlMemoryVersion < 15 Then
-                        CheckAlarm()
-                    Else
-                        m_enumCheckAlarmState = SettingModeState.GET_NEXT_CONNNROLLER
-                    End If
+                    CheckAlarm()
                 Case SettingModeState.GET_NEXT_CONNNROLLER
                     SetNextControllerForReadAlarm()
                 Case SettingModeState.CHECK_MODE_STATE

@@ -173,6 +173,22 @@ Public Class MainWindowScreensTests
             Assert.False(farm.ToolButton("btnSet").Enabled)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A farm of Pros (memory version 26) on the table screen: the active alarms read between tables
+    ''' are checked (CheckAlarmNew, logged with the alarm process log on); they were read and dropped.
+    ''' </summary>
+    <Fact>
+    Public Sub TheTableScreenChecksTheActiveAlarmsOfAPro()
+        Using farm As New ProgramFarm()
+            farm.StandIn.Controllers(1) = ProgramFarm.ProHouse(1)
+            farm.StandIn.Controllers(2) = ProgramFarm.ProHouse(2)
+            farm.Connect()
+            FarmNet.modGlobals.config_set.DebugSet.LogAlarmProcess = True
+            farm.ToolButton("btnSetting").PerformClick()
+            Assert.NotNull(ProgramFarm.WaitFor(Function() If(farm.LogText().Contains("CheckAlarmNew"), "", Nothing), 30))
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
