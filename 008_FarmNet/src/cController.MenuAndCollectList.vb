@@ -273,9 +273,9 @@ Partial Public MustInherit Class cController
         End If
         'this section is not released m_objControllerMenus in load farmsList from DB
 
-        For intMenuItemIndex As Byte = 0 To CByte(NumberOfMenuItems("History") - 1)
+        For intMenuItemIndex As Integer = 0 To NumberOfMenuItems("History") - 1
             listTableKeys.Add(MenuItemKey("History", intMenuItemIndex))
-            listTablesNames.Add(MenuItemName("History", intMenuItemIndex))
+            listTablesNames.Add(MenuItemName("History", CByte(intMenuItemIndex)))
         Next
         ' These entries are matched by key, not by display name. Keys and names are removed at the
         ' same index so the two lists stay aligned.
