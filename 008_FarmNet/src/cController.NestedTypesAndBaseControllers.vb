@@ -94,10 +94,8 @@ Partial Public MustInherit Class cController
         Public Sub New(Activate As Boolean, AdvanceResulotion As Integer, Limit As Integer, Optional StartFrom As Integer = 100)
             m_boolAdvancedMortalityActive = Activate
             m_intAdvanceResulotion = AdvanceResulotion
-            m_intMortalityStartFrom = Limit
-            ' The Limit argument is stored in m_intMortalityStartFrom and StartFrom in
-            ' m_intMortalityLimit, so callers must pass the values in that order.
-            m_intMortalityLimit = StartFrom
+            m_intMortalityStartFrom = StartFrom
+            m_intMortalityLimit = Limit
         End Sub
 
         Public Sub New(src As DebugAdvanceMortalitySetting)
