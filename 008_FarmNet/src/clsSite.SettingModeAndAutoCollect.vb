@@ -181,7 +181,7 @@ Partial Friend Class clsSite
                 Else
                     Utilities.DisposeObject(Me.ControlData.m_structActiveAlarm)
                     Me.ControlData.m_structActiveAlarm = New ActiveAlarm
-                    If ControlData.ReadActiveAlarmFromController(Me.ControlData.m_structActiveAlarm) Then
+                    If m_linkListNodeNextHouseForAlaramRead.Value.ReadActiveAlarmFromController(Me.ControlData.m_structActiveAlarm) Then
                         m_enumCheckAlarmState = SettingModeState.READ_ALARM_OK
                     Else
                         m_enumCheckAlarmState = SettingModeState.GET_NEXT_CONNNROLLER
