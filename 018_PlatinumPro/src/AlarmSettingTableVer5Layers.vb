@@ -265,27 +265,6 @@ Partial Public Class AlarmSettingTableVer5Layers
                                         m_listIntTypesCount.Insert(increase(mList_i), i)
                                         dg_table(i, 3) = i
 
-                                    Case EnumAlarmSettingTableVer5_Layers.AlarmLayerOutputVaccumZeroForZeroDPParameter _
-                                        , EnumAlarmSettingTableVer5_Layers.AlarmLayerCOsensorZeroForZeroDPParameter
-
-
-                                        dg_table.AddRow()
-                                        dg_table(i, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()) & " " & CType(m_objAlarmSettingParameters.Num + 1, String)
-
-
-                                        ' The mask is 255*256^3 + 255*256^2 + 255*256 + 127 =
-                                        ' 4294967167, which has every one of the low 32 bits set
-                                        ' except the bit worth 128. And converts both operands to
-                                        ' Long, so the value is first rounded to a whole number.
-                                        ' For example, 200 shows as 72 and 100 stays 100. A
-                                        ' negative value leaves a result above Int32.MaxValue, so
-                                        ' the cast throws and the catch below ends the whole
-                                        ' conversion.
-                                        dg_table(i, 1) = CType(m_listStructAlarmSetting(J).Value And _
-                                                       (255 * 256 ^ 3 + 255 * 256 ^ 2 + 255 * 256 + 127), Integer)
-                                        dg_table(i, 2) = "AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()
-                                        dg_table(i, 3) = i
-
                                     Case EnumAlarmSettingTableVer5_Layers.AlarmLayerTimeInPpOrErlParameter
                                         dg_table.AddRow()
                                         dg_table(i, 0) = Language("AlarmSetParameters_" & m_objAlarmSettingParameters.Type.ToString()) & " "
