@@ -375,6 +375,8 @@ Public Class AnalogSensorsTest
     ''' channel has not changed.
     ''' </summary>
     Protected Overridable Sub UpdateRelayStatus(ByVal GridData As GridProperties)
+        ' Only version 2 builds the channel list; a version 1 table has none to show.
+        If m_listForGrid2 Is Nothing Then Exit Sub
         ' The grid row is zero-based and the keys are one-based, so row 0 reads channel 1.
         If (m_intCardChannelNumber = (m_listForGrid2(GridData.EditedCellRow + 1).Absolute_Channel)) Then
             Exit Sub

@@ -268,6 +268,8 @@ Public Class DigitalSensorsTest
     End Sub
 
     Protected Overridable Sub UpdateRelayStatus(GridData As GridProperties)
+        ' Only version 2 builds the channel list; a version 1 table has none to show.
+        If m_listForGrid2 Is Nothing Then Exit Sub
         ' Nothing is done when the row's channel is already shown. Grid row r maps to key r+1.
         If m_intCardChannelNumber = m_listForGrid2(GridData.EditedCellRow + 1).Absolute_Channel Then Exit Sub
         m_intCardChannelNumber = m_listForGrid2(GridData.EditedCellRow + 1).Absolute_Channel
