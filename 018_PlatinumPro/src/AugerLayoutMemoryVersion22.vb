@@ -318,6 +318,8 @@ Public Class AugerLayoutMemoryVersion22
                 Else
                     dg_table.Item(row_num, col_num) = Language("PP_NONE")
                     help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
+                    ' The row's auger is free again for the other rows.
+                    m_listOfConnectedAuger(row_num) = ""
 
 
                     Select Case m_enumPlatinumType
