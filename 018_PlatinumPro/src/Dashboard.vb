@@ -394,11 +394,10 @@ Partial Public Class Dashboard
         Get
 
             Dim FoundDevice As cDeviceValue
-            ' The group and number must exist in the list; with no match, FoundDevice is Nothing
-            ' before IsActive is read.
+            ' A group and number that are not in the list give no device, shown as not active.
             FoundDevice = m_structMainScreen.m_listObjDevicesValues.FirstOrDefault(Function(objDeviceValue As cDeviceValue) objDeviceValue.DeviceGroupName = DeviceGroupName AndAlso objDeviceValue.DeviceNumber = DeviceNumber)
 
-            Return FoundDevice.IsActive
+            Return If(FoundDevice?.IsActive, False)
         End Get
     End Property
 
