@@ -55,10 +55,13 @@ Partial Public Class SystemParameters
     End Sub
 
     ''' <summary>
-    ''' Adds the curtain and attic rows, reading attic values from m_objSys_VentAndCurtainLevelsNew
-    ''' and calibration values from m_objSys_VentAndCurtainLevels.
+    ''' Adds the curtain and attic rows, reading calibration values from
+    ''' m_objSys_VentAndCurtainLevels and attic values from the table UpdateStruct saves them to:
+    ''' m_objSys_VentAndCurtainLevels up to memory version 15, m_objSys_VentAndCurtainLevelsNew
+    ''' from 16.
     ''' </summary>
     Protected Overridable Sub UpdateCurtainAtticSetInGridForSTD(ByRef dg_table As datagridTable, ByRef row_num As Integer, ByRef combo_row_index As Integer, ByRef header_row_index As Integer, ByRef Decimal_row_index As Integer)
+        Dim objAttic As Object = If(m_intMemoryVersion <= 15, CObj(m_objSys_VentAndCurtainLevels), m_objSys_VentAndCurtainLevelsNew)
 
         With dg_table
             ' The curtain calibration rows are added only for memory versions 0 to 10. For other
@@ -94,7 +97,7 @@ Partial Public Class SystemParameters
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.AtticMinTemp_STD")
-            .Item(row_num, 1) = TempToView(m_objSys_VentAndCurtainLevelsNew.AtticMinTemp, False)
+            .Item(row_num, 1) = TempToView(objAttic.AtticMinTemp, False)
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.AtticMinTemp_STD"
             ' Temperature rows go into Decimal_rows with their own row number, recorded before the
             ' counter moves on.
@@ -104,49 +107,30 @@ Partial Public Class SystemParameters
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.AtticMaxTemp_STD")
-            .Item(row_num, 1) = TempToView(m_objSys_VentAndCurtainLevelsNew.AtticMaxTemp, False)
+            .Item(row_num, 1) = TempToView(objAttic.AtticMaxTemp, False)
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.AtticMaxTemp_STD"
             Decimal_rows.Insert(Utilities.increase(Decimal_row_index), row_num)
             .Item(row_num, 3) = Utilities.increase(row_num)
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_From_Time_STD")
-            .Item(row_num, 1) = Utilities.FromNumToTime(m_objSys_VentAndCurtainLevelsNew.AtticFromTime)
+            .Item(row_num, 1) = Utilities.FromNumToTime(objAttic.AtticFromTime)
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_From_Time_STD"
             .Item(row_num, 3) = Utilities.increase(row_num)
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_To_Time_STD")
-            .Item(row_num, 1) = Utilities.FromNumToTime(m_objSys_VentAndCurtainLevelsNew.AtticToTime)
+            .Item(row_num, 1) = Utilities.FromNumToTime(objAttic.AtticToTime)
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_To_Time_STD"
             .Item(row_num, 3) = Utilities.increase(row_num)
 
             dg_table.AddRow()
             .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
             ' When the stored ID is not among the listed fans, the none entry is shown.
-            .Item(row_num, 1) = If(m_listFans.ContainsKey(m_objSys_VentAndCurtainLevelsNew.AtticStopFanNew), m_listFans(m_objSys_VentAndCurtainLevelsNew.AtticStopFanNew), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
+            .Item(row_num, 1) = If(m_listFans.ContainsKey(objAttic.AtticStopFanNew), m_listFans(objAttic.AtticStopFanNew), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
             .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
             .Item(row_num, 3) = row_num
             define_grid_cell_combo(Utilities.increase(row_num), m_listFans.Count - 1, "Attic_Stop_Fan_New", combo_rows, Nothing, Nothing)
-
-            dg_table.AddRow()
-            .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD")
-            .Item(row_num, 1) = If(m_listFans.ContainsKey(m_objSys_VentAndCurtainLevels.AtticStopFanNew), m_listFans(m_objSys_VentAndCurtainLevels.AtticStopFanNew), m_listFans(m_objDevicesGroupsManager.NONE_DEVICE_ID))
-            .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD"
-            .Item(row_num, 3) = row_num
-            define_grid_cell_combo(Utilities.increase(row_num), m_listFans.Count - 1, "Attic_Stop_Fan_New", combo_rows, Nothing, Nothing)
-
-            dg_table.AddRow()
-            header_rows_list.Insert(Utilities.increase(header_row_index), row_num)
-            .Item(row_num, 0) = Language("Sys_Param_Attic_Header").ToString.ToUpper
-            .Item(Utilities.increase(row_num), 1) = ""
-
-            dg_table.AddRow()
-            .Item(row_num, 0) = Language("Sys_CurtainsSetup_Struct.AtticMinTemp_STD")
-            .Item(row_num, 1) = TempToView(m_objSys_VentAndCurtainLevelsNew.AtticMinTemp, False)
-            .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.AtticMinTemp_STD"
-            Decimal_rows.Insert(Utilities.increase(Decimal_row_index), row_num)
-            .Item(row_num, 3) = Utilities.increase(row_num)
 
         End With
 
