@@ -452,35 +452,38 @@ Public Class Sys_VentAndCurtainLevels
 
     ''' <summary>
     ''' Standard layout rows: 0 curtains header, 1 Inlet2_Calib, 2 Power_Up_Calib, 3 attic header, 4
-    ''' min temp, 5 max temp, 6 from time, 7 to time, 8 stop fan. UpdateStructStandard reads row 8
-    ''' by number, so adding or moving a row here must update it.
+    ''' min temp, 5 max temp, 6 from time, 7 to time, 8 stop fan. Table version 3, whose structure
+    ''' holds no Inlet2_Calib or Power_Up_Calib, has no curtain rows and starts at the attic header.
+    ''' UpdateStructStandard finds the stop fan row by its name.
     ''' </summary>
     Protected Overridable Sub UpdateCurtainSetInGridStandard(ByRef dg_table As datagridTable, ByRef row_num As Integer, ByRef combo_row_index As Integer, ByRef header_row_index As Integer, _
                                  ByRef Decimal_row_index As Integer)
 
         With dg_table
             'Standard
-            dg_table.AddRow()
-            header_rows_list.Insert(header_row_index.increase(), row_num)
-            .Item(row_num, 0) = Language.Item("Sys_Param_Curtains_Header")
-            .Item(row_num.increase(), 1) = ""
+            If Table_Version <> 3 Then
+                dg_table.AddRow()
+                header_rows_list.Insert(header_row_index.increase(), row_num)
+                .Item(row_num, 0) = Language.Item("Sys_Param_Curtains_Header")
+                .Item(row_num.increase(), 1) = ""
 
 
-            dg_table.AddRow()
-            .Item(row_num, 0) = Language.Item("Sys_CurtainsSetup_Struct.Inlet2_Calib")
-            .Item(row_num, 1) = m_structSysCurtain.Inlet2_Calib
-            .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Inlet2_Calib"
-            .Item(row_num, 3) = row_num.increase()
+                dg_table.AddRow()
+                .Item(row_num, 0) = Language.Item("Sys_CurtainsSetup_Struct.Inlet2_Calib")
+                .Item(row_num, 1) = m_structSysCurtain.Inlet2_Calib
+                .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Inlet2_Calib"
+                .Item(row_num, 3) = row_num.increase()
 
 
-            dg_table.AddRow()
-            .Item(row_num, 0) = Language.Item("Sys_CurtainsSetup_Struct.Power_Up_Calib")
-            ' Builds the key PP_Yes_No0 or PP_Yes_No1 from the stored byte. The combo index
-            ' therefore equals the stored value.
-            .Item(row_num, 1) = Language.Item("PP_Yes_No" & m_structSysCurtain.Power_Up_Calib)
-            .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Power_Up_Calib"
-            .Item(row_num, 3) = row_num
-            utilities.define_grid_cell_combo(row_num.increase(), 1, "Power_Up_Calib", combo_rows, Nothing, Nothing)
+                dg_table.AddRow()
+                .Item(row_num, 0) = Language.Item("Sys_CurtainsSetup_Struct.Power_Up_Calib")
+                ' Builds the key PP_Yes_No0 or PP_Yes_No1 from the stored byte. The combo index
+                ' therefore equals the stored value.
+                .Item(row_num, 1) = Language.Item("PP_Yes_No" & m_structSysCurtain.Power_Up_Calib)
+                .Item(row_num, 2) = "Sys_CurtainsSetup_Struct.Power_Up_Calib"
+                .Item(row_num, 3) = row_num
+                utilities.define_grid_cell_combo(row_num.increase(), 1, "Power_Up_Calib", combo_rows, Nothing, Nothing)
+            End If
 
             dg_table.AddRow()
             header_rows_list.Insert(header_row_index.increase(), row_num)
@@ -771,15 +774,17 @@ Public Class Sys_VentAndCurtainLevels
     ''' </summary>
     Private Sub UpdateStructStandard(ByVal dg_table As datagridTable, ByVal dg_display As datagridDisplay)
 
-        m_structSysCurtain.Inlet2_Calib = CByte(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Calib", 0, 0, Nothing))
-        m_structSysCurtain.Power_Up_Calib = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Power_Up_Calib", 0, Nothing), 1))
+        If Table_Version <> 3 Then
+            m_structSysCurtain.Inlet2_Calib = CByte(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Calib", 0, 0, Nothing))
+            m_structSysCurtain.Power_Up_Calib = CByte(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Power_Up_Calib", 0, Nothing), 1))
+        End If
         m_structSysCurtain.Attic_Min_Temp = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.AtticMinTemp_STD", 0, 0, Nothing))
         m_structSysCurtain.Attic_Max_Temp = TempToTransmit(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.AtticMaxTemp_STD", 0, 0, Nothing))
         m_structSysCurtain.Attic_From_Time = FromTimeToNum(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Attic_From_Time_STD", 0, 0, Nothing))
         m_structSysCurtain.Attic_To_Time = FromTimeToNum(GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Attic_To_Time_STD", 0, 0, Nothing))
-        ' Row 8 is the stop fan row of the standard layout. A combo position past the end of
-        ' m_listFans makes ElementAtOrDefault return 0.
-        m_structSysCurtain.Attic_Stop_Fan_New = m_listFans.Keys.ElementAtOrDefault(dg_display.Item(8, 1))
+        ' The stop fan row is found by name (row 8, or 5 in table version 3). A combo position past
+        ' the end of m_listFans makes ElementAtOrDefault return 0.
+        m_structSysCurtain.Attic_Stop_Fan_New = m_listFans.Keys.ElementAtOrDefault(dg_display.Item(GetRowNumFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD", 0, Nothing), 1))
     End Sub
 
     ''' <summary>

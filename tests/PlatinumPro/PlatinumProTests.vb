@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.IO.Ports
+Imports System.Reflection
 Imports Communication
 Imports DalnoMex
 Imports SolnoLio
@@ -323,14 +324,17 @@ Public Class PlatinumProTests
     End Sub
 
     ''' <summary>
-    ''' Alarm Setting on a layer controller, memory version 19: an output vacuum limit (title 0) is
-    ''' shown in bar and an edit is sent back in pascal, as it is saved.
+    ''' Alarm Setting on a layer controller, memory version 19: an output vacuum limit or its
+    ''' zero-for-zero-DP one (title 0) is shown in bar and an edit is sent back in pascal, as it is
+    ''' saved.
     ''' </summary>
-    <Fact>
-    Public Sub AlarmSettingVer5LayersShowsAPressureInBarAndSendsItBackInPascal()
+    <Theory>
+    <InlineData(EnumAlarmSettingTableVer5_Layers.AlarmLayerOutputVaccumParameter)>
+    <InlineData(EnumAlarmSettingTableVer5_Layers.AlarmLayerOutputVaccumZeroForZeroDPParameter)>
+    Public Sub AlarmSettingVer5LayersShowsAPressureInBarAndSendsItBackInPascal(type As EnumAlarmSettingTableVer5_Layers)
         ' Three records and the two bytes the table ends with.
         Dim bytes(49) As Byte
-        BitConverter.GetBytes(CInt(EnumAlarmSettingTableVer5_Layers.AlarmLayerOutputVaccumParameter)).CopyTo(bytes, 0)
+        BitConverter.GetBytes(CInt(type)).CopyTo(bytes, 0)
         BitConverter.GetBytes(150000.0F).CopyTo(bytes, 8)
         BitConverter.GetBytes(1S).CopyTo(bytes, 14)
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(59).Bytes = bytes
@@ -598,6 +602,139 @@ Public Class PlatinumProTests
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(122).Bytes = {7, 0, 8, 0}
         table.DoRefresh(dg_table)
         Assert.Equal({"7", "8"}, {dg_table(0, 1).ToString, dg_table(1, 1).ToString})
+    End Sub
+
+    ''' <summary>
+    ''' Vent And Curtain Levels (110) in standard vent mode, memory versions up to 15 (table version
+    ''' 3): the attic rows show what the controller holds, and the stop fan picked on the grid goes
+    ''' back with the rest of the record.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(PlatinumPro.Sys_VentAndCurtainLevels), 3, 9)>
+    Public Sub TheStandardVentAndCurtainLevelsShowAndSendTheAttic(tableType As Type, version As Integer, atticOffset As Integer)
+        Dim table As cTable = CType(Activator.CreateInstance(tableType), cTable)
+        Dim prefs As TablesPreferencesInitiator = Preferences(110, 0, version)
+        prefs.VentMode = VentMode.STANDARD
+        prefs.DevicesGroupsManager = New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
+        table.InitializeTable(prefs)
+        Dim bytes(table.TableSize - 1) As Byte
+        BitConverter.GetBytes(21.5F).CopyTo(bytes, atticOffset)
+        BitConverter.GetBytes(7).CopyTo(bytes, atticOffset + 8)   ' a stop fan that is not listed
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(110) = New ControllerStandIn.Table With {.Command = 110, .Bytes = bytes}
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Assert.Equal("21.5", dg_table(1, 1).ToString)
+
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        table.UpdateStruct(dg_table, dg_display)
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Dim sent As Byte() = m_objStandIn.Controllers(CONTROLLER_ID).Tables(110).Bytes
+        Assert.Equal(21.5F, BitConverter.ToSingle(sent, atticOffset))
+        Assert.Equal(DevicesGroupsManager.cDevicesGroupsManager.NONE_DEVICE_ID, BitConverter.ToInt32(sent, atticOffset + 8))
+    End Sub
+
+    ''' <summary>
+    ''' Test / Analog Sensors and Digital Sensors, table version 1: a click or a move on the grid
+    ''' leaves the lower grid as it is (only version 2 has its channel list).
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(PlatinumPro.AnalogSensorsTest), 122, CARD_KIND.ANALOG_IN_CARD)>
+    <InlineData(GetType(PlatinumPro.DigitalSensorsTest), 123, CARD_KIND.DIGITAL_IN_CARD)>
+    Public Sub TheVersion1SensorsTestTakesAClickOnItsGrid(tableType As Type, command As Integer, kind As CARD_KIND)
+        Dim configurator As New ControllerConfiguration.clsControllerConfiguratorManager(m_strFolder, "Farm1", New ControllerInfo(ControllerType.PLATINUM_PRO, 3, 20, 1, 1, 20), New List(Of String) From {"HW1", "PRG1", "IO1"})
+        Dim cards As New CardsConfigData
+        cards.Add(New CardAttribute With {.CardKind = kind, .CardFirstAbsChannel = 1, .CardTotalChannels = 2, .CardBox = 1})
+        configurator.UpdateConfiguration(ConfigurationType.Hardware, cards)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(command) = New ControllerStandIn.Table With {.Command = command, .Bytes = {5, 0, 6, 0}}
+        Dim prefs As TablesPreferencesInitiator = Preferences(command, 4, 1)
+        prefs.Configurator = configurator
+        Dim table As cTable = CType(Activator.CreateInstance(tableType), cTable)
+        table.InitializeTable(prefs)
+        table.TableSize = 4
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+
+        Dim events As New List(Of TableGridEventsHandlerDefinition)
+        table.RegisterForGridEvents(events)
+        For Each gridEvent As TableGridEventsHandlerDefinition In events
+            gridEvent.EventHandler(New GridProperties With {.EditedCellRow = 1})
+        Next
+        Assert.Equal(DBNull.Value, table.DownGridProperties.Data.Rows(0)(0))
+    End Sub
+
+    ''' <summary>
+    ''' Feed / Auger Layout (215, memory version 22 on): an auger that one row gives back (set to
+    ''' none) can be picked in another row.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAugerSetBackToNoneCanBePickedInAnotherRow()
+        ' Four silo records (silo, auger, type as Int32s); silo 1 has auger 1, the others none.
+        Dim bytes As New List(Of Byte)
+        For Each auger As Integer In {BitConverter.ToInt32({5, 0, 0, DeviceIOType.Relay}, 0), -1, -1, -1}
+            bytes.AddRange(BitConverter.GetBytes(0))
+            bytes.AddRange(BitConverter.GetBytes(auger))
+            bytes.AddRange(BitConverter.GetBytes(0))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(215) = New ControllerStandIn.Table With {.Command = 215, .Bytes = bytes.ToArray()}
+        Dim prefs As TablesPreferencesInitiator = Preferences(215, 48, 1)
+        prefs.DevicesGroupsManager = New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
+        Dim table As New PlatinumPro.AugerLayoutMemoryVersion22
+        table.InitializeTable(prefs)
+        table.TableSize = 48
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim auger1 As Object = dg_table(0, 1)
+        Dim none As Object = dg_table(1, 1)
+
+        dg_table(0, 1) = none
+        Validate(table, 0, 1, dg_table)
+        dg_table(1, 1) = auger1
+        Validate(table, 1, 1, dg_table)
+        Assert.Equal(auger1, dg_table(1, 1))
+    End Sub
+
+    ''' <summary>
+    ''' Control / System Parameters of a standard house, memory versions 15 and 16: the attic rows
+    ''' show each setting once, read from the vent-and-curtain table the version saves them to (the
+    ''' old one up to 15, the New one from 16).
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(PlatinumPro.Sys_VentAndCurtainLevels), 15, 2)>
+    <InlineData(GetType(PlatinumPro.Sys_VentAndCurtainLevelsNew), 16, 1)>
+    Public Sub TheStandardSystemParametersShowTheAtticOnce(atticType As Type, memoryVersion As Short, atticVersion As Integer)
+        Dim groups As New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
+        Dim atticPrefs As TablesPreferencesInitiator = Preferences(110, 0, atticVersion)
+        atticPrefs.DevicesGroupsManager = groups
+        Dim attic As cTable = CType(Activator.CreateInstance(atticType), cTable)
+        attic.InitializeTable(atticPrefs)
+        CallByName(attic, "AtticMinTemp", CallType.Let, 21.5F)
+        Dim prefs As TablesPreferencesInitiator = Preferences(0, 0, 1)
+        prefs.MemoryVersion = memoryVersion
+        prefs.DevicesGroupsManager = groups
+        Dim table As New PlatinumPro.SystemParameters
+        table.InitializeTable(prefs, New List(Of Object) From {New PlatinumPro.FeedQuantityUpdate, attic})
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+
+        Dim args As Object() = {dg_table, 0, 0, 0, 0}
+        GetType(PlatinumPro.SystemParameters).GetMethod("UpdateCurtainAtticSetInGridForSTD", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(table, args)
+        Assert.Equal(6, CInt(args(1)))
+        Assert.Equal("21.5", dg_table(1, 1).ToString)
+        Assert.Equal("Sys_CurtainsSetup_Struct.Attic_Stop_Fan_STD", dg_table(5, 2).ToString)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
