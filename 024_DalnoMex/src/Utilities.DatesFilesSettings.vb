@@ -139,12 +139,12 @@ Partial Public Class Utilities
     End Function
 
     Public Shared Function Convert_UShort_To_Date(ByRef Sign_Data As UInt16) As Date
-        ' For 12389: Mult_512 = 24, Var_Month = 3, Var_Year = 12389 Mod 32 = 5. The string
-        ' "5/3/24" is turned into a Date using the current culture's date parsing.
+        ' For 12389: Mult_512 = 24, Var_Month = 3, Var_Year = 12389 Mod 32 = 5, the day: 5 March
+        ' 2024, the inverse of Convert_Date_To_Unsign, whatever the culture's date order.
         Dim Mult_512 As Object = Fix(Sign_Data / 512)
         Dim Var_Month As Object = Fix((Sign_Data - (512 * Mult_512)) / 32)
         Dim Var_Year As Byte = Sign_Data Mod 32
-        Return (CStr(Var_Year) & "/" & Var_Month & "/" & Mult_512)
+        Return New Date(2000 + Mult_512, Var_Month, Var_Year)
     End Function
 
     Public Shared Function Convert_Date_To_Unsign(ByRef Sign_Data As Date) As Int16

@@ -83,6 +83,12 @@ Public Class DalnoMexTests
         Assert.Equal("10:20:30", Utilities.FromDosTimeFormatToTime(stamp, Date_Part.Time_Only))
     End Sub
 
+    ''' <summary>A packed date (year 24, month 3, day 5) reads back as 5 March 2024 in any culture.</summary>
+    <Fact>
+    Public Sub APackedDateReadsBackAsDayMonthYear()
+        Assert.Equal(New Date(2024, 3, 5), Utilities.Convert_UShort_To_Date(CUShort(24 * 512 + 3 * 32 + 5)))
+    End Sub
+
     ''' <summary>A collect interval asked in hours as a date is that many hours from now.</summary>
     <Fact>
     Public Sub ACollectIntervalInHoursAskedAsADateIsThatIntervalFromNow()
