@@ -153,9 +153,8 @@ Public Class HK_FeedScaleBre_Advance
 
         dg_table(1, 3) = WeightToViewHotKey(m_structHK.InterHopperWeight)
 
-        ' Here 0 also means no valve, so a valve is shown only from index 1 on, which appears as
-        ' 2.
-        If m_structHK.ActiveLineHopperValveForFilling = 0 Or m_structHK.ActiveLineHopperValveForFilling = &HFF Then
+        ' Same rule as the line: 0xFF means none, and 0 (the first valve) shows as 1.
+        If m_structHK.ActiveLineHopperValveForFilling = -1 Or m_structHK.ActiveLineHopperValveForFilling = &HFF Then
             dg_table(2, 3) = "- - -"
         Else
             dg_table(2, 3) = m_structHK.ActiveLineHopperValveForFilling + 1
