@@ -301,9 +301,9 @@ Public Class AugerLayoutMemoryVersion22
         Select Case col_num
             Case 1
                 If TmpValueToCheck <> Language("PP_NONE") Then
-                    ' Only the last character of the auger name is kept and compared. For example,
-                    ' "Auger 12" is stored as "2".
-                    Dim TmpChar As String = Right(TmpValueToCheck, 1)
+                    ' Only the auger number that ends the name is kept and compared. For example,
+                    ' "Auger 12" is stored as "12".
+                    Dim TmpChar As String = System.Text.RegularExpressions.Regex.Match(TmpValueToCheck, "\d+$").Value
 
                     If m_listOfConnectedAuger.Contains(TmpChar) Then
                         ' The auger is already used by another row, so the cell reverts to its

@@ -675,17 +675,52 @@ Public Class PlatinumProTests
     ''' </summary>
     <Fact>
     Public Sub AnAugerSetBackToNoneCanBePickedInAnotherRow()
-        ' Four silo records (silo, auger, type as Int32s); silo 1 has auger 1, the others none.
+        ' Silo 1 has auger 1, the others none.
+        Dim table As New PlatinumPro.AugerLayoutMemoryVersion22
+        Dim dg_table As datagridTable = OpenAugerLayout(table, 0)
+        Dim auger1 As Object = dg_table(0, 1)
+        Dim none As Object = dg_table(1, 1)
+
+        dg_table(0, 1) = none
+        Validate(table, 0, 1, dg_table)
+        dg_table(1, 1) = auger1
+        Validate(table, 1, 1, dg_table)
+        Assert.Equal(auger1, dg_table(1, 1))
+    End Sub
+
+    ''' <summary>
+    ''' Feed / Auger Layout: an auger is told by its whole number, so auger 12, held by silo 1, is
+    ''' refused in another row, and auger 2 is taken.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAugerIsToldByItsWholeNumber()
+        Dim table As New PlatinumPro.AugerLayoutMemoryVersion22
+        Dim dg_table As datagridTable = OpenAugerLayout(table, 11)
+        Dim auger12 As String = dg_table(0, 1).ToString
+        Dim none As Object = dg_table(1, 1)
+
+        dg_table(1, 1) = auger12
+        Validate(table, 1, 1, dg_table)
+        dg_table(2, 1) = auger12.Replace("12", "2")
+        Validate(table, 2, 1, dg_table)
+        Assert.Equal({none, auger12.Replace("12", "2")}, {dg_table(1, 1), dg_table(2, 1)})
+    End Sub
+
+    ''' <summary>
+    ''' Feed / Auger Layout (215, memory version 22 on) read into its grid: four silo records (silo,
+    ''' auger, type as Int32s); silo 1 has the auger of the given device number (from 0), the
+    ''' others none.
+    ''' </summary>
+    Private Function OpenAugerLayout(table As PlatinumPro.AugerLayoutMemoryVersion22, auger As Byte) As datagridTable
         Dim bytes As New List(Of Byte)
-        For Each auger As Integer In {BitConverter.ToInt32({5, 0, 0, DeviceIOType.Relay}, 0), -1, -1, -1}
+        For Each augerID As Integer In {BitConverter.ToInt32({5, auger, 0, DeviceIOType.Relay}, 0), -1, -1, -1}
             bytes.AddRange(BitConverter.GetBytes(0))
-            bytes.AddRange(BitConverter.GetBytes(auger))
+            bytes.AddRange(BitConverter.GetBytes(augerID))
             bytes.AddRange(BitConverter.GetBytes(0))
         Next
         m_objStandIn.Controllers(CONTROLLER_ID).Tables(215) = New ControllerStandIn.Table With {.Command = 215, .Bytes = bytes.ToArray()}
         Dim prefs As TablesPreferencesInitiator = Preferences(215, 48, 1)
         prefs.DevicesGroupsManager = New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
-        Dim table As New PlatinumPro.AugerLayoutMemoryVersion22
         table.InitializeTable(prefs)
         table.TableSize = 48
         Assert.True(table.ReadData(CONTROLLER_ID, 0US))
@@ -695,14 +730,31 @@ Public Class PlatinumProTests
         dg_table.Initialize(New DataTable())
         table.AddRowsAndColumnsToDatatable(dg_table)
         table.ConvertDataFromStructureToDataTable(dg_table)
-        Dim auger1 As Object = dg_table(0, 1)
-        Dim none As Object = dg_table(1, 1)
+        Return dg_table
+    End Function
 
-        dg_table(0, 1) = none
-        Validate(table, 0, 1, dg_table)
-        dg_table(1, 1) = auger1
-        Validate(table, 1, 1, dg_table)
-        Assert.Equal(auger1, dg_table(1, 1))
+    ''' <summary>
+    ''' The advanced feed scale hot key (299): the first line hopper valve (0) filling shows as
+    ''' valve 1, and 0xFF as none.
+    ''' </summary>
+    <Fact>
+    Public Sub TheAdvancedFeedScaleShowsTheFirstValveFillingAsValve1()
+        Dim prefs As TablesPreferencesInitiator = Preferences(299, 0, 1)
+        prefs.DevicesGroupsManager = New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
+        Dim table As New PlatinumPro.HK_FeedScaleBre_Advance
+        table.InitializeTable(prefs)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        Dim hk As PlatinumPro.HK_FeedScaleBre_Advance.HK_FeedScaleStruct = CType(GetType(PlatinumPro.HK_FeedScaleBre_Advance).GetField("m_structHK", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(table), PlatinumPro.HK_FeedScaleBre_Advance.HK_FeedScaleStruct)
+        Dim shown As New List(Of String)
+        For Each valve As Byte In New Byte() {0, &HFF}
+            hk.ActiveLineHopperValveForFilling = valve
+            table.ConvertDataFromStructureToDataTable(dg_table)
+            shown.Add(dg_table(2, 3).ToString)
+        Next
+        Assert.Equal({"1", "- - -"}, shown)
     End Sub
 
     ''' <summary>
