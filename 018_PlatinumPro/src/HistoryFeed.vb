@@ -116,11 +116,10 @@ Public Class HistoryFeed
         'get a copy of the datagridTable
         NewTable = dg_table.GetDataTable.Copy
 
-        ' Each RemoveAt shifts the later columns left, so these three calls remove the copy's
-        ' original columns 2, 4 and 6, not 2, 3 and 4.
-        NewTable.Columns.RemoveAt(2)
-        NewTable.Columns.RemoveAt(3)
-        NewTable.Columns.RemoveAt(4)
+        ' The chart shows no change column.
+        For Each strColumn As String In {"ChangeTotal", "ChangeFeeder_1", "ChangeFeeder_2", "ChangeFeeder_3", "ChangeFeeder_4"}
+            NewTable.Columns.Remove(strColumn)
+        Next
 
         m_objChart = New ZalviNo.Chart(NewTable, form_title, file_path, Me.TableCaption, 13, 0)
         m_objChart.Language = Me.LangCollection

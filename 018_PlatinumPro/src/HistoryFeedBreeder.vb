@@ -201,18 +201,12 @@ Public Class HistoryFeedBreeder
     Public Overrides Function LoadChart(ByRef dg_table As datagridTable, ByVal file_path As String, ByVal form_title As String) As Boolean
         Dim dt As New DataTable
         dt = dg_table.GetDataTable.Copy
-        dt.Columns.RemoveAt(2)
-        ' Each RemoveAt shifts the later columns one place left, so this run of removals drops the
-        ' original columns 2, 4, 6, 8, 10, 12, 14, 16 and 18 rather than 2 to 10. Changing the
-        ' column order changes which columns reach the chart.
-        dt.Columns.RemoveAt(3)
-        dt.Columns.RemoveAt(4)
-        dt.Columns.RemoveAt(5)
-        dt.Columns.RemoveAt(6)
-        dt.Columns.RemoveAt(7)
-        dt.Columns.RemoveAt(8)
-        dt.Columns.RemoveAt(9)
-        dt.Columns.RemoveAt(10)
+        ' The change columns are removed by name, as their places differ with the PerBird column
+        ' of version 3 on.
+        For Each strColumn As String In {"ChangeTotal", "ChangeFeeder_1", "ChangeFeeder_2", "ChangeFeeder_3", "ChangeFeeder_4", "ChangeFeeder_5", _
+                                         "ChangeFeeder_6", "ChangeFeeder_7", "ChangeFeeder_8", "ChangeFeeder_9", "ChangeFeeder_10"}
+            dt.Columns.Remove(strColumn)
+        Next
         m_objChart = New ZalviNo.Chart(dt, form_title, file_path, TableCaption, 13, 0)
         m_objChart.Language = LangCollection
         m_objChart.AllowUpdateChart = False

@@ -323,11 +323,11 @@ Public Class HistoryFeedBroiler
         Dim tempTable As New DataTable
         ' A copy is used so removing columns leaves the grid's own table untouched.
         tempTable = dg_table.GetDataTable.Copy()
-        ' Each RemoveAt renumbers the columns after it, so each index refers to the table left by
-        ' the previous removal.
-        tempTable.Columns.RemoveAt(2)
-        tempTable.Columns.RemoveAt(3)
-        tempTable.Columns.RemoveAt(4)
+        ' The change columns are removed by name, as their places differ with the PerBird column
+        ' of version 3 on.
+        For Each strColumn As String In {"ChangeTotal", "ChangeFeeder_1", "ChangeFeeder_2", "ChangeFeeder_3", "ChangeFeeder_4"}
+            tempTable.Columns.Remove(strColumn)
+        Next
 
         m_objChart = New ZalviNo.Chart(tempTable, form_title, file_path, TableCaption, 13, 0)
 
