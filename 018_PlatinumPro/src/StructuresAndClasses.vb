@@ -169,13 +169,14 @@ Public Class HardwareCheckList
         dg_display.ColumnAlignment(1) = DataGridViewContentAlignment.MiddleCenter
         dg_display.ColumnAlignment(2) = DataGridViewContentAlignment.MiddleCenter
         dg_display.CellPresentation(1, 1) = Nothing
-        ' These check box cells go to the fixed row constants declared above. Those constants
-        ' do not depend on how many rows the card loops add.
-        dg_display.CellPresentation(NO_SWITCH_CARD_ROW_INDEX, 1) = New DataGridViewCheckBoxCell
-        dg_display.CellPresentation(NC_SWITCH_CARD_ROW_INDEX, 1) = New DataGridViewCheckBoxCell
-        dg_display.CellPresentation(VENT_BOARD_CURTAIN_CARD_ROW_INDEX, 1) = New DataGridViewCheckBoxCell
-        dg_display.CellPresentation(CURRENT_SENSE_CARD_ROW_INDEX, 1) = New DataGridViewCheckBoxCell
-        dg_display.CellPresentation(JALBERA_DRIVE_ROW_INDEX, 1) = New DataGridViewCheckBoxCell
+        ' The row constants above hold for one row a card kind; the rows the card loops add
+        ' beyond that (SetRowsAndColsNum counts them) move the card group rows down.
+        Dim extra_rows As Integer = m_intTableTotalRows - JALBERA_RLED_ROW_INDEX - If(m_intMemoryVersion >= 22, 1, 0)
+        dg_display.CellPresentation(NO_SWITCH_CARD_ROW_INDEX + extra_rows, 1) = New DataGridViewCheckBoxCell
+        dg_display.CellPresentation(NC_SWITCH_CARD_ROW_INDEX + extra_rows, 1) = New DataGridViewCheckBoxCell
+        dg_display.CellPresentation(VENT_BOARD_CURTAIN_CARD_ROW_INDEX + extra_rows, 1) = New DataGridViewCheckBoxCell
+        dg_display.CellPresentation(CURRENT_SENSE_CARD_ROW_INDEX + extra_rows, 1) = New DataGridViewCheckBoxCell
+        dg_display.CellPresentation(JALBERA_DRIVE_ROW_INDEX + extra_rows, 1) = New DataGridViewCheckBoxCell
 
         Return True
     End Function

@@ -800,4 +800,31 @@ Public Class PlatinumProTests
         Catch
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Hardware Checklist with two analog input cards: the check boxes sit on the switch card rows,
+    ''' which the second card's row moves down by one.
+    ''' </summary>
+    <Fact>
+    Public Sub TheHardwareChecklistPutsItsCheckBoxesOnTheSwitchCardRows()
+        Dim configurator As New ControllerConfiguration.clsControllerConfiguratorManager(m_strFolder, "Farm1", New ControllerInfo(ControllerType.PLATINUM_PRO, 3, 20, 1, 1, 20), New List(Of String) From {"HW1", "PRG1", "IO1"})
+        Dim cards As New CardsConfigData
+        cards.Add(New CardAttribute With {.CardKind = CARD_KIND.ANALOG_IN_CARD, .CardFirstAbsChannel = 1, .CardTotalChannels = 9, .CardBox = 1})
+        cards.Add(New CardAttribute With {.CardKind = CARD_KIND.ANALOG_IN_CARD, .CardFirstAbsChannel = 10, .CardTotalChannels = 9, .CardBox = 2})
+        configurator.UpdateConfiguration(ConfigurationType.Hardware, cards)
+        Dim prefs As TablesPreferencesInitiator = Preferences(99, 0, 1)
+        prefs.Configurator = configurator
+        Dim table As New PlatinumPro.HardwareCheckList()
+        table.InitializeTable(prefs)
+        table.SetRowsAndColsNum()
+        Dim dg_table As New datagridTable()
+        dg_table.Initialize(New DataTable())
+        table.AddRowsAndColumnsToDatatable(dg_table)
+        table.ConvertDataFromStructureToDataTable(dg_table)
+        Dim dg_display As datagridDisplay = ShowGrid(dg_table)
+        Assert.True(table.PrepareGridForDisplay(dg_display))
+        ' Row 7 is the emergency card, rows 8 to 12 the switch cards up to the Jalbera drive.
+        Assert.False(TypeOf dg_display.TheDataGrid.Rows(7).Cells(1) Is DataGridViewCheckBoxCell)
+        Assert.All({8, 9, 10, 11, 12}, Sub(r) Assert.IsAssignableFrom(Of DataGridViewCheckBoxCell)(dg_display.TheDataGrid.Rows(r).Cells(1)))
+    End Sub
 End Class
