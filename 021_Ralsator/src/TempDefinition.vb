@@ -14,8 +14,8 @@ Public Class TempDefinition
     'ver 7
     Private temp_definition_ver7(ARRAY_SIZE - 1) As TempDefinition_Struct_ver7
     ''' <summary>
-    ''' Raised to 18 in InitializeTable when two analog input cards are fitted. It sets the number
-    ''' of checkbox columns and mask bits.
+    ''' Raised to 18 in InitializeTable when two analog input cards are fitted (16 in versions 6
+    ''' and 70, whose mask is 16 bits). It sets the number of checkbox columns and mask bits.
     ''' </summary>
     Private NOF_SENSORS As Integer = 9
 
@@ -67,6 +67,7 @@ Public Class TempDefinition
         If _NofAnalogInputCards = 2 Then
             NOF_SENSORS += 9
         End If
+        If (Table_Version = 6 Or Table_Version = 70) And NOF_SENSORS > 16 Then NOF_SENSORS = 16
 
     End Sub
 
@@ -182,7 +183,7 @@ Public Class TempDefinition
         Dim m As Short
 
         Dim selectNum = 1
-        Dim temp_u16 As Short
+        Dim temp_u16 As Integer
         Dim selected_sensors_group As String = ""
 
         For i = 0 To m_intTableTotalRows - 1
@@ -190,7 +191,7 @@ Public Class TempDefinition
 
                 selectNum = 1
                 For j = 1 To NOF_SENSORS
-                    temp_u16 = CShort(temp_definition(i + 1).Temp_Definition(1) And selectNum)
+                    temp_u16 = temp_definition(i + 1).Temp_Definition(1) And selectNum
 
                     m = CShort(temp_u16 / mul2(selectNum))
                     dg_table.AddData(m, i, j)
@@ -314,7 +315,7 @@ Public Class TempDefinition
             For j = 1 To NOF_SENSORS
                 If dg_table(i, j, -1) <> "False" And dg_table(i, j, -1) <> "0" Then
 
-                    selectNum = CShort(2 ^ (j - 1))
+                    selectNum = 1S << (j - 1)
                     temp_definition(i + 1).Temp_Definition(1) = CShort(temp_definition(i + 1).Temp_Definition(1) + selectNum)
                 End If
             Next
