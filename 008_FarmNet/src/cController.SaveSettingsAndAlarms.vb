@@ -202,17 +202,19 @@ Partial Public MustInherit Class cController
         Try
             Alarms.InitializeTable(m_objTablesConfigurator, Nothing)
             ' TableSize comes from the size request. When it is zero nothing is read, and Alarms
-            ' keeps only its initialized state.
-            GetCommandSizeAlarm(Alarms)
+            ' keeps only its initialized state (no alarms). A failed request or read returns False.
+            If Not GetCommandSizeAlarm(Alarms) Then Return False
             If Alarms.TableSize > 0 Then
                 If Alarms.ReadAlarm(m_intControllerNumber) Then
                     Alarms.CopyData()
                     Return True
                 End If
+            Else
+                Return True
             End If
         Catch ex As Exception
         End Try
-        Return True
+        Return False
     End Function
 
     ''' <summary>

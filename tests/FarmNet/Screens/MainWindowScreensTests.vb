@@ -189,6 +189,21 @@ Public Class MainWindowScreensTests
             Assert.NotNull(ProgramFarm.WaitFor(Function() If(farm.LogText().Contains("CheckAlarmNew"), "", Nothing), 30))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A Pro's active alarms read between tables: a house that answers reads, one gone from the
+    ''' stand-in reads as failed (it read as success, and its alarms were taken as none).
+    ''' </summary>
+    <Fact>
+    Public Sub AFailedActiveAlarmReadOfAProIsAFailure()
+        Using farm As New ProgramFarm()
+            farm.StandIn.Controllers(1) = ProgramFarm.ProHouse(1)
+            farm.Connect()
+            Assert.True(farm.Houses()(0).ReadActiveAlarmFromController(New PlatinumPro.ActiveAlarm))
+            farm.StandIn.Controllers.Remove(1)
+            Assert.False(farm.Houses()(0).ReadActiveAlarmFromController(New PlatinumPro.ActiveAlarm))
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
