@@ -665,11 +665,10 @@ Partial Friend Class clsSite
 				Utilities.WriteErrorToFile("", "", current_controller.ControlNumber, 0, "Failed to reload selected language for controller:" & ex.ToString, 0, False, "", False)
 			End Try
 
-			If g_frmMainForm.HousesSettingTablesTabs.TabPages.Count > 0 Then
-				' This runs outside the Try. When any tabs exist, each controller must have a
-				' tab keyed by its number. The caption uses the grid column index, not the
-				' house name.
-				g_frmMainForm.HousesSettingTablesTabs.TabPages.Item(current_controller.ControlNumber.ToString).Text = Language.Item("COMMON_House") & " " & current_controller.ColumnIndexInMainScreenGrid
+			If g_frmMainForm.HousesSettingTablesTabs.TabPages.ContainsKey(current_controller.ControlNumber.ToString) Then
+				' This runs outside the Try. A controller without a tab yet gets its caption when
+				' UpdateSettingTabs adds the tab; the caption is the one given there, with the house name.
+				g_frmMainForm.HousesSettingTablesTabs.TabPages.Item(current_controller.ControlNumber.ToString).Text = Language.Item("COMMON_House") & " " & current_controller.NameItem
 
 			End If
 

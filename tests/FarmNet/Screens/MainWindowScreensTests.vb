@@ -204,6 +204,23 @@ Public Class MainWindowScreensTests
             Assert.False(farm.Houses()(0).ReadActiveAlarmFromController(New PlatinumPro.ActiveAlarm))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A language change while house 2 has no tab yet: house 1's tab keeps its caption, "House"
+    ''' and its name (the missing tab threw, and the caption took the grid column).
+    ''' </summary>
+    <Fact>
+    Public Sub ALanguageChangeKeepsTheHouseTabsCaptions()
+        Using farm As New ProgramFarm()
+            farm.Connect()
+            farm.ToolButton("btnSetting").PerformClick()
+            Dim tabs As TabControl = CType(farm.MainForm.Controls.Find("HousesSettingTablesTabs", True)(0), TabControl)
+            farm.Houses()(0).NameItem = "Barn"
+            tabs.TabPages.RemoveByKey("2")
+            farm.Site.GetType().GetMethod("LoadNewSelectedLanguageForControllers").Invoke(farm.Site, Nothing)
+            Assert.Equal(FarmNet.modGlobals.Language.Item("COMMON_House") & " Barn", tabs.TabPages("1").Text)
+        End Using
+    End Sub
 End Class
 
 ''' <summary>
