@@ -354,7 +354,7 @@ Public Class clsSaveAndLoad
     End Function
 
     ''' <summary>
-    ''' This looks for a stored controller with the same Type and Major_Version, whatever its house.
+    ''' This looks for a stored controller with the same Type, Major_Version and HouseNumber.
     ''' A match is detached from the site and its Table children are dropped, so this read replaces
     ''' its tables. AddControllerDataToSettingFile adds it back at the end of the site.
     ''' </summary>
@@ -362,7 +362,8 @@ Public Class clsSaveAndLoad
 
         Dim ControllerList = From el In m_objSiteElement.Elements
                              Where el.Attribute("Type").Value = m_objControllerInProcessInfo.strControllerType.ToString And
-                             el.Attribute("Major_Version").Value = m_objControllerInProcessInfo.ControllerVersionMajor
+                             el.Attribute("Major_Version").Value = m_objControllerInProcessInfo.ControllerVersionMajor And
+                             el.@HouseNumber = CStr(m_objControllerInProcessInfo.ControllerID)
                              Select el
 
         If ControllerList.Count > 0 Then

@@ -165,6 +165,28 @@ Public Class SaveAndLoadTests
     End Sub
 
     ''' <summary>
+    ''' Both houses (same type and version) saved to one file: the file holds each house (the second
+    ''' took the first's place under its number).
+    ''' </summary>
+    <Fact>
+    Public Sub TwoHousesOfOneTypeSavedToAFileAreBothKept()
+        Dim closer As New DialogCloser
+        Using program As New ProgramController(TwoHouses())
+            closer.CloseDialogs()
+            LoadHouses(program)
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "farmnet_set_" & Guid.NewGuid().ToString("N"))
+            Dim save As Form = SaveWindow(program, folder)
+            CType(save.Controls.Find("clbHouses", True)(0), CheckedListBox).SetItemChecked(1, True)
+            Run(save)
+            save.Close()
+            Dim houses = XDocument.Load(Path.Combine(folder, "Saved.set")).Root.Elements().Select(Function(el) el.@HouseNumber & ":" & el.Elements().Count())
+            Assert.Equal({"1:9", "2:9"}, houses.OrderBy(Function(h) h).ToArray())
+            closer.StopClosing()
+            Directory.Delete(folder, True)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The save window shows the house and each table as it is read, the bar a step a table, in a
     ''' first save and in a second one in the same window.
     ''' </summary>
