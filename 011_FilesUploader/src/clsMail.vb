@@ -74,11 +74,11 @@ Public Class clsMail
             ' recipients are listed comma-separated.
             m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, MailTargetAddress.[Aggregate](Function(x, y) x + "," + y), vbCrLf,
                                                   ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
-            ' The message is disposed only when it carries attachments.
+            ' The message is disposed and replaced only when it carries attachments.
             If m_objMailMessage.Attachments.Count > 0 Then
                 m_objMailMessage.Attachments.Dispose()
                 m_objMailMessage.Dispose()
-                m_objMailMessage = Nothing
+                m_objMailMessage = New MailMessage()
             End If
             Return False
         End Try

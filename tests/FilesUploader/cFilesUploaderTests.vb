@@ -73,6 +73,26 @@ Public Class cFilesUploaderTests
         Assert.Contains(Convert.ToBase64String(bytContent), strMail.Replace(vbCrLf, ""))
     End Sub
 
+    ''' <summary>
+    ''' A mail that failed with its attachment (wrong password), then the next on the same sender:
+    ''' it reaches the server (the failed message was dropped, and every later send threw).
+    ''' </summary>
+    <Fact>
+    Public Sub AMailAfterAFailedOneIsSent()
+        Dim strMailFolder As String = Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N"))
+        Dim objServer As New SmtpStandIn(strMailFolder, USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim objMail As New clsMail()
+
+        Assert.False(objMail.UploadFile("127.0.0.1", objServer.Port.ToString(), "", "North", USER, "wrong", CollectedFiles(bytContent)(0), "farmer@example.com", "", "Collect"))
+        Dim boolSent As Boolean = objMail.UploadFile("127.0.0.1", objServer.Port.ToString(), "", "North", USER, PWD, CollectedFiles(bytContent)(0), "farmer@example.com", "", "Collect")
+        objServer.Stop()
+
+        Assert.True(boolSent, objMail.ErrorDescription)
+        Assert.Contains(Convert.ToBase64String(bytContent), File.ReadAllText(Directory.GetFiles(strMailFolder, "*.eml").Single()).Replace(vbCrLf, ""))
+    End Sub
+
     <Fact>
     Public Sub FtpUploadStoresTheFileInTheTargetFolder()
         Dim strRoot As String = Path.Combine(m_strFolder, "ftp_" & Guid.NewGuid().ToString("N"))
