@@ -413,14 +413,14 @@ Public Class Sys_VentAndCurtainLevels
     End Function
 
     ''' <summary>
-    ''' TrueEnv uses the precision layout and every other mode uses the standard layout.
-    ''' UpdateStruct makes the same split, so the row names it looks up exist.
+    ''' The precision vent mode uses the precision layout and every other mode uses the standard
+    ''' layout. UpdateStruct makes the same split, so the row names it looks up exist.
     ''' </summary>
     Public Overrides Sub ConvertDataFromStructureToDataTable(ByRef dg_table As datagridTable)
         header_rows_list.Clear()
         combo_rows.Clear()
         Decimal_rows.Clear()
-        If m_enumVentMode = VentMode.TrueEnv Then
+        If m_enumVentMode = VentMode.Precision Then
             ConvertDataPrecision(dg_table)
         Else
             ConvertDataStandard(dg_table)
@@ -723,7 +723,7 @@ Public Class Sys_VentAndCurtainLevels
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
 
-        If m_enumVentMode = VentMode.TrueEnv Then
+        If m_enumVentMode = VentMode.Precision Then
             UpdateTunnelCurtainsStruct(dg_table, dg_display)
         Else
             UpdateStructStandard(dg_table, dg_display)

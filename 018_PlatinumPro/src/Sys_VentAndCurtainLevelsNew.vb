@@ -324,7 +324,7 @@ Protected header_rows As Byte()
         header_rows_list.Clear()
         combo_rows.Clear()
         Decimal_rows.Clear()
-        If m_enumVentMode = DalnoMex.VentMode.VentMode_tunnel Then
+        If m_enumVentMode = DalnoMex.VentMode.Precision Then
             ConvertDataPrecision(dg_table)
         Else
             ConvertDataStandard(dg_table)
@@ -511,7 +511,7 @@ Protected header_rows As Byte()
     End Sub
 
     Public Overrides Sub UpdateStruct(ByRef dg_table As DalnoMex.datagridTable, ByRef dg_display As DalnoMex.datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If m_enumVentMode = DalnoMex.VentMode.VentMode_tunnel Then
+        If m_enumVentMode = DalnoMex.VentMode.Precision Then
             UpdateTunnelCurtainsStruct(dg_table, dg_display)
         Else
             UpdateStructStandard(dg_table, dg_display)

@@ -313,7 +313,7 @@ Public Class Sys_VentAndCurtainLevelsTableVer5
         header_rows_list.Clear()
         combo_rows.Clear()
         Decimal_rows.Clear()
-        If m_enumVentMode = DalnoMex.VentMode.TunnelVentMode Then
+        If m_enumVentMode = DalnoMex.VentMode.Precision Then
             ConvertDataPrecision(dg_table)
         Else
             ConvertDataStandard(dg_table)
@@ -587,7 +587,7 @@ Public Class Sys_VentAndCurtainLevelsTableVer5
     ''' exist only in the layout built for that mode.
     ''' </summary>
     Public Overrides Sub UpdateStruct(ByRef dg_table As datagridTable, ByRef dg_display As datagridDisplay, Optional ByRef AbortTransmit As Boolean = False)
-        If m_enumVentMode = DalnoMex.VentMode.TunnelVentMode Then
+        If m_enumVentMode = DalnoMex.VentMode.Precision Then
             UpdateTunnelCurtainsStruct(dg_table, dg_display)
         Else
             UpdateStructStandard(dg_table, dg_display)

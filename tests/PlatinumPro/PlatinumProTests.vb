@@ -641,6 +641,32 @@ Public Class PlatinumProTests
     End Sub
 
     ''' <summary>
+    ''' Vent And Curtain Levels (110) of a precision house, memory versions up to 23: the precision
+    ''' layout shows the second inlet day the controller holds and sends it back.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(PlatinumPro.Sys_VentAndCurtainLevels), 3)>
+    <InlineData(GetType(PlatinumPro.Sys_VentAndCurtainLevelsNew), 4)>
+    <InlineData(GetType(PlatinumPro.Sys_VentAndCurtainLevelsTableVer5), 5)>
+    Public Sub ThePrecisionVentAndCurtainLevelsShowAndSendTheSecondInletDay(tableType As Type, version As Integer)
+        Dim table As cTable = CType(Activator.CreateInstance(tableType), cTable)
+        Dim prefs As TablesPreferencesInitiator = Preferences(110, 0, version)
+        prefs.VentMode = VentMode.PRECISION
+        prefs.DevicesGroupsManager = New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
+        table.InitializeTable(prefs)
+        Dim bytes(table.TableSize - 1) As Byte
+        BitConverter.GetBytes(12S).CopyTo(bytes, 21)   ' after the zone inlet, attic temperatures and stop fan
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(110) = New ControllerStandIn.Table With {.Command = 110, .Bytes = bytes}
+        Dim dg_table As datagridTable = OpenTable(table, prefs)
+        Assert.Equal("12", Utilities.GetValueFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Inlet2_Day").ToString)
+
+        table.UpdateStruct(dg_table, ShowGrid(dg_table))
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(12S, BitConverter.ToInt16(m_objStandIn.Controllers(CONTROLLER_ID).Tables(110).Bytes, 21))
+    End Sub
+
+    ''' <summary>
     ''' Test / Analog Sensors and Digital Sensors, table version 1: a click or a move on the grid
     ''' leaves the lower grid as it is (only version 2 has its channel list).
     ''' </summary>
