@@ -866,6 +866,7 @@ Public Class Sys_VentAndCurtainLevelsTableVer7
         ' read then takes the wrong cell. The combo index turns back into a device id through the
         ' key order of m_listFans.
         m_structSysCurtain.Attic_Stop_Fan_New = m_listFans.Keys(CType(dg_display.Item(8, 1), Integer))
+        m_structSysCurtain.Temp_Choice = CType(dg_display.Item(CType(Utilities.GetRowNumFromGridByName(dg_table, "Sys_CurtainsSetup_Struct.Temp_Choice", 0, Nothing), Integer), 1), Byte)
     End Sub
 
     ''' <summary>
