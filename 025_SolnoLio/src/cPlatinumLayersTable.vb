@@ -391,7 +391,7 @@ Public Class cPlatinumLayersTable
         ' Factors are multiples of the InchWg value, which has factor 1. A unit not listed leaves
         ' the factor at 0.
         Select Case _PressureUnit
-            Case PressureUnits.MmWg
+            Case PressureUnits.mBar
                 m_sngFactor = 2.49
                 strDisplayFormat = "{0:0.000}"
             Case PressureUnits.InchWg
@@ -400,10 +400,10 @@ Public Class cPlatinumLayersTable
             Case PressureUnits.Pascal
                 m_sngFactor = 249.08
                 strDisplayFormat = "{0:0}"
-            Case PressureUnits.mBar
+            Case PressureUnits.Cmwg
                 m_sngFactor = 2.54
                 strDisplayFormat = "{0:0.000}"
-            Case PressureUnits.Cmwg
+            Case PressureUnits.MmWg
                 m_sngFactor = 25.4
                 strDisplayFormat = "{0:0.00}"
         End Select

@@ -101,6 +101,13 @@ Public Class SolnoLioTests
         Dim shown As Single = units.WeightToViewNoFormat(2.5F)
         Assert.Equal(5.5065F, shown, 3)
         Assert.Equal(2.5F, units.WeightToTransmit(shown), 3)
+
+        ' The layers table's full scale, 0.41 inches of water, in millimetres and millibar.
+        Dim layers As New cPlatinumLayersTable()
+        layers.PressureUnit = PressureUnits.MmWg
+        Assert.Equal("10.41", layers.Pressure_Convert(890, 0, DataDirection.CONTROLLER_TO_PC))
+        layers.PressureUnit = PressureUnits.mBar
+        Assert.Equal("1.021", layers.Pressure_Convert(890, 0, DataDirection.CONTROLLER_TO_PC))
     End Sub
 
     <Fact>
