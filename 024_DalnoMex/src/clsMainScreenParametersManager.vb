@@ -699,8 +699,8 @@ Public Class clsMainScreenParametersManager
 
         ' The relevance text holds two bracketed lists split at the first comma: controllers, then
         ' versions, each separated by semicolons. The Nth version belongs to the Nth controller.
-        ' Example "[AC;PLATINUM_PRO],[4.2;xx]" matches an AC model with major at least 4 and minor
-        ' at least 2, or a Platinum Pro of any version.
+        ' Example "[AC;PLATINUM_PRO],[4.2;xx]" matches an AC model of version 4.2 or later, or a
+        ' Platinum Pro of any version.
         Dim RelevenctControllers As String = _Relevency.Split(CChar(","))(0)
         Dim RelevenctVersions As String = _Relevency.Split(CChar(","))(1)
         RelevenctControllers = RelevenctControllers.Replace("[", "").Replace("]", "")
@@ -786,7 +786,10 @@ Public Class clsMainScreenParametersManager
             Return True
         End If
         Dim ver = versions(index).Split("."c)
-        ' and compare the relevent version
+        ' and compare the relevent version: a later major version is relevant whatever its minor
+        If m_intControllerVersion(MAJOR) > Val(ver(MAJOR)) Then
+            Return True
+        End If
         If m_intControllerVersion(MAJOR) >= Val(ver(MAJOR)) Then
             ' check the minor version
             If ver(MINOR) = "xx" Then
@@ -801,7 +804,7 @@ Public Class clsMainScreenParametersManager
                     If ver(REVISION) = "xx" Then
                         Return True
                     End If
-                    If m_intControllerVersion(REVISION) = Val(ver(REVISION)) Then
+                    If m_intControllerVersion(MINOR) > Val(ver(MINOR)) OrElse m_intControllerVersion(REVISION) >= Val(ver(REVISION)) Then
                         Return True
                     End If
                     Return False
