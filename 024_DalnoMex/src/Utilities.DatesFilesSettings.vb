@@ -316,9 +316,8 @@ Partial Public Class Utilities
         Try
             For Each foundFile As String In My.Computer.FileSystem.GetFiles(srcDirectory, searchType, fileType)
                 Dim myFile As New FileInfo(foundFile)
-                ' There is no overwrite argument, so an existing target file throws. That ends the
-                ' loop, leaves the remaining files uncopied, and is only logged.
-                My.Computer.FileSystem.CopyFile(foundFile, destDirectory & myFile.Name)
+                ' An existing target file is overwritten, as MoveFiles does.
+                My.Computer.FileSystem.CopyFile(foundFile, destDirectory & myFile.Name, True)
 
             Next
         Catch ex As Exception

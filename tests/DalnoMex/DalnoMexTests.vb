@@ -34,6 +34,17 @@ Public Class DalnoMexTests
     End Sub
 
     <Fact>
+    Public Sub CopyFilesReplacesAFileCopiedBefore()
+        Dim source As String = NewFolder()
+        Dim target As String = NewFolder() & Path.DirectorySeparatorChar
+        For Each text As String In {"first", "second"}
+            File.WriteAllText(Path.Combine(source, "House1.log"), text)
+            Utilities.CopyFiles(source, target, "*.log", FileIO.SearchOption.SearchTopLevelOnly)
+        Next
+        Assert.Equal("second", File.ReadAllText(target & "House1.log"))
+    End Sub
+
+    <Fact>
     Public Sub XmlStoreCreatesQueriesAndUpdatesATable()
         Dim folder As String = NewFolder()
         Dim db As New cVelvonoDB(folder, "House.RDB")
@@ -142,5 +153,20 @@ Public Class DalnoMexTests
         Assert.Equal(MainScreenParametersKeys.SENSORS_START - MainScreenParametersKeys.STATUS_START - 1, manager.NOFStatusLinesInMainScreenGrid)
         Assert.Equal(MainScreenParametersKeys.RELAYS_START - MainScreenParametersKeys.SENSORS_START - 1, manager.NOFSensorsLinesInMainScreenGrid)
         Assert.Equal(35, manager.GetItemIndexInGrid(MainScreenParametersKeys.Tunnel_Temperature))
+    End Sub
+
+    <Fact>
+    Public Sub AParameterFromAVersionOnIsRelevantToEveryLaterVersion()
+        Dim csv As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LanguageFiles", "LanguageMainScreen.CSV")
+        Dim manager As New clsMainScreenParametersManager(csv, Lang.ENGLISH)
+        ' Light 1 Status is there from the 4.8 Platinum Plus on; 5.1 comes later.
+        manager.LoadSpecificTypes(New List(Of ControllerInfo) From {New ControllerInfo With {.ControllerType = ControllerType.PLATINUM_PLUS, .ControllerVersionMajor = 5, .ControllerVersionMinor = 1}})
+        Assert.True(manager.ItemRelevant(MainScreenParametersKeys.Light_1_Status))
+
+        ' From 4.8.2 on: 4.8.3 and 4.9.0 come later.
+        For Each version As Integer() In {New Integer() {4, 8, 3}, New Integer() {4, 9, 0}}
+            Dim item As New MainScreenParameterExtendDefinition With {.Key = MainScreenParametersKeys.Light_1_Status, .ReleventInfo = "[PLATINUM_PLUS],[4.8.2]"}
+            Assert.True(New clsMainScreenParametersManager(ControllerType.PLATINUM_PLUS, version, New List(Of MainScreenParameterExtendDefinition) From {item}).ItemRelevant(0))
+        Next
     End Sub
 End Class
