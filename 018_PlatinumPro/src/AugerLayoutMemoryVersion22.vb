@@ -313,6 +313,7 @@ Public Class AugerLayoutMemoryVersion22
                         m_listOfConnectedAuger.RemoveAt(row_num)
                         ' Records this row's auger in place of its previous one.
                         m_listOfConnectedAuger.Insert(row_num, TmpChar)
+                        help_array(row_num, col_num) = dg_table.Item(row_num, col_num)
                     End If
 
                 Else

@@ -733,6 +733,23 @@ Public Class PlatinumProTests
     End Sub
 
     ''' <summary>
+    ''' Feed / Auger Layout: a row that took auger 2 and then picks auger 12, held by silo 1, keeps
+    ''' auger 2.
+    ''' </summary>
+    <Fact>
+    Public Sub ARefusedAugerLeavesTheRowsLastPick()
+        Dim table As New PlatinumPro.AugerLayoutMemoryVersion22
+        Dim dg_table As datagridTable = OpenAugerLayout(table, 11)
+        Dim auger12 As String = dg_table(0, 1).ToString
+
+        dg_table(1, 1) = auger12.Replace("12", "2")
+        Validate(table, 1, 1, dg_table)
+        dg_table(1, 1) = auger12
+        Validate(table, 1, 1, dg_table)
+        Assert.Equal(auger12.Replace("12", "2"), dg_table(1, 1))
+    End Sub
+
+    ''' <summary>
     ''' Feed / Auger Layout (215, memory version 22 on) read into its grid: four silo records (silo,
     ''' auger, type as Int32s); silo 1 has the auger of the given device number (from 0), the
     ''' others none.
