@@ -259,7 +259,7 @@ Public Class SpeedFanLevels
                 End If
 
                 ' הוספה למערך רכיבים
-                m_listObjFansData.Add(intFanNumber, objFanData)
+                m_listObjFansData.Add(i, objFanData)
 
             Next
 
@@ -302,7 +302,7 @@ Public Class SpeedFanLevels
                 objFanData = m_listObjFansData.Values(intDevice - 1)
 
                 ' מספר רכיב
-                ElementConverterA(conv_buf, m_listObjFansData.Keys(intDevice - 1), DalnoMex.DataDirection.FromDataToBuf, intGenericIndex)
+                ElementConverterA(conv_buf, m_listObjFansCode(intDevice - 1), DalnoMex.DataDirection.FromDataToBuf, intGenericIndex)
 
                 ' מדרגות מהירות 1 - 30 הספה למשדר
                 For i As Integer = 1 To 30

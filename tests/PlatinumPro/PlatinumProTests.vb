@@ -870,4 +870,41 @@ Public Class PlatinumProTests
         Assert.False(TypeOf dg_display.TheDataGrid.Rows(7).Cells(1) Is DataGridViewCheckBoxCell)
         Assert.All({8, 9, 10, 11, 12}, Sub(r) Assert.IsAssignableFrom(Of DataGridViewCheckBoxCell)(dg_display.TheDataGrid.Rows(r).Cells(1)))
     End Sub
+
+    ''' <summary>
+    ''' Speed Fan Levels (68), table version 1 (fan number, then 30 speeds a fan): two fans whose
+    ''' number is zero are both read and sent back as they came.
+    ''' </summary>
+    <Fact>
+    Public Sub SpeedFanLevelsTakesTwoFansNumberedZero()
+        Dim groups As New DevicesGroup
+        groups.OutputDevicesGroupMap.Add(New DeviceGroupDefinition With {.GroupID = 1, .MaxDevicesForGroup = 4})
+        Dim manager As New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
+        manager.LoadDevicesGroupsDefinition(groups, New List(Of List(Of String)) From {New List(Of String), New List(Of String) From {"DeviceGroup_VariableSpeedFan", "Speed Fan", ""}})
+        Dim map As New IOMap
+        For Each number As Short In {0S, 1S}
+            Dim fan As DeviceConfigData
+            fan.DeviceID.GroupID = 1
+            fan.DeviceID.DeviceNumber = number
+            map.OutputDevicesMap.Add(fan)
+        Next
+        manager.LoadIOMap(map)
+        Dim bytes As New List(Of Byte)
+        For Each speed As Byte In {40, 60}
+            bytes.AddRange(BitConverter.GetBytes(0))
+            bytes.AddRange(Enumerable.Repeat(speed, 30))
+        Next
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(68) = New ControllerStandIn.Table With {.Command = 68, .Bytes = bytes.ToArray()}
+        Dim prefs As TablesPreferencesInitiator = Preferences(68, 68, 1)
+        prefs.DevicesGroupsManager = manager
+        Dim table As New PlatinumPro.SpeedFanLevels
+        table.InitializeTable(prefs)
+        table.TableSize = 68
+        Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+        table.CopyData(DataDirection.FromBufferToTable)
+
+        table.CopyData(DataDirection.TO_BYTES)
+        Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
+        Assert.Equal(bytes.ToArray(), m_objStandIn.Controllers(CONTROLLER_ID).Tables(68).Bytes)
+    End Sub
 End Class
