@@ -145,7 +145,7 @@ Public Class HK_CurtainsBase
         ' fit within the 8 rows.
         For vent = CurtainsDevices.Tunnel_Curtain_1 To CurtainsDevices.Attic
             dg_table(i, colTarget.Value, -1) = m_structHK.VentTarget(vent)
-            dg_table(i, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(vent))
+            dg_table(i, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(vent) / 10.0)
             dg_table(i, colStep.Value, -1) = m_structHK.StepNo(vent)
             i += 1
         Next
@@ -166,11 +166,11 @@ Public Class HK_CurtainsBase
         If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 1, 1) Then dg_table(5, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet1) / 10.0) Else dg_table(5, colTarget2.Value, -1) = ""
         dg_table(5, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet1)
 
-        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(6, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2)) Else dg_table(6, colTarget2.Value, -1) = ""
+        If m_objDevicesGroupsManager.IsDeviceConnected("InletOpen", 2, 1) Then dg_table(6, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Inlet2) / 10.0) Else dg_table(6, colTarget2.Value, -1) = ""
         dg_table(6, colStep.Value, -1) = m_structHK.StepNo(CurtainsDevices.Inlet2)
 
         '--Aux
-        dg_table(7, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic))
+        dg_table(7, colTarget2.Value, -1) = String.Format("{0:0}", m_structHK.VentPosition(CurtainsDevices.Attic) / 10.0)
 
     End Sub
 
