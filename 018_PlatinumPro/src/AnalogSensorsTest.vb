@@ -71,6 +71,7 @@ Public Class AnalogSensorsTest
         MyBase.InitializeTable(TablePreferncesSet, RelatedObjects)
         m_listStructanalog.Clear()
         m_listStructanalogVer2.Clear()
+        m_listForGrid2 = Nothing
         ' Memory versions 0 to 7 hide the lower card and channel row.
         Select Case m_intMemoryVersion
             Case 0 To 7
@@ -173,8 +174,8 @@ Public Class AnalogSensorsTest
                     m_listStructanalogVer2.Add(m_StructAnalogVer2.Absolute_Channel, CType(m_StructAnalogVer2, AnalogSensorsStruct))
                 End If
             Next
-            ' Built only on the first read, so the lower row keeps using the channels and names
-            ' from that first read.
+            ' Built only on the first read after InitializeTable, so the lower row keeps using the
+            ' channels and names from that first read.
             If m_listForGrid2 Is Nothing Then
                 m_listForGrid2 = New Dictionary(Of Short, AnalogSensorsStruct)
                 For Each kvp As KeyValuePair(Of Short, AnalogSensorsStruct) In m_listStructanalogVer2

@@ -84,6 +84,7 @@ Public Class DigitalSensorsTest
                 ' controller.
                 m_listStructDigital.Clear()
                 m_listStructDigitalVer2.Clear()
+                m_listForGrid2 = Nothing
 
         End Select
     End Sub
@@ -155,8 +156,8 @@ Public Class DigitalSensorsTest
                 End If
             Next
 
-            ' Filled only on the first read. Later reads never update it, and UpdateRelayStatus
-            ' reads channels from it.
+            ' Filled only on the first read after InitializeTable. Later reads never update it, and
+            ' UpdateRelayStatus reads channels from it.
             If m_listForGrid2 Is Nothing Then
                 m_listForGrid2 = New Dictionary(Of Short, DigitalSensorsStruct)
                 For Each element In m_listStructDigitalVer2

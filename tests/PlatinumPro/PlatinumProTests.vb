@@ -696,6 +696,41 @@ Public Class PlatinumProTests
     End Sub
 
     ''' <summary>
+    ''' Test / Digital Sensors, table version 2: a table initialised again for a controller with
+    ''' three inputs instead of two shows the third input's card and channel below the grid.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDigitalSensorsTestInitialisedAgainShowsItsNewChannels()
+        Dim table As New PlatinumPro.DigitalSensorsTest()
+        Dim shown As New List(Of String)
+        table.UpdateLowerGridMethod = Sub(grid) shown.Add(grid.Data.Rows(0)(0).ToString)
+        For Each channels As Integer In {2, 3}
+            Dim configurator As New ControllerConfiguration.clsControllerConfiguratorManager(m_strFolder, "Farm" & channels, New ControllerInfo(ControllerType.PLATINUM_PRO, 3, 20, 1, 1, 20), New List(Of String) From {"HW1", "PRG1", "IO1"})
+            Dim cards As New CardsConfigData
+            cards.Add(New CardAttribute With {.CardKind = CARD_KIND.DIGITAL_IN_CARD, .CardFirstAbsChannel = 1, .CardTotalChannels = channels, .CardBox = 1})
+            configurator.UpdateConfiguration(ConfigurationType.Hardware, cards)
+            Dim bytes As New List(Of Byte)
+            For channel As Integer = 0 To channels - 1
+                bytes.AddRange(BitConverter.GetBytes(channel))
+                bytes.Add(0)
+                bytes.AddRange(BitConverter.GetBytes(0))
+            Next
+            m_objStandIn.Controllers(CONTROLLER_ID).Tables(123) = New ControllerStandIn.Table With {.Command = 123, .Bytes = bytes.ToArray()}
+            Dim prefs As TablesPreferencesInitiator = Preferences(123, bytes.Count, 2)
+            prefs.Configurator = configurator
+            prefs.DevicesGroupsManager = New DevicesGroupsManager.cDevicesGroupsManager(Path.Combine(m_strFolder, "DevicesGroups"))
+            table.InitializeTable(prefs)
+            table.TableSize = bytes.Count
+            Assert.True(table.ReadData(CONTROLLER_ID, 0US))
+            table.CopyData(DataDirection.FromBufferToTable)
+        Next
+        Dim events As New List(Of TableGridEventsHandlerDefinition)
+        table.RegisterForGridEvents(events)
+        events(0).EventHandler(New GridProperties With {.EditedCellRow = 2})
+        Assert.EndsWith("Channel: 3", shown.Single())
+    End Sub
+
+    ''' <summary>
     ''' Feed / Auger Layout (215, memory version 22 on): an auger that one row gives back (set to
     ''' none) can be picked in another row.
     ''' </summary>
