@@ -39,6 +39,7 @@ Public Class Rled
         Dim I As Integer
         Dim j As Integer
         Dim intMaxDevicesInGroup As Integer = m_objDevicesGroupsManager.MaxDevicesInGroup("LightDimmer", TypeOfIO.Output)
+        m_intAvalableLightDimmers.Clear()
         For j = 1 To intMaxDevicesInGroup
             LightDimmerID.GroupID = m_objDevicesGroupsManager.GetGroupID("LightDimmer", TypeOfIO.Output)
             LightDimmerID.DeviceNumber = j - 1
@@ -155,9 +156,10 @@ Public Class Rled
             LightDimmer.GroupID = m_objDevicesGroupsManager.GetGroupID("LightDimmer", TypeOfIO.Output)
             LightDimmer.DeviceNumber = DeviceNumber - 1
             LightDimmer.IOType = DeviceIOType.L_DIMMER_AO
-            ' Only dimmers found unconnected during InitializeTable are accepted. On refusal the
-            ' cell is restored from help_array and help_array is left unchanged.
-            If m_intAvalableLightDimmers.Contains(LightDimmer.Addr) Then
+            ' Only dimmers found unconnected during InitializeTable or shown in this table, and held
+            ' by no other row, are accepted. On refusal the cell is restored from help_array and
+            ' help_array is left unchanged.
+            If m_intAvalableLightDimmersCopy.Contains(LightDimmer.Addr) AndAlso Not m_listIntLightDimmerIDNew.Any(Function(x) x.Key <> row_num AndAlso x.Value = LightDimmer.Addr) Then
                 m_listIntLightDimmerIDNew.Remove(row_num)
                 m_listIntLightDimmerIDNew.Add(row_num, LightDimmer.Addr)
             Else
