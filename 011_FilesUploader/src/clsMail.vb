@@ -72,7 +72,7 @@ Public Class clsMail
             SetErrorCode(ex, UploaderErrorsCodes.GeneralMailFailore)
             ' {0}{4} joins host and port with no separator, for example "smtp.host587", and
             ' recipients are listed comma-separated.
-            m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, MailTargetAddress.[Aggregate](Function(x, y) x + "," + y), vbCrLf,
+            m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, String.Join(",", MailTargetAddress), vbCrLf,
                                                   ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
             ' The message is disposed and replaced only when it carries attachments.
             If m_objMailMessage.Attachments.Count > 0 Then
@@ -189,7 +189,7 @@ Public Class clsMail
             Return True
         Catch ex As Exception
             SetErrorCode(ex, UploaderErrorsCodes.GeneralMailFailore)
-            m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, MailTargetAddress.Aggregate(Function(x, y) x + "," + y), vbCrLf,
+            m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, String.Join(",", MailTargetAddress), vbCrLf,
                                                   ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
             ' Clears the attachments so a later send on the same message does not include
             ' them.

@@ -93,6 +93,29 @@ Public Class cFilesUploaderTests
         Assert.Contains(Convert.ToBase64String(bytContent), File.ReadAllText(Directory.GetFiles(strMailFolder, "*.eml").Single()).Replace(vbCrLf, ""))
     End Sub
 
+    ''' <summary>
+    ''' A collect mailed with no address selected, and a send to no address: both come back as a
+    ''' failed mail, and the workbook is let go (the error text threw on the empty list, so the
+    ''' upload threw and kept the workbook open).
+    ''' </summary>
+    <Fact>
+    Public Sub AMailToNoAddressFails()
+        Dim objServer As New SmtpStandIn(Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N")), USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim listFiles As List(Of String) = CollectedFiles(bytContent)
+
+        Dim objUploader As New clsFilesUploader("Email")
+        Assert.False(objUploader.UploadFile("127.0.0.1", objServer.Port.ToString(), "", "North", USER, PWD, listFiles, New List(Of String), "Collect", ""))
+        Assert.Equal(UploaderErrorsCodes.GeneralMailFailore, objUploader.ErrorCode)
+        File.WriteAllBytes(listFiles(0), bytContent)
+
+        Dim objMail As New clsMail() With {.Domain = "127.0.0.1", .DomainPortNumber = objServer.Port.ToString(), .CredentialUserName = USER, .CredentialPassword = PWD}
+        Assert.False(objMail.SendMail("North", Nothing, New List(Of String), "", "Alarm", "House 1"))
+        Assert.Equal(UploaderErrorsCodes.GeneralMailFailore, objMail.ErrorCode)
+        objServer.Stop()
+    End Sub
+
     <Fact>
     Public Sub FtpUploadStoresTheFileInTheTargetFolder()
         Dim strRoot As String = Path.Combine(m_strFolder, "ftp_" & Guid.NewGuid().ToString("N"))
