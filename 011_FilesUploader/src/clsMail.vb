@@ -46,6 +46,8 @@ Public Class clsMail
             ' North".
             m_objMailMessage.Subject = (MailSubject + " - Farm: " + m_objUploadDefinitionSet.FarmName)
 
+            ' The message is kept from the last send: only this mail's addresses stay on it.
+            m_objMailMessage.To.Clear()
             For i As Integer = 0 To MailTargetAddress.Count - 1
                 m_objMailMessage.To.Add(New MailAddress(MailTargetAddress(i)))
             Next
@@ -162,6 +164,7 @@ Public Class clsMail
                 MailTargetAddress = _TargetMailAddresses
             End If
 
+            m_objMailMessage.To.Clear()
             For i As Integer = 0 To MailTargetAddress.Count - 1
                 m_objMailMessage.To.Add(New MailAddress(MailTargetAddress(i)))
             Next

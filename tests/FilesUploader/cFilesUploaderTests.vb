@@ -94,6 +94,27 @@ Public Class cFilesUploaderTests
     End Sub
 
     ''' <summary>
+    ''' Uploads and a send on the same sender, each to another address: each mail goes only to its
+    ''' own address (the earlier ones stayed on the message and got every later mail).
+    ''' </summary>
+    <Fact>
+    Public Sub EachMailOnTheSameSenderGoesOnlyToItsOwnAddresses()
+        Dim strMailFolder As String = Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N"))
+        Dim objServer As New SmtpStandIn(strMailFolder, USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim objMail As New clsMail()
+
+        Assert.True(objMail.UploadFile("127.0.0.1", objServer.Port.ToString(), "", "North", USER, PWD, CollectedFiles(bytContent)(0), "farmer@example.com", "", "Collect"), objMail.ErrorDescription)
+        Assert.True(objMail.UploadFile("127.0.0.1", objServer.Port.ToString(), "", "North", USER, PWD, CollectedFiles(bytContent)(0), "vet@example.com", "", "Collect"), objMail.ErrorDescription)
+        Assert.True(objMail.SendMail("North", Nothing, New List(Of String) From {"owner@example.com"}, "", "Alarm", "House 1"), objMail.ErrorDescription)
+        objServer.Stop()
+
+        Dim arrMails As String() = Directory.GetFiles(strMailFolder, "*.eml").OrderBy(Function(x) x).Select(Function(x) File.ReadAllText(x).Split({vbCrLf}, StringSplitOptions.None)(1)).ToArray()
+        Assert.Equal({"X-Envelope-To: farmer@example.com", "X-Envelope-To: vet@example.com", "X-Envelope-To: owner@example.com"}, arrMails)
+    End Sub
+
+    ''' <summary>
     ''' A collect mailed with no address selected, and a send to no address: both come back as a
     ''' failed mail, and the workbook is let go (the error text threw on the empty list, so the
     ''' upload threw and kept the workbook open).
