@@ -176,11 +176,11 @@ Public Class clsMail
                     m_objMailMessage.Attachments.Add(m_objAttachment)
                 Next
             End If
-            ' From takes the MailSenderName value on entry. The fixed address assigned next
-            ' does not affect this message.
+            ' As in UploadFile, the sender is always the fixed address assigned next, whatever
+            ' sender name was given or stored.
             _MailSenderName = MailSenderName
             MailSenderName = "noreply@mailer.example"
-            m_objMailMessage.From = New System.Net.Mail.MailAddress(_MailSenderName)
+            m_objMailMessage.From = New System.Net.Mail.MailAddress(MailSenderName)
             m_objSMTPClient.Send(m_objMailMessage)
             ' Each attachment is removed from the front and then disposed, so after n passes
             ' the collection is empty.

@@ -115,6 +115,24 @@ Public Class cFilesUploaderTests
     End Sub
 
     ''' <summary>
+    ''' A send on a new sender, with a sender name: it reaches the server from the program's sender
+    ''' address (the stored, unset name replaced the given one and no address could be made).
+    ''' </summary>
+    <Fact>
+    Public Sub AMailSentOnANewSenderReachesTheServer()
+        Dim strMailFolder As String = Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N"))
+        Dim objServer As New SmtpStandIn(strMailFolder, USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim objMail As New clsMail() With {.Domain = "127.0.0.1", .DomainPortNumber = objServer.Port.ToString(), .CredentialUserName = USER, .CredentialPassword = PWD}
+
+        Dim boolSent As Boolean = objMail.SendMail("North", Nothing, New List(Of String) From {"farmer@example.com"}, "farm@example.com", "Alarm", "House 1")
+        objServer.Stop()
+
+        Assert.True(boolSent, objMail.ErrorDescription)
+        Assert.Contains("farmer@example.com", File.ReadAllText(Directory.GetFiles(strMailFolder, "*.eml").Single()))
+    End Sub
+
+    ''' <summary>
     ''' A collect mailed with no address selected, and a send to no address: both come back as a
     ''' failed mail, and the workbook is let go (the error text threw on the empty list, so the
     ''' upload threw and kept the workbook open).
