@@ -194,9 +194,10 @@ Public Class clsMail
             SetErrorCode(ex, UploaderErrorsCodes.GeneralMailFailore)
             m_strErrorDescription = String.Format("[Mail Server: {0}{4}],[Target Add: {1}],[Error: {2}{3}]", m_objUploadDefinitionSet.Domain, String.Join(",", MailTargetAddress), vbCrLf,
                                                   ex.ToString(), m_objUploadDefinitionSet.DomainPortNumber)
-            ' Clears the attachments so a later send on the same message does not include
-            ' them.
+            ' Disposes and clears the attachments, so their files are let go and a later send
+            ' on the same message does not include them.
             If (m_objMailMessage.Attachments.Count > 0) Then
+                m_objMailMessage.Attachments.Dispose()
                 m_objMailMessage.Attachments.Clear()
             End If
 

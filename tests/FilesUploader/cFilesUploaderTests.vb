@@ -155,6 +155,24 @@ Public Class cFilesUploaderTests
         objServer.Stop()
     End Sub
 
+    ''' <summary>
+    ''' A send with an attachment that the server refuses (wrong password): the attached file is
+    ''' let go, so it can be written again (it stayed open until the collector ran).
+    ''' </summary>
+    <Fact>
+    Public Sub AFailedSendLetsGoOfItsAttachment()
+        Dim objServer As New SmtpStandIn(Path.Combine(m_strFolder, "mail_" & Guid.NewGuid().ToString("N")), USER, PWD, m_objCertificate)
+        objServer.Start()
+        Dim bytContent As Byte() = Nothing
+        Dim strFile As String = Path.ChangeExtension(CollectedFiles(bytContent)(0), ".xlsx")
+        Dim objMail As New clsMail() With {.Domain = "127.0.0.1", .DomainPortNumber = objServer.Port.ToString(), .CredentialUserName = USER, .CredentialPassword = "wrong"}
+
+        Assert.False(objMail.SendMail("North", New List(Of String) From {strFile}, New List(Of String) From {"farmer@example.com"}, "", "Collect", ""))
+        objServer.Stop()
+
+        File.WriteAllBytes(strFile, bytContent)
+    End Sub
+
     <Fact>
     Public Sub FtpUploadStoresTheFileInTheTargetFolder()
         Dim strRoot As String = Path.Combine(m_strFolder, "ftp_" & Guid.NewGuid().ToString("N"))
