@@ -475,10 +475,10 @@ Public Class HK_TemperatureSensors
         ' This overwrites column 0 for rows 1 to 9, so only row 0 keeps the PP_HotKey8 caption
         ' from the loop above.
         For i = 1 To m_intTableTotalRows - 1
-            dg_table(i, 0) = Language.Item("Sensor " & i & m_structHK.TemperatureSensors(i - 1))
+            dg_table(i, 0) = Language.Item("PP_Sensor") & " " & i & ": " & Me.TempToView_Int(m_structHK.TemperatureSensors(i - 1))
             ' & binds more loosely than +, so i + 9 is added first. Row 1 pairs "Sensor 1" with
             ' index 0 and "Sensor 10" with index 9; row 9 pairs index 8 with index 17.
-            dg_table(i, 1) = Language.Item("Sensor " & i + 9 & m_structHK.TemperatureSensors(i + 8))
+            dg_table(i, 1) = Language.Item("PP_Sensor") & " " & i + 9 & ": " & Me.TempToView_Int(m_structHK.TemperatureSensors(i + 8))
         Next
     End Sub
 

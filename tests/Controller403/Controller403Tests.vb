@@ -43,6 +43,7 @@ Public Class Controller403Tests
                     <Table Command="50" Size=<%= RELAY_LAYOUT_SIZE %>/>
                     <Table Command="55" Size="256"/>
                     <Table Command="153" Size="496"/>
+                    <Table Command="127" Size="36"/>
                 </Controller>
             </ControllerStandIn>)
         m_objStandIn.Start()
@@ -396,6 +397,26 @@ Public Class Controller403Tests
         table.CopyData(DataDirection.TO_BYTES)
         Assert.True(table.TransmitData(CONTROLLER_ID, 0US))
         Assert.Equal(5.0F, BitConverter.ToSingle(m_objStandIn.Controllers(CONTROLLER_ID).Tables(153).Bytes, 28), 3)
+    End Sub
+
+    ''' <summary>
+    ''' The temperature sensors hot key shows each sensor's name with its reading (hundredths of a
+    ''' degree): sensor 1 beside sensor 10 on row 1, a missing sensor as "- - -".
+    ''' </summary>
+    <Fact>
+    Public Sub HotKeyTemperatureSensorsShowEachSensorsReading()
+        Dim bytes(35) As Byte
+        BitConverter.GetBytes(CShort(2350)).CopyTo(bytes, 0)
+        BitConverter.GetBytes(CShort(10000)).CopyTo(bytes, 18)
+        BitConverter.GetBytes(CShort(1830)).CopyTo(bytes, 34)
+        m_objStandIn.Controllers(CONTROLLER_ID).Tables(127).Bytes = bytes
+        Dim prefs As TablesPreferencesInitiator = Preferences(127, 36, 1)
+        Dim word As New ControllerLanguage(Lang.ENGLISH)
+        word.KeyLanguagesStr.AddRange({"PP_Sensor", "Sensor", ""})
+        prefs.LangCollection.Add(word, "PP_Sensor")
+        Dim dg_table As datagridTable = OpenTable(New Controller_403_Tables.HK_TemperatureSensors(), prefs)
+
+        Assert.Equal({"Sensor 1: 23.5", "Sensor 10: - - -", "Sensor 18: 18.3"}, {dg_table(1, 0).ToString, dg_table(1, 1).ToString, dg_table(9, 1).ToString})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
