@@ -117,19 +117,20 @@ Public Class Internet
             m_boolDisconnected = True
 
             If m_objTcpClient IsNot Nothing Then
-                If m_objTcpClient.Connected Then
-                    Log("[DisconnectTCPClient]")
+                Log("[DisconnectTCPClient]")
 
-                    m_objTcpClient.Client.Shutdown(SocketShutdown.Both)
-                    m_objTcpClient.Client.Close()
+                ' Connected is False once the remote side has closed or the connect failed; the
+                ' socket and the stream still hold their handles then, and only Shutdown needs a
+                ' connected socket.
+                If m_objTcpClient.Connected Then m_objTcpClient.Client.Shutdown(SocketShutdown.Both)
+                m_objTcpClient.Client.Close()
 
-                    m_objStreem.Close()
+                If m_objStreem IsNot Nothing Then m_objStreem.Close()
 
-                    m_objTcpClient.Close()
+                m_objTcpClient.Close()
 
-                    Utilities.DisposeObject(m_objStreem)
-                    m_objTcpClient = Nothing
-                End If
+                Utilities.DisposeObject(m_objStreem)
+                m_objTcpClient = Nothing
             End If
 
             Return True

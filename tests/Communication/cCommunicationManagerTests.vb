@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.IO.Ports
+Imports System.Reflection
 Imports System.Xml.Linq
 Imports Communication
 Imports Xunit
@@ -120,6 +121,44 @@ Public Class cCommunicationManagerTests
         Assert.Equal(New Object() {False}, m_listConnectResults.ToArray)
         Assert.Equal(CommunicationErrorCodes.CE_InternetSocketClose, m_objCommunication.CommunicationError.ErrorCode)
         Assert.True(m_objCommunication.ConnectionStatus = BaseTransport.Connection_Status.Disconnect)
+    End Sub
+
+    ''' <summary>
+    ''' The Internet transporter's socket, taken before the disconnect that has to close it.
+    ''' </summary>
+    Private Function TransportSocket() As Net.Sockets.Socket
+        Dim Transporter As Object = GetType(CommunicationManager).GetField("_m_objTransporter", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_objCommunication)
+        Return CType(GetType(Internet).GetField("m_objTcpClient", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Transporter), Net.Sockets.TcpClient).Client
+    End Function
+
+    <Fact>
+    Public Sub DisconnectAfterAFailedConnectClosesTheSocket()
+        StartStandIn()
+        Dim ClosedPort As Integer = m_objStandIn.Port
+        m_objStandIn.Stop()
+        CreateCommunicationLayer(Protocols.VelvonoNetProtocol)
+        m_objCommunication.Connect(90000, "COM1", 9600, Handshake.None, "", "", 1024, "", "", "127.0.0.1", "", ClosedPort)
+        Dim Socket As Net.Sockets.Socket = TransportSocket()
+
+        m_objCommunication.Disconnect()
+
+        Assert.Equal(New Object() {True}, m_listDisconnectResults.ToArray)
+        Assert.Throws(Of ObjectDisposedException)(Function() Socket.Available)
+    End Sub
+
+    <Fact>
+    Public Sub DisconnectAfterTheControllerClosedTheLinkClosesTheSocket()
+        ConnectOverInternet()
+        Dim Socket As Net.Sockets.Socket = TransportSocket()
+        m_objStandIn.Stop()
+        Dim Version, ControllerType As Integer
+        Dim BigEndian As Boolean
+        Assert.False(m_objCommunication.Ping(CONTROLLER_ID, Version, ControllerType, BigEndian))
+
+        m_objCommunication.Disconnect()
+
+        Assert.Equal(New Object() {True}, m_listDisconnectResults.ToArray)
+        Assert.Throws(Of ObjectDisposedException)(Function() Socket.Available)
     End Sub
 
     <Fact>
