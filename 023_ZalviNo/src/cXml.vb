@@ -2,17 +2,20 @@ Imports DalnoMex
 
 Class cXml
     ''' <summary>
-    ''' StreamWriter creates or overwrites file_name. Any failure is logged and not raised, so
-    ''' callers cannot tell that nothing was saved.
+    ''' The XML is built in memory first, and file_name is created or overwritten only once that
+    ''' has worked, so a failed serialization leaves the previous file as it was. Any failure is
+    ''' logged and not raised, so callers cannot tell that nothing was saved.
     ''' </summary>
     Shared Sub SerializeObjectToXMLFile(ByVal ObjType As Type, ByVal obj As Object, ByVal file_name As String)
         Try
             Dim serializer As New System.Xml.Serialization.XmlSerializer(ObjType)
+            Dim myBuffer As New System.IO.MemoryStream()
 
-            Using myWriter As New System.IO.StreamWriter(file_name)
+            Using myWriter As New System.IO.StreamWriter(myBuffer)
                 serializer.Serialize(myWriter, obj)
                 myWriter.Close()
             End Using
+            System.IO.File.WriteAllBytes(file_name, myBuffer.ToArray())
         Catch ex As Exception
             Utilities.WriteErrorToFile("cXML", "SerializeObjectToXMLFile", Utilities.CommentType._Error, 0, ex.ToString(), 0, False, "", False)
         End Try
