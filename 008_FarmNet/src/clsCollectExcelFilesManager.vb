@@ -190,8 +190,10 @@ Friend Class clsCollectExcelFilesManager
                     End If
                 Next
 
-                ' A table not named in the list is added as is. If a sheet of that name was
-                ' already loaded, Add throws and only this table is skipped and recorded.
+                ' A table not named in the list replaces its loaded sheet too, as a listed one does.
+                If (CollectResult.DataForSaving.Tables.Contains(objExTempTable.TableName)) Then
+                    CollectResult.DataForSaving.Tables.Remove(objExTempTable.TableName)
+                End If
                 CollectResult.DataForSaving.Tables.Add(objExTempTable)
                 ' Accumulates across every save for the life of this object.
                 m_intTotalRows += objExTempTable.Rows.Count

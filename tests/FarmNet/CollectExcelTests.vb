@@ -120,20 +120,32 @@ Public Class CollectExcelTests
         CreateHouseDB("Daily,Alarms")
         Assert.Equal("OK", SaveCollect(HistoryTable("Daily", 20), HistoryTable("Hourly", 30), HistoryTable("Alarms", 40, 41)))
 
-        ' Daily is one of the house's collected tables: its sheet is replaced. Hourly is not: the
-        ' sheet already there stays and the new table is reported. Alarms, not collected now, stays.
+        ' Daily is one of the house's collected tables and Hourly is not: both sheets are replaced.
+        ' Alarms, not collected now, stays.
         Dim strStatus As String = SaveCollect(HistoryTable("Daily", 25, 26), HistoryTable("Hourly", 35))
 
-        Assert.Contains("[ERROR]", strStatus)
-        Assert.Contains("Hourly", strStatus)
+        Assert.Equal("OK", strStatus)
         Dim dictFormats As Dictionary(Of String, String) = Nothing
         Dim dictSheets = ReadWorkbook(dictFormats)
-        Assert.Equal({"Hourly", "Alarms", "Daily"}, dictSheets.Keys.ToArray())
+        Assert.Equal({"Alarms", "Daily", "Hourly"}, dictSheets.Keys.ToArray())
         Assert.Equal({"Day", "1", "2"}, dictSheets("Daily").Select(Function(s) s.Split(";"c)(0)).ToArray())
         Assert.Equal("26", dictSheets("Daily")(2).Split(";"c)(2))
         Assert.Equal({"Day", "1", "2"}, dictSheets("Alarms").Select(Function(s) s.Split(";"c)(0)).ToArray())
         Assert.Equal("41", dictSheets("Alarms")(2).Split(";"c)(2))
-        Assert.Equal("30", dictSheets("Hourly")(1).Split(";"c)(2))
+        Assert.Equal("35", dictSheets("Hourly")(1).Split(";"c)(2))
+    End Sub
+
+    <Fact>
+    Public Sub ATableTheHouseDoesNotListIsSavedAgainOnTheNextCollect()
+        CreateHouseDB("Daily")
+        Assert.Equal("OK", SaveCollect(HistoryTable("Daily", 20), HistoryTable("Hourly", 30)))
+
+        ' The collect hands over the whole table each time: the earlier rows and the new one.
+        Assert.Equal("OK", SaveCollect(HistoryTable("Daily", 20), HistoryTable("Hourly", 30, 31)))
+
+        Dim dictSheets = ReadWorkbook(Nothing)
+        Assert.Equal({"Day", "1", "2"}, dictSheets("Hourly").Select(Function(s) s.Split(";"c)(0)).ToArray())
+        Assert.Equal("31", dictSheets("Hourly")(2).Split(";"c)(2))
     End Sub
 
     <Fact>
