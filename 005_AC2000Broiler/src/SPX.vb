@@ -287,7 +287,7 @@ Public Class WindChillControl
         If CheckMinus(value) = False Or Not IsNumeric(value) Then
             ' A negative or non-numeric entry reverts silently to the last accepted value,
             ' with no message shown.
-            dg_table(row_num, col_num, DalnoMex.DataDirection.ToTransmit) = help_array(row_num, col_num)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
         If Table_Version >= DalnoMex.TableVersion.Ver2 Then
@@ -325,7 +325,7 @@ Public Class WindChillControl
         End If
         If Not CheckMinMaxValue(value, min, max) Then
             Call ShowMinMaxMsg(Language("Ac2_Msg0"), min, max)
-            dg_table(row_num, col_num, DalnoMex.DataDirection.ToTransmit) = help_array(row_num, col_num)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
         ' The accepted value becomes the fallback for the next failed edit of this cell.
@@ -399,12 +399,12 @@ Public Class Curve
         ' If the checks themselves throw, the cell also reverts to the last accepted value.
         Try
             If CheckMinus(value) = False Or Not IsNumeric(value) Then
-                dg_table(row_num, col_num, DalnoMex.DataDirection.ToTransmit) = help_array(row_num, col_num)
+                dg_table(row_num, col_num) = help_array(row_num, col_num)
                 Exit Sub
             End If
 
         Catch ex As Exception
-            dg_table(row_num, col_num, DalnoMex.DataDirection.ToTransmit) = help_array(row_num, col_num)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End Try
 
@@ -418,7 +418,7 @@ Public Class Curve
         End Select
         If Not CheckMinMaxValue(value, min, max) Then
             ShowMinMaxMsg(Language("Ac2_Msg0"), min, max)
-            dg_table(row_num, col_num, DalnoMex.DataDirection.ToTransmit) = help_array(row_num, col_num)
+            dg_table(row_num, col_num) = help_array(row_num, col_num)
             Exit Sub
         End If
         help_array(row_num, col_num) = value

@@ -156,6 +156,20 @@ Public Class AC2000Tests
     End Sub
 
     <Fact>
+    Public Sub WindChillEntryThatIsNoNumberIsPutBackInItsOwnRow()
+        Dim table As New AC2000_Broiler.WindChillControl()
+        table.InitializeTable(Preferences(TableVersion.Ver2, 61))
+        Dim dg_table = Grid(table)
+        dg_table(1, 1) = "120"
+        table.ValueValidation(1, 1, dg_table)
+
+        dg_table(1, 1) = "x"
+        table.ValueValidation(1, 1, dg_table)
+        Assert.Equal(16, dg_table.GetDataTable.Rows.Count)
+        Assert.Equal("120", CStr(dg_table(1, 1)))
+    End Sub
+
+    <Fact>
     Public Sub PulseTestReadsOnTheFlocksFirstDay()
         ' Growth day 0 reads the first day's count.
         BitConverter.GetBytes(37S).CopyTo(Bytes(60), 0)
