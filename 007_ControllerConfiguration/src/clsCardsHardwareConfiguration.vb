@@ -226,10 +226,10 @@ Friend Class clsCardsHardwareConfiguration
     End Property
 
 
-    Friend ReadOnly Property GetCardSubType(CardType As CARD_KIND, CardSlotNumber As Byte)
+    Friend ReadOnly Property GetCardSubType(CardType As CARD_KIND, CardSlotNumber As Byte) As RelayCardType
         Get
             Return (From x In m_ObjCardsMap.CardsMap
-                    Where x.CardKind = CARD_KIND.SUB_CARD).Select(Function(x) x.CardSubType)
+                    Where x.CardKind = CardType And x.CardSlotNumber = CardSlotNumber).Select(Function(x) x.CardSubType).FirstOrDefault
         End Get
     End Property
 
