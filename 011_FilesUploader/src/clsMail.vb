@@ -178,7 +178,6 @@ Public Class clsMail
             End If
             ' As in UploadFile, the sender is always the fixed address assigned next, whatever
             ' sender name was given or stored.
-            _MailSenderName = MailSenderName
             MailSenderName = "noreply@mailer.example"
             m_objMailMessage.From = New System.Net.Mail.MailAddress(MailSenderName)
             m_objSMTPClient.Send(m_objMailMessage)

@@ -154,7 +154,7 @@ Public Class HK_FeedScaleBre_Advance
         dg_table(1, 3) = WeightToViewHotKey(m_structHK.InterHopperWeight)
 
         ' Same rule as the line: 0xFF means none, and 0 (the first valve) shows as 1.
-        If m_structHK.ActiveLineHopperValveForFilling = -1 Or m_structHK.ActiveLineHopperValveForFilling = &HFF Then
+        If m_structHK.ActiveLineHopperValveForFilling = &HFF Then
             dg_table(2, 3) = "- - -"
         Else
             dg_table(2, 3) = m_structHK.ActiveLineHopperValveForFilling + 1
